@@ -1,0 +1,59 @@
+Partial Class FrmTimesCounters
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents PnlPCancel As System.Windows.Forms.Panel
+    Friend WithEvents CboPCancel As System.Windows.Forms.ComboBox
+    Friend WithEvents LblPCancel As System.Windows.Forms.Label
+    Friend WithEvents PnlIStandbyD As System.Windows.Forms.Panel
+    Friend WithEvents CboIStandbyD As System.Windows.Forms.ComboBox
+    Friend WithEvents LblIStandbyD As System.Windows.Forms.Label
+    Friend WithEvents PnlSN As System.Windows.Forms.Panel
+    Friend WithEvents LblSN As System.Windows.Forms.Label
+    Friend WithEvents LblController As System.Windows.Forms.Label
+    Friend WithEvents TxtSN As System.Windows.Forms.TextBox
+    Friend WithEvents TxtController As System.Windows.Forms.TextBox
+    Friend WithEvents TimerNow As System.Windows.Forms.Timer
+    Friend WithEvents LblDate As System.Windows.Forms.Label
+    Friend WithEvents LblTime As System.Windows.Forms.Label
+    Friend WithEvents PnlTime As System.Windows.Forms.Panel
+    Friend WithEvents PnlDate As System.Windows.Forms.Panel
+    Friend WithEvents PnlAlarm As System.Windows.Forms.Panel
+    Friend WithEvents LblAlarm As System.Windows.Forms.Label
+    Friend WithEvents PnlActiveAlarm As System.Windows.Forms.Panel
+    Friend WithEvents ChkActiveAlarm As System.Windows.Forms.CheckBox
+    Friend WithEvents PnlAlarmPara As System.Windows.Forms.Panel
+    Friend WithEvents CboSlumber As System.Windows.Forms.ComboBox
+    Friend WithEvents LblSlumber As System.Windows.Forms.Label
+    Friend WithEvents LblAlarmTime As System.Windows.Forms.Label
+    Friend WithEvents DTPAlarm As System.Windows.Forms.DateTimePicker
+    Friend WithEvents PnlStandByD As System.Windows.Forms.Panel
+    Friend WithEvents CboStandByD As System.Windows.Forms.ComboBox
+    Friend WithEvents LblStandByDValue As System.Windows.Forms.Label
+    Friend WithEvents LblStandByD As System.Windows.Forms.Label
+    Friend WithEvents PnlSlumber As System.Windows.Forms.Panel
+    Friend WithEvents TxtBlowerD As System.Windows.Forms.TextBox
+    Friend WithEvents PnlSNSerivce As System.Windows.Forms.Panel
+    Friend WithEvents TxtSNPnl As System.Windows.Forms.TextBox
+    Friend WithEvents LblSNPnl As System.Windows.Forms.Label
+    Friend WithEvents LblSNService As System.Windows.Forms.Label
+    Friend WithEvents BtnSNPnl As System.Windows.Forms.Button
+    Friend WithEvents PnlServicePnl As System.Windows.Forms.Panel
+    Friend WithEvents LblSlumberOn As System.Windows.Forms.Label
+    Friend WithEvents LblSlumberOnOff As System.Windows.Forms.Label
+    Friend WithEvents BtnSlumber As System.Windows.Forms.Button
+    Friend WithEvents PnlMenu As System.Windows.Forms.Panel
+    Friend WithEvents PnlMenuActive As System.Windows.Forms.Panel
+    Friend WithEvents ChkMenuActive As System.Windows.Forms.CheckBox
+    Friend WithEvents PnlInternMenu As System.Windows.Forms.Panel
+    Friend WithEvents ChkInternMenuActive As System.Windows.Forms.CheckBox
+    Friend WithEvents PnlInternDauerDeviceName As System.Windows.Forms.Panel
+    Friend WithEvents CboInternDauerDeviceName As System.Windows.Forms.ComboBox
+    Friend WithEvents LblInternDauerDeviceName As System.Windows.Forms.Label
+    Friend WithEvents BtnCalibration As System.Windows.Forms.Button
+    Friend WithEvents PnlResistanceOscillation As System.Windows.Forms.Panel
+    Friend WithEvents ChkResistanceOscillation As System.Windows.Forms.CheckBox
+    Friend WithEvents BtnSensortest As System.Windows.Forms.Button
+    Friend WithEvents ChkChangeAlarmParas As System.Windows.Forms.CheckBox
+    Friend WithEvents LblMenuActive As System.Windows.Forms.Label
+
+End Class

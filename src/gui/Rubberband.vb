@@ -1,0 +1,51 @@
+Imports System.Drawing
+Imports System.Windows.Forms
+
+Namespace gui
+Partial Public Class Rubberband
+    Private m_isDrag As Boolean
+    Private m_firstPoint As Point
+    Private m_rubberRect As Rectangle
+    Private m_control As Control
+    Private m_rubberSize As Size
+
+    Public ReadOnly Property RubberRectangle() As Rectangle
+        Get
+            If Not m_control Is Nothing Then
+                ' Maps the start back into client coordinates of the control from the last drag's
+                ' mouse-up; before any drag the rectangle is empty.
+                Return New Rectangle(m_control.PointToClient(m_firstPoint), m_rubberSize)
+            Else
+                Return New Rectangle
+            End If
+        End Get
+    End Property
+
+    Public Sub MouseDownHandler(ByVal sender As Object, ByVal e As MouseEventArgs)
+        If e.Button = MouseButtons.Left Then
+            m_isDrag = True
+        End If
+
+        Dim ctrl As Control = CType(sender, Control)
+        ' The start point is kept in screen coordinates, so it can be mapped into whichever
+        ' control ends the drag, even on a button that does not start one.
+        m_firstPoint = ctrl.PointToScreen(New Point(e.X, e.Y))
+    End Sub
+
+    Public Sub MouseMoveHandler(ByVal sender As Object, ByVal e As MouseEventArgs)
+        If m_isDrag Then
+            Dim ctrl As Control = CType(sender, Control)
+            paintRubberRect(ctrl, e.Location)
+        End If
+    End Sub
+
+    Public Sub MouseUpHandler(ByVal sender As Object, ByVal e As MouseEventArgs)
+        Dim ctrl As Control = CType(sender, Control)
+        If m_isDrag Then
+            m_control = ctrl
+        End If
+        m_isDrag = False
+        paintRubberRect(ctrl, e.Location)
+    End Sub
+End Class
+End Namespace
