@@ -956,7 +956,7 @@ Public Class APC_Entry
                     Dim strAlarm As String = common.ResourceTools.getResourceString(PRFrmMain.DeviceLng, 77, "Alarm")
                     strRet = strAlarm + " " + common.ResourceTools.getResourceString(PRFrmMain.DeviceLng, 86, "Mask")
 
-                Case APC_Entry_ID.MaskWithoutAirOutletAlert
+                Case APC_Entry_ID.ACdumpAlert
 
                     Dim strAlarm As String = common.ResourceTools.getResourceString(PRFrmMain.DeviceLng, 77, "Alarm")
                     strRet = strAlarm + " " + common.ResourceTools.getResourceString(PRFrmMain.DeviceLng, 84, "Power Failure")
@@ -974,7 +974,7 @@ Public Class APC_Entry
 
                     strRet = common.ResourceTools.getResourceString(PRFrmMain.DeviceLng, 76, "Alarm Apnea")
 
-                Case APC_Entry_ID.MaskAlert
+                Case APC_Entry_ID.MaskWithoutAirOutletAlert
 
                     Dim strAlarm As String = common.ResourceTools.getResourceString(PRFrmMain.DeviceLng, 77, "Alarm")
                     strRet = strAlarm + " " + common.ResourceTools.getResourceString(PRFrmMain.DeviceLng, 74, "Air Outlet")

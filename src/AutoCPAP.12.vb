@@ -155,7 +155,7 @@ Partial Public Class AutoCPAP
 				i = Hour(Now())
 				ParaSend(3) = CByte(i)
 				ParaSend(4) = 255
-				i = Day(Now())
+				i = DateAndTime.Day(Now())
 				ParaSend(5) = CByte(i)
 				i = Month(Now())
 				ParaSend(6) = CByte(i)

@@ -4,7 +4,7 @@ Partial Public Class AutoCPAP
     Inherits Device
 
     '*** Designs der Kontrolle erzeugen *************************************************************
-    Overridable Function DesignView(ByVal Frm As FrmPatient)
+    Overridable Overloads Function DesignView(ByVal Frm As FrmPatient)
 
         '--- Vorbereiten ---------------------------------------------------------------------------
         Dim BoxWidth As Long

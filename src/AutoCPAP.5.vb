@@ -13,7 +13,7 @@ Partial Public Class AutoCPAP
 
 #Region "Write Values of View"
 
-    Public Overridable Function WriteValuesOfView(ByVal Frm As FrmPatient)
+    Public Overridable Overloads Function WriteValuesOfView(ByVal Frm As FrmPatient)
 
         Dim PnlTopFirstLine, PnlTopFurtherLine As Integer
         Dim Weight, Height As Single

@@ -252,7 +252,7 @@ Partial Public Class AutoCPAP
             i = Hour(Now)
             ParaSend(3) = i
             ParaSend(4) = 255
-            i = Day(Now)
+            i = DateAndTime.Day(Now)
             ParaSend(5) = i
             i = Month(Now)
             ParaSend(6) = i

@@ -96,24 +96,24 @@ Partial Public Class AutoCPAP
             GraPnlGraphic.Clear(ColorTranslator.FromOle(COLOR_DIAGRAMM))
 
             'Determines max press scale value of MinMaxHours scaling
-            If DevicePara.Item(ParaNames.Mode).Value = 0 Then
+            If DevicePara(ParaNames.Mode).Value = 0 Then
 
                 ' Mode picks which pressure parameter sets the scale top. Max is its Max divided
                 ' by Convert and rounded to an Integer, e.g. Max 200 with Convert 10 gives 20. If
                 ' Mode is not 0, 1 or 2, Max stays 0, and the pressure and soft start cases divide
                 ' by it.
-                Max = DevicePara.Item(ParaNames.PressCPAP).Max / _
-                      DevicePara.Item(ParaNames.PressCPAP).Convert
+                Max = DevicePara(ParaNames.PressCPAP).Max / _
+                      DevicePara(ParaNames.PressCPAP).Convert
 
-            ElseIf DevicePara.Item(ParaNames.Mode).Value = 1 Then
+            ElseIf DevicePara(ParaNames.Mode).Value = 1 Then
 
-                Max = DevicePara.Item(ParaNames.StartPress).Max / _
-                      DevicePara.Item(ParaNames.StartPress).Convert
+                Max = DevicePara(ParaNames.StartPress).Max / _
+                      DevicePara(ParaNames.StartPress).Convert
 
-            ElseIf DevicePara.Item(ParaNames.Mode).Value = 2 Then
+            ElseIf DevicePara(ParaNames.Mode).Value = 2 Then
 
-                Max = DevicePara.Item(ParaNames.PressFlex).Max / _
-                      DevicePara.Item(ParaNames.PressFlex).Convert
+                Max = DevicePara(ParaNames.PressFlex).Max / _
+                      DevicePara(ParaNames.PressFlex).Convert
 
             End If
 

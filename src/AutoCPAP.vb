@@ -18,7 +18,7 @@ Partial Public Class AutoCPAP
     ''' internal panel. Every other mode, PHTController included, reaches the last branch with
     ''' editable text boxes and the full internal panel.
     ''' </summary>
-    Public Overridable Function DesignView(ByVal Frm As FrmTimesCounters)
+    Public Overridable Overloads Function DesignView(ByVal Frm As FrmTimesCounters)
         ' These are all Long, and the code assigns Double results to Long and Integer properties
         ' implicitly. Every fractional layout value is therefore rounded to a whole pixel on
         ' assignment. Rows built by repeated adding can end a pixel or two away from the exact

@@ -718,7 +718,7 @@ Public Class AutoTREND1300
             ParaHex = Hour(Now())
             ParaSend(3) = ParaHex
             ParaSend(4) = &HFFS
-            ParaHex = Day(Now())
+            ParaHex = DateAndTime.Day(Now())
             ParaSend(5) = ParaHex
             ParaHex = Month(Now())
             ParaSend(6) = ParaHex

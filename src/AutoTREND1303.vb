@@ -12,7 +12,7 @@ Public Class AutoTREND1303
         Me.Bound = 157
         ' RealTimeData gets 22 rows (0 to 21) and one column; the default property below indexes
         ' into it.
-        ReDim Me.Device.RealTimeData(21, 0)
+        ReDim Device.RealTimeData(21, 0)
         WaitTime = 0
         WaitTimeBetween = 200
     End Sub
@@ -22,10 +22,10 @@ Public Class AutoTREND1303
     ''' </summary>
     Default Public Overloads Property PrRealTimeData(ByVal index1 As Integer, ByVal index2 As Integer) As Object
         Get
-            PrRealTimeData = Me.Device.RealTimeData(index1, index2)
+            PrRealTimeData = Device.RealTimeData(index1, index2)
         End Get
         Set(ByVal Value As Object)
-            Me.Device.RealTimeData(index1, index2) = Value
+            Device.RealTimeData(index1, index2) = Value
         End Set
     End Property
 
@@ -743,7 +743,7 @@ Public Class AutoTREND1303
 
         Try
 
-            For i = 0 To UBound(Me.Device.DevicePara)
+            For i = 0 To UBound(Device.DevicePara)
                 If Device.DevicePara(i).Factory = True Then
                     Device.DevicePara(i).Changed = 1
                     Device.DevicePara(i).Value = Device.DevicePara(i).Def
@@ -766,7 +766,7 @@ Public Class AutoTREND1303
             X = Hour(Now)
             ParaSend(3) = CInt(X)
             ParaSend(4) = 255
-            X = Day(Now)
+            X = DateAndTime.Day(Now)
             ParaSend(5) = CInt(X)
             X = Month(Now)
             ParaSend(6) = CInt(X)
@@ -849,11 +849,11 @@ Public Class AutoTREND1303
 
         Try
             PatDataSave = True
-            For p = 0 To UBound(Me.Device.PatientPara)
-                If Me.Device.PatientPara(p).Changed = 1 Then
-                    Me.Device.PatientPara(p).Saved = Me.Device.PatientPara(p).Value
+            For p = 0 To UBound(Device.PatientPara)
+                If Device.PatientPara(p).Changed = 1 Then
+                    Device.PatientPara(p).Saved = Device.PatientPara(p).Value
                     PatDataSave = False
-                    Me.Device.PatientPara(p).Changed = 0
+                    Device.PatientPara(p).Changed = 0
                 End If
             Next
             DesignView(prFrmPatient)

@@ -1768,7 +1768,7 @@ Public Class AutoTREND1502
 
             ParaSend(4) = &HFFS
 
-            Pos = Day(Now)
+            Pos = DateAndTime.Day(Now)
             ParaSend(5) = Pos
 
             Pos = Month(Now)

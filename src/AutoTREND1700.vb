@@ -1845,7 +1845,7 @@ Public Class AutoTREND1700
             i = Hour(Now)
             ParaSend(3) = i
             ParaSend(4) = 255
-            i = Day(Now)
+            i = DateAndTime.Day(Now)
             ParaSend(5) = i
             i = Month(Now)
             ParaSend(6) = i

@@ -127,7 +127,7 @@ Partial Public Class BiLevel
                 ParaSend(17) = Now.DayOfWeek
                 If ParaSend(17) = 0 Then ParaSend(17) = 7
                 ParaSend(17) = Math.Round(Val("&H" & CStr(ParaSend(17))))
-                ParaSend(18) = Math.Round(Val("&H" & CStr(Day(Now))))
+                ParaSend(18) = Math.Round(Val("&H" & CStr(DateAndTime.Day(Now))))
                 ParaSend(19) = Math.Round(Val("&H" & CStr(Month(Now))))
                 Dim prYear As Integer = Year(Now)
                 ' Only the last two digits of the year are sent, packed the same way.

@@ -72,7 +72,7 @@ Partial Public Class BiLevel
     End Try
   End Function
 
-  Public Overridable Function WriteValuesOfView(ByVal Frm As FrmPatient)
+  Public Overridable Overloads Function WriteValuesOfView(ByVal Frm As FrmPatient)
     Dim DateValue As Date
     Dim Height As Single
     Dim Weight As Single

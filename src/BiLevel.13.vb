@@ -19,7 +19,7 @@ Partial Public Class BiLevel
     ''' Writes the Values of the view to all Device-parameters of BiLevel
     ''' </summary>
     ''' <param name="Frm">The Frm View</param>
-    Public Overridable Function WriteValuesOfView(ByVal Frm As FrmSettings) As Object
+    Public Overloads Overrides Function WriteValuesOfView(ByVal Frm As FrmSettings) As Object
         Dim ValueStringFormat As New System.Drawing.StringFormat()
         '********************************************************
         '***                                                  ***

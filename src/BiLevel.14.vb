@@ -3,7 +3,7 @@ Partial Public Class BiLevel
 
 #Region "Methoden"
 
-	Public Overridable Function WriteValuesOfView(ByVal Frm As FrmTimesCounters)
+	Public Overridable Overloads Function WriteValuesOfView(ByVal Frm As FrmTimesCounters)
 
 		Dim Cnt As Long
 		Dim ColorOfWrittenValue As System.Drawing.Pen = New System.Drawing.Pen(System.Drawing.Color.DarkGoldenrod)
@@ -190,7 +190,7 @@ Partial Public Class BiLevel
 	''' </summary>
 	Public Overridable Function WriteDateTimeNow()
 
-		prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(Day(Now)))
+		prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(DateAndTime.Day(Now)))
 		prDeviceHandle.SaveParaChanges(ParaNames.DateMonth, CLng(Month(Now)))
 		' Only two year digits are sent, so 2031 becomes 31.
 		prDeviceHandle.SaveParaChanges(ParaNames.DateYear, CLng(Year(Now) Mod 100))

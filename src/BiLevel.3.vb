@@ -3,7 +3,7 @@ Imports ObdeRa.gui
 Partial Public Class BiLevel
     Inherits Device
 
-    Public Overrides Sub DesignView(ByVal Frm As ObdeRa.gui.FrmParameterPopup)
+    Public Overrides Sub DesignView(ByVal Frm As FrmParameterPopup)
         ' The flag stays false while the controls are filled and is set true after the Try block,
         ' so it also ends up true when a step throws.
         Frm.IsInitialized = False

@@ -8,7 +8,7 @@ Partial Public Class BiLevel
     ''' column width. Because of this, the method can be called again after a resize and gives the
     ''' same proportions.
     ''' </summary>
-    Public Overridable Function DesignView(ByVal Frm As FrmPatient)
+    Public Overridable Overloads Function DesignView(ByVal Frm As FrmPatient)
         Dim myPen As Pen = New Pen(Color.DarkGoldenrod)
         Dim myFormat As StringFormat = New StringFormat
         Dim g As Graphics

@@ -29,36 +29,36 @@ Partial Public Class BiLevel
             'neue Daten im Senderegister bereitstellen,nur neue, 
             'geänderte Daten müssen markiert worden sein
             With DevicePara
-                If .Item(ParaNames.AutoState).Changed = 1 Then
+                If DevicePara(ParaNames.AutoState).Changed = 1 Then
                     'gemultipliziert mit der Stelle in der Reihenfolge von rechts, hier Bit 0
                     tempbit = ParaSend(0) And 1
 
                     'bestehender Wert minus Bit 0 , Bit oder ((AutoState * 1)  , Bit 0 festlegen
-                    ParaSend(0) = ParaSend(0) - tempbit Or 1 * .Item(ParaNames.AutoState).Value
+                    ParaSend(0) = ParaSend(0) - tempbit Or 1 * DevicePara(ParaNames.AutoState).Value
                 End If
 
-                If .Item(ParaNames.MaskAlarmState).Changed = 1 Then
+                If DevicePara(ParaNames.MaskAlarmState).Changed = 1 Then
                     'gemultiplied mit der Stelle in der Reihenfolge von rechts, hier Bit 1
                     tempbit = ParaSend(0) And 2
 
                     'bestehender Wert minus Bit 1, Bit oder ((2 * (1 - MaskAlarmstate)) , Bit 1 festlegen
-                    ParaSend(0) = ParaSend(0) - tempbit Or 2 * (1 - .Item(ParaNames.MaskAlarmState).Value)
+                    ParaSend(0) = ParaSend(0) - tempbit Or 2 * (1 - DevicePara(ParaNames.MaskAlarmState).Value)
                 End If
 
-                If .Item(ParaNames.LCD).Changed = 1 Then
+                If DevicePara(ParaNames.LCD).Changed = 1 Then
                     'gemultiplied mit der Stelle in der Reihenfolge von rechts, hier Bit 2
                     tempbit = ParaSend(0) And 4
 
                     'bestehender Wert minus Bit 2, Bit oder ((4 * LCD) , Bit 2 festlegen
-                    ParaSend(0) = ParaSend(0) - tempbit Or 4 * .Item(ParaNames.LCD).Value
+                    ParaSend(0) = ParaSend(0) - tempbit Or 4 * DevicePara(ParaNames.LCD).Value
                 End If
 
-                If .Item(ParaNames.BlowerState).Changed = 1 Then
+                If DevicePara(ParaNames.BlowerState).Changed = 1 Then
                     'gemultiplied mit der Stelle in der Reihenfolge von rechts, hier Bit 4
                     tempbit = ParaSend(0) And 16
 
                     'bestehender Wert minus Bit 4, 
-                    ParaSend(0) = ParaSend(0) - tempbit Or MasterMode.TURBINE_STATUS_ON * .Item(ParaNames.BlowerState).Value
+                    ParaSend(0) = ParaSend(0) - tempbit Or MasterMode.TURBINE_STATUS_ON * DevicePara(ParaNames.BlowerState).Value
 
                 Else
                     'Bit4 (16) auf 0 setzen, wenn 
@@ -70,90 +70,90 @@ Partial Public Class BiLevel
                     End If
                 End If
 
-                If .Item(ParaNames.SoftStartState).Changed = 1 Then
+                If DevicePara(ParaNames.SoftStartState).Changed = 1 Then
                     'gemultiplied mit der Stelle in der Reihenfolge von rechts, hier Bit 5
                     tempbit = ParaSend(0) And 32
 
                     'bestehender Wert minus Bit 5, Bit oder ((32 * SoftStartState) , Bit 5 festlegen
-                    ParaSend(0) = ParaSend(0) - tempbit Or 32 * .Item(ParaNames.SoftStartState).Value
+                    ParaSend(0) = ParaSend(0) - tempbit Or 32 * DevicePara(ParaNames.SoftStartState).Value
                 End If
 
-                If .Item(ParaNames.DisplayAccuracy).Changed = 1 Then
+                If DevicePara(ParaNames.DisplayAccuracy).Changed = 1 Then
                     'gemultiplied mit der Stelle in der Reihenfolge von rechts, hier Bit 6
                     tempbit = ParaSend(0) And 64
 
                     'bestehender Wert minus Bit 6, Bit oder ((64 * DisplayAccuracy) , Bit 6 festlegen
-                    ParaSend(0) = ParaSend(0) - tempbit Or 64 * .Item(ParaNames.DisplayAccuracy).Value
+                    ParaSend(0) = ParaSend(0) - tempbit Or 64 * DevicePara(ParaNames.DisplayAccuracy).Value
                 End If
 
-                If .Item(ParaNames.HeatingState).Changed = 1 Then
+                If DevicePara(ParaNames.HeatingState).Changed = 1 Then
                     'gemultiplied mit der Stelle in der Reihenfolge von rechts, hier Bit 7
                     tempbit = ParaSend(0) And 128
 
                     'bestehender Wert minus Bit 7, Bit oder ((128 * HeatingState) , Bit 7 festlegen
-                    ParaSend(0) = ParaSend(0) - tempbit Or 128 * .Item(ParaNames.HeatingState).Value
+                    ParaSend(0) = ParaSend(0) - tempbit Or 128 * DevicePara(ParaNames.HeatingState).Value
                 End If
 
-                If .Item(ParaNames.PressureInsp).Changed = 1 Then
+                If DevicePara(ParaNames.PressureInsp).Changed = 1 Then
                     If DeviceModel.getInstance.CurrentDevice.ID = AcceptedDevices.BILEVELST25.ID Then
-                        ParaSend(1) = CIRealtimeData.getRawPressure(.Item(ParaNames.PressureInsp).Value * 10)
+                        ParaSend(1) = CIRealtimeData.getRawPressure(DevicePara(ParaNames.PressureInsp).Value * 10)
                     Else
-                        ParaSend(1) = .Item(ParaNames.PressureInsp).Value
+                        ParaSend(1) = DevicePara(ParaNames.PressureInsp).Value
                     End If
                 End If
 
-                If .Item(ParaNames.SoftStartTime).Changed = 1 Then
-                    ParaSend(2) = .Item(ParaNames.SoftStartTime).Value
+                If DevicePara(ParaNames.SoftStartTime).Changed = 1 Then
+                    ParaSend(2) = DevicePara(ParaNames.SoftStartTime).Value
                 End If
 
-                If .Item(ParaNames.MaskTestTime).Changed = 1 Then
-                    ParaSend(3) = .Item(ParaNames.MaskTestTime).Value
+                If DevicePara(ParaNames.MaskTestTime).Changed = 1 Then
+                    ParaSend(3) = DevicePara(ParaNames.MaskTestTime).Value
                 End If
 
-                If .Item(ParaNames.MaskAlarmTime).Changed = 1 Then
-                    ParaSend(4) = .Item(ParaNames.MaskAlarmTime).Value * 2
+                If DevicePara(ParaNames.MaskAlarmTime).Changed = 1 Then
+                    ParaSend(4) = DevicePara(ParaNames.MaskAlarmTime).Value * 2
                 End If
 
-                If .Item(ParaNames.BlockGate).Changed = 1 Then
-                    ParaSend(5) = .Item(ParaNames.BlockGate).Value
+                If DevicePara(ParaNames.BlockGate).Changed = 1 Then
+                    ParaSend(5) = DevicePara(ParaNames.BlockGate).Value
                 End If
 
-                If .Item(ParaNames.PressureExsp).Changed = 1 Then
+                If DevicePara(ParaNames.PressureExsp).Changed = 1 Then
                     If DeviceModel.getInstance.CurrentDevice.ID = AcceptedDevices.BILEVELST25.ID Then
-                        ParaSend(6) = CIRealtimeData.getRawPressure(.Item(ParaNames.PressureExsp).Value * 10)
+                        ParaSend(6) = CIRealtimeData.getRawPressure(DevicePara(ParaNames.PressureExsp).Value * 10)
                     Else
-                        ParaSend(6) = .Item(ParaNames.PressureExsp).Value
+                        ParaSend(6) = DevicePara(ParaNames.PressureExsp).Value
                     End If
                 End If
                 'Kodierung für Slopeinsp im codierten Bereich
-                If .Item(ParaNames.SlopeInsp).Changed = 1 Then
+                If DevicePara(ParaNames.SlopeInsp).Changed = 1 Then
                     tempbit = ParaSend(7) And 15
 
-                    ParaSend(7) = ParaSend(7) - tempbit Or .Item(ParaNames.SlopeInsp).Value
+                    ParaSend(7) = ParaSend(7) - tempbit Or DevicePara(ParaNames.SlopeInsp).Value
                 End If
                 'Kodierung für Modus Block T
-                If .Item(ParaNames.BlockTMode).Changed = 1 Then
+                If DevicePara(ParaNames.BlockTMode).Changed = 1 Then
                     tempbit = ParaSend(7) And 16
 
-                    ParaSend(7) = ParaSend(7) - tempbit Or 16 * .Item(ParaNames.BlockTMode).Value
+                    ParaSend(7) = ParaSend(7) - tempbit Or 16 * DevicePara(ParaNames.BlockTMode).Value
                 End If
                 'Kodierung für MenuType
-                If .Item(ParaNames.MenuType).Changed = 1 Then
+                If DevicePara(ParaNames.MenuType).Changed = 1 Then
                     tempbit = ParaSend(7) And 32
 
-                    ParaSend(7) = ParaSend(7) - tempbit Or 32 * .Item(ParaNames.MenuType).Value
+                    ParaSend(7) = ParaSend(7) - tempbit Or 32 * DevicePara(ParaNames.MenuType).Value
                 End If
                 'Kodierung für Menu Scroll
-                If .Item(ParaNames.MenuScroll).Changed = 1 Then
+                If DevicePara(ParaNames.MenuScroll).Changed = 1 Then
                     tempbit = ParaSend(7) And 64
 
-                    ParaSend(7) = ParaSend(7) - tempbit Or 64 * .Item(ParaNames.MenuScroll).Value
+                    ParaSend(7) = ParaSend(7) - tempbit Or 64 * DevicePara(ParaNames.MenuScroll).Value
                 End If
 
                 saveCIParameter(ParaNames.MenuTypeChangeBlocked, ParaSend)
 
-                If .Item(ParaNames.Language).Changed = 1 Then
-                    If .Item(ParaNames.Language).Value = 1 Then
+                If DevicePara(ParaNames.Language).Changed = 1 Then
+                    If DevicePara(ParaNames.Language).Value = 1 Then
                         ParaSend(8) = 248
                     Else
                         ParaSend(8) = 242
@@ -162,47 +162,47 @@ Partial Public Class BiLevel
                     ParaSend(9) = ParaSend(9)
                 End If
 
-                If .Item(ParaNames.Frequency).Changed = 1 Then
-                    ParaSend(21) = .Item(ParaNames.Frequency).Value
+                If DevicePara(ParaNames.Frequency).Changed = 1 Then
+                    ParaSend(21) = DevicePara(ParaNames.Frequency).Value
                 End If
-                If .Item(ParaNames.InspirationPerCent).Changed = 1 Then
-                    ParaSend(22) = .Item(ParaNames.InspirationPerCent).Value
+                If DevicePara(ParaNames.InspirationPerCent).Changed = 1 Then
+                    ParaSend(22) = DevicePara(ParaNames.InspirationPerCent).Value
                 End If
-                If .Item(ParaNames.MaskAlarmPress).Changed = 1 Then
-                    ParaSend(23) = .Item(ParaNames.MaskAlarmPress).Value
+                If DevicePara(ParaNames.MaskAlarmPress).Changed = 1 Then
+                    ParaSend(23) = DevicePara(ParaNames.MaskAlarmPress).Value
                 End If
-                If .Item(ParaNames.Trigger).Changed = 1 Then
-                    ParaSend(25) = .Item(ParaNames.Trigger).Value
+                If DevicePara(ParaNames.Trigger).Changed = 1 Then
+                    ParaSend(25) = DevicePara(ParaNames.Trigger).Value
                 End If
-                If .Item(ParaNames.DelayTime).Changed = 1 Then
-                    ParaSend(28) = .Item(ParaNames.DelayTime).Value
+                If DevicePara(ParaNames.DelayTime).Changed = 1 Then
+                    ParaSend(28) = DevicePara(ParaNames.DelayTime).Value
                 End If
                 'Kodierung für Slopeexsp im codierten Bereich
-                If .Item(ParaNames.SlopeExsp).Changed = 1 Then
+                If DevicePara(ParaNames.SlopeExsp).Changed = 1 Then
                     tempbit = ParaSend(35) And 15
 
-                    ParaSend(35) = ParaSend(35) - tempbit Or .Item(ParaNames.SlopeExsp).Value
+                    ParaSend(35) = ParaSend(35) - tempbit Or DevicePara(ParaNames.SlopeExsp).Value
                 End If
                 'Kodierung für Beatmungsmodus
-                If .Item(ParaNames.Mode).Changed = 1 Then
+                If DevicePara(ParaNames.Mode).Changed = 1 Then
                     'Operator für Bits 5 und 6 
                     tempbit = ParaSend(35) And 96
-                    If .Item(ParaNames.Mode).Value = DeviceMode.BIPAPS.Value Then
+                    If DevicePara(ParaNames.Mode).Value = DeviceMode.BIPAPS.Value Then
                         ParaSend(35) = (ParaSend(35) - tempbit)
                     End If
 
-                    If .Item(ParaNames.Mode).Value = DeviceMode.BIPAPST.Value Then
+                    If DevicePara(ParaNames.Mode).Value = DeviceMode.BIPAPST.Value Then
                         ParaSend(35) = (ParaSend(35) - tempbit) Or 32
                     End If
 
-                    If .Item(ParaNames.Mode).Value = DeviceMode.BIPAPT.Value Then
+                    If DevicePara(ParaNames.Mode).Value = DeviceMode.BIPAPT.Value Then
                         ParaSend(35) = (ParaSend(35) - tempbit) Or 64
 
                     End If
                 End If
                 'Senden des PinCodes
-                If .Item(ParaNames.PinCode).Changed = 1 Then
-                    subpara = .Item(ParaNames.PinCode).Value
+                If DevicePara(ParaNames.PinCode).Changed = 1 Then
+                    subpara = DevicePara(ParaNames.PinCode).Value
                     ParaSend(36) = Asc(Mid(subpara, 1, 1))
                     ParaSend(37) = Asc(Mid(subpara, 2, 1))
                     ParaSend(38) = Asc(Mid(subpara, 3, 1))
@@ -210,9 +210,9 @@ Partial Public Class BiLevel
 
                 End If
                 'Senden des Intro-Textes
-                If .Item(ParaNames.IntroText).Changed = 1 Then
+                If DevicePara(ParaNames.IntroText).Changed = 1 Then
                     'Einlesen Intro-Text und ersezen der "SydaRia" durch "Sydaria"
-                    templength = InStr(.Item(ParaNames.IntroText).Value, "SydaRia", CompareMethod.Text)
+                    templength = InStr(DevicePara(ParaNames.IntroText).Value, "SydaRia", CompareMethod.Text)
 
                     If templength > 0 Then
                         subpara = ""
@@ -222,10 +222,10 @@ Partial Public Class BiLevel
                             subpara = subpara & Chr(i)
                         Next
                         subpara = subpara & ""
-                        .Item(ParaNames.IntroText).Value = Replace(.Item(ParaNames.IntroText).Value, "SydaRia", subpara)
+                        DevicePara(ParaNames.IntroText).Value = Replace(DevicePara(ParaNames.IntroText).Value, "SydaRia", subpara)
                     End If
                     'Senden des Intro-Textes darf nicht beginnen mit " "
-                    subpara = .Item(ParaNames.IntroText).Value
+                    subpara = DevicePara(ParaNames.IntroText).Value
                     IntroLeerFlag = True
                     For i = 0 To Len(subpara) - 1
                         If StrComp(Left(subpara, 1), " ", CompareMethod.Text) <> 0 Then
@@ -236,7 +236,7 @@ Partial Public Class BiLevel
                         End If
                     Next
 
-                    subpara = .Item(ParaNames.IntroText).Value
+                    subpara = DevicePara(ParaNames.IntroText).Value
                     If IntroLeerFlag Then
                         subpara = Chr(0) & Chr(32) & Chr(32) & Chr(32) & Chr(32) & Chr(32) & Chr(32) & Chr(32) & Chr(32) & _
                                 Chr(32) & Chr(32) & Chr(32) & Chr(32) & Chr(32) & Chr(32) & Chr(32) & Chr(0) & Chr(32) & Chr(32) & _
@@ -252,7 +252,7 @@ Partial Public Class BiLevel
 
             For i = 0 To UBound(DevicePara)
                 ' und als 'gespeichert' markieren
-                With DevicePara.Item(i)
+                With DevicePara(i)
                     .Saved = .Value
                 End With
             Next
@@ -272,10 +272,10 @@ Partial Public Class BiLevel
             PatDataSave = True
             For i = 0 To UBound(PatientPara)
                 If PatientPara(i).Changed = 1 Then
-                    PatientPara.Item(i).Saved = PatientPara.Item(i).Value
+                    PatientPara(i).Saved = PatientPara(i).Value
                     'Patientendaten wurden geändert
                     PatDataSave = False
-                    PatientPara.Item(i).Changed = 0
+                    PatientPara(i).Changed = 0
                 End If
             Next
             'nur die Texte der Klasse sollen der Ansicht hinzugefügt werden

@@ -17,7 +17,7 @@ Partial Public Class BiLevel : Inherits Device
     ''' buttons and the internal panel. Inside that, mode 1 and every other nonzero value (the
     ''' engineer menu) get different internal rows and button bars.
     ''' </summary>
-    Public Overridable Function DesignView(ByVal Frm As FrmTimesCounters)
+    Public Overridable Overloads Function DesignView(ByVal Frm As FrmTimesCounters)
         Dim tmp As String
         Dim tmpDate As Date
         Dim Pen As New Pen(Color.DarkGoldenrod)   '27.10.06

@@ -34,6 +34,12 @@ Module Deklarationen
         QUATENO = 0
         FENVOVAN = 1
     End Enum
+    ''' <summary>
+    ''' Expected upper index of a parameter reply (Device.Bound).
+    ''' </summary>
+    Public Enum EnumBounds
+        Bound95 = 95
+    End Enum
 
     Public Debugvar As Boolean = False
     Public CheckScrollBar As Boolean

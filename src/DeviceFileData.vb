@@ -983,7 +983,7 @@ Public Class DeviceFileData
 
                                 Dim APCfileInfo() As Byte
                                 readDataBlock(DataArray, 11, APCfileInfo, curPath)
-                                Dim APCStartPosition As Integer = de.quateno.Util.ByteTools.decodeByte(APCfileInfo, 6, 4, True)
+                                Dim APCStartPosition As Integer = ByteTools.decodeByte(APCfileInfo, 6, 4, True)
 
                                 Dim lengthBeforeAPCstartPos As Integer = blockVersion + curPosition - APCStartPosition
                                 Array.Copy(DataArray, APCStartPosition, targetArray, 0, lengthBeforeAPCstartPos)
@@ -2109,7 +2109,7 @@ Public Class DeviceFileData
             If Not PatientInfo Is Nothing Then
                 If Not PatientInfo.Length < 1023 Then
                     Dim SoeNr As String
-                    SoeNr = de.quateno.Util.ByteTools.getString(PatientInfo, 0, 64, True)
+                    SoeNr = ByteTools.getString(PatientInfo, 0, 64, True)
                     Return SoeNr
                 Else
                     Return ""
@@ -2126,7 +2126,7 @@ Public Class DeviceFileData
         Try
             If Not DeviceInfo Is Nothing Then
                 If Not DeviceInfo.Length - 1 < 48 Then
-                    Dim SerialNumber As String = de.quateno.Util.ByteTools.getString(DeviceInfo, 32, 16, False)
+                    Dim SerialNumber As String = ByteTools.getString(DeviceInfo, 32, 16, False)
                     Return SerialNumber
                 Else
                     Return ""
@@ -2144,7 +2144,7 @@ Public Class DeviceFileData
         Try
             If Not DeviceInfo Is Nothing Then
                 If Not DeviceInfo.Length - 1 < 32 Then
-                    Dim SwVersion As Single = de.quateno.Util.ByteTools.decodeByte(DeviceInfo, 29, 3, True) / 1000.0
+                    Dim SwVersion As Single = ByteTools.decodeByte(DeviceInfo, 29, 3, True) / 1000.0
                     Return SwVersion
                 Else
                     Return 0

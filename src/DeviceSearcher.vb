@@ -253,7 +253,7 @@ Public Class DeviceSearcher
 
 			baud = CommFactory.getCorrectBaudrate(PortToConnectTo.Type, False)
 
-			If aThreadspezificPortcommunicator.Open(PortToConnectTo, baud, CommBits.BITS_8, Ports.Parity.None, Ports.StopBits.One, 1) Then
+			If aThreadspezificPortcommunicator.Open(PortToConnectTo, baud, CommBits.BITS_8, IO.Ports.Parity.None, IO.Ports.StopBits.One, 1) Then
 
 				aThreadspezificPortcommunicator.BaudrateOfOpenPort = CommFactory.getCorrectBaudrate(PortToConnectTo.Type, False)
 

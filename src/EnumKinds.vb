@@ -76,6 +76,138 @@ Public Enum APC_Entry_ID As Integer
 	''' Zero is used by no other entry, so ArtificialLog stays distinct from every code above.
 	''' </summary>
 	ArtificialLog = 0
+
+	''' <summary>
+	''' Second names used by APC_Entry (captions and value texts); each stands for the code
+	''' of the entry it names.
+	''' </summary>
+	OperationMode = Mode
+	Automatic = AutomaticStatus
+	AutoTime = AutomaticDelayTime
+	AutoPressure = AutomaticPressThresholdOn
+	AutoPressure2 = AutomaticPressThresholdOff
+	MaskAlarmTime = MaskAlertTime
+	MaskAlarmPressureDiff = MaskAlertPressureDifference
+	TherapyPressure = TherapiePressCPAP
+	TherapyPressureCPAP = TherapiePressCPAP
+	TherapyPressureStep = SoftstartPressCPAP
+	FlexPressureCPAP = TherapiePressFlex
+	FlexPressureCPAPStep = SoftstartPressFlex
+	TherapyPressureStartBiPAP = TherapiePressAPAP
+	TherapyPressureMaxBiPAP = ThreapiePressMaxAPAP
+	TherapyPressureMinBiPAP = ThreapiePressMinAPAP
+	TherapyPressureStepBiPAP = SoftstartPressAPAP
+	StepPressBiPAP = PressureSteepness
+	TherapyPressureInspirationBiPAP = InspPressure
+	TherapyPressureExspirationBiPAP = ExpPressure
+	SlopeInspiration = ISlope
+	SlopeExspiration = ESlope
+	TherapyPressureSoftstartBiPAP = SoftstartPressBilevel
+	WakeUp = Trigger
+	BreathFrequency = RespiFrequenz
+	ExtraInspirationTime = InspirationTime
+	DelayTime = LatencyTime
+	MinimalInspirationTime = MinInspiTime
+	MaximumInspirationTime = MaxInspiTime
+	MaximumBackupFrequency = BackupFrequency
+	AdditionalPressureTargetVolume = AdditionalPressure
+	LowMinuteVolume = ParaLowTidalVolumeAlert
+	ApnoeAlarmTime = ParaApnoeAlert
+	ApnoeAlarm = ParaMaskWithoutAirOutletAlert
+	IMaxFlexPressure = I_MAX_FLEX_ADD_PRESSURE
+	IFlexResistance = I_FLEX_RESISTANCE
+	IFlexProfile = I_FLEX_PROFILE
+	EMaxFlexPressure = E_MAX_FLEX_SUB_PRESSURE
+	EFlexResistance = E_FLEX_RESISTANCE
+	EFlexProfile = E_FLEX_PROFILE
+	ShowBackRespiration = SHOW_BACK_RESPIRATION
+	IntroDeviceNameTimeout = DEVICE_NAME_SHOW_TO
+	BacteriaFilterUsage = USAGE_BACTERIUM_FILTER
+	ResistanceOscillation = RESISTANCE_OSCILLATION
+	DisableCompleteMenu = MENU_ART
+	InspirationPerCent = Inspiration_Ratio
+	FilterTime = FilterCounterDeleted
+	StandByTime = OperationTimeDeleted
+	BlowerTime = TurbineTimeDeleted
+	TherapyTime = TherapieTimeDeleted
+	EmptyAccuAlert = MaskAlert
+	FanAlert = PressOverloadAlert
+	ActualVolumeAlert = LowTidalVolumeAlert
+
+	''' <summary>
+	''' Entries with no counterpart above; the codes follow DATfileSaved.
+	''' </summary>
+	DeviceStart = &H91
+	ATMOlineTestSendData = &H92
+	DisplayDeviceVersion = &H93
+
+	''' <summary>
+	''' Keys of APC_DATreference_Entry.getParaValue: each reads the stored parameter set at the
+	''' byte offset of the setting (devicedef.RCIParameterDefinition), so each stands for the
+	''' entry of that setting.
+	''' </summary>
+	PARA_StimulationLevel_I1 = Mode
+	PARA_Model = AutomaticStatus
+	PARA_DDDRmodeOn = AutomaticDelayTime
+	PARA_MTR = AutomaticPressThresholdOn
+	PARA_Template_VS2 = AutomaticPressThresholdOff
+	PARA_DATugcatOn = MaskAlertTime
+	PARA_AutoAdjustZone = MaskAlertPressureDifference
+	PARA_StimulationLevel_A2 = SoftStartTime
+	PARA_StimulationLevel_A1 = TherapiePressCPAP
+	PARA_PulseWidth_A2 = SoftstartPressCPAP
+	PARA_StimulationLevel_V1 = TherapiePressFlex
+	PARA_StimulationLevel_V2 = SoftstartPressFlex
+	PARA_V1A1delay = FlexLevel
+	PARA_AVIleng = ThreapiePressMinAPAP
+	PARA_PVARPleng = ThreapiePressMaxAPAP
+	PARA_ARPleng = TherapiePressAPAP
+	PARA_AEIleng = SoftstartPressAPAP
+	PARA_Tachy_V1_VT3_Template_AVDiffMax = MaskType
+	PARA_PulseWidth_A1 = PressureSteepness
+	PARA_Tachy_V1_VT1_Detection_NumEventsForOnset = InspPressure
+	PARA_Tachy_V1_VT1_RateCutoff_Min = ExpPressure
+	PARA_Tachy_V1_VT2_RateCutoff_Min = ISlope
+	PARA_Tachy_V1_VT3_RateCutoff_Min = ESlope
+	PARA_Tachy_V1_VF_RateCutoff_Min = SoftstartPressBilevel
+	PARA_Tachy_V1_VT1_RateStabilityCutoff = ITrigger
+	PARA_Tachy_V1_VF_RateStabilityCutoff = ETrigger
+	PARA_Tachy_V1_VT1_OnsetStabilityCutoff = Trigger
+	PARA_Tachy_V1_Detection_VTVFsplit = RespiFrequenz
+	PARA_Tachy_V1_Detection_VFonset = InspirationTime
+	PARA_Tachy_V1_Detection_VSonset = LatencyTime
+	PARA_Template_VT3 = MinInspiTime
+	PARA_Template_VF = MaxInspiTime
+	PARA_Template_VS = BackupFrequency
+	PARA_Template_VT1 = TargetVolume
+	PARA_Template_VT2 = AdditionalPressure
+	PARA_BackupAVIleng = ParaLowTidalVolumeAlert
+	PARA_VoltageThreshold = ParaApnoeAlert
+	PARA_SearchBack = ParaMaskWithoutAirOutletAlert
+	PARA_IFlex = IFLEX
+	PARA_EFlex = EFLEX
+	PARA_MaxBurst = I_FLEX_RESISTANCE
+	PARA_MinBurst = E_FLEX_RESISTANCE
+	PARA_MaxTime = DEVICE_NAME_SHOW_TO
+	PARA_Increment = USAGE_BACTERIUM_FILTER
+	PARA_SilentThreshold = RESISTANCE_OSCILLATION
+	PARA_AutomaticEFlexControl = MENU_ART
+	PARA_BackupEndOfLife = Inspiration_Ratio
+	PARA_LowEnergy_Recharge_PulseWidth = OperationTimeDeleted
+	PARA_LowEnergy_Recharge_Rate = TurbineTimeDeleted
+	PARA_LowEnergy_Recharge_DegreesC = TherapieTimeDeleted
+	PARA_LowEnergy_Recharge_Amplitude = FilterCounterDeleted
+End Enum
+
+''' <summary>
+''' Levels of Deklarationen.ServiceMode (0 user, 1 service, 2 manufacturer) as the times and
+''' counters layout and the SD card form name them.
+''' </summary>
+Public Enum ServiceType
+	BasicServcie = 0
+	StandardService = 1
+	IsService = StandardService
+	SVC_HIGH = 2
 End Enum
 
 Namespace devicedef
@@ -95,6 +227,8 @@ Public Enum DeviceGroupId As Integer
 	REMOTE = 12
 	SD_Device = 16
 	SD_INIT = 20
+	' name of the main form's status label ("Smart Card Reader")
+	SD = SD_Device
 End Enum
 
 Public Enum DeviceLanguage As Integer
@@ -108,6 +242,9 @@ Public Enum CIDeviceType
 	Bilevel = 1
 	ST = 2
 	Undefined = 3
+	' names of the calibration tests (bilevel records with 8 values, monolevel with 3)
+	S_Group = Bilevel
+	P_Group = Monolevel
 End Enum
 
 ' file type description
@@ -127,6 +264,19 @@ Public Enum CIfileID
 	TREND210FDA = 10
 	CALYPSO = 11
 	Tlife = 27
+	''' <summary>
+	''' names of FrmMain.GetCIdeviceFromFileCItype, matched by the device each file type gives
+	''' (the humidifier types 7 to 9 name the devices that the base types 2 to 4 give for
+	''' their special versions)
+	''' </summary>
+	Prisma = BILEVEL
+	BiLevelCS = ST20
+	BiLevelST = ST25
+	BiLevelS = ST33
+	VIVA = HULMONOLEVEL
+	SV400 = HULBILEVEL
+	Melody = HULST
+	Emerald = Tlife
 End Enum
 
 ''' <summary>
@@ -138,16 +288,23 @@ End Enum
 ''' COS_EDS: "Compliance/Service/Extended_Debug"
 ''' </summary>
 ''' <remarks>the enumeration index is used to address internal arrays to speed up lookups. numbers can't be changed</remarks>
-Public Enum Enum_EEPROMsavingType
+Public Enum Enum_EEPROMsavingType As Byte
 	THS_COS = 0
 	COS = 1
 	THS_COS_EDS = 2
 	COS_EDS = 3
+	' device types of the updater (saved byte 199); appended
+	FLEXTREND = 4
+	eCPAP = 5
+	Intellio = 6
 End Enum
 
 Public Enum OnlineState
 	ONLINE = 0
 	OFFLINE = 1
+	' names of the main form's status label (online / offline and archive texts)
+	OnlineStateOn = ONLINE
+	OnlineStateUndef = OFFLINE
 End Enum
 
 Public Enum ProcessorType

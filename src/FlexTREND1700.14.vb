@@ -327,7 +327,7 @@ Partial Public Class FlexTREND1700
             j = Hour(Now)
             Deklarationen.ParaSend(3) = j
             Deklarationen.ParaSend(4) = &HFF
-            j = Day(Now)
+            j = DateAndTime.Day(Now)
             Deklarationen.ParaSend(5) = j
             j = Month(Now)
             Deklarationen.ParaSend(6) = j

@@ -54,7 +54,7 @@ Inherits Device
         End Try
     End Function
 
-    Public Overridable Function WriteValuesOfView(ByVal Frm As FrmPatient) As Object
+    Public Overridable Overloads Function WriteValuesOfView(ByVal Frm As FrmPatient) As Object
         Try
             Dim Height, Weight As Single
             Dim LastPosition As Integer

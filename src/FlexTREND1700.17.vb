@@ -8,7 +8,7 @@ Partial Public Class FlexTREND1700
     Inherits Device
 
     Public Function WriteDateTimeNow()
-        prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(Day(Now)))
+        prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(DateAndTime.Day(Now)))
         prDeviceHandle.SaveParaChanges(ParaNames.DateMonth, CLng(Month(Now)))
         ' The device takes a two-digit year, e.g. 2024 becomes 24.
         prDeviceHandle.SaveParaChanges(ParaNames.DateYear, CLng(Year(Now) Mod 100))

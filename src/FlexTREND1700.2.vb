@@ -15,7 +15,7 @@ Partial Public Class FlexTREND1700
   ''' counters editable text boxes and shows the internal device settings. All geometry is taken
   ''' from the form size at the time of the call.
   ''' </summary>
-  Public Overridable Function DesignView(ByVal frm As FrmTimesCounters)
+  Public Overridable Overloads Function DesignView(ByVal frm As FrmTimesCounters)
     ' All geometry is held in Long, so each fractional result is rounded to whole pixels when
     ' assigned (to the nearest value, with halves going to even). Sums of rounded parts can
     ' differ by a pixel from the exact fraction.

@@ -10,7 +10,7 @@ Partial Public Class FlexTREND1700
     ''' Lays out and fills the whole patient screen from PatientPara, DevicePara and the unit
     ''' settings. The Function has no return type or Return, so callers get Nothing.
     ''' </summary>
-    Public Overridable Function DesignView(ByVal Frm As FrmPatient)
+    Public Overridable Overloads Function DesignView(ByVal Frm As FrmPatient)
 
         Dim PenPatient As New System.Drawing.Pen(System.Drawing.Color.DarkGoldenrod)
         Dim I, K As Integer

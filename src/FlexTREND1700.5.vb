@@ -282,7 +282,7 @@ Partial Public Class FlexTREND1700
 
             ParaSend(4) = 255
 
-            i = Day(Now) : ParaSend(5) = i
+            i = DateAndTime.Day(Now) : ParaSend(5) = i
             i = Month(Now) : ParaSend(6) = i
             ' Only the last two digits of the year are sent, so the value stays in 0 to 99.
             i = Year(Now) : i = i Mod 100 : ParaSend(7) = i

@@ -69,8 +69,8 @@ Partial Public Class FlexTREND1700
             Dim ChangeDate As Boolean = False
             Dim rtn As Integer
             ' Any one of the six date or time fields with Changed = 1 is enough.
-            If (DevicePara.Item(ParaNames.TimeSecond).Changed = 1 Or DevicePara.Item(ParaNames.TimeMinute).Changed = 1 Or DevicePara.Item(ParaNames.TimeHour).Changed = 1 Or _
-            DevicePara.Item(ParaNames.DateDay).Changed = 1 Or DevicePara.Item(ParaNames.DateMonth).Changed = 1 Or DevicePara.Item(ParaNames.DateYear).Changed = 1) Then
+            If (DevicePara(ParaNames.TimeSecond).Changed = 1 Or DevicePara(ParaNames.TimeMinute).Changed = 1 Or DevicePara(ParaNames.TimeHour).Changed = 1 Or _
+            DevicePara(ParaNames.DateDay).Changed = 1 Or DevicePara(ParaNames.DateMonth).Changed = 1 Or DevicePara(ParaNames.DateYear).Changed = 1) Then
                 ChangeDate = True
             End If
 
@@ -125,9 +125,9 @@ Partial Public Class FlexTREND1700
                     rtn = DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
                     ' The device state is marked as saved and unchanged, so it does not show as a
                     ' pending change after the restart.
-                    DevicePara.Item(ParaNames.AutoState).Saved = 1
-                    DevicePara.Item(ParaNames.AutoState).Value = 1
-                    DevicePara.Item(ParaNames.AutoState).Changed = 0
+                    DevicePara(ParaNames.AutoState).Saved = 1
+                    DevicePara(ParaNames.AutoState).Value = 1
+                    DevicePara(ParaNames.AutoState).Changed = 0
                 End If
             End If
 
@@ -148,31 +148,31 @@ Partial Public Class FlexTREND1700
     ''' </summary>
     Public Function SetChanged(ByVal pat As Boolean, ByVal Change As Integer, ByVal Save As Integer, ByVal i As Integer)
         If pat = True Then
-            PatientPara.Item(i).Changed = Change
-            PatientPara.Item(i).Saved = Save
+            PatientPara(i).Changed = Change
+            PatientPara(i).Saved = Save
         Else
-            DevicePara.Item(i).Changed = Change
-            DevicePara.Item(i).Saved = Save
+            DevicePara(i).Changed = Change
+            DevicePara(i).Saved = Save
         End If
     End Function
 
     Public Function SetChanged(ByVal pat As Boolean, ByVal Change As Integer, ByVal Save As String, ByVal i As Integer)
         If pat = True Then
-            PatientPara.Item(i).Changed = Change
-            PatientPara.Item(i).Saved = Save
+            PatientPara(i).Changed = Change
+            PatientPara(i).Saved = Save
         Else
-            DevicePara.Item(i).Changed = Change
-            DevicePara.Item(i).Saved = Save
+            DevicePara(i).Changed = Change
+            DevicePara(i).Saved = Save
         End If
     End Function
 
     Public Function SetChanged(ByVal pat As Boolean, ByVal Change As Integer, ByVal Save As Long, ByVal i As Integer)
         If pat = True Then
-            PatientPara.Item(i).Changed = Change
-            PatientPara.Item(i).Saved = Save
+            PatientPara(i).Changed = Change
+            PatientPara(i).Saved = Save
         Else
-            DevicePara.Item(i).Changed = Change
-            DevicePara.Item(i).Saved = Save
+            DevicePara(i).Changed = Change
+            DevicePara(i).Saved = Save
         End If
     End Function
 End Class

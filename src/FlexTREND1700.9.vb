@@ -155,7 +155,7 @@ Partial Public Class FlexTREND1700
           dateTimePart = Hour(Now)
           ParaSend(3) = dateTimePart
           ParaSend(4) = 255
-          dateTimePart = Day(Now)
+          dateTimePart = DateAndTime.Day(Now)
           ParaSend(5) = dateTimePart
           dateTimePart = Month(Now)
           ParaSend(6) = dateTimePart

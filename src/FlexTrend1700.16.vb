@@ -16,7 +16,7 @@ Partial Public Class FlexTREND1700
 	''' value fields are refreshed on every call. A step throws and the Catch drops every field
 	''' after it, so the form can be left partly filled.
 	''' </summary>
-	Public Overridable Function WriteValuesOfView(ByVal Frm As FrmTimesCounters)
+	Public Overridable Overloads Function WriteValuesOfView(ByVal Frm As FrmTimesCounters)
 		Try
 			If Not Frm.IsInitialized Then
 				Dim i As Integer

@@ -12,7 +12,7 @@ Partial Public Class FrmMain
 
 #Region "Members"
 
-    Public Property LoadingCanceledByUser As Boolean
+    'Public Property LoadingCanceledByUser As Boolean
 
     Private Function GetNewCSWData() As Boolean
         Dim l_deviceType As ProcessorType

@@ -330,7 +330,7 @@ Partial Public Class FrmMain
         Application.Exit()
     End Sub
 
-    Private Sub FrmMain_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub FrmMain_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
         Me.ResizeRedraw = True
     End Sub
 

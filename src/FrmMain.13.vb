@@ -164,7 +164,16 @@ Partial Public Class FrmMain
         log.Info("User action:  MnuLogin_Click")
         ' A new service form is created for each login and shown modally over the main form.
         prFrmService = New FrmService
-        prFrmService.ShowDialog(Me)
+        If prFrmService.ShowDialog(Me) = DialogResult.OK Then
+            ' Counterpart of MnuLogout_Click: the chosen service level is applied to the menus
+            ' and, if shown, to the times and counters view. The Update command is offered
+            ' again once logged in.
+            MnuUpdate.Visible = (ServiceMode <> 0)
+            designMainView()
+            If selectedView() = MainViews.TimesAndCounters Then
+                changeFrameSelectionByEnum(MainViews.TimesAndCounters)
+            End If
+        End If
     End Sub
 
     Private Sub MnuDeletePatientData_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MnuDeletePatientData.Click

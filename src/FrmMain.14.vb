@@ -508,8 +508,8 @@ Partial Public Class FrmMain
             Dim paradiff As Boolean() = m_deviceFileData.CurrentPatient.DeviceParaChangedInfo
             If Not DeviceModel.getInstance.CurrentDevice Is Nothing Then
                 If DeviceModel.getInstance.CurrentDevice.OnlineState = OnlineState.ONLINE And DeviceModel.getInstance.CurrentDevice.DataSource Is DeviceGroup.SD_INIT Then
-                    For index As Integer = 0 To DevicePara.Length - 1
-                        DevicePara(index).Changed = 1
+                    For index As Integer = 0 To Device.DevicePara.Length - 1
+                        Device.DevicePara(index).Changed = 1
                     Next
                 Else
                     prDeviceHandle.setParaChanges(paradiff)

@@ -62,7 +62,7 @@ Partial Public Class FrmMain
         ' Every call adds another subscription to each event, so one event would then run its
         ' handler once per call. m_deviceFileData must be set before this runs. The DeviceModel
         ' singleton keeps a reference to this form through this handler.
-        AddHandler DeviceModel.getInstance().OnLogsComplianceTherapyInterpreted, AddressOf Me.OnThreadComplianceTherapyInterpreted
+        AddHandler devicelog.DeviceModel.getInstance().OnLogsComplianceTherapyInterpreted, AddressOf Me.OnThreadComplianceTherapyInterpreted
         AddHandler m_deviceFileData.startSDwatchTimer, AddressOf onStartSDwatchTimer
         AddHandler m_deviceFileData.SDformattingStarts, AddressOf onSDFormattingStarts
         AddHandler m_deviceFileData.DataUploadAbort, AddressOf onSDdataUploadAbort

@@ -7,7 +7,7 @@ Imports ObdeRa.gui
 Partial Public Class FrmMain
     Inherits System.Windows.Forms.Form
 
-    Private Const CONST_INTROTEXT As Integer = 103
+    'Private Const CONST_INTROTEXT As Integer = 103
 
     ''' <summary>
     ''' Each child must be a Panel holding "ButtonLabel" and "pic". Any failure is logged and stops

@@ -16,7 +16,7 @@ Partial Public Class FrmMain
                 CurDeviceParametersFromSD(3) = Convert.ToByte(Hour(Now()))
 
                 CurDeviceParametersFromSD(4) = &HFF 'DayOfWeek
-                CurDeviceParametersFromSD(5) = Convert.ToByte(Day(Now()))
+                CurDeviceParametersFromSD(5) = Convert.ToByte(DateAndTime.Day(Now()))
 
                 CurDeviceParametersFromSD(6) = Convert.ToByte(Month(Now()))
                 ' Only the last two digits of the year are stored, so 2024 becomes 24. Byte 0 is

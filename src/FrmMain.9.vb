@@ -654,7 +654,7 @@ Partial Public Class FrmMain
                 datas(29) = conversionbuff(0)
                 datas(30) = conversionbuff(1)
                 datas(31) = conversionbuff(2)
-                Dim encoding As Text.Encoding = Text.Encoding.Default
+                Dim encoding As System.Text.Encoding = System.Text.Encoding.Default
                 Dim id As Byte() = encoding.GetBytes(DeviceModel.getInstance().CurrentDevice.ID)
                 ' The ID is copied after the version bytes, so an ID longer than 29 bytes
                 ' would overwrite them. Encoding.Default is the system ANSI code page.

@@ -19,6 +19,10 @@ Partial Public Class FrmMain
     ''' type named on its line.
     ''' </summary>
     Public Event LanguageChanged As LanguageChangedDelegate
+    ''' <summary>
+    ''' Raised once a device session is set up, so the progress view can join the device's progress events.
+    ''' </summary>
+    Public Delegate Sub registerProgressViewListenerEventHandler()
     Public Event registerProgressViewListener As registerProgressViewListenerEventHandler
     Public Event SetProgressView As ProgressViewSetDelegate
     Public Event ShowProgressView As ProgressViewShowDelegate

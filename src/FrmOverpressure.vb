@@ -51,8 +51,8 @@ Public Class FrmOverpressure
     Sub New()
         InitializeComponent()
         Me.Icon = ViewUtils.GetEmbeddedIcon
-        BtnStart.Text = ResourceTools.getResourceString(ADULng, 1, "Start")
-        BtnCancel.Text = ResourceTools.getResourceString(MnuLng, 2, "Close")
+        BtnStart.Text = ResourceTools.getResourceString(PRFrmMain.ADULng, 1, "Start")
+        BtnCancel.Text = ResourceTools.getResourceString(PRFrmMain.MnuLng, 2, "Close")
         ' Listeners are attached in the constructor, so calibration events can arrive before Load
         ' sets the start texts.
         RegisterListener()
@@ -90,9 +90,9 @@ Public Class FrmOverpressure
     '
     Private Sub FrmOverpressure_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
         Try
-            Text = ResourceTools.getResourceString(ADULng, 26, "Excess pressure calibration")
-            LblProgressStatus.Text = ResourceTools.getResourceString(ADULng, 27, "Ready")
-            TextBoxResults.Text = ResourceTools.getResourceString(ADULng, 36, "Before starting the calibration, insert the flow resistor into the patient-sided tube connection. Now, close the flow resistor before starting the calibration.")
+            Text = ResourceTools.getResourceString(PRFrmMain.ADULng, 26, "Excess pressure calibration")
+            LblProgressStatus.Text = ResourceTools.getResourceString(PRFrmMain.ADULng, 27, "Ready")
+            TextBoxResults.Text = ResourceTools.getResourceString(PRFrmMain.ADULng, 36, "Before starting the calibration, insert the flow resistor into the patient-sided tube connection. Now, close the flow resistor before starting the calibration.")
         Catch ex As Exception
             log.ErrorFormat("error in Eventhandler FrmOverpressure_Load " + ex.ToString(), ex.StackTrace)
         End Try
@@ -113,7 +113,7 @@ Public Class FrmOverpressure
             Me._CurPaintAlarmState = PaintAlarmState.IsOff
             Select Case curState
                 Case ValueMeasuring.CalibrationAndTests.OPCalibrationStates.Ready, ValueMeasuring.CalibrationAndTests.OPCalibrationStates.Saved
-                    curProgressStatus = ResourceTools.getResourceString(ADULng, 27, "Ready")
+                    curProgressStatus = ResourceTools.getResourceString(PRFrmMain.ADULng, 27, "Ready")
                     ' On No_Flow_TimeOut the picture state and animation flag stay as they were,
                     ' so the right picture remains shown.
                     If curResult <> ValueMeasuring.CalibrationAndTests.OPCalibrationResults.No_Flow_TimeOut Then
@@ -124,30 +124,30 @@ Public Class FrmOverpressure
                     End If
 
                 Case ValueMeasuring.CalibrationAndTests.OPCalibrationStates.Start
-                    curProgressStatus = ResourceTools.getResourceString(ADULng, 28, "Calibration starts…")
+                    curProgressStatus = ResourceTools.getResourceString(PRFrmMain.ADULng, 28, "Calibration starts…")
                     Me._CurrentPaintState = PaintStates.LeftPicEnabled
                     Me._ShowAnimation = True
 
                 Case ValueMeasuring.CalibrationAndTests.OPCalibrationStates.WaitingForNoFlow
-                    curProgressStatus = ResourceTools.getResourceString(ADULng, 29, "Calibration without flow in progress…")
+                    curProgressStatus = ResourceTools.getResourceString(PRFrmMain.ADULng, 29, "Calibration without flow in progress…")
                     Me._CurrentPaintState = PaintStates.LeftPicEnabled
                     Me._ShowAnimation = True
 
                 Case ValueMeasuring.CalibrationAndTests.OPCalibrationStates.WaitingForFlowToStart
-                    curProgressStatus = ResourceTools.getResourceString(ADULng, 30, "Waiting for flow…")
+                    curProgressStatus = ResourceTools.getResourceString(PRFrmMain.ADULng, 30, "Waiting for flow…")
                     ' _ShowAnimation is not set here. It is still True from Start or
                     ' WaitingForNoFlow, so the first paint in this state slides the frame once.
                     Me._CurrentPaintState = PaintStates.RightPicEnabled
 
                 Case ValueMeasuring.CalibrationAndTests.OPCalibrationStates.FlowCalibration
-                    curProgressStatus = ResourceTools.getResourceString(ADULng, 31, "Calibration with flow in progress…")
+                    curProgressStatus = ResourceTools.getResourceString(PRFrmMain.ADULng, 31, "Calibration with flow in progress…")
 
                 Case ValueMeasuring.CalibrationAndTests.OPCalibrationStates.Closing
-                    curProgressStatus = ResourceTools.getResourceString(ADULng, 32, "Completing calibration…")
+                    curProgressStatus = ResourceTools.getResourceString(PRFrmMain.ADULng, 32, "Completing calibration…")
 
                 ' Not_Available is not listed above, so it lands here and turns the alarm on.
                 Case Else
-                    curProgressStatus = ResourceTools.getResourceString(ADULng, 43, "Calibration is temporarily not possible!")
+                    curProgressStatus = ResourceTools.getResourceString(PRFrmMain.ADULng, 43, "Calibration is temporarily not possible!")
                     Me._CurPaintAlarmState = PaintAlarmState.IsOn
             End Select
             LblProgressStatus.Text = curProgressStatus
@@ -167,39 +167,39 @@ Public Class FrmOverpressure
 
             Select Case curResult
                 Case ValueMeasuring.CalibrationAndTests.OPCalibrationResults.cancelled
-                    curFlowStatus = ResourceTools.getResourceString(ADULng, 42, "Calibration aborted!")
+                    curFlowStatus = ResourceTools.getResourceString(PRFrmMain.ADULng, 42, "Calibration aborted!")
                     Me._CurPaintAlarmState = PaintAlarmState.IsOn
                 Case ValueMeasuring.CalibrationAndTests.OPCalibrationResults.Flow_detected
-                    curFlowStatus = ResourceTools.getResourceString(ADULng, 39, "A flow has been detected! Please ensure that the resistor is closed before restarting the calibration.")
+                    curFlowStatus = ResourceTools.getResourceString(PRFrmMain.ADULng, 39, "A flow has been detected! Please ensure that the resistor is closed before restarting the calibration.")
                     Me._CurPaintAlarmState = PaintAlarmState.IsOn
                 Case ValueMeasuring.CalibrationAndTests.OPCalibrationResults.No_Flow_detected
-                    curFlowStatus = ResourceTools.getResourceString(ADULng, 40, "No flow has been detected! Please ensure that the resistor is open before restarting the calibration.")
+                    curFlowStatus = ResourceTools.getResourceString(PRFrmMain.ADULng, 40, "No flow has been detected! Please ensure that the resistor is open before restarting the calibration.")
                     Me._CurPaintAlarmState = PaintAlarmState.IsOn
                 Case ValueMeasuring.CalibrationAndTests.OPCalibrationResults.completed_successfully
                     ' There is no Case Else, and results not listed above have none either. In
                     ' those cases curFlowStatus stays empty and the hint box is cleared.
                     Select Case curState
                         Case ValueMeasuring.CalibrationAndTests.OPCalibrationStates.Start, ValueMeasuring.CalibrationAndTests.OPCalibrationStates.WaitingForNoFlow, ValueMeasuring.CalibrationAndTests.OPCalibrationStates.FlowCalibration, ValueMeasuring.CalibrationAndTests.OPCalibrationStates.Closing
-                            curFlowStatus = ResourceTools.getResourceString(ADULng, 37, "Calibration in progress…")
+                            curFlowStatus = ResourceTools.getResourceString(PRFrmMain.ADULng, 37, "Calibration in progress…")
                         Case ValueMeasuring.CalibrationAndTests.OPCalibrationStates.WaitingForFlowToStart
-                            curFlowStatus = ResourceTools.getResourceString(ADULng, 38, "Now, please open the flow resistor.")
+                            curFlowStatus = ResourceTools.getResourceString(PRFrmMain.ADULng, 38, "Now, please open the flow resistor.")
                         Case ValueMeasuring.CalibrationAndTests.OPCalibrationStates.Ready, ValueMeasuring.CalibrationAndTests.OPCalibrationStates.Saved
-                            curFlowStatus = ResourceTools.getResourceString(ADULng, 36, "Before starting the calibration, insert the flow resistor into the patient-sided tube connection. Now, close the flow resistor before starting the calibration.")
+                            curFlowStatus = ResourceTools.getResourceString(PRFrmMain.ADULng, 36, "Before starting the calibration, insert the flow resistor into the patient-sided tube connection. Now, close the flow resistor before starting the calibration.")
                         Case ValueMeasuring.CalibrationAndTests.OPCalibrationStates.Not_Available
-                            curFlowStatus = ResourceTools.getResourceString(ADULng, 44, "Please deactivate excess pressure alarm.")
+                            curFlowStatus = ResourceTools.getResourceString(PRFrmMain.ADULng, 44, "Please deactivate excess pressure alarm.")
                             Me._CurPaintAlarmState = PaintAlarmState.IsOn
                     End Select
                 Case ValueMeasuring.CalibrationAndTests.OPCalibrationResults.Bacteriafilter
-                    curFlowStatus = ResourceTools.getResourceString(ADULng, 46, "Bacteria filter set to 'YES'! Please change bacteria filter setting before restarting the calibration… ")
+                    curFlowStatus = ResourceTools.getResourceString(PRFrmMain.ADULng, 46, "Bacteria filter set to 'YES'! Please change bacteria filter setting before restarting the calibration… ")
                     Me._CurPaintAlarmState = PaintAlarmState.IsOn
                 Case ValueMeasuring.CalibrationAndTests.OPCalibrationResults.Battery_operation_detected
-                    curFlowStatus = ResourceTools.getResourceString(ADULng, 35, "Battery operation has been detected! Please establish mains supply before restarting the calibration.")
+                    curFlowStatus = ResourceTools.getResourceString(PRFrmMain.ADULng, 35, "Battery operation has been detected! Please establish mains supply before restarting the calibration.")
                     Me._CurPaintAlarmState = PaintAlarmState.IsOn
                 Case ValueMeasuring.CalibrationAndTests.OPCalibrationResults.Humidifier_detected
-                    curFlowStatus = ResourceTools.getResourceString(ADULng, 45, "A humidifier has been detected! Please disconnect the humidifier before restarting the calibration.")
+                    curFlowStatus = ResourceTools.getResourceString(PRFrmMain.ADULng, 45, "A humidifier has been detected! Please disconnect the humidifier before restarting the calibration.")
                     Me._CurPaintAlarmState = PaintAlarmState.IsOn
                 Case ValueMeasuring.CalibrationAndTests.OPCalibrationResults.saved_successfully
-                    curFlowStatus = ResourceTools.getResourceString(ADULng, 33, "Calibration successfully completed.")
+                    curFlowStatus = ResourceTools.getResourceString(PRFrmMain.ADULng, 33, "Calibration successfully completed.")
             End Select
             TextBoxResults.Text = curFlowStatus
             TextBoxResults.Refresh()

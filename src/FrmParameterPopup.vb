@@ -458,6 +458,68 @@ Partial Public Class FrmParameterPopup
 
 #Region " combo box events "
 
+    ''' <summary>
+    ''' Joins the value controls of the parameter rows to their handlers. Each handler is removed
+    ''' first, so a control never gets its handler twice (also those joined by a Handles clause),
+    ''' and the call may be repeated after unregisterCtrlListener.
+    ''' </summary>
+    Public Sub registerCtrlListener()
+        unregisterCtrlListener()
+
+        AddHandler CboMode.SelectedIndexChanged, AddressOf CboMode_SelectedIndexChanged
+        AddHandler CboPress1.SelectedIndexChanged, AddressOf CboPress1_SelectedIndexChanged
+        AddHandler CboPress2.SelectedIndexChanged, AddressOf CboPress2_SelectedIndexChanged
+        AddHandler CboPress3.SelectedIndexChanged, AddressOf CboPress3_SelectedIndexChanged
+        AddHandler CboPress4.SelectedIndexChanged, AddressOf CboPress4_SelectedIndexChanged
+        AddHandler CboPress5.SelectedIndexChanged, AddressOf CboPress5_SelectedIndexChanged
+        AddHandler BtnPress5.CheckedChanged, AddressOf BtnPress5_CheckedChanged
+        AddHandler CboPress6.SelectedIndexChanged, AddressOf CboPress6_SelectedIndexChanged
+        AddHandler CboRsp1.SelectedIndexChanged, AddressOf CboRsp1_SelectedIndexChanged
+        AddHandler CboRsp2.SelectedIndexChanged, AddressOf CboRsp2_SelectedIndexChanged
+        AddHandler CboRsp3.SelectedIndexChanged, AddressOf CboRsp3_SelectedIndexChanged
+        AddHandler CboSafetyFrequency.SelectedIndexChanged, AddressOf CboSafetyFrequency_SelectedIndexChanged
+        AddHandler CboTargetVolume.SelectedIndexChanged, AddressOf CboTargetVolume_SelectedIndexChanged
+        AddHandler CboAddPressure.SelectedIndexChanged, AddressOf CboAddPressure_SelectedIndexChanged
+        AddHandler CboMinInspiTime.SelectedIndexChanged, AddressOf CboMinInspiTime_SelectedIndexChanged
+        AddHandler CboMaxInspiTime.SelectedIndexChanged, AddressOf CboMaxInspiTime_SelectedIndexChanged
+        AddHandler CboIFLEX.SelectedIndexChanged, AddressOf CboIFlex_SelectedIndexChanged
+        AddHandler CboEFLEX.SelectedIndexChanged, AddressOf CboEFlex_SelectedIndexChanged
+    End Sub
+
+    ''' <summary>
+    ''' Detaches the handlers of the value controls, so values can be set from code (design view,
+    ''' parameter changed by the device) without being sent back to the settings view.
+    ''' </summary>
+    Public Sub unregisterCtrlListener()
+        RemoveHandler CboMode.SelectedIndexChanged, AddressOf CboMode_SelectedIndexChanged
+        RemoveHandler CboPress1.SelectedIndexChanged, AddressOf CboPress1_SelectedIndexChanged
+        RemoveHandler CboPress2.SelectedIndexChanged, AddressOf CboPress2_SelectedIndexChanged
+        RemoveHandler CboPress3.SelectedIndexChanged, AddressOf CboPress3_SelectedIndexChanged
+        RemoveHandler CboPress4.SelectedIndexChanged, AddressOf CboPress4_SelectedIndexChanged
+        RemoveHandler CboPress5.SelectedIndexChanged, AddressOf CboPress5_SelectedIndexChanged
+        RemoveHandler BtnPress5.CheckedChanged, AddressOf BtnPress5_CheckedChanged
+        RemoveHandler CboPress6.SelectedIndexChanged, AddressOf CboPress6_SelectedIndexChanged
+        RemoveHandler CboRsp1.SelectedIndexChanged, AddressOf CboRsp1_SelectedIndexChanged
+        RemoveHandler CboRsp2.SelectedIndexChanged, AddressOf CboRsp2_SelectedIndexChanged
+        RemoveHandler CboRsp3.SelectedIndexChanged, AddressOf CboRsp3_SelectedIndexChanged
+        RemoveHandler CboSafetyFrequency.SelectedIndexChanged, AddressOf CboSafetyFrequency_SelectedIndexChanged
+        RemoveHandler CboTargetVolume.SelectedIndexChanged, AddressOf CboTargetVolume_SelectedIndexChanged
+        RemoveHandler CboAddPressure.SelectedIndexChanged, AddressOf CboAddPressure_SelectedIndexChanged
+        RemoveHandler CboMinInspiTime.SelectedIndexChanged, AddressOf CboMinInspiTime_SelectedIndexChanged
+        RemoveHandler CboMaxInspiTime.SelectedIndexChanged, AddressOf CboMaxInspiTime_SelectedIndexChanged
+        RemoveHandler CboIFLEX.SelectedIndexChanged, AddressOf CboIFlex_SelectedIndexChanged
+        RemoveHandler CboEFLEX.SelectedIndexChanged, AddressOf CboEFlex_SelectedIndexChanged
+    End Sub
+
+    Public Sub CboMode_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        ' Same forwarding as the pressure combos: the main screen handles the mode and its index
+        ' is copied back.
+        prFrmSettings.CboMode_SelectedIndexChanged(sender, e)
+        If prFrmSettings.CboMode.SelectedIndex <> CboMode.SelectedIndex Then
+            CboMode.SelectedIndex = prFrmSettings.CboMode.SelectedIndex
+        End If
+    End Sub
+
     Public Sub CboPress1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' Passes the popup combo as sender to the main screen's handler, then copies the main
         ' screen's index back. If the main screen adjusted or refused the value, both show the
@@ -650,7 +712,7 @@ Partial Public Class FrmParameterPopup
     ''' The key must be registered in addParameterCtrls. A changed row only moves on screen at the
     ''' next alignControls call.
     ''' </summary>
-    Public Sub setParameterVisible(ByVal parameterCtrlKey As ParameterCtrlNames, ByVal visible As Boolean)
+    Public Sub setParameterVisible(ByVal parameterCtrlKey As ParameterCtrlNames, Optional ByVal visible As Boolean = True)
         Dim aParameterCtrl As ParameterControl = CType(Me.m_parameterCtrlList.Item(parameterCtrlKey), ParameterControl)
         aParameterCtrl.Visible = visible
     End Sub

@@ -106,6 +106,9 @@ Partial Public Class FrmPatient
         Me.PnlMasktest = New System.Windows.Forms.Panel
         Me.PicMasktest = New System.Windows.Forms.PictureBox
         Me.LblMasktest = New System.Windows.Forms.Label
+        Me.PnlTelsaliat = New System.Windows.Forms.Panel
+        Me.PicTelsaliat = New System.Windows.Forms.PictureBox
+        Me.LblTelsaliat = New System.Windows.Forms.Label
         Me.PnlCharacter = New System.Windows.Forms.Panel
         Me.PnlEFlex = New System.Windows.Forms.Panel
         Me.LblEFlexValue = New System.Windows.Forms.Label
@@ -170,6 +173,8 @@ Partial Public Class FrmPatient
         CType(Me.PicSoftstart, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.PnlMasktest.SuspendLayout()
         CType(Me.PicMasktest, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.PnlTelsaliat.SuspendLayout()
+        CType(Me.PicTelsaliat, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.PnlCharacter.SuspendLayout()
         Me.PnlEFlex.SuspendLayout()
         Me.PnlIFlex.SuspendLayout()
@@ -742,6 +747,7 @@ Partial Public Class FrmPatient
         Me.PnlDisplay.Controls.Add(Me.PnlTherapy)
         Me.PnlDisplay.Controls.Add(Me.PnlSoftstart)
         Me.PnlDisplay.Controls.Add(Me.PnlMasktest)
+        Me.PnlDisplay.Controls.Add(Me.PnlTelsaliat)
         Me.PnlDisplay.Location = New System.Drawing.Point(7, 263)
         Me.PnlDisplay.Name = "PnlDisplay"
         Me.PnlDisplay.Size = New System.Drawing.Size(484, 222)
@@ -1133,6 +1139,34 @@ Partial Public Class FrmPatient
         Me.LblMasktest.TabIndex = 0
         Me.LblMasktest.Text = "Patient ID"
         '
+        'PnlTelsaliat
+        '
+        Me.PnlTelsaliat.Controls.Add(Me.PicTelsaliat)
+        Me.PnlTelsaliat.Controls.Add(Me.LblTelsaliat)
+        Me.PnlTelsaliat.Location = New System.Drawing.Point(333, 117)
+        Me.PnlTelsaliat.Name = "PnlTelsaliat"
+        Me.PnlTelsaliat.Size = New System.Drawing.Size(134, 28)
+        Me.PnlTelsaliat.TabIndex = 2
+        Me.PnlTelsaliat.Visible = False
+        '
+        'PicTelsaliat
+        '
+        Me.PicTelsaliat.Image = CType(Resources.GetObject("PicMasktest.Image"), System.Drawing.Image)
+        Me.PicTelsaliat.Location = New System.Drawing.Point(16, 16)
+        Me.PicTelsaliat.Name = "PicTelsaliat"
+        Me.PicTelsaliat.Size = New System.Drawing.Size(16, 8)
+        Me.PicTelsaliat.SizeMode = System.Windows.Forms.PictureBoxSizeMode.StretchImage
+        Me.PicTelsaliat.TabIndex = 2
+        Me.PicTelsaliat.TabStop = False
+        '
+        'LblTelsaliat
+        '
+        Me.LblTelsaliat.Location = New System.Drawing.Point(40, 7)
+        Me.LblTelsaliat.Name = "LblTelsaliat"
+        Me.LblTelsaliat.Size = New System.Drawing.Size(72, 16)
+        Me.LblTelsaliat.TabIndex = 0
+        Me.LblTelsaliat.Text = "Patient ID"
+        '
         'PnlCharacter
         '
         Me.PnlCharacter.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
@@ -1433,6 +1467,8 @@ Partial Public Class FrmPatient
         CType(Me.PicSoftstart, System.ComponentModel.ISupportInitialize).EndInit()
         Me.PnlMasktest.ResumeLayout(False)
         CType(Me.PicMasktest, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.PnlTelsaliat.ResumeLayout(False)
+        CType(Me.PicTelsaliat, System.ComponentModel.ISupportInitialize).EndInit()
         Me.PnlCharacter.ResumeLayout(False)
         Me.PnlEFlex.ResumeLayout(False)
         Me.PnlIFlex.ResumeLayout(False)

@@ -64,4 +64,48 @@ Partial Class FrmPatient
     Friend WithEvents LblIFlexValue As System.Windows.Forms.Label
     Friend WithEvents LblIFlex As System.Windows.Forms.Label
     Friend WithEvents PicOff As System.Windows.Forms.PictureBox
+    Friend WithEvents PnlPatient As System.Windows.Forms.Panel
+    Friend WithEvents BtnReset As System.Windows.Forms.Button
+    Friend WithEvents PnlPatID As System.Windows.Forms.Panel
+    Friend WithEvents LblPatID As System.Windows.Forms.Label
+    Friend WithEvents LblPatient As System.Windows.Forms.Label
+    Friend WithEvents PnlLName As System.Windows.Forms.Panel
+    Friend WithEvents LblLName As System.Windows.Forms.Label
+    Friend WithEvents PnlFName As System.Windows.Forms.Panel
+    Friend WithEvents LblFName As System.Windows.Forms.Label
+    Friend WithEvents PnlSex As System.Windows.Forms.Panel
+    Friend WithEvents LblSex As System.Windows.Forms.Label
+    Friend WithEvents PnlBirthday As System.Windows.Forms.Panel
+    Friend WithEvents LblBirthday As System.Windows.Forms.Label
+    Friend WithEvents PnlStreet As System.Windows.Forms.Panel
+    Friend WithEvents LblStreet As System.Windows.Forms.Label
+    Friend WithEvents PnlCity As System.Windows.Forms.Panel
+    Friend WithEvents LblCity As System.Windows.Forms.Label
+    Friend WithEvents PnlZipCode As System.Windows.Forms.Panel
+    Friend WithEvents LblZipCode As System.Windows.Forms.Label
+    Friend WithEvents PnlPhone As System.Windows.Forms.Panel
+    Friend WithEvents LblPhone As System.Windows.Forms.Label
+    Friend WithEvents PnlInsurance As System.Windows.Forms.Panel
+    Friend WithEvents LblInsurance As System.Windows.Forms.Label
+    Friend WithEvents PnlGP As System.Windows.Forms.Panel
+    Friend WithEvents LblGP As System.Windows.Forms.Label
+    Friend WithEvents PnlBMI As System.Windows.Forms.Panel
+    Friend WithEvents LblBMI As System.Windows.Forms.Label
+    Friend WithEvents PnlWeight As System.Windows.Forms.Panel
+    Friend WithEvents LblWeight As System.Windows.Forms.Label
+    Friend WithEvents PnlHeight As System.Windows.Forms.Panel
+    Friend WithEvents LblHeight As System.Windows.Forms.Label
+    Friend WithEvents PnlBP As System.Windows.Forms.Panel
+    Friend WithEvents LblSlash As System.Windows.Forms.Label
+    Friend WithEvents LblBP As System.Windows.Forms.Label
+    Friend WithEvents LblComment As System.Windows.Forms.Label
+    Friend WithEvents PnlDisplay As System.Windows.Forms.Panel
+    Friend WithEvents PnlBlower As System.Windows.Forms.Panel
+    Friend WithEvents LblDisplay As System.Windows.Forms.Label
+    Friend WithEvents PnlTherapy As System.Windows.Forms.Panel
+    Friend WithEvents PnlSoftstart As System.Windows.Forms.Panel
+    Friend WithEvents PnlCharacter As System.Windows.Forms.Panel
+    Friend WithEvents PnlTelsaliat As System.Windows.Forms.Panel
+    Friend WithEvents PicTelsaliat As System.Windows.Forms.PictureBox
+    Friend WithEvents LblTelsaliat As System.Windows.Forms.Label
 End Class

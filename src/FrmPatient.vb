@@ -14,7 +14,7 @@ Partial Public Class FrmPatient
 
     Private tmpBirthdayString As String
 
-    Private Shared ReadOnly log As ILog
+    Private Shared ReadOnly log As ILog = LogManager.GetLogger(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType)
 
     Friend WithEvents TxtPatID As System.Windows.Forms.TextBox
     Friend WithEvents TxtLName As System.Windows.Forms.TextBox
@@ -37,9 +37,73 @@ Partial Public Class FrmPatient
 
 #Region " Windows Form Designer generated code "
 
+    ''' <summary>
+    ''' Builds the patient screen as a borderless MDI child that fills the main window, like the
+    ''' settings and times views. The control handlers are joined in Load (registerListener).
+    ''' </summary>
+    Public Sub New()
+        MyBase.New()
+
+        'This call is required by the Windows Form Designer.
+        InitializeComponent()
+
+        MdiParent = PRFrmMain
+        FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
+        Dock = DockStyle.Fill
+        IsInitialized = False
+
+        AddHandler Me.Load, AddressOf FrmPatient_Load
+    End Sub
+
     Private Sub FrmPatient_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
         registerListener()
         PRFrmMain.WriteFontPatient()
+    End Sub
+
+    ''' <summary>
+    ''' Joins the handlers of the patient controls and of the form.
+    ''' </summary>
+    Private Sub registerListener()
+        AddHandler RBtnFemale.CheckedChanged, AddressOf RBtnFemale_CheckedChanged
+        AddHandler RBtnMale.CheckedChanged, AddressOf RBtnMale_CheckedChanged
+        AddHandler RBtnKg.CheckedChanged, AddressOf RBtnKg_CheckedChanged
+        AddHandler RBtnLb.CheckedChanged, AddressOf RBtnLb_CheckedChanged
+        AddHandler RBtnCm.CheckedChanged, AddressOf RBtnCm_CheckedChanged
+        AddHandler RBtnIn.CheckedChanged, AddressOf RBtnIn_CheckedChanged
+
+        AddHandler TxtPatID.TextChanged, AddressOf TxtPatID_TextChanged
+        AddHandler TxtLName.TextChanged, AddressOf TxtLName_TextChanged
+        AddHandler TxtFName.TextChanged, AddressOf TxtFName_TextChanged
+        AddHandler TxtBirthday.TextChanged, AddressOf TxtBirthday_TextChanged
+        AddHandler TxtStreet.TextChanged, AddressOf TxtStreet_TextChanged
+        AddHandler TxtCity.TextChanged, AddressOf TxtCity_TextChanged
+        AddHandler TxtZipCode.TextChanged, AddressOf TxtZipCode_TextChanged
+        AddHandler TxtPhone.TextChanged, AddressOf TxtPhone_TextChanged
+        AddHandler TxtWeight.TextChanged, AddressOf TxtWeight_TextChanged
+        AddHandler TxtHeight.TextChanged, AddressOf TxtHeight_TextChanged
+        AddHandler TxtMin.TextChanged, AddressOf TxtMin_TextChanged
+        AddHandler TxtMax.TextChanged, AddressOf TxtMax_TextChanged
+        AddHandler TxtInsurance.TextChanged, AddressOf TxtInsurance_TextChanged
+        AddHandler TxtGP.TextChanged, AddressOf TxtGP_TextChanged
+        AddHandler TxtComment.TextChanged, AddressOf TxtComment_TextChanged
+
+        AddHandler TxtWeight.LostFocus, AddressOf TxtWeight_LostFocus
+        AddHandler TxtHeight.LostFocus, AddressOf TxtHeight_LostFocus
+        AddHandler TxtMin.LostFocus, AddressOf TxtMin_LostFocus
+        AddHandler TxtMax.LostFocus, AddressOf TxtMax_LostFocus
+        AddHandler TxtBirthday.LostFocus, AddressOf TxtBirthday_LostFocus
+
+        AddHandler TxtMin.KeyPress, AddressOf TxtMin_KeyPress
+        AddHandler TxtMax.KeyPress, AddressOf TxtMax_KeyPress
+        AddHandler TxtHeight.KeyPress, AddressOf TxtHeight_KeyPress
+        AddHandler TxtWeight.KeyPress, AddressOf TxtWeight_KeyPress
+        AddHandler TxtBirthday.KeyPress, AddressOf TxtBirthday_KeyPress
+
+        AddHandler BtnReset.Click, AddressOf BtnReset_Click
+        AddHandler BtnAccept.Click, AddressOf BtnAccept_Click
+
+        AddHandler Me.SizeChanged, AddressOf FrmPatient_SizeChanged
+        AddHandler Me.VisibleChanged, AddressOf FrmPatient_VisibleChanged
     End Sub
 
 #End Region

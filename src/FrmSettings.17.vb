@@ -98,7 +98,7 @@ Partial Public Class FrmSettings
 
     End Sub
 
-    Private Sub CboPressDiff_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CboPressDiff_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CboPressDiff.SelectedIndexChanged
         Try
             If Not IsInitialized Then Exit Sub
 

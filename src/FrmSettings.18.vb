@@ -7,6 +7,29 @@ Imports Tools
 Partial Public Class FrmSettings
     Inherits System.Windows.Forms.Form
 
+    ''' <summary>
+    ''' Joins the mode combo (and the popup's mode combo, which forwards here) to
+    ''' handleModeComboSelectionChanging.
+    ''' </summary>
+    Public Sub CboMode_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CboMode.SelectedIndexChanged
+        Try
+            ' Index changes are ignored until IsInitialized is True, as in the other combos.
+            If IsInitialized = False Then Exit Sub
+            If devicelog.DeviceModel.getInstance.CurrentDevice Is Nothing Then Exit Sub
+            Dim cmb As ComboBox = CType(sender, ComboBox)
+
+            ' Called with the popup's combo of the same name: its index is copied first, because
+            ' the handling below reads CboMode.
+            If sender Is CboMode = False And cmb.Name = CboMode.Name Then
+                CboMode.SelectedIndex = cmb.SelectedIndex
+            End If
+
+            handleModeComboSelectionChanging()
+        Catch ex As Exception
+            log.ErrorFormat("Error in method CboMode_SelectedIndexChanged " & ex.ToString(), ex.StackTrace)
+        End Try
+    End Sub
+
     '/// <summary>
     '/// Handler for the SelectionChanged Event for the mode Combobox.
     '/// </summary>
@@ -155,7 +178,7 @@ ENDE:
     '/// </summary>
     '/// <param name="sender">the object which raised the event</param>
     '/// <param name="e">Arguments of the Event</param>
-    Private Sub CboAccuracy_SelectedIndexChanged(ByVal sender As Object,  ByVal e As System.EventArgs) 
+    Private Sub CboAccuracy_SelectedIndexChanged(ByVal sender As Object,  ByVal e As System.EventArgs) Handles CboAccuracy.SelectedIndexChanged
         Try
             ' While IsInitialized is False, index changes made during setup are neither coloured
             ' nor queued.

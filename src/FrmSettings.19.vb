@@ -13,7 +13,7 @@ Partial Public Class FrmSettings
     ''' <summary>
     ''' Carries no Handles clause, so it runs only when attached with AddHandler.
     ''' </summary>
-    Private Sub CboHeating_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CboHeating_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CboHeating.SelectedIndexChanged
         Try
 
             Dim mDeviceType As Integer = GetDeviceBigType()

@@ -12,25 +12,25 @@ Imports ObdeRa.devicelog
 Partial Public Class FrmSettings
     Inherits System.Windows.Forms.Form
 
-    Private Shared ReadOnly log As ILog
+'    Private Shared ReadOnly log As ILog
 
-    Friend WithEvents PnlRespiration As System.Windows.Forms.Panel
-    Friend WithEvents LblRsp2 As System.Windows.Forms.Label
-    Friend WithEvents LblRsp1 As System.Windows.Forms.Label
-    Friend WithEvents LblRsp4 As System.Windows.Forms.Label
-    Friend WithEvents LblRsp3 As System.Windows.Forms.Label
-    Friend WithEvents PnlRsp1 As System.Windows.Forms.Panel
-    Friend WithEvents PnlRsp2 As System.Windows.Forms.Panel
-    Friend WithEvents PnlRsp3 As System.Windows.Forms.Panel
-    Friend WithEvents PnlRsp4 As System.Windows.Forms.Panel
-    Friend WithEvents LblRsp4Value As System.Windows.Forms.Label
-    Friend WithEvents PnlSafetyFrequency As System.Windows.Forms.Panel
-    Friend WithEvents LblSafetyFrequency As System.Windows.Forms.Label
-    Friend WithEvents PnlFLEXsettings As System.Windows.Forms.Panel
-    Friend WithEvents PnlIFlexResistance As System.Windows.Forms.Panel
-    Friend WithEvents LblIFlexResistance As System.Windows.Forms.Label
-    Friend WithEvents PnlEFlexResistance As System.Windows.Forms.Panel
-    Friend WithEvents LblEFlexResistance As System.Windows.Forms.Label
+'    Friend WithEvents PnlRespiration As System.Windows.Forms.Panel
+'    Friend WithEvents LblRsp2 As System.Windows.Forms.Label
+'    Friend WithEvents LblRsp1 As System.Windows.Forms.Label
+'    Friend WithEvents LblRsp4 As System.Windows.Forms.Label
+'    Friend WithEvents LblRsp3 As System.Windows.Forms.Label
+'    Friend WithEvents PnlRsp1 As System.Windows.Forms.Panel
+'    Friend WithEvents PnlRsp2 As System.Windows.Forms.Panel
+'    Friend WithEvents PnlRsp3 As System.Windows.Forms.Panel
+'    Friend WithEvents PnlRsp4 As System.Windows.Forms.Panel
+'    Friend WithEvents LblRsp4Value As System.Windows.Forms.Label
+'    Friend WithEvents PnlSafetyFrequency As System.Windows.Forms.Panel
+'    Friend WithEvents LblSafetyFrequency As System.Windows.Forms.Label
+'    Friend WithEvents PnlFLEXsettings As System.Windows.Forms.Panel
+'    Friend WithEvents PnlIFlexResistance As System.Windows.Forms.Panel
+'    Friend WithEvents LblIFlexResistance As System.Windows.Forms.Label
+'    Friend WithEvents PnlEFlexResistance As System.Windows.Forms.Panel
+'    Friend WithEvents LblEFlexResistance As System.Windows.Forms.Label
 
 #Region "Eventhandling"
    

@@ -104,7 +104,7 @@ Partial Public Class FrmSettings
     ''' <param name="sender">Changing ComboBox</param>
     ''' <param name="e">EventArgs</param>
     ''' -----------------------------------------------------------------------------
-    Public Sub CboPress5_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Public Sub CboPress5_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CboPress5.SelectedIndexChanged
         Try
             Dim helpCbo As ComboBox
 
@@ -157,7 +157,7 @@ Partial Public Class FrmSettings
     ''' <param name="sender">Calling Control</param>
     ''' <param name="e">EventArgs</param>
     ''' -----------------------------------------------------------------------------
-    Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
         Try
             Dim mychanged As Boolean
 
@@ -195,7 +195,7 @@ Partial Public Class FrmSettings
     ''' <param name="sender">Changing ComboBox</param>
     ''' <param name="e">EventArgs</param>
     ''' -----------------------------------------------------------------------------
-    Private Sub CboUnit_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CboUnit_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CboUnit.SelectedIndexChanged
 
         Try
             Dim specialdevice As Boolean = False
@@ -249,7 +249,7 @@ Partial Public Class FrmSettings
 
     End Sub
 
-    Private Sub TxtPIN_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TxtPIN_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TxtPIN.TextChanged
         Try
             Dim newval As Long
 

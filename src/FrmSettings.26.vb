@@ -7,7 +7,7 @@ Partial Public Class FrmSettings
 
 #Region "Comboboxes"
 
-  Private Sub CboAutomatic_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+  Private Sub CboAutomatic_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CboAutomatic.SelectedIndexChanged
     Try
       Dim r As Integer
       Dim i As Long
@@ -112,7 +112,7 @@ Partial Public Class FrmSettings
     End Try
   End Sub
 
-  Private Sub CboRampP_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+  Private Sub CboRampP_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CboRampP.SelectedIndexChanged
     Try
 
       ' The list index is scaled to the parameter's units before comparing with Saved. For
@@ -158,27 +158,27 @@ Partial Public Class FrmSettings
         CARATETIFLEX.ID,
         CARATETIS20.ID,
         CARATETIST20.ID,
-        TREND2AUTO.ID,
-        TREND2FLEX.ID,
-        TREND2S20.ID,
-        TREND2ST20.ID,
-        VIVA4FLEX.ID,
-        VIVA4AUTO.ID,
-        PRISMA4S20.ID,
-        MELODY4ST20.ID,
+        devicedef.AcceptedDevices.TREND2AUTO.ID,
+        devicedef.AcceptedDevices.TREND2FLEX.ID,
+        devicedef.AcceptedDevices.TREND2S20.ID,
+        devicedef.AcceptedDevices.TREND2ST20.ID,
+        devicedef.AcceptedDevices.VIVA4FLEX.ID,
+        devicedef.AcceptedDevices.VIVA4AUTO.ID,
+        devicedef.AcceptedDevices.PRISMA4S20.ID,
+        devicedef.AcceptedDevices.MELODY4ST20.ID,
         ICARATETIAUTO.ID,
         ICARATETIS20.ID,
         ICARATETIST20.ID,
         VECTORETST30.ID,
         VECTORETIST30.ID,
-        TREND2ST30.ID,
-        MELODY4ST30.ID,
+        devicedef.AcceptedDevices.TREND2ST30.ID,
+        devicedef.AcceptedDevices.MELODY4ST30.ID,
         ICARATETIST30.ID,
         CARATETIST30.ID,
-        POINT2AUTOCPAP.ID,
-        POINT2CPAP.ID,
-        CARAAUTOCPAP.ID,
-        CARACPAP.ID,
+        devicedef.AcceptedDevices.POINT2AUTOCPAP.ID,
+        devicedef.AcceptedDevices.POINT2CPAP.ID,
+        devicedef.AcceptedDevices.CARAAUTOCPAP.ID,
+        devicedef.AcceptedDevices.CARACPAP.ID,
         PRUEFENPOINT2.ID,
         ATMOVITALAUTOCPAP.ID,
         ATMOVITALCPAP.ID,
@@ -187,7 +187,7 @@ Partial Public Class FrmSettings
         ATMOIVORYS20.ID,
         ATMOIVORYST20.ID,
         ATMOIVORYST30.ID,
-        POINT2ST20.ID,
+        devicedef.AcceptedDevices.POINT2ST20.ID,
         ATMOVITALST20.ID,
         ATMOVITALST25.ID,
         ATMOVITALS20.ID,
@@ -200,7 +200,7 @@ Partial Public Class FrmSettings
 
       ' POINT and POINTS20 always get both flags, whatever their firmware version or AutoActive
       ' value.
-      If Devices.CurrentDevice.ID.Equals(POINT.ID) Or Devices.CurrentDevice.ID.Equals(POINTS20.ID) Then
+      If Devices.CurrentDevice.ID.Equals(POINT.ID) Or Devices.CurrentDevice.ID.Equals(devicedef.AcceptedDevices.POINTS20.ID) Then
         bRetV4 = True
         bRet = True
       ElseIf CType(SeriesATypArray, IList).IndexOf(Devices.CurrentDevice.ID) <> -1 Then

@@ -13,7 +13,7 @@ Partial Public Class FrmSettings
     ''' <summary>
     ''' Raised during form setup too, so nothing is staged or recoloured until IsInitialized is set.
     ''' </summary>
-    Private Sub ChkAuto_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ChkAuto_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ChkAuto.CheckedChanged
         Try
             If ((Not IsInitialized)) Then Exit Sub
 
@@ -65,7 +65,7 @@ Partial Public Class FrmSettings
 #End Region
 
 #Region "Mode 5 new"
-    Public Sub CboPress6_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Sub CboPress6_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CboPress6.SelectedIndexChanged
         Try
             Dim cbo As ComboBox
             cbo = sender
@@ -105,7 +105,7 @@ Partial Public Class FrmSettings
 
 #Region "Switch Screen to 6 Fields"
 
-    Public Sub BtnPress5_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Sub BtnPress5_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnPress5.Click
         Try
             ' Toggle: 0 becomes 1, and any other value, not just 1, becomes 0.
             Dim oldSwitchPress5 As Integer = prDeviceHandle.DevicePara(ParaNames.Trigger).Value

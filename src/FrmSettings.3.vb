@@ -199,7 +199,7 @@ Partial Public Class FrmSettings
                         ElseIf (selDevice.OnlineState = OnlineState.ONLINE) And ((selDevice.DataSource Is DeviceGroup.PDB) Or (selDevice.DataSource Is DeviceGroup.SD_Device) Or (selDevice.DataSource Is DeviceGroup.SD_INIT)) Then
                             parentWin.SendParametersToSD()
                         ElseIf selDevice.OnlineState = OnlineState.OFFLINE Then
-                            If MsgBox(parentWin.IniLng.Item(7) + vbNewLine + parentWin.IniLng.Item(25), MsgBoxStyle.Question + MsgBoxStyle.YesNo, ProgName) = MsgBoxResult.Yes Then
+                            If MsgBox(parentWin.IniLng(7) + vbNewLine + parentWin.IniLng(25), MsgBoxStyle.Question + MsgBoxStyle.YesNo, ProgName) = MsgBoxResult.Yes Then
                                 'Search Devices
                                 parentWin.MnuASearch_Click(sender, e)
                             End If

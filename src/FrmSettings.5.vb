@@ -68,7 +68,7 @@ Partial Public Class FrmSettings
 		End Try
 	End Sub
 	
-	Private Sub TxtPINCode_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) 
+	Private Sub TxtPINCode_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TxtPINCode.TextChanged
 		Try
 			Select Case GetDeviceBigType()
 				Case 0, _
@@ -111,7 +111,7 @@ Partial Public Class FrmSettings
 		End Try
 	End Sub
 	
-	Private Sub TxtPINCode_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) 
+	Private Sub TxtPINCode_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtPINCode.KeyPress
 		Try
 			' Only digits and backspace (Chr(8)) pass. InStr returns 0 for any other key, which is
 			' then swallowed with a beep.

@@ -12,7 +12,7 @@ Partial Public Class FrmSettings
     ''' <summary>
     ''' PnlMaskAlarm_EnabledChanged
     ''' </summary>
-    Private Sub PnlMaskAlarm_EnabledChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub PnlMaskAlarm_EnabledChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles PnlMaskAlarm.EnabledChanged
         ' Any exception ends the update partway, so controls set before it keep their new state
         ' and the rest keep their old one. It is logged and not rethrown.
         Try

@@ -12,7 +12,7 @@ Partial Public Class FrmSettings
     Inherits System.Windows.Forms.Form
 
 
-    Private Sub PnlSoftstart_EnabledChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub PnlSoftstart_EnabledChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles PnlSoftstart.EnabledChanged
 
         Try
             If PnlSoftstart.Enabled Then

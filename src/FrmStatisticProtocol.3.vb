@@ -16,6 +16,35 @@ Imports ObdeRa.common.FileLib
 Partial Public Class FrmStatisticProtocol
     Inherits System.Windows.Forms.Form
 
+    ''' <summary>
+    ''' Indexes into PRFrmMain.DeviceLng; the numbers are those of the same texts read elsewhere
+    ''' (e.g. DeviceLng(36) after the event limit in the printout).
+    ''' </summary>
+    Private Enum DeviceResourcesIndex
+        THERAPEUTIC_PRESSURE = 7
+        SECONDS = 36
+        FLEX_LEVEL = 53
+        I_FLEX = 89
+        E_FLEX = 90
+    End Enum
+
+    ''' <summary>
+    ''' Indexes into PRFrmMain.StatLng, numbers as in the other reads of the same texts.
+    ''' </summary>
+    Private Enum StatResourcesIndex
+        THRESHOLD = 7
+        PERCENT_OF_TIME_WAS_BELOW_THERAPY_PRESSURE_OF = 96
+        PERCENT_OF_EVENTS_OCCURRED_AT_A_THERAPY_PRESSURE_OF_LESS_THAN = 97
+    End Enum
+
+    ''' <summary>
+    ''' Indexes into PRFrmMain.NightLng, numbers as in the other reads of the same texts.
+    ''' </summary>
+    Private Enum NightResourcesIndex
+        DAYS = 13
+        DAY_1 = 14
+    End Enum
+
 #Region " M E T H O D :: "
 
     ''' <summary>

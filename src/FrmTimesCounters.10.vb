@@ -53,7 +53,7 @@ Partial Public Class FrmTimesCounters
                                 ' therefore saved as 32 characters, with the second half carried
                                 ' over from the device value.
                                 If Not .IsCIProtocoll Then
-                                    Buffer = Right(prDeviceHandle.DevicePara(ParaNames.SerialNumber).Value, 16)
+                                    Buffer = Strings.Right(prDeviceHandle.DevicePara(ParaNames.SerialNumber).Value, 16)
                                 Else
                                     ' With the CI protocol, only the first 8 characters of the
                                     ' padded text are kept and Buffer stays empty. "ABC" is saved

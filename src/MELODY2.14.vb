@@ -14,7 +14,7 @@ Partial Public Class MELODY2
             Dim index As Long
             Dim chTemp As Integer
 
-            With Device
+            With Me
                 Dim var As String
 
                 'FilterTime

@@ -391,7 +391,7 @@ Partial Public Class MELODY2
             x = Hour(Now)
             ParaSend(3) = x
             ParaSend(4) = &HFF
-            x = Day(Now)
+            x = DateAndTime.Day(Now)
             ParaSend(5) = x
             x = Month(Now)
             ParaSend(6) = x

@@ -15,7 +15,7 @@ Partial Public Class MELODY2
     ''' where Sunday is 1 and Saturday is 7.
     ''' </summary>
     Public Overrides Function WriteDateTimeNow()
-        prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(Day(Now)))
+        prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(DateAndTime.Day(Now)))
         prDeviceHandle.SaveParaChanges(ParaNames.DateMonth, CLng(Month(Now)))
         prDeviceHandle.SaveParaChanges(ParaNames.DateYear, CLng(Year(Now) Mod 100))
         prDeviceHandle.SaveParaChanges(ParaNames.WeekDay, CLng(Weekday(Now)))

@@ -31,42 +31,42 @@ Partial Public Class MELODY2
             ' Mode values 3..6 map to the four items above. For example, mode 4 gives index 1,
             ' "Bilevel ST". Any index outside -1..3 makes the setter throw, which skips the rest
             ' of the layout.
-            CBoitems.SelectedIndex = Device.DevicePara.Item(ParaNames.Mode).Value - 3
+            CBoitems.SelectedIndex = Device.DevicePara(ParaNames.Mode).Value - 3
             ViewUtils.colorControl(Frm.CboMode, ParaNames.Mode)
 
             CBoitems = Nothing
 
             '----------Druck oberes Druckniveau PEEP-----------
-            ViewUtils.initParameterControl(Frm.CboPress1, Device.DevicePara.Item(ParaNames.PressureInsp), True)
-            ViewUtils.initParameterControl(Frm.CboPress2, Device.DevicePara.Item(ParaNames.PressureExsp), True)
+            ViewUtils.initParameterControl(Frm.CboPress1, Device.DevicePara(ParaNames.PressureInsp), True)
+            ViewUtils.initParameterControl(Frm.CboPress2, Device.DevicePara(ParaNames.PressureExsp), True)
 
             '------------------------- Respiratory Rate -------------------------
             Frm.setParameterVisible(FrmParameterPopup.ParameterCtrlNames.Frequency, True)
             Frm.LblRsp1.Text = PRFrmMain.DeviceLng(46)
-            ViewUtils.initParameterControl(Frm.CboRsp1, Device.DevicePara.Item(ParaNames.Frequency))
+            ViewUtils.initParameterControl(Frm.CboRsp1, Device.DevicePara(ParaNames.Frequency))
             ViewUtils.colorControl(Frm.CboRsp1, ParaNames.Frequency)
 
             '------------------------- inspiration1 time -------------------------
             Frm.setParameterVisible(FrmParameterPopup.ParameterCtrlNames.Inspiration, True)
             Frm.LblRsp2.Text = PRFrmMain.DeviceLng(47)
-            ViewUtils.initParameterControl(Frm.CboRsp2, Device.DevicePara.Item(ParaNames.InspirationPerCent))
+            ViewUtils.initParameterControl(Frm.CboRsp2, Device.DevicePara(ParaNames.InspirationPerCent))
             ViewUtils.colorControl(Frm.CboRsp2, ParaNames.InspirationPerCent)
 
             '-------------------------Delay Time-------------------------
             Frm.setParameterVisible(FrmParameterPopup.ParameterCtrlNames.DelayTime, True)
             Frm.LblRsp3.Text = PRFrmMain.DeviceLng(48)
-            ViewUtils.initParameterControl(Frm.CboRsp3, Device.DevicePara.Item(ParaNames.DelayTime))
+            ViewUtils.initParameterControl(Frm.CboRsp3, Device.DevicePara(ParaNames.DelayTime))
             ViewUtils.colorControl(Frm.CboRsp3, ParaNames.DelayTime)
 
             '-------------------------Trigger-------------------------
             Frm.setParameterVisible(FrmParameterPopup.ParameterCtrlNames.ITrigger, True)
             Frm.LblPress5.Text = PRFrmMain.DeviceLng(49)
-            ViewUtils.initParameterControl(Frm.CboPress5, Device.DevicePara.Item(ParaNames.Trigger))
+            ViewUtils.initParameterControl(Frm.CboPress5, Device.DevicePara(ParaNames.Trigger))
             ViewUtils.colorControl(Frm.CboPress5, ParaNames.Trigger)
 
             ' This uses the same offset as the combo index, so the Case numbers follow the item
             ' order.
-            k = Device.DevicePara.Item(ParaNames.Mode).Value - 3
+            k = Device.DevicePara(ParaNames.Mode).Value - 3
 
             Select Case k
                 Case 0              'Bilevel S

@@ -183,7 +183,7 @@ Partial Public Class MELODY2
                 Result = Hour(Now)
                 ParaSend(3) = CByte(Result)
                 ParaSend(4) = 255       'Reservation
-                Result = Day(Now)
+                Result = DateAndTime.Day(Now)
                 ParaSend(5) = CByte(Result)
                 Result = Month(Now)
                 ParaSend(6) = CByte(Result)

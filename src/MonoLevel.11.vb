@@ -160,7 +160,7 @@ Partial Public Class MonoLevel
                 End If
                 Deklarationen.ParaSend(17) = Val("&H" & Deklarationen.ParaSend(17))
                 '10. Tag
-                Deklarationen.ParaSend(18) = Val("&H" & Day(Now))
+                Deklarationen.ParaSend(18) = Val("&H" & DateAndTime.Day(Now))
                 '11. Monat
                 Deklarationen.ParaSend(19) = Val("&H" & Month(Now))
                 '12. Jahr

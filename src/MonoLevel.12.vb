@@ -396,7 +396,7 @@ Partial Public Class MonoLevel
 
     End Function
 
-    Public Overridable Function WriteValuesOfView(ByVal Frm As FrmPatient)
+    Public Overridable Overloads Function WriteValuesOfView(ByVal Frm As FrmPatient)
 
         Dim Help1, Help2 As Single
 

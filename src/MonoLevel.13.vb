@@ -17,7 +17,7 @@ Partial Public Class MonoLevel
     ''' Fills the times-and-counters form from DevicePara. Always returns Nothing, because i is
     ''' never assigned.
     ''' </summary>
-    Public Overridable Function WriteValuesOfView(ByVal Frm As FrmTimesCounters)
+    Public Overridable Overloads Function WriteValuesOfView(ByVal Frm As FrmTimesCounters)
         Dim i As Object = Nothing
         Dim uTime As Date
         Dim oFormat As System.Drawing.StringFormat

@@ -17,7 +17,7 @@ Partial Public Class MonoLevel
     ''' <summary>
     ''' this Sub writes data an the actual values of the device.
     ''' </summary>
-    Public Overridable Function WriteValuesOfView(ByVal Frm As FrmSettings)
+    Public Overloads Overrides Function WriteValuesOfView(ByVal Frm As FrmSettings)
 
         Try
             Dim i As Integer
@@ -323,7 +323,7 @@ Partial Public Class MonoLevel
     ''' </summary>
     Public Overridable Function WriteDateTimeNow()
         ' Date einschreiben
-        prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(Day(Now)))
+        prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(DateAndTime.Day(Now)))
         prDeviceHandle.SaveParaChanges(ParaNames.DateMonth, CLng(Month(Now)))
         ' Only the last two digits of the year are written.
         prDeviceHandle.SaveParaChanges(ParaNames.DateYear, CLng(Year(Now) Mod 100))

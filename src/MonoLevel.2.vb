@@ -14,7 +14,7 @@ Partial Public Class MonoLevel
     ''' calling this again after a resize gives the same proportions. Any exception ends the layout
     ''' at that point, and it is reported only when Debugvar is set.
     ''' </summary>
-    Public Overridable Function DesignView(ByVal Frm As FrmTimesCounters)
+    Public Overridable Overloads Function DesignView(ByVal Frm As FrmTimesCounters)
 
         Dim Pen1 As Pen
         Dim i, rp, PW, PH As Long

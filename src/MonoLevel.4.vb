@@ -11,7 +11,7 @@ Partial Public Class MonoLevel
     ''' Lays out and fills the patient screen for this device, sizing every panel in proportion to
     ''' Frm. It is overridable so other devices can use their own layout.
     ''' </summary>
-    Public Overridable Function DesignView(ByVal Frm As FrmPatient)
+    Public Overridable Overloads Function DesignView(ByVal Frm As FrmPatient)
         Dim counter As Integer
         Dim PressureStep As Long
         Dim ByteSize As Long

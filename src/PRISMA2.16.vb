@@ -424,7 +424,7 @@ Partial Public Class PRISMA2 : Inherits BiLevel
             Deklarationen.ParaSend(4) = &HFF
 
             Dim Tag As Integer
-            Tag = Day(Now)
+            Tag = DateAndTime.Day(Now)
             Deklarationen.ParaSend(5) = CByte(Tag)
 
             Dim Monat As Integer

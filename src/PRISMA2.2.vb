@@ -1443,7 +1443,7 @@ Partial Public Class PRISMA2 : Inherits BiLevel
                 Dim ItesValid As Boolean = False
                 Dim TempSerienNumber As String
                 TempSerienNumber = Trim(Left(Device.DevicePara(ParaNames.SerialNumber).Value, 16))
-                ItesValid = isSerialNumberValid(TempSerienNumber)
+                ItesValid = RCIParameterDefinition.isSerialNumberValid(TempSerienNumber)
                 If Not (ItesValid) Then
                     With Frm.PnlSNSerivce
                         .BorderStyle = BorderStyle.Fixed3D

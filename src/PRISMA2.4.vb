@@ -68,7 +68,7 @@ Partial Public Class PRISMA2
             Frm.LblPatient.AutoSize = True
 
             'Patient Caption
-            Frm.LblPatient.Text = PRFrmMain.MnuLng.Item(17)
+            Frm.LblPatient.Text = PRFrmMain.MnuLng(17)
 
             'Positionieren
             Frm.LblPatient.Left = ((Frm.PnlPatient.Width * 0.03))
@@ -103,7 +103,7 @@ Partial Public Class PRISMA2
             ' measured height. Every label in this method follows this pattern.
             Frm.LblPatID.Top = (StandardHeight - Frm.LblPatID.Height) / 2
             Frm.LblPatID.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
-            Frm.LblPatID.Text = PRFrmMain.PatLng.Item(0)
+            Frm.LblPatID.Text = PRFrmMain.PatLng(0)
 
             'Text
             Frm.TxtPatID.Height = StandardHeight * 0.9
@@ -129,7 +129,7 @@ Partial Public Class PRISMA2
             Frm.LblLName.Left = StandardWidth * 0.02
             Frm.LblLName.Top = (StandardHeight - Frm.LblLName.Height) / 2
             Frm.LblLName.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
-            Frm.LblLName.Text = PRFrmMain.PatLng.Item(1)
+            Frm.LblLName.Text = PRFrmMain.PatLng(1)
 
             'Value text
             Frm.TxtLName.Height = StandardHeight * 0.9
@@ -156,7 +156,7 @@ Partial Public Class PRISMA2
             Frm.LblFName.Left = StandardWidth * 0.02
             Frm.LblFName.Top = (StandardHeight - Frm.LblFName.Height) / 2
             Frm.LblFName.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
-            Frm.LblFName.Text = PRFrmMain.PatLng.Item(2)
+            Frm.LblFName.Text = PRFrmMain.PatLng(2)
 
             'Text
             Frm.TxtFName.Height = StandardHeight * 0.9
@@ -183,7 +183,7 @@ Partial Public Class PRISMA2
             Frm.LblSex.Left = StandardWidth * 0.02
             Frm.LblSex.Top = (StandardHeight - Frm.LblSex.Height) / 2
             Frm.LblSex.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
-            Frm.LblSex.Text = PRFrmMain.PatLng.Item(3)
+            Frm.LblSex.Text = PRFrmMain.PatLng(3)
 
             'Button male and female
             Frm.RBtnMale.Height = StandardHeight * 0.9
@@ -197,9 +197,9 @@ Partial Public Class PRISMA2
 
             'forecolor
             Frm.RBtnMale.ForeColor = Color.Black
-            Frm.RBtnMale.Text = PRFrmMain.PatLng.Item(16)
+            Frm.RBtnMale.Text = PRFrmMain.PatLng(16)
             Frm.RBtnFemale.ForeColor = Color.Black
-            Frm.RBtnFemale.Text = PRFrmMain.PatLng.Item(17)
+            Frm.RBtnFemale.Text = PRFrmMain.PatLng(17)
 
             'backcolor
             Frm.RBtnMale.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
@@ -231,7 +231,7 @@ Partial Public Class PRISMA2
             Frm.LblBirthday.Left = StandardWidth * 0.02
             Frm.LblBirthday.Top = (StandardHeight - Frm.LblBirthday.Height) / 2
             Frm.LblBirthday.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
-            Frm.LblBirthday.Text = PRFrmMain.PatLng.Item(4)
+            Frm.LblBirthday.Text = PRFrmMain.PatLng(4)
 
             Frm.TxtBirthday.Height = StandardHeight * 0.9
             ' The birthday panel width equals StandardWidth here, so this matches the other value
@@ -273,7 +273,7 @@ Partial Public Class PRISMA2
             Frm.LblStreet.Left = StandardWidth * 0.02
             Frm.LblStreet.Top = (StandardHeight - Frm.LblStreet.Height) / 2
             Frm.LblStreet.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
-            Frm.LblStreet.Text = PRFrmMain.PatLng.Item(5)
+            Frm.LblStreet.Text = PRFrmMain.PatLng(5)
 
             Frm.TxtStreet.Height = StandardHeight * 0.9
             Frm.TxtStreet.Width = StandardWidth * 0.6
@@ -299,7 +299,7 @@ Partial Public Class PRISMA2
             Frm.LblCity.Left = StandardWidth * 0.02
             Frm.LblCity.Top = (StandardHeight - Frm.LblCity.Height) / 2
             Frm.LblCity.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
-            Frm.LblCity.Text = PRFrmMain.PatLng.Item(6)
+            Frm.LblCity.Text = PRFrmMain.PatLng(6)
 
             'Text
             Frm.TxtCity.Height = StandardHeight * 0.9
@@ -328,7 +328,7 @@ Partial Public Class PRISMA2
             Frm.LblZipCode.Left = StandardWidth * 0.02
             Frm.LblZipCode.Top = (StandardHeight - Frm.LblZipCode.Height) / 2
             Frm.LblZipCode.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
-            Frm.LblZipCode.Text = PRFrmMain.PatLng.Item(7)
+            Frm.LblZipCode.Text = PRFrmMain.PatLng(7)
 
             'Text
             Frm.TxtZipCode.Height = StandardHeight * 0.9
@@ -355,7 +355,7 @@ Partial Public Class PRISMA2
             Frm.LblPhone.Left = StandardWidth * 0.02
             Frm.LblPhone.Top = (StandardHeight - Frm.LblPhone.Height) / 2
             Frm.LblPhone.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
-            Frm.LblPhone.Text = PRFrmMain.PatLng.Item(8)
+            Frm.LblPhone.Text = PRFrmMain.PatLng(8)
 
             'Text
             Frm.TxtPhone.Height = StandardHeight * 0.9
@@ -388,7 +388,7 @@ Partial Public Class PRISMA2
             Frm.LblWeight.Left = StandardWidth * 0.02
             Frm.LblWeight.Top = (StandardHeight - Frm.LblWeight.Height) / 2
             Frm.LblWeight.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
-            Frm.LblWeight.Text = PRFrmMain.PatLng.Item(9)
+            Frm.LblWeight.Text = PRFrmMain.PatLng(9)
 
             'Text
             Frm.TxtWeight.Height = StandardHeight * 0.9
@@ -433,7 +433,7 @@ Partial Public Class PRISMA2
             Frm.LblHeight.Left = StandardWidth * 0.02
             Frm.LblHeight.Top = (StandardHeight - Frm.LblHeight.Height) / 2
             Frm.LblHeight.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
-            Frm.LblHeight.Text = PRFrmMain.PatLng.Item(10)
+            Frm.LblHeight.Text = PRFrmMain.PatLng(10)
 
             'Text
             Frm.TxtHeight.Height = StandardHeight * 0.9
@@ -525,7 +525,7 @@ Partial Public Class PRISMA2
             Frm.LblBMI.Left = StandardWidth * 0.02
             Frm.LblBMI.Top = (StandardHeight - Frm.LblBMI.Height) / 2
             Frm.LblBMI.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
-            Frm.LblBMI.Text = PRFrmMain.PatLng.Item(11)
+            Frm.LblBMI.Text = PRFrmMain.PatLng(11)
 
             'Position and color
             Frm.LblBMIValue.AutoSize = True
@@ -547,7 +547,7 @@ Partial Public Class PRISMA2
             Frm.LblBP.Left = StandardWidth * 0.02
             Frm.LblBP.Top = (StandardHeight - Frm.LblBP.Height) / 2
             Frm.LblBP.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
-            Frm.LblBP.Text = PRFrmMain.PatLng.Item(12)
+            Frm.LblBP.Text = PRFrmMain.PatLng(12)
 
             'Text
             Frm.TxtMin.Height = StandardHeight * 0.9
@@ -608,7 +608,7 @@ Partial Public Class PRISMA2
             Frm.LblInsurance.Left = StandardWidth * 0.02
             Frm.LblInsurance.Top = (StandardHeight - Frm.LblInsurance.Height) / 2
             Frm.LblInsurance.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
-            Frm.LblInsurance.Text = PRFrmMain.PatLng.Item(13)
+            Frm.LblInsurance.Text = PRFrmMain.PatLng(13)
 
             'Text
             Frm.TxtInsurance.Height = StandardHeight * 0.9
@@ -635,7 +635,7 @@ Partial Public Class PRISMA2
             Frm.LblGP.Left = StandardWidth * 0.02
             Frm.LblGP.Top = (StandardHeight - Frm.LblGP.Height) / 2
             Frm.LblGP.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
-            Frm.LblGP.Text = PRFrmMain.PatLng.Item(14)
+            Frm.LblGP.Text = PRFrmMain.PatLng(14)
 
             'Text
             Frm.TxtGP.Height = StandardHeight * 0.9
@@ -653,7 +653,7 @@ Partial Public Class PRISMA2
             Frm.LblComment.ForeColor = ColorTranslator.FromOle(COLOR_FONT)
             Frm.LblComment.BackColor = PRFrmMain.BackColor
             Frm.LblComment.AutoSize = True
-            Frm.LblComment.Text = PRFrmMain.PatLng.Item(15)
+            Frm.LblComment.Text = PRFrmMain.PatLng(15)
             ' The comment heading is indented within the second column by the same offset the
             ' patient heading has in the panel.
             Frm.LblComment.Left = StandardLeft + Frm.LblPatient.Left
@@ -674,17 +674,17 @@ Partial Public Class PRISMA2
 
             '-------------------------------------------------------------------------
             'Create 2 standard Button reset and accept
-            Frm.LblTest.Text = PRFrmMain.PatLng.Item(18)
+            Frm.LblTest.Text = PRFrmMain.PatLng(18)
             ' LblTest receives each button caption in turn only so its Width can be read.
             ' LblLength keeps the wider one so both buttons get the same width.
             LblLength = Frm.LblTest.Width
 
-            Frm.LblTest.Text = PRFrmMain.PatLng.Item(19)
+            Frm.LblTest.Text = PRFrmMain.PatLng(19)
             If LblLength < Frm.LblTest.Width Then LblLength = Frm.LblTest.Width
 
             'Text
-            Frm.BtnReset.Text = PRFrmMain.PatLng.Item(18)
-            Frm.BtnAccept.Text = PRFrmMain.PatLng.Item(19)
+            Frm.BtnReset.Text = PRFrmMain.PatLng(18)
+            Frm.BtnAccept.Text = PRFrmMain.PatLng(19)
 
             'Size 2,5 the size of the lable
             Frm.BtnReset.Width = LblLength * 2.5
@@ -738,7 +738,7 @@ Partial Public Class PRISMA2
             Frm.LblDisplay.ForeColor = ColorTranslator.FromOle(COLOR_FONT)
             Frm.LblDisplay.BackColor = PRFrmMain.BackColor
             Frm.LblDisplay.AutoSize = True
-            Frm.LblDisplay.Text = PRFrmMain.PatLng.Item(28)
+            Frm.LblDisplay.Text = PRFrmMain.PatLng(28)
 
             'Position
             Frm.LblDisplay.Left = Frm.LblPatient.Left
@@ -749,7 +749,7 @@ Partial Public Class PRISMA2
             Frm.LblCharacter.ForeColor = ColorTranslator.FromOle(COLOR_FONT)
             Frm.LblCharacter.BackColor = PRFrmMain.BackColor
             Frm.LblCharacter.AutoSize = True
-            Frm.LblCharacter.Text = PRFrmMain.PatLng.Item(21)
+            Frm.LblCharacter.Text = PRFrmMain.PatLng(21)
 
             'Position
             Frm.LblCharacter.Left = Frm.LblPatient.Left
@@ -790,12 +790,12 @@ Partial Public Class PRISMA2
             Frm.LblBlower.Top = (StandardHeight - Frm.LblBlower.Height) / 2
 
             Frm.LblBlower.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
-            Frm.LblBlower.Text = PRFrmMain.PatLng.Item(30)
+            Frm.LblBlower.Text = PRFrmMain.PatLng(30)
 
             lblNPBuffer = New System.Windows.Forms.Label
             'Calculating Button
             lblNPBuffer.Font = FontNormal
-            lblNPBuffer.Text = PRFrmMain.BtnLng.Item(5) & " / " & PRFrmMain.BtnLng.Item(6)
+            lblNPBuffer.Text = PRFrmMain.BtnLng(5) & " / " & PRFrmMain.BtnLng(6)
             ' A throwaway label measures the height of the combined on/off caption in FontNormal.
             ' When 70% of the row is too short for it, the button grows to 71% and starts 7.5%
             ' from the top instead of being centred.
@@ -809,7 +809,7 @@ Partial Public Class PRISMA2
             Frm.BtnOnoff.Width = StandardWidth * 0.3
             Frm.BtnOnoff.Left = StandardWidth * 0.98 - Frm.BtnOnoff.Width
             Frm.BtnOnoff.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
-            Frm.BtnOnoff.Text = PRFrmMain.BtnLng.Item(5) & " / " & PRFrmMain.BtnLng.Item(6)
+            Frm.BtnOnoff.Text = PRFrmMain.BtnLng(5) & " / " & PRFrmMain.BtnLng(6)
 
 
             StandardSpacing = StandardSpacing + StandardTop + StandardHeight
@@ -820,7 +820,7 @@ Partial Public Class PRISMA2
             ' The pressure label sits just above the bottom of the three-row blower block.
             Frm.LblPressure.Top = (StandardHeight * 3) - (1.1 * Frm.LblPressure.Height)
             Frm.LblPressure.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
-            Frm.LblPressure.Text = PRFrmMain.PatLng.Item(34)
+            Frm.LblPressure.Text = PRFrmMain.PatLng(34)
             Frm.LblPressureUnit.AutoSize = True
             Frm.LblPressureUnit.Left = StandardWidth * 0.4
             Frm.LblPressureUnit.Top = Frm.LblPressure.Top
@@ -968,7 +968,7 @@ Partial Public Class PRISMA2
             Frm.LblTherapy.Top = (StandardHeight - Frm.LblTherapy.Height) / 2
 
             Frm.LblTherapy.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
-            Frm.LblTherapy.Text = PRFrmMain.PatLng.Item(30)
+            Frm.LblTherapy.Text = PRFrmMain.PatLng(30)
             Frm.PnlTherapy.Visible = True
 
 
@@ -996,7 +996,7 @@ Partial Public Class PRISMA2
             Frm.LblSoftstart.Top = (StandardHeight - Frm.LblSoftstart.Height) / 2
 
             Frm.LblSoftstart.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
-            Frm.LblSoftstart.Text = PRFrmMain.PatLng.Item(31)
+            Frm.LblSoftstart.Text = PRFrmMain.PatLng(31)
             Frm.PnlSoftstart.Visible = True
             'Calculation is identical with Patient Panel
             StandardSpacing = StandardSpacing + StandardTop + StandardHeight
@@ -1022,7 +1022,7 @@ Partial Public Class PRISMA2
             Frm.LblMasktest.Top = (StandardHeight - Frm.LblMasktest.Height) / 2
 
             Frm.LblMasktest.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
-            Frm.LblMasktest.Text = PRFrmMain.PatLng.Item(32)
+            Frm.LblMasktest.Text = PRFrmMain.PatLng(32)
             Frm.PnlMasktest.Visible = True
 
             '-------------------------------------------------------------------------
@@ -1046,7 +1046,7 @@ Partial Public Class PRISMA2
             Frm.LblMode.Left = StandardWidth * 0.02
             Frm.LblMode.Top = (StandardHeight - Frm.LblMode.Height) / 2
             Frm.LblMode.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
-            Frm.LblMode.Text = PRFrmMain.PatLng.Item(22)
+            Frm.LblMode.Text = PRFrmMain.PatLng(22)
             Frm.LblModeValue.AutoSize = True
             Frm.LblModeValue.Left = StandardWidth * 0.45
             Frm.LblModeValue.Top = (StandardHeight - Frm.LblModeValue.Height) / 2
@@ -1059,8 +1059,8 @@ Partial Public Class PRISMA2
             ' The minimum pressure panel starts visible and the maximum pressure panel hidden,
             ' whatever the mode.
             Frm.PnlMaxPressure.Visible = False
-            Frm.LblStartPressure.Text = PRFrmMain.PatLng.Item(42)
-            Frm.LblMinPressure.Text = PRFrmMain.PatLng.Item(43)
+            Frm.LblStartPressure.Text = PRFrmMain.PatLng(42)
+            Frm.LblMinPressure.Text = PRFrmMain.PatLng(43)
 
             'Startdruck
             'Position
@@ -1103,7 +1103,7 @@ Partial Public Class PRISMA2
 
                 'Label
                 Frm.LblMinPressure.AutoSize = True
-                Frm.LblMinPressure.Text = PRFrmMain.PatLng.Item(43)
+                Frm.LblMinPressure.Text = PRFrmMain.PatLng(43)
                 Frm.LblMinPressure.Left = StandardWidth * 0.02
                 Frm.LblMinPressure.Top = (StandardHeight - Frm.LblMinPressure.Height) / 2
                 Frm.LblMinPressure.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
@@ -1131,7 +1131,7 @@ Partial Public Class PRISMA2
             Frm.LblSN.Left = StandardWidth * 0.02
             Frm.LblSN.Top = (StandardHeight - Frm.LblSN.Height) / 2
             Frm.LblSN.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
-            Frm.LblSN.Text = PRFrmMain.PatLng.Item(26)
+            Frm.LblSN.Text = PRFrmMain.PatLng(26)
 
             'Value label
             Frm.LblSNValue.AutoSize = True
@@ -1154,7 +1154,7 @@ Partial Public Class PRISMA2
 
             'Label
             Frm.LblSVersion.AutoSize = True
-            Frm.LblSVersion.Text = PRFrmMain.PatLng.Item(27)
+            Frm.LblSVersion.Text = PRFrmMain.PatLng(27)
             Frm.LblSVersion.Left = StandardWidth * 0.02
             Frm.LblSVersion.Top = (StandardHeight - Frm.LblSVersion.Height) / 2
             Frm.LblSVersion.BackColor = ColorTranslator.FromOle(COLOR_PANEL)

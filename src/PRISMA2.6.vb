@@ -5,7 +5,7 @@ Imports ObdeRa.devicecom
 Partial Public Class PRISMA2
     Inherits ObdeRa.BiLevel
 
-    Public Overridable Function saveParaChanges(ByVal ParaIndex As Integer, ByVal lValue As Long)
+    Public Overridable Overloads Function saveParaChanges(ByVal ParaIndex As Integer, ByVal lValue As Long)
         If ParaIndex < 256 Then
             Select Case ParaIndex
                 ' Device Parameter
@@ -37,7 +37,7 @@ Partial Public Class PRISMA2
         End If
     End Function
 
-    Public Overridable Function saveParaChanges(ByVal ParaIndex As Integer, ByVal sValue As String)
+    Public Overridable Overloads Function saveParaChanges(ByVal ParaIndex As Integer, ByVal sValue As String)
         If ParaIndex < 256 Then
             Select Case ParaIndex
                 ' Device Parameter
@@ -103,7 +103,7 @@ Partial Public Class PRISMA2
         End If
     End Function
 
-    Public Overridable Function saveParaChanges(ByVal ParaIndex As Integer, ByVal dValue As DateTime)
+    Public Overridable Overloads Function saveParaChanges(ByVal ParaIndex As Integer, ByVal dValue As DateTime)
         If ParaIndex >= 256 Then
             Select Case ParaIndex - 256
                 ' Patient Parameter

@@ -162,7 +162,7 @@ Partial Public Class PRISMA2
                 Prozess = Hour(Now)
                 ParaSend(3) = CByte(Prozess)
                 ParaSend(4) = 255
-                Prozess = Day(Now)
+                Prozess = DateAndTime.Day(Now)
                 ParaSend(5) = CByte(Prozess)
                 Prozess = Month(Now)
                 ParaSend(6) = CByte(Prozess)

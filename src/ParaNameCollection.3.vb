@@ -1,4 +1,5 @@
 Imports System.Text
+Imports ObdeRa.Device
 
 Partial Public Class ParaNameCollection
 

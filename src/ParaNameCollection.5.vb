@@ -1,5 +1,6 @@
 Option Strict Off
 Option Explicit On
+Imports ObdeRa.Device
 
 Partial Public Class ParaNameCollection
 		''' <summary>

@@ -1,6 +1,7 @@
 Option Strict Off
 Option Explicit On
 Imports System
+Imports ObdeRa.Device
 
 Partial Public Class ParaNameCollection
 	

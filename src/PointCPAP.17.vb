@@ -17,7 +17,7 @@ Partial Public Class PointCPAP
         Try
             'hier den Tag einsetzen DateDay
             'den tag
-            prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(Day(Now)))
+            prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(DateAndTime.Day(Now)))
 
             ' The month is 1 to 12. The year below is reduced to two digits, for example 2024 Mod
             ' 100 = 24.

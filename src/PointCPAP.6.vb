@@ -173,7 +173,7 @@ Partial Public Class PointCPAP
             Deklarationen.ParaSend(3) = CByte(Temp)
             Deklarationen.ParaSend(4) = &HFF
 
-            Temp = Day(Now)
+            Temp = DateAndTime.Day(Now)
             Deklarationen.ParaSend(5) = CByte(Temp)
             Temp = Month(Now)
             Deklarationen.ParaSend(6) = CByte(Temp)

@@ -180,7 +180,7 @@ Partial Public Class PointS20
                 ParaSend(4) = 255
 
                 '* Date = aktuell
-                Value = Day(Now) : ParaSend(5) = CByte(Value)
+                Value = DateAndTime.Day(Now) : ParaSend(5) = CByte(Value)
                 Value = Month(Now) : ParaSend(6) = CByte(Value)
                 ' Only the last two digits of the year are sent. The full year would overflow
                 ' CByte.

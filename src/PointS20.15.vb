@@ -247,7 +247,7 @@ Partial Public Class PointS20
     Public Overrides Function AcceptPatientDataClicked()
         Try
             If Not devicelog.DeviceModel.getInstance().CurrentDevice.OnlineState = OnlineState.ONLINE Then
-                If MsgBox(PRFrmMain.IniLng.Item(7) + ControlChars.NewLine + PRFrmMain.IniLng.Item(25), MsgBoxStyle.Question + MsgBoxStyle.YesNo, ProgName) = MsgBoxResult.Yes Then
+                If MsgBox(PRFrmMain.IniLng(7) + ControlChars.NewLine + PRFrmMain.IniLng(25), MsgBoxStyle.Question + MsgBoxStyle.YesNo, ProgName) = MsgBoxResult.Yes Then
                     PRFrmMain.MnuASearch_Click(Nothing, Nothing)
                 End If
                 Return Nothing
@@ -289,7 +289,7 @@ Partial Public Class PointS20
             ' 0 means the write succeeded, and 99999 selects the path below. Any other number is
             ' shown to the user as the error code, and the compare of values is skipped.
             If PatientLastScreenSequence <> 0 And PatientLastScreenSequence <> 99999 Then
-                Dim Message As String = PRFrmMain.IniLng.Item(4) & PatientLastScreenSequence & ControlChars.NewLine & PRFrmMain.IniLng.Item(5) & ControlChars.NewLine & PRFrmMain.IniLng.Item(39)
+                Dim Message As String = PRFrmMain.IniLng(4) & PatientLastScreenSequence & ControlChars.NewLine & PRFrmMain.IniLng(5) & ControlChars.NewLine & PRFrmMain.IniLng(39)
                 MsgBox(Message, MsgBoxStyle.Exclamation, ProgName)
                 IsResponseError = True
             End If
@@ -343,7 +343,7 @@ Partial Public Class PointS20
                 PatientData = devicelog.DeviceModel.getInstance().PortCommunication.Data
                 WritePatientData(False, devicelog.DeviceModel.getInstance().PortCommunication.Data)
                 If Not PlausibilityPatientPara Then
-                    Dim Message As String = PRFrmMain.IniLng.Item(4) + "1060" + ControlChars.NewLine + PRFrmMain.IniLng.Item(5) + ControlChars.NewLine + PRFrmMain.IniLng.Item(39)
+                    Dim Message As String = PRFrmMain.IniLng(4) + "1060" + ControlChars.NewLine + PRFrmMain.IniLng(5) + ControlChars.NewLine + PRFrmMain.IniLng(39)
                     MsgBox(Message, MsgBoxStyle.Exclamation, ProgName)
                 End If
                 prDeviceHandle.WriteValuesofView(prFrmPatient)
@@ -357,7 +357,7 @@ Partial Public Class PointS20
                 ' write error was already shown, so the user gets only one message.
                 If devicelog.DeviceModel.getInstance().PortCommunication.ReadData(112, RCISubCommand.EMPTY_COMMAND) Then
                     If Not IsResponseError Then
-                        Dim Message As String = PRFrmMain.IniLng.Item(4) & "1070" & ControlChars.NewLine & PRFrmMain.IniLng.Item(5) & ControlChars.NewLine & PRFrmMain.IniLng.Item(39)
+                        Dim Message As String = PRFrmMain.IniLng(4) & "1070" & ControlChars.NewLine & PRFrmMain.IniLng(5) & ControlChars.NewLine & PRFrmMain.IniLng(39)
                         MsgBox(Message, MsgBoxStyle.Exclamation, ProgName)
                     End If
                     IsResponseError = True
@@ -373,7 +373,7 @@ Partial Public Class PointS20
             WritePatientData(False, devicelog.DeviceModel.getInstance().PortCommunication.Data)
             ' A failed plausibility check is reported but does not stop the compare below.
             If Not PlausibilityPatientPara() Then
-                Dim Message As String = PRFrmMain.IniLng.Item(4) + "1060" + ControlChars.NewLine + PRFrmMain.IniLng.Item(5) + ControlChars.NewLine + PRFrmMain.IniLng.Item(39)
+                Dim Message As String = PRFrmMain.IniLng(4) + "1060" + ControlChars.NewLine + PRFrmMain.IniLng(5) + ControlChars.NewLine + PRFrmMain.IniLng(39)
                 MsgBox(Message, MsgBoxStyle.Exclamation, ProgName)
             End If
             Dim Stelle As Long
@@ -391,7 +391,7 @@ Partial Public Class PointS20
             Next
 
             If IsResponseError Then
-                Dim Message As String = PRFrmMain.IniLng.Item(4) & "1080" & ControlChars.NewLine & PRFrmMain.IniLng.Item(5) & ControlChars.NewLine & PRFrmMain.IniLng.Item(39)
+                Dim Message As String = PRFrmMain.IniLng(4) & "1080" & ControlChars.NewLine & PRFrmMain.IniLng(5) & ControlChars.NewLine & PRFrmMain.IniLng(39)
                 MsgBox(Message, MsgBoxStyle.Exclamation, ProgName)
             End If
 

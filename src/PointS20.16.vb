@@ -220,7 +220,7 @@ Partial Public Class PointS20
 			'Centisekunden
 			ParaSend(4) = 255
 			'Datum
-			ParaSend(5) = Day(Now)
+			ParaSend(5) = DateAndTime.Day(Now)
 			ParaSend(6) = Month(Now)
 			intI = Year(Now)
 			'Modulo 100 weil s20 nur zwei ziffern waren 97-11-15 statt 1997

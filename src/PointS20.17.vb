@@ -3,7 +3,7 @@ Option Explicit On
 
 Partial Public Class PointS20
     Inherits MonoLevel
-    Public Overridable Function WriteValuesOfView(ByVal Frm As FrmPatient) As Object
+    Public Overridable Overloads Function WriteValuesOfView(ByVal Frm As FrmPatient) As Object
         Try
             Dim XPos As Integer
             Dim DifferencePos As Integer

@@ -7,7 +7,7 @@ Partial Public Class PointS20
         ' An exception stops the remaining writes. It is reported only when Debugvar is set, and
         ' the caller gets no error.
         Try
-            prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(Day(Now)))
+            prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(DateAndTime.Day(Now)))
             prDeviceHandle.SaveParaChanges(ParaNames.DateMonth, CLng(Month(Now)))
             ' The device stores the year as two digits, so only the last two digits of the year
             ' are kept.

@@ -12,7 +12,7 @@ Partial Public Class PointS20
     ''' service counters. Install mode makes the runtimes editable and adds the internal settings.
     ''' Every size is a fraction of the form's width i and height j at the time of the call.
     ''' </summary>
-    Public Overridable Function DesignView(ByVal Frm As FrmTimesCounters) As Object
+    Public Overridable Overloads Function DesignView(ByVal Frm As FrmTimesCounters) As Object
         Dim i As Long
         Dim j As Long
         Dim count As Long

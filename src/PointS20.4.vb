@@ -10,7 +10,7 @@ Partial Public Class PointS20
     ''' the device parameters. The function has no As clause and never assigns a result, so it
     ''' returns Nothing.
     ''' </summary>
-    Public Overridable Shadows Function DesignView(ByVal Frm As FrmPatient)
+    Public Overridable Overloads Function DesignView(ByVal Frm As FrmPatient)
         Dim StrFmt As New StringFormat
         Dim g As Graphics
         Dim fHelp As Single

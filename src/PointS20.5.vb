@@ -264,7 +264,7 @@ Partial Public Class PointS20
     End Sub
 
 
-    Public Overridable Shadows Sub saveParaChanges(ParaIndex As Integer, SelectedIndex As Integer)
+    Public Overridable Overloads Sub saveParaChanges(ParaIndex As Integer, SelectedIndex As Integer)
 
         Select Case ParaIndex
             Case Is < 256

@@ -209,7 +209,7 @@ Partial Public Class PointS20
             j = Hour(Now)
             ParaSend(3) = j
             ParaSend(4) = 255
-            j = Day(Now)
+            j = DateAndTime.Day(Now)
             ParaSend(5) = j
             j = Month(Now)
             ParaSend(6) = j

@@ -45,7 +45,7 @@ Partial Public Class Printer
                                 Select Case BarViewKind
                                     Case KindOfBarView.DeviceState
                                         curBrush = FrmTherapyInformations.getDeviceStateBrush(curBarData.DataKind)
-                                    Case KindOfBarView.OperatingMode
+                                    Case KindOfBarView.Mode
                                         curBrush = FrmTherapyInformations.getModeBrush(CType(curBarData, FrmTherapyInformations.BarDiagramModeData).Mode)
                                     Case Else
                                         curBrush = FrmTherapyInformations.getBrush(BarViewKind)

@@ -462,5 +462,137 @@ Partial Public Class Printer
 
         End Property
 
+        ''' <summary>
+        ''' Prints the device settings page: each parameter of PrintingOfDeviceSpecificParameters
+        ''' with its caption and value as the settings view shows them, in two columns.
+        ''' </summary>
+        Private Sub printDocumentDeviceSettings(ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+            Try
+                log.DebugFormat(">begin print device settings")
+
+                Dim textStart As Single = m_ContentFrame.Y + 15
+
+                e.Graphics.DrawImage(getImage(ImageCollection.PicSettings), CSng(m_ContentFrame.X), textStart, 25.0F, 25.0F)
+                e.Graphics.DrawString(m_FormMain.MnuLng(18), FontBig, Brushes.Black, m_ContentFrame.X + 27, textStart + 2)
+                BlackPen.Width = BlackPen.Width + 1
+                e.Graphics.DrawLine(BlackPen, m_ContentFrame.X, textStart + 27, m_ContentFrame.Right, textStart + 27)
+                BlackPen.Width = BlackPen.Width - 1
+
+                textStart += 45
+
+                Dim tbLeft As New FlowLayoutPanel
+                tbLeft = initializeFlowLayoutPanel(tbLeft)
+                Dim tbMiddle As New FlowLayoutPanel
+                tbMiddle = initializeFlowLayoutPanel(tbMiddle)
+                Dim tbMiddleRight As New FlowLayoutPanel
+                tbMiddleRight = initializeFlowLayoutPanel(tbMiddleRight)
+                Dim tbRight As New FlowLayoutPanel
+                tbRight = initializeFlowLayoutPanel(tbRight)
+
+                Dim parameters As ArrayList = PrintingOfDeviceSpecificParameters
+                If Not parameters Is Nothing Then
+                    ' the first half goes to the left columns, the rest to the right ones
+                    Dim leftCount As Integer = (parameters.Count + 1) \ 2
+                    For i As Integer = 0 To parameters.Count - 1
+                        Dim caption As String = ""
+                        Dim value As String = ""
+                        getDeviceSettingTexts(CType(parameters(i), PrintDeviceParameters), caption, value)
+                        If i < leftCount Then
+                            tbLeft.Controls.Add(Me.createIndicationLabel(caption, 9.0F))
+                            tbMiddle.Controls.Add(Me.createIndicationLabel(value, 9.0F))
+                        Else
+                            tbMiddleRight.Controls.Add(Me.createIndicationLabel(caption, 9.0F))
+                            tbRight.Controls.Add(Me.createIndicationLabel(value, 9.0F))
+                        End If
+                    Next
+                End If
+
+                Me.paintTextBlocks(e, tbLeft, tbMiddle, tbMiddleRight, tbRight, CInt(textStart))
+
+                writeDateAndSignature(e)
+                log.DebugFormat("<end print device settings")
+            Catch ex As Exception
+                log.Error("error while print device settings ", ex)
+            End Try
+        End Sub
+
+        ''' <summary>
+        ''' Caption and value text of one device parameter, read from the settings view. CI devices
+        ''' show brightness, menu scrolling, pressure display and heating display in the controls
+        ''' that RCI devices use for brightness, the automatic thresholds and the automatic delay.
+        ''' </summary>
+        Private Sub getDeviceSettingTexts(ByVal parameter As PrintDeviceParameters, ByRef caption As String, ByRef value As String)
+            Dim frm As FrmSettings = prFrmSettings
+            Dim isCI As Boolean = DeviceModel.getInstance.CurrentDevice.IsCIProtocoll
+            Dim textOn As String = common.ResourceTools.getResourceString(m_FormMain.DeviceLng, 18, "On")
+            Dim textOff As String = common.ResourceTools.getResourceString(m_FormMain.DeviceLng, 19, "Off")
+
+            Select Case parameter
+                Case PrintDeviceParameters.Modus
+                    caption = frm.LblMode.Text : value = frm.CboMode.Text
+                Case PrintDeviceParameters.Sprache
+                    caption = frm.LblLanguage.Text : value = frm.CboLanguage.Text
+                Case PrintDeviceParameters.Menueart
+                    caption = frm.LblMenuType.Text : value = frm.CboMenuType.Text
+                Case PrintDeviceParameters.Druckeinheit
+                    caption = frm.LblUnit.Text : value = frm.CboUnit.Text
+                Case PrintDeviceParameters.AnzeigeHelligkeit
+                    If isCI Then
+                        caption = frm.LblThreshold.Text : value = frm.CboThreshold.Text
+                    Else
+                        caption = frm.LblHeating.Text : value = frm.CboHeating.Text
+                    End If
+                Case PrintDeviceParameters.Druckrampe
+                    caption = frm.LblRampP.Text : value = frm.CboRampP.Text
+                Case PrintDeviceParameters.PincodeEinAus
+                    caption = frm.LblPin.Text
+                    If frm.ChkPINActive.Checked Then value = textOn Else value = textOff
+                Case PrintDeviceParameters.Pincode
+                    caption = frm.LblPINCode.Text : value = frm.TxtPINCode.Text
+                Case PrintDeviceParameters.Softstartzeit
+                    caption = frm.LblSTime.Text : value = frm.CboSTime.Text
+                Case PrintDeviceParameters.AnfangsdruckSoftstart
+                    caption = frm.LblSPress.Text : value = frm.CboSPress.Text
+                Case PrintDeviceParameters.Maskentest
+                    caption = frm.LblMaskTest.Text : value = frm.CboMaskTest.Text
+                Case PrintDeviceParameters.AutomatikAktivieren
+                    caption = frm.LblAuto.Text
+                    If frm.ChkAuto.Checked Then value = textOn Else value = textOff
+                Case PrintDeviceParameters.AutomatikEinAus
+                    caption = frm.LblAutomatic.Text
+                    If isCI Then value = frm.LblAutomaticValue.Text Else value = frm.CboAutomatic.Text
+                Case PrintDeviceParameters.DruckschwelleEin
+                    caption = frm.LblThreshold.Text : value = frm.CboThreshold.Text
+                Case PrintDeviceParameters.DruckschwelleAus, PrintDeviceParameters.Druckanzeige
+                    caption = frm.LblAccuracy.Text : value = frm.CboAccuracy.Text
+                Case PrintDeviceParameters.Automatikverzoegerung, PrintDeviceParameters.MenueScrollingOnOff
+                    caption = frm.LblDelay.Text : value = frm.CboDelay.Text
+                Case PrintDeviceParameters.Maskenalarm
+                    caption = frm.LblMaskAlarm.Text : value = frm.CboMaskAlertOnOff.Text
+                Case PrintDeviceParameters.Alarmverzoegerung
+                    caption = frm.LblAlarmDelay.Text : value = frm.CboAlarmDelay.Text
+                Case PrintDeviceParameters.Druckdifferenz
+                    caption = frm.LblPressDiff.Text : value = frm.CboPressDiff.Text
+                Case PrintDeviceParameters.Heizungsanzeige
+                    caption = frm.LblHeating.Text : value = frm.CboHeating.Text
+                Case PrintDeviceParameters.Heizstufe
+                    caption = frm.LblHeatingStep.Text : value = frm.CboHeatingStep.Text
+                Case PrintDeviceParameters.Maskentyp
+                    caption = frm.LblMaskType.Text : value = frm.CboMaskType.Text
+                Case PrintDeviceParameters.Atemstatus
+                    caption = frm.LblAZV.Text : value = frm.CboAZV.Text
+                Case PrintDeviceParameters.AlarmGeringerLuftauslass
+                    caption = frm.LblAlarmAirOutlet.Text : value = frm.CboAlarmAirOutlet.Text
+                Case PrintDeviceParameters.AlarmNiedrigesVolumen
+                    caption = frm.LblLMinVolume.Text : value = frm.CboLMinVolume.Text
+                Case PrintDeviceParameters.AlarmApnoe
+                    caption = frm.LblAlarmApnea.Text : value = frm.CboAlarmApnea.Text
+                Case PrintDeviceParameters.AnzeigeEffizienzdaten
+                    caption = frm.LblEDS.Text : value = frm.CboEDS.Text
+                Case PrintDeviceParameters.Atemzugvolumen
+                    caption = frm.LblTVolume.Text : value = frm.CboTVolume.Text
+            End Select
+        End Sub
+
     End Class
 End Class

@@ -231,6 +231,37 @@ Partial Public Class Printer
         MouthexpirationOccurence
         CPAPBasePressureOccurence
         ADU_test
+        ' second names of the print dialog (FrmPrint), one per document above
+        Patienhtendata = Patientdata
+        TimesNCounter = TimesNCounters
+        TherapiecalendarALL = TherapieCalendar
+        TherapiecalendarProtocoll = TherapieProtocol
+        AlertNParameter = AlertsAndEvents
+        TimeDistibution = TempPressureDistribution
+        PressEffects = PressEffect
+        HypopnoeFromMergedApnoeOccurrence = ObstructiveHypopnoeOccurrence
+        AirwayContractionOccurrence = AirwayContractionOccurence
+        SnoringOccurence = DurationOfSnoring
+        ' names of the attachment list (Printer.printAttachment), matched by their captions
+        Diagnosis = TherapieCalendar
+        EMG_Data = TherapieProtocol
+        Prescription_Protocol = DataNEvents
+        Documenation = AlertsAndEvents
+        Measurements = TempPressureDistribution
+        SpEP = PressEffect
+        StartleAc = CentralApnoeOccurrence
+        Masseter = ObstructiveApnoeOccurrence
+        Sternocleidomastoideus = MergedApnoeOccurrence
+        Jaw_opener = HypopnoeOccurrence
+        ESR2 = ObstructiveHypopnoeOccurrence
+        Blink_Reflex = AirwayContractionOccurence
+        Grasp_Reflex = DurationOfSnoring
+        Overview_all = HyperventilationOccurence
+        Overview_1 = AdjustmentphaseOccurence
+        Overview_2 = LeakageOccurence
+        Overview_3 = CommonArtefactOccurence
+        Overview_4 = MouthexpirationOccurence
+        Overview_Muscle_Guard = CPAPBasePressureOccurence
     End Enum
 
 End Class

@@ -90,7 +90,7 @@ Public Class Trend200ATMEL
 
                     ' Maximum pressure in display units, rounded by CInt. For example Max 200 with
                     ' Convert 10 gives 20 scale steps.
-                    Dim MaxPress As Integer = CInt(Device.DevicePara(AllesClasses.Deklarationen.ParaNames.PressureInsp).Max / Device.DevicePara(AllesClasses.Deklarationen.ParaNames.PressureInsp).Convert)
+                    Dim MaxPress As Integer = CInt(Device.DevicePara(Deklarationen.ParaNames.PressureInsp).Max / Device.DevicePara(Deklarationen.ParaNames.PressureInsp).Convert)
                     Dim StepVal As Integer
 
                     If MaxPress Mod 5 = 0 Then
@@ -103,7 +103,7 @@ Public Class Trend200ATMEL
 
                     ' Minimum pressure in the same units as MaxPress, used for the black limit
                     ' line.
-                    Dim MaxPressMinus As Integer = CInt(Device.DevicePara(AllesClasses.Deklarationen.ParaNames.PressureInsp).Min / Device.DevicePara(AllesClasses.Deklarationen.ParaNames.PressureInsp).Convert)
+                    Dim MaxPressMinus As Integer = CInt(Device.DevicePara(Deklarationen.ParaNames.PressureInsp).Min / Device.DevicePara(Deklarationen.ParaNames.PressureInsp).Convert)
 
                     Select Case NameOfCurve ' selected curve
                         Case 1                 '1-Pressure

@@ -19,7 +19,7 @@ Partial Public Class Viva2
   ''' seconds up to hours.
   ''' </summary>
   Public Overrides Function WriteDateTimeNow() As Object
-    prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(Day(Now)))
+    prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(DateAndTime.Day(Now)))
     prDeviceHandle.SaveParaChanges(ParaNames.DateMonth, CLng(Month(Now)))
     ' The device gets a two-digit year, so 2031 is sent as 31.
     prDeviceHandle.SaveParaChanges(ParaNames.DateYear, CLng(Year(Now) Mod 100))

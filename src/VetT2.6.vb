@@ -14,7 +14,7 @@ Partial Public Class VetT2
     ''' the current form size, so calling it again after a resize recomputes the positions. Chart
     ''' panels are rebuilt only while Frm.IsInitialized is False.
     ''' </summary>
-    Public Function DesignView(ByVal Frm As FrmPatient)
+    Public Overloads Function DesignView(ByVal Frm As FrmPatient)
 
         Dim Abstand, v, TrendAbstand, Breite As Long
         Dim SaeulenBreite As Long

@@ -17,7 +17,7 @@ Partial Public Class VetT2
     ''' Fills the patient form from PatientPara and DevicePara and arranges the device panels for
     ''' the saved mode and the connected model. It returns no value.
     ''' </summary>
-    Public Function WriteValuesOfView(ByVal Frm As FrmPatient)
+    Public Overloads Function WriteValuesOfView(ByVal Frm As FrmPatient)
         Dim PosY As Integer
         Dim PanelHeight As Integer
         Dim PosX As Integer

@@ -11,7 +11,7 @@ Partial Public Class VetT2 : Inherits Device
     ''' is not yet initialized, and the values and selections are written on every call. What is
     ''' shown or editable depends on ServiceMode and the current device model.
     ''' </summary>
-    Public Overridable Function WriteValuesOfView(ByVal Frm As FrmTimesCounters)
+    Public Overridable Overloads Function WriteValuesOfView(ByVal Frm As FrmTimesCounters)
         Try
             Dim i As Integer
             'die Values in die Felder der Form (Frm...) eintragen

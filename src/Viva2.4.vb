@@ -16,7 +16,7 @@ Partial Public Class Viva2
     ''' with the window. Coordinates inside a row panel are relative to that row, so each row
     ''' repeats the same offsets.
     ''' </summary>
-    Public Overridable Function DesignView(ByVal Frm As FrmPatient)
+    Public Overridable Overloads Function DesignView(ByVal Frm As FrmPatient)
         Try
             Dim Pen As New Pen(Color.DarkGoldenrod)
             Dim TextStringFormat As New System.Drawing.StringFormat

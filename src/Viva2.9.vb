@@ -180,7 +180,7 @@ Partial Public Class Viva2
 
                 ParaSend(4) = 255           '(1 Byte) U.a. für Testdaten-Kennzeichnung und Mauspad-Einstellungen
 
-                dateValue = Day(Now)
+                dateValue = DateAndTime.Day(Now)
                 ParaSend(5) = dateValue         'Tag (1 Byte)
 
                 dateValue = Month(Now)

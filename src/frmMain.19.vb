@@ -11,7 +11,7 @@ Partial Public Class FrmMain
 #Region " Member Declarations "
 
     'Variables for multi language support
-    Private Const CONST_GERAETEDATEN As Integer = 102 ' device data
+    'Private Const CONST_GERAETEDATEN As Integer = 102 ' device data
 
 #End Region
 

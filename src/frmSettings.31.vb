@@ -13,8 +13,60 @@ Partial Public Class FrmSettings
 
         MaxIFLEXvalue
         MaxEFLEXvalue
+        ' Up and Down are only Select Case keys of getMaxPossibleFLEXvalue, appended after the
+        ' two existing members.
+        Up
+        Down
 
+    End Enum
 
+    ''' <summary>
+    ''' Device kinds compared with GetDeviceBigType in the pressure handlers (FrmSettings.9.vb).
+    ''' No source gives their numbers, so the members are appended in order of use.
+    ''' </summary>
+    Enum devType
+        Iridium
+        iVent201ST
+        PremiumPC
+        VarioSoft
+        Concerto
+        span
+        LODEM
+        ATMOSTDSV1
+        ATMOST20
+        ATMOIVORYS20
+        Fund25
+        Beta
+        Fund30
+    End Enum
+
+    ''' <summary>
+    ''' Device kinds compared with GetDeviceBigType in FrmSettings.19.vb and FrmSettings.21.vb.
+    ''' No source gives their numbers, so the members are appended in order of use.
+    ''' </summary>
+    Enum DeviceBigType
+        ColorAnalyzer
+        UnitComOnBox
+        Refractometer
+        SEditor
+        Polarimeter
+        PlusPoStar
+        VCO
+        SVOM
+        PCO
+    End Enum
+
+    ''' <summary>
+    ''' Product kinds compared with GetDeviceBigType in FrmSettings.15.vb. No source gives their
+    ''' numbers, so the members are appended in order of use.
+    ''' </summary>
+    Enum ePRODTYP
+        eDEVICE_ABGS_ATMO_EPAP
+        eDEVICE_ABGS
+        eDEVICE_SELECTA_NIGHT
+        eDEVICE_ESPRIT
+        eDEVICE_ABGS_MIT_FLEX
+        eDEVICE_WAT
     End Enum
 
 
@@ -71,3 +123,23 @@ Partial Public Class FrmSettings
 
 
 End Class
+
+Namespace devicedef
+
+    ''' <summary>
+    ''' Device kinds compared with GetDeviceBigType in FrmSettings.10.vb. No source gives their
+    ''' numbers, so the members are appended in order of use.
+    ''' </summary>
+    Public Enum EnDeviceBigType
+        ATMOCOR_Z2C
+        ATMOCOR_S2C_COMP
+        ATMOCOR_S21_COMP
+        ATMODUSTY
+        ATMOSTAR_S
+        ATMOCOR_M
+        ATMOSTAR_SL
+        ATMOSTAR_Z1Z2
+        ATMOLOG_AL
+    End Enum
+
+End Namespace

@@ -152,7 +152,7 @@ Partial Public Class FrmSettings
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub PnlGraphic_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+    Private Sub PnlGraphic_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles PnlGraphic.Paint
 
         Try
 
@@ -166,7 +166,7 @@ Partial Public Class FrmSettings
 
     End Sub
 
-    Private Sub PicDrawCanvas_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub PicDrawCanvas_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PicDrawCanvas.MouseDown
         Dim myResult As Boolean
 
         Try
@@ -224,7 +224,7 @@ Partial Public Class FrmSettings
 
     End Sub
 
-    Private Sub PicDrawCanvas_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub PicDrawCanvas_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PicDrawCanvas.MouseUp
 
         Try
 
@@ -240,7 +240,7 @@ Partial Public Class FrmSettings
 
     End Sub
 
-    Private Sub PicDrawCanvas_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub PicDrawCanvas_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PicDrawCanvas.MouseMove
 
         Try
 
@@ -265,7 +265,7 @@ Partial Public Class FrmSettings
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub PicDrawCanvas_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+    Private Sub PicDrawCanvas_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles PicDrawCanvas.Paint
         Try
 
             ' Drawing is done by prDeviceHandle with this event's arguments. Errors are shown only
@@ -278,7 +278,7 @@ Partial Public Class FrmSettings
         End Try
     End Sub
 
-    Private Sub PnlGraphic_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub PnlGraphic_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PnlGraphic.MouseMove
 
         Try
             ' Any mouse move on PnlGraphic ends a drag and restores the canvas cursor, even with

@@ -390,7 +390,7 @@ Namespace ValueMeasuring
                                         ' The subcommand value is encoded in CmdSize bytes, and
                                         ' its length goes into a one-byte size array. The same two
                                         ' arrays are reused for the verdict.
-                                        Dim sendValueBytes() As Byte = de.quateno.Util.ByteTools.getBytes(Devicecom.RCISubCommand.CALIBRATION_START_MOTORVOLTAGE.CmdValue, Devicecom.RCISubCommand.CALIBRATION_START_MOTORVOLTAGE.CmdSize)
+                                        Dim sendValueBytes() As Byte = ByteTools.getBytes(Devicecom.RCISubCommand.CALIBRATION_START_MOTORVOLTAGE.CmdValue, Devicecom.RCISubCommand.CALIBRATION_START_MOTORVOLTAGE.CmdSize)
                                         Dim sendSizeBytes() As Byte = New Byte(0) {}
                                         sendSizeBytes(0) = CByte(Devicecom.RCISubCommand.CALIBRATION_START_MOTORVOLTAGE.CmdSize)
                                         StartMotorVoltageCalibration = model.PortCommunication.WriteData(devicecom.RCIcommand.ACCEPT_SUBCOMMANDS.CmdValue, sendValueBytes, sendSizeBytes)
@@ -443,7 +443,7 @@ Namespace ValueMeasuring
                                                                     ' between 1970 and 2100, so 1970.0 is rejected and
                                                                     ' 2099.9 is accepted.
                                                                     If (averageValue > calValues.DemandValue - 30) And (averageValue < calValues.DemandValue + 100) Then
-                                                                        sendValueBytes = de.quateno.Util.ByteTools.getBytes(Devicecom.RCISubCommand.CALIBRATION_OK.CmdValue, Devicecom.RCISubCommand.CALIBRATION_OK.CmdSize)
+                                                                        sendValueBytes = ByteTools.getBytes(Devicecom.RCISubCommand.CALIBRATION_OK.CmdValue, Devicecom.RCISubCommand.CALIBRATION_OK.CmdSize)
                                                                         sendSizeBytes(0) = CByte(Devicecom.RCISubCommand.CALIBRATION_OK.CmdSize)
                                                                         ' From here the return value holds only the result
                                                                         ' of writing the verdict. A rejected calibration
@@ -451,7 +451,7 @@ Namespace ValueMeasuring
                                                                         StartMotorVoltageCalibration = model.PortCommunication.WriteData(devicecom.RCIcommand.ACCEPT_SUBCOMMANDS.CmdValue, sendValueBytes, sendSizeBytes)
                                                                         RaiseEvent CalibrationValuesDetermined(CalibrationStates.succeed, CInt(averageValue), calValues.DemandValue)
                                                                     Else
-                                                                        sendValueBytes = de.quateno.Util.ByteTools.getBytes(Devicecom.RCISubCommand.CALIBRATION_failed.CmdValue, Devicecom.RCISubCommand.CALIBRATION_failed.CmdSize)
+                                                                        sendValueBytes = ByteTools.getBytes(Devicecom.RCISubCommand.CALIBRATION_failed.CmdValue, Devicecom.RCISubCommand.CALIBRATION_failed.CmdSize)
                                                                         sendSizeBytes(0) = CByte(Devicecom.RCISubCommand.CALIBRATION_failed.CmdSize)
                                                                         StartMotorVoltageCalibration = model.PortCommunication.WriteData(devicecom.RCIcommand.ACCEPT_SUBCOMMANDS.CmdValue, sendValueBytes, sendSizeBytes)
                                                                         RaiseEvent CalibrationValuesDetermined(CalibrationStates.failed, CInt(averageValue), calValues.DemandValue)
@@ -561,9 +561,9 @@ Namespace ValueMeasuring
                     If res = Devicecom.RCI.ErrorCodes.OK Then
                         'convert data to the answer strucktur
                         If Not model.PortCommunication.Data.Length < 5 Then
-                            Dim calState As Byte = CByte(de.quateno.Util.ByteTools.decodeByte(model.PortCommunication.Data, 0, 1, False))
-                            Dim isValue As Integer = de.quateno.Util.ByteTools.decodeByte(model.PortCommunication.Data, 1, 2, True)
-                            Dim DemandValue As Integer = de.quateno.Util.ByteTools.decodeByte(model.PortCommunication.Data, 3, 2, True)
+                            Dim calState As Byte = CByte(ByteTools.decodeByte(model.PortCommunication.Data, 0, 1, False))
+                            Dim isValue As Integer = ByteTools.decodeByte(model.PortCommunication.Data, 1, 2, True)
+                            Dim DemandValue As Integer = ByteTools.decodeByte(model.PortCommunication.Data, 3, 2, True)
                             getCalibrationValues = New CalibrationValues(calState, isValue, DemandValue)
                         End If
                     End If
@@ -1028,7 +1028,7 @@ Namespace ValueMeasuring
 
         Private Shared Sub setPressureValuesInParaArray(ByRef devicePara() As Byte, ByVal PressureValueInPascal As Integer)
             Try
-                Dim pressValInBytes() As Byte = de.quateno.Util.ByteTools.getBytes(PressureValueInPascal, 2)
+                Dim pressValInBytes() As Byte = ByteTools.getBytes(PressureValueInPascal, 2)
                 ' Every pressure field present gets the same two-byte value. A field is written
                 ' only when both of its bytes lie inside the array.
                 If ((RCIParameterDefinition.PressureSetPointCpap.DataIndex + 1) < devicePara.Length) Then
@@ -1075,7 +1075,7 @@ Namespace ValueMeasuring
                         (DeviceModel.getInstance.CurrentDevice.ID = devicedef.AcceptedDevices.ATMOIVORYST30.ID)) And _
                            (DeviceModel.getInstance.CurrentDevice.SoftwareVersion >= 4.3F) Then
 
-                        Dim freezeValueCorrectionBytes() As Byte = de.quateno.Util.ByteTools.getBytes(PressureValueInPascal + 200, 2)
+                        Dim freezeValueCorrectionBytes() As Byte = ByteTools.getBytes(PressureValueInPascal + 200, 2)
                         devicePara(RCIParameterDefinition.Ipap.DataIndex) = freezeValueCorrectionBytes(0)
                         devicePara(RCIParameterDefinition.Ipap.DataIndex + 1) = freezeValueCorrectionBytes(1)
                     Else
@@ -1117,6 +1117,14 @@ Namespace ValueMeasuring
             Cal_Finishing
             Ready
             Alert_Active
+            ' names of the overpressure form (FrmOverpressure) for the states above
+            Saved = Not_Calibrated
+            Start = Cal_Start
+            WaitingForNoFlow = Cal_Run_1
+            WaitingForFlowToStart = Cal_Wait_Flow
+            FlowCalibration = Cal_Run_2
+            Closing = Cal_Finishing
+            Not_Available = Alert_Active
         End Enum
 
         ''' <summary>
@@ -1133,6 +1141,15 @@ Namespace ValueMeasuring
             Bacteriafilter_Connected
             Value_Failure
             Abort
+            ' names of the overpressure form (FrmOverpressure) for the results above
+            completed_successfully = OK
+            saved_successfully = Successful
+            Flow_detected = Flow_Detected_TimeOut
+            No_Flow_detected = No_Flow_TimeOut
+            Battery_operation_detected = Battery_Operation
+            Humidifier_detected = Moistener_Connected
+            Bacteriafilter = Bacteriafilter_Connected
+            cancelled = Abort
         End Enum
 
         Private Class OPCalibrationsValues
@@ -1164,6 +1181,9 @@ Namespace ValueMeasuring
         Public Enum BAROstates
             BAR_VALUE_UNKNOWN
             BAR_VALUE_OK
+            ' names of the sensor test form (FrmSensortest)
+            DEFECT = BAR_VALUE_UNKNOWN
+            SUCCEEDED = BAR_VALUE_OK
         End Enum
 
         Public Class BaroTestValues
@@ -1234,6 +1254,20 @@ Namespace ValueMeasuring
             CHECK_MICRO_ERROR_MICRO_MALFUNCTION
             CHECK_MICRO_ERROR_HUMIDIFIER_DETECTED
             CHECK_MICRO_ERROR_THERAPY_RUN
+            ' names of the sensor test form (FrmSensortest) for the states above
+            IDLE = CHECK_MICRO_IDLE
+            SHOW_CLOSEAIROUT_PART1 = CHECK_MICRO_INIT
+            SHOW_CLOSEAIROUT_PART2 = CHECK_MICRO_CLOSED_WAIT
+            SHOW_STARTCLOSEDTEST = CHECK_MICRO_CLOSED_RUN
+            SHOW_OPENAIROUT_PART1 = CHECK_MICRO_OPEN_WAIT
+            SHOW_OPENAIROUT_PART2 = CHECK_MICRO_OPEN_RUN
+            COMMAND_END = CHECK_MICRO_COMPLETE
+            ALARM_FLOW_CLOSE = CHECK_MICRO_ERROR_FLOW_DETECTED
+            ALARM_FLOW_OPEN = CHECK_MICRO_ERROR_NO_FLOW_DETECTED
+            ALARM_FLOW_FLUCTUATION = CHECK_MICRO_ERROR_FLOWDIFF_TO_LOW
+            VALUE_ERROR = CHECK_MICRO_ERROR_MICRO_MALFUNCTION
+            ALARM_HUMIDIFIER = CHECK_MICRO_ERROR_HUMIDIFIER_DETECTED
+            INFO_NO_MICTEST_IN_THERAPY = CHECK_MICRO_ERROR_THERAPY_RUN
         End Enum
 
         ''' <summary>
@@ -1244,6 +1278,8 @@ Namespace ValueMeasuring
             running
             failed
             succeed
+            ' name of the calibration form (FrmCalibration)
+            successful = succeed
         End Enum
 
         Private Class CalibrationValues

@@ -48,9 +48,9 @@ Namespace devicecom
                 End If
                 ' Only the three 2-byte fields at offsets 4, 6 and 8 are read, and CInt rounds
                 ' each scaled result.
-                m_turbineValue = CInt((de.quateno.Util.ByteTools.decodeByte(rawData, startIndex + 4, 2, False)) * adValueLSB)
-                m_resistance = CInt(de.quateno.Util.ByteTools.decodeByte(rawData, startIndex + 6, 2, False) * resistanceLSB)
-                m_snore = CInt(de.quateno.Util.ByteTools.decodeByte(rawData, startIndex + 8, 2, False) * snoreLSB)
+                m_turbineValue = CInt((ByteTools.decodeByte(rawData, startIndex + 4, 2, False)) * adValueLSB)
+                m_resistance = CInt(ByteTools.decodeByte(rawData, startIndex + 6, 2, False) * resistanceLSB)
+                m_snore = CInt(ByteTools.decodeByte(rawData, startIndex + 8, 2, False) * snoreLSB)
                 ' ende UGLY 
             End If
         End Sub

@@ -317,7 +317,7 @@ Public Class RegularyDataRequester
                     ' about every 5 s at the 1000 ms interval.
                     If Me.m_connectionCounter Mod 5 = 0 Then                                                                ' check every 5. time the device onlinestate
                         Threading.Interlocked.Exchange(Me.m_connectionCounter, 0)
-                        Dim checkDevice As Device = DeviceModel.getInstance.PortCommunication.identifyRCIDevice
+                        Dim checkDevice As BreathDevice = DeviceModel.getInstance.PortCommunication.identifyRCIDevice
                         ' A Nothing result is reported as a lost connection and any other mismatch
                         ' as a swapped device. Both stop the check before the event is raised.
                         If Not DeviceModel.getInstance.CurrentDevice.EqualsComplete(checkDevice) Then

@@ -24,6 +24,11 @@ Public Class Updater
         start = 0
         changing = 1
         finish = 2
+        ' the names the update form uses: INSERT starts a progress text, APPEND replaces it,
+        ' OVERWRITE finishes it
+        INSERT = start
+        APPEND = changing
+        OVERWRITE = finish
     End Enum
 
     Public Event UpdateInfo As UpdateInfoDelegate
@@ -1524,7 +1529,7 @@ Public Class Updater
             log.DebugFormat(">begin read device software from file: {0}", file)
 
             Dim fileIndex As Integer = 0 'Read version Data from File
-            Dim updateDataFromDevice() As Byte = de.quateno.Util.FileTools.readUpdateData(file, -1, fileIndex)
+            Dim updateDataFromDevice() As Byte = FileTools.readUpdateData(file, -1, fileIndex)
 
             ''''''''''''''''''''''''''''''''''
             Dim uBoundUpdateDataFromDevice As Integer = UBound(updateDataFromDevice)
@@ -1634,9 +1639,9 @@ Public Class Updater
                         length = DeviceModel.getInstance().PortCommunication.Data.Length
 
                         If CType((cond1 + cond2), Byte) < length Then
-                            identifier = de.quateno.Util.ByteTools.getString(DeviceModel.getInstance().PortCommunication.Data, cond2, 29, False)
-                            softwareVersion = System.Convert.ToSingle(de.quateno.Util.ByteTools.decodeByte(DeviceModel.getInstance().PortCommunication.Data, cond2 + 29, 3, True) / 1000)
-                            firmware = de.quateno.Util.ByteTools.getString(DeviceModel.getInstance().PortCommunication.Data, cond2 + 29 + 3, 32, False)
+                            identifier = ByteTools.getString(DeviceModel.getInstance().PortCommunication.Data, cond2, 29, False)
+                            softwareVersion = System.Convert.ToSingle(ByteTools.decodeByte(DeviceModel.getInstance().PortCommunication.Data, cond2 + 29, 3, True) / 1000)
+                            firmware = ByteTools.getString(DeviceModel.getInstance().PortCommunication.Data, cond2 + 29 + 3, 32, False)
 
                         End If
                         retVal = AcceptedDevices.getAcceptedDevice(identifier)

@@ -57,6 +57,17 @@ Public NotInheritable Class DeviceMode
 
     Public Shared BIPAPPCV As New DeviceMode(6, "PCV")
 
+    ' Other names of the modes above (the same instances), as the views name them.
+    Public Shared Flex As DeviceMode = FPAP
+
+    Public Shared BiLevel_S As DeviceMode = BIPAPS
+
+    Public Shared BiLevel_ST As DeviceMode = BIPAPST
+
+    Public Shared BiLevel_T As DeviceMode = BIPAPT
+
+    Public Shared PCV As DeviceMode = BIPAPPCV
+
     'private constructor for internal use
     Private Sub New(ByVal value As Integer, ByVal label As String)
         m_value = value

@@ -614,7 +614,7 @@ Public Class DeviceLogs
             ' makes Hashtable.Add throw and is skipped the same way.
             For Each curAPCing_ID In APC_OverviewParameter.CollectionArrangement
                 Try
-                    paraValue = reference_Entry.Item(curAPCing_ID)
+                    paraValue = reference_Entry(curAPCing_ID)
                     paraValueText = APC_Entry.getConvertedValueStr(curAPCing_ID, paraValue)
                     m_APC_ParameterOverview.Add(curAPCing_ID, New APC_OverviewParameter(curAPCing_ID, paraValueText))
                 Catch ex As Exception
@@ -623,7 +623,7 @@ Public Class DeviceLogs
             Next
 
             'Set the initial value for parameter availability/validity:
-            setParaValidity(reference_Entry.Item(APC_Entry_ID.Mode))
+            setParaValidity(reference_Entry(APC_Entry_ID.Mode))
 
         Catch ex As Exception
             log.ErrorFormat("Error in method createAPCparameterOverview " & ex.ToString, ex.StackTrace)

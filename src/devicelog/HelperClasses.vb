@@ -44,6 +44,12 @@ Public Enum EventType As Byte
 	SPONTANEOUS_BREATHING
 	VENTILATION
 	NONE
+	' second names of Compliance.getEventList for the types above
+	FLOW = BREATH_FLOW
+	OXYGEN_MODUL_MODE = OXYGEN_DEVICE_STATE
+	PRESSUREFREQUENCY = FREQUENCY
+	PRESSUREVOLUME = TIDAL_VOLUME
+	APNEA = APNOE_EVALUATING
 End Enum
 
   ''' <summary>

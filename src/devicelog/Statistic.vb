@@ -63,6 +63,14 @@ Namespace gui
 		MouthExpiration
 		CPAPBasePressure
 		SpontaneousBreathing
+		' alignment kinds of the therapy information view (one colour); appended
+		Alignment
+		AlignmentRunningIn
+		AlignmentReserve
+		AlignmentRandomA_40
+		AlignmentRandomA_41
+		AlignmentDS
+		AlignmentDSRunningIn
 	End Enum
 
 	''' <summary>
@@ -108,6 +116,19 @@ Namespace gui
 		Apnea
 		SpontaneousBreathing
 		Ventilation
+		' second names of the therapy information view for the members above
+		BasePressure = BasePressureOn
+		TherapyRunning = BasePressureOn
+		Snoring = Snore
+		Leakage = Leckage
+		Ressistance = Resistance
+		AlignmentStandard = Alignment
+		ObstructEventThreshold = ObstructiveApnoe
+		' device state kinds drawn with hatch patterns; appended
+		Mask_In = 17
+		Mask_Out = 18
+		Schlauchdiagnose = 19
+		SDCardError = 20
 	End Enum
 #End Region
 
@@ -124,6 +145,10 @@ Namespace devicelog
 		None = 0
 		FiveSeconds = 1
 		TenSeconds = 2
+		' names of the therapy information view (label "Current 0 sec" / "Current 10 sec")
+		ZeroMinutes = None
+		BeginFiveMinutes = FiveSeconds
+		TenMinutes = TenSeconds
 	End Enum
 
 	Public Enum EnumTherapyTimeFilter
@@ -174,6 +199,11 @@ Namespace devicecom
 		[Send]
 		[Receive]
 		[All]
+		' names of the FTDI and RS232 interfaces
+		TX = [Send]
+		RX = [Receive]
+		transmit = [Send]
+		transmit_receive = [All]
 	End Enum
 
 	Public Enum LatencyTimer
@@ -220,6 +250,18 @@ End Namespace
 #Region " __Archiv__ "
 		offline
 #End Region
+		' second names of the main form (selectMainView, showMainView), matched by their captions
+		PatientView = Patient
+		SettingsView = ParameterSettings
+		CalendarView = TherapyCalendar
+		InformationView = TherapyInformations
+		TherapyInformation = TherapyInformations
+		CleaningView = AlertParameterChanges
+		APC = AlertParameterChanges
+		StatisticView = TherapyStatistics
+		TherapyStatistic = TherapyStatistics
+		DiagnosticsView = TimesAndCounters
+		NoDeviceView = offline
 	End Enum
 
 #End Region

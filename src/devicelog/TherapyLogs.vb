@@ -17,6 +17,18 @@ Public Class TherapyHeader
     Private m_headerIndex As Long
 
     ''' <summary>
+    ''' Reads the header at index of the therapy memory: bytes index+1 to index+6 hold second,
+    ''' minute, hour, day, month and year (offset from 2000).
+    ''' </summary>
+    Public Sub New(ByVal rawData() As Byte, ByVal index As Integer)
+        m_date = New Date(2000 + rawData(index + TherapyHeaderIndizesRCI.YEAR), rawData(index + TherapyHeaderIndizesRCI.MONTH), _
+                          rawData(index + TherapyHeaderIndizesRCI.DAY), rawData(index + TherapyHeaderIndizesRCI.HOUR), _
+                          rawData(index + TherapyHeaderIndizesRCI.MINUTE), rawData(index + TherapyHeaderIndizesRCI.SECOND))
+        m_events = New ArrayList
+        m_headerIndex = index
+    End Sub
+
+    ''' <summary>
     ''' Sets the entry's absolute time in place as header begin plus its offset. For example, begin
     ''' 22:00:00 with 5000 ms gives 22:00:05.
     ''' </summary>

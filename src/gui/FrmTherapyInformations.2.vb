@@ -493,6 +493,39 @@ Partial Public Class FrmTherapyInformations
     End Sub
 
     ''' <summary>
+    ''' Empties every curve and bar list of the diagrams (the lists created in New), so they can be
+    ''' refilled for another therapy day or for realtime data.
+    ''' </summary>
+    Private Sub clearDiagramDataLists()
+        m_diagramPressureList.Clear()
+        m_diagramBreathFlowList.Clear()
+        m_diagramSystemFlowList.Clear()
+        m_diagramRelativeBreathVolumeList.Clear()
+        m_diagramOxygenList.Clear()
+        m_diagramPulseList.Clear()
+        m_diagramFrequencyList.Clear()
+        m_diagramTidalVolumeList.Clear()
+        m_diagramAlignmentList.Clear()
+        m_diagramBasePressureRunningList.Clear()
+        m_diagramResistanceList.Clear()
+        m_diagramCommonArtefactList.Clear()
+        m_diagramSpontaneousBreathingList.Clear()
+        m_diagramVentilationList.Clear()
+        m_diagramLeckageList.Clear()
+        m_diagramSnoringList.Clear()
+        m_diagramHyperventilationList.Clear()
+        m_diagramMouthExpirationList.Clear()
+        m_diagramCentralApnoeList.Clear()
+        m_diagramObstructiveApnoeList.Clear()
+        m_diagramMixedApnoeList.Clear()
+        m_diagramHypopnoeList.Clear()
+        m_diagramModeList.Clear()
+        m_diagramApneaList.Clear()
+        m_diagramOxygenDeviceStateList.Clear()
+        m_diagramObstructiveHypopnoeList.Clear()
+    End Sub
+
+    ''' <summary>
     ''' Unlike prepareDiagramDataLists, nothing is cleared here: each realtime event appends to the
     ''' lists that already exist. Oxygen, pulse, frequency, tidal volume, apnea and ventilation
     ''' lists get no realtime values. Spontaneous breathing goes to

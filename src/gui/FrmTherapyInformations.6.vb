@@ -257,19 +257,19 @@ Partial Public Class FrmTherapyInformations
 
     Public Shared Function getModeBrush(ByVal mode As ObdeRa.devicedef.DeviceMode) As Brush
         Select Case mode.Value
-            Case ObdeRa.devicedef.DeviceMode.CPAP
+            Case ObdeRa.devicedef.DeviceMode.CPAP.Value
                 Return New SolidBrush(ColorTranslator.FromOle(COLOR_MODE_CPAP))
-            Case ObdeRa.devicedef.DeviceMode.APAP
+            Case ObdeRa.devicedef.DeviceMode.APAP.Value
                 Return New SolidBrush(ColorTranslator.FromOle(COLOR_MODE_APAP))
-            Case ObdeRa.devicedef.DeviceMode.Flex
+            Case ObdeRa.devicedef.DeviceMode.Flex.Value
                 Return New SolidBrush(ColorTranslator.FromOle(COLOR_MODE_FLEX))
-            Case ObdeRa.devicedef.DeviceMode.BiLevel_S
+            Case ObdeRa.devicedef.DeviceMode.BiLevel_S.Value
                 Return New SolidBrush(ColorTranslator.FromOle(COLOR_MODE_BILEVEL_S))
-            Case ObdeRa.devicedef.DeviceMode.BiLevel_ST
+            Case ObdeRa.devicedef.DeviceMode.BiLevel_ST.Value
                 Return New SolidBrush(ColorTranslator.FromOle(COLOR_MODE_BILEVEL_ST))
-            Case ObdeRa.devicedef.DeviceMode.BiLevel_T
+            Case ObdeRa.devicedef.DeviceMode.BiLevel_T.Value
                 Return New SolidBrush(ColorTranslator.FromOle(COLOR_MODE_BILEVEL_T))
-            Case ObdeRa.devicedef.DeviceMode.PCV
+            Case ObdeRa.devicedef.DeviceMode.PCV.Value
                 Return New SolidBrush(ColorTranslator.FromOle(COLOR_MODE_PCV))
             Case Else
                 ' Modes not listed here are shown in the CPAP colour.

@@ -102,6 +102,34 @@ Partial Public Class FrmTherapyInformations
         End Get
     End Property
 
+    ''' <summary>
+    ''' Most time steps (grid lines and time labels) shown in the visible time range.
+    ''' </summary>
+    Private Const MAX_TIME_STEPS_IN_VIEW As Integer = 12
+
+    ''' <summary>
+    ''' Sets the step of the time grid and labels for the current zoom (CurrentROItimeSize): the
+    ''' smallest of m_possibleSmallTimeStepSizes (in TimeStepSizeSelector order) that divides the
+    ''' visible range into at most MAX_TIME_STEPS_IN_VIEW steps, else the largest. For example
+    ''' 1 minute gives 10 seconds, 30 minutes 5 minutes, 2 hours 10 minutes and 8 hours 1 hour.
+    ''' </summary>
+    Private Sub setCurrentSmallTimeStepSize()
+        Try
+            Dim roiTimeSize As TimeSpan = Me.CurrentROItimeSize
+            Dim selectedStep As TimeStepSizeSelector = TimeStepSizeSelector.OneHour
+            For Each aStep As TimeStepSizeSelector In [Enum].GetValues(GetType(TimeStepSizeSelector))
+                Dim stepSize As TimeSpan = m_possibleSmallTimeStepSizes(aStep)
+                If roiTimeSize.Ticks <= stepSize.Ticks * MAX_TIME_STEPS_IN_VIEW Then
+                    selectedStep = aStep
+                    Exit For
+                End If
+            Next
+            m_currentSmallTimeStepSize = m_possibleSmallTimeStepSizes(selectedStep)
+        Catch exp As Exception
+            log.ErrorFormat("error while set small time step size, error: {0}, stackTrace: {1}", exp.Message, exp.StackTrace)
+        End Try
+    End Sub
+
     Private ReadOnly Property MinimalCurveViewHeight() As Single
         Get
             ' Leaves room for two text lines plus 16 pixels; a 13-pixel line height gives 42.
@@ -602,7 +630,7 @@ Partial Public Class FrmTherapyInformations
                 Return New System.Drawing.Pen(System.Drawing.ColorTranslator.FromOle(COLOR_BREATH_FLOW), 1)
             Case KindOfCurveView.SYSTEMFLOW
                 Return New System.Drawing.Pen(System.Drawing.ColorTranslator.FromOle(COLOR_SYSTEM_FLOW), 1)
-            Case KindOfCurveView.RELATIVE_VOLUME
+            Case KindOfCurveView.RelativeBreathVolume
                 Return New System.Drawing.Pen(System.Drawing.ColorTranslator.FromOle(COLOR_RELATIVE_BREATH_VOLUME), 1)
             Case KindOfCurveView.OXYGEN
                 Return New System.Drawing.Pen(System.Drawing.ColorTranslator.FromOle(COLOR_OXYGEN), 1)

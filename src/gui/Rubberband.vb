@@ -47,5 +47,27 @@ Partial Public Class Rubberband
         m_isDrag = False
         paintRubberRect(ctrl, e.Location)
     End Sub
+
+    ''' <summary>
+    ''' Erases the frame drawn last and, while dragging, draws the frame from the start point to p
+    ''' (client coordinates of ctrl). The size from the start point to p is kept for
+    ''' RubberRectangle.
+    ''' </summary>
+    Private Sub paintRubberRect(ByVal ctrl As Control, ByVal p As Point)
+        ' a reversible frame drawn a second time disappears
+        If Not m_rubberRect.IsEmpty Then
+            ControlPaint.DrawReversibleFrame(m_rubberRect, ctrl.BackColor, FrameStyle.Dashed)
+        End If
+
+        Dim endPoint As Point = ctrl.PointToScreen(p)
+        m_rubberSize = New Size(endPoint.X - m_firstPoint.X, endPoint.Y - m_firstPoint.Y)
+        If m_isDrag Then
+            m_rubberRect = Rectangle.FromLTRB(Math.Min(m_firstPoint.X, endPoint.X), Math.Min(m_firstPoint.Y, endPoint.Y), _
+                                              Math.Max(m_firstPoint.X, endPoint.X), Math.Max(m_firstPoint.Y, endPoint.Y))
+            ControlPaint.DrawReversibleFrame(m_rubberRect, ctrl.BackColor, FrameStyle.Dashed)
+        Else
+            m_rubberRect = Rectangle.Empty
+        End If
+    End Sub
 End Class
 End Namespace

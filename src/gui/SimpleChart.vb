@@ -52,6 +52,26 @@ Public Class SimpleChart
 
 #End Region
 
+#Region "Constructor"
+    ''' <summary>
+    ''' A chart drawn for the given panel: its size follows the panel when docked, and the panel
+    ''' shows Image. The chart starts without title, data or bars, with empty axis labels and both
+    ''' axes from 0 to 10; any change of an axis repaints it.
+    ''' </summary>
+    ''' <param name="panel">the panel the chart is shown on</param>
+    Public Sub New(ByVal panel As Panel)
+        Me.m_panel = panel
+        Me.m_title = String.Empty
+        Me.m_background = panel.BackColor
+        Me.m_xAxis = New Axis(String.Empty, 0, 10)
+        Me.m_yAxis = New Axis(String.Empty, 0, 10)
+        AddHandler Me.m_xAxis.PropertyChange, AddressOf OnAxisPropertyChange
+        AddHandler Me.m_yAxis.PropertyChange, AddressOf OnAxisPropertyChange
+        Me.m_dataList = New List(Of PointPair)
+        Me.m_doLayout = True
+    End Sub
+#End Region
+
 #Region "Methods"
 
 #Region "Public Methods"

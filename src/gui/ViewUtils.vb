@@ -86,7 +86,7 @@ Namespace gui
         ''' Uses exact runtime type checks, so only controls whose type is exactly ComboBox or
         ''' CheckBox are filled. Derived control types are skipped.
         ''' </summary>
-        Public Shared Sub initParameterControl(ByVal control As System.Windows.Forms.Control, ByVal parameter As Device.Parameter, ByVal withAddConvert As Boolean)
+        Public Shared Sub initParameterControl(ByVal control As System.Windows.Forms.Control, ByVal parameter As Device.Parameter, Optional ByVal withAddConvert As Boolean = False)
             If control Is Nothing Then
                 Exit Sub
             End If
@@ -124,6 +124,28 @@ Namespace gui
                     .BackColor = PRFrmMain.BackColor
                 End With
             End If
+        End Sub
+
+        ''' <summary>
+        ''' Fills the language combo box of a device with the given languages (entries shown by
+        ''' their text) and selects the device's current language, the entry whose text is the name
+        ''' of DevicePara(Language) in the language table PRFrmMain.LngLng. No entry is selected
+        ''' when none matches.
+        ''' </summary>
+        Public Shared Sub initializeLanguageCombo(ByVal combo As System.Windows.Forms.ComboBox, ByVal languages As System.Collections.IList)
+            combo.Items.Clear()
+            If languages IsNot Nothing Then
+                For Each language As Object In languages
+                    combo.Items.Add(language)
+                Next
+            End If
+
+            If prDeviceHandle Is Nothing Then
+                Exit Sub
+            End If
+
+            Dim currentLanguage As String = common.ResourceTools.getResourceString(PRFrmMain.LngLng, CInt(prDeviceHandle.DevicePara(ParaNames.Language).Value))
+            combo.SelectedIndex = combo.FindStringExact(currentLanguage)
         End Sub
 
         ''' <summary>
