@@ -190,27 +190,27 @@ Public Class TimeRangeTest
         Dim range1 As TimeRange
         Dim range2 As TimeRange
 
-        ' isEnclosing is true when range2 crosses a boundary of range1 or covers it on both sides.
-        ' It is false when range2 is equal to range1, lies inside it, or only touches it.
+        ' isEnclosing is true when range2 is equal to range1 or lies inside it. It is false when range2
+        ' crosses a boundary of range1, covers it on both sides, or only touches it.
         range1 = New TimeRange(New DateTime(2008, 2, 2, 12, 0, 0), New DateTime(2008, 2, 2, 14, 0, 0))
 
         range2 = New TimeRange(New DateTime(2008, 2, 2, 12, 0, 0), New DateTime(2008, 2, 2, 14, 0, 0))
-        Assert.IsFalse(range1.isEnclosing(range2), "expected that range2 don't split range1")
+        Assert.IsTrue(range1.isEnclosing(range2), "expected that range1 encloses range2")
 
         range2 = New TimeRange(New DateTime(2008, 2, 2, 11, 0, 0), New DateTime(2008, 2, 2, 12, 0, 0))
-        Assert.IsFalse(range1.isEnclosing(range2), "expected that range2 don't split range1")
+        Assert.IsFalse(range1.isEnclosing(range2), "expected that range1 does not enclose range2")
 
         range2 = New TimeRange(New DateTime(2008, 2, 2, 11, 0, 0), New DateTime(2008, 2, 2, 12, 30, 0))
-        Assert.IsTrue(range1.isEnclosing(range2), "expected that range2 split range1")
+        Assert.IsFalse(range1.isEnclosing(range2), "expected that range1 does not enclose range2")
 
         range2 = New TimeRange(New DateTime(2008, 2, 2, 13, 0, 0), New DateTime(2008, 2, 2, 15, 0, 0))
-        Assert.IsTrue(range1.isEnclosing(range2), "expected that range2 split range1")
+        Assert.IsFalse(range1.isEnclosing(range2), "expected that range1 does not enclose range2")
 
         range2 = New TimeRange(New DateTime(2008, 2, 2, 12, 30, 0), New DateTime(2008, 2, 2, 13, 0, 0))
-        Assert.IsFalse(range1.isEnclosing(range2), "expected that range2 don't split range1")
+        Assert.IsTrue(range1.isEnclosing(range2), "expected that range1 encloses range2")
 
         range2 = New TimeRange(New DateTime(2008, 2, 2, 11, 0, 0), New DateTime(2008, 2, 2, 15, 0, 0))
-        Assert.IsTrue(range1.isEnclosing(range2), "expected that range2 split range1")
+        Assert.IsFalse(range1.isEnclosing(range2), "expected that range1 does not enclose range2")
     End Sub
 
     <Test()> _
@@ -254,26 +254,25 @@ Public Class TimeRangeTest
         range1 = New TimeRange(New DateTime(2008, 2, 2, 12, 0, 0), New DateTime(2008, 2, 2, 14, 0, 0))
 
         range2 = New TimeRange(New DateTime(2008, 2, 2, 12, 0, 0), New DateTime(2008, 2, 2, 14, 0, 0))
-        leadingOutOfIntersection = range1.leadingRangeOutOfIntersectionTo(range2)
-        Assert.IsFalse(leadingOutOfIntersection.Span.TotalSeconds > 0.0, "expected no leading time range")
+        leadingOutOfIntersection = range2.leadingRangeOutOfIntersectionTo(range1)
+        Assert.IsTrue(leadingOutOfIntersection Is Nothing, "expected no leading time range")
 
-        ' Even with the Span check, the method must return an object and not Nothing in every case
-        ' below.
+        ' Nothing stands for no leading part.
         range2 = New TimeRange(New DateTime(2008, 2, 2, 11, 0, 0), New DateTime(2008, 2, 2, 13, 0, 0))
-        leadingOutOfIntersection = range1.leadingRangeOutOfIntersectionTo(range2)
+        leadingOutOfIntersection = range2.leadingRangeOutOfIntersectionTo(range1)
         Assert.IsTrue(leadingOutOfIntersection.Span.TotalSeconds > 0.0, "expected leading time range")
 
         range2 = New TimeRange(New DateTime(2008, 2, 2, 12, 10, 0), New DateTime(2008, 2, 2, 13, 30, 0))
-        leadingOutOfIntersection = range1.leadingRangeOutOfIntersectionTo(range2)
-        Assert.IsFalse(leadingOutOfIntersection.Span.TotalSeconds > 0.0, "expected no leading time range")
+        leadingOutOfIntersection = range2.leadingRangeOutOfIntersectionTo(range1)
+        Assert.IsTrue(leadingOutOfIntersection Is Nothing, "expected no leading time range")
 
         range2 = New TimeRange(New DateTime(2008, 2, 2, 11, 0, 0), New DateTime(2008, 2, 2, 12, 0, 0))
-        leadingOutOfIntersection = range1.leadingRangeOutOfIntersectionTo(range2)
-        Assert.IsFalse(leadingOutOfIntersection.Span.TotalSeconds > 0.0, "expected no leading time range")
+        leadingOutOfIntersection = range2.leadingRangeOutOfIntersectionTo(range1)
+        Assert.IsTrue(leadingOutOfIntersection Is Nothing, "expected no leading time range")
 
         range2 = New TimeRange(New DateTime(2008, 2, 2, 13, 0, 0), New DateTime(2008, 2, 2, 15, 0, 0))
-        leadingOutOfIntersection = range1.leadingRangeOutOfIntersectionTo(range2)
-        Assert.IsFalse(leadingOutOfIntersection.Span.TotalSeconds > 0.0, "expected no leading time range")
+        leadingOutOfIntersection = range2.leadingRangeOutOfIntersectionTo(range1)
+        Assert.IsTrue(leadingOutOfIntersection Is Nothing, "expected no leading time range")
     End Sub
 
     ''' <summary>
@@ -289,27 +288,27 @@ Public Class TimeRangeTest
         range1 = New TimeRange(New DateTime(2008, 2, 2, 12, 0, 0), New DateTime(2008, 2, 2, 14, 0, 0))
 
         range2 = New TimeRange(New DateTime(2008, 2, 2, 12, 0, 0), New DateTime(2008, 2, 2, 14, 0, 0))
-        trailingOutOfIntersection = range1.trailingRangeOutOfIntersectionTo(range2)
-        Assert.IsFalse(trailingOutOfIntersection.Span.TotalSeconds > 0.0, "expected no trailing time range")
+        trailingOutOfIntersection = range2.trailingRangeOutOfIntersectionTo(range1)
+        Assert.IsTrue(trailingOutOfIntersection Is Nothing, "expected no trailing time range")
 
         ' This range2 has its end before its start and must still give no trailing part.
         range2 = New TimeRange(New DateTime(2008, 2, 2, 13, 0, 0), New DateTime(2008, 2, 2, 12, 0, 0))
-        trailingOutOfIntersection = range1.trailingRangeOutOfIntersectionTo(range2)
-        Assert.IsFalse(trailingOutOfIntersection.Span.TotalSeconds > 0.0, "expected no trailing time range")
+        trailingOutOfIntersection = range2.trailingRangeOutOfIntersectionTo(range1)
+        Assert.IsTrue(trailingOutOfIntersection Is Nothing, "expected no trailing time range")
 
         range2 = New TimeRange(New DateTime(2008, 2, 2, 13, 0, 0), New DateTime(2008, 2, 2, 14, 0, 0))
-        trailingOutOfIntersection = range1.trailingRangeOutOfIntersectionTo(range2)
-        Assert.IsFalse(trailingOutOfIntersection.Span.TotalSeconds > 0.0, "expected no trailing time range")
+        trailingOutOfIntersection = range2.trailingRangeOutOfIntersectionTo(range1)
+        Assert.IsTrue(trailingOutOfIntersection Is Nothing, "expected no trailing time range")
 
         range2 = New TimeRange(New DateTime(2008, 2, 2, 13, 0, 0), New DateTime(2008, 2, 2, 15, 0, 0))
-        trailingOutOfIntersection = range1.trailingRangeOutOfIntersectionTo(range2)
+        trailingOutOfIntersection = range2.trailingRangeOutOfIntersectionTo(range1)
         Assert.IsTrue(trailingOutOfIntersection.Span.TotalSeconds > 0.0, "expected trailing time range")
 
         ' range2 only touches range1 at 14:00, so there is no intersection and no trailing part,
         ' though all of range2 lies after range1.
         range2 = New TimeRange(New DateTime(2008, 2, 2, 14, 0, 0), New DateTime(2008, 2, 2, 15, 0, 0))
-        trailingOutOfIntersection = range1.trailingRangeOutOfIntersectionTo(range2)
-        Assert.IsFalse(trailingOutOfIntersection.Span.TotalSeconds > 0.0, "expected no trailing time range")
+        trailingOutOfIntersection = range2.trailingRangeOutOfIntersectionTo(range1)
+        Assert.IsTrue(trailingOutOfIntersection Is Nothing, "expected no trailing time range")
     End Sub
 
 End Class

@@ -212,6 +212,13 @@ Namespace devicecom
 	End Enum
 
 	''' <summary>
+	''' The latency that Open takes, as the tests name it.
+	''' </summary>
+	Public Enum CommUnit
+		P1 = LatencyTimer.fast
+	End Enum
+
+	''' <summary>
 	''' Each value equals its number of data bits.
 	''' </summary>
 	Public Enum CommBits As Byte
