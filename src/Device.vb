@@ -76,7 +76,10 @@ Public MustInherit Class Device
     End Enum
 
     ''' <summary>
-    ''' Compared with Deklarationen.ServiceMode (0 user, 1 service, 2 manufacturer/internal).
+    ''' Service levels, compared with Deklarationen.ServiceMode (0 user, 1 service, 2 internal).
+    ''' Numbers of the twin code with numeric levels: AutoCPAP.vb NONE/CONTROLLER/PHTController as
+    ''' PointCPAP.2.vb 0/1/2, MELODY2.2.vb Factory/Service/Manufacturer as Viva2.2.vb 0/1/2.
+    ''' VetT2 has its own levels (VetT2.ServiceModes).
     ''' </summary>
     Public Enum ServiceModes
         NONE = 0
@@ -85,7 +88,6 @@ Public MustInherit Class Device
         Factory = 0
         Service = 1
         Manufacturer = 2
-        Configuration = 1
     End Enum
 
     ''' <summary>
@@ -225,16 +227,16 @@ Public MustInherit Class Device
     ''' </summary>
     Public Overridable Sub DesignView(ByVal Frm As FrmParameterPopup)
         Try
-            Frm.BtnSend.Text = PRFrmMain.DeviceLng(31)
-            Frm.BtnReset.Text = PRFrmMain.DeviceLng(30)
-            Frm.BtnBlower.Text = PRFrmMain.PatLng(30) & PRFrmMain.DeviceLng(20)
+            RemoveHandler ParameterChanged, AddressOf Frm.OnParameterChanged
+            AddHandler ParameterChanged, AddressOf Frm.OnParameterChanged
 
             For Each row As FrmParameterPopup.ParameterCtrlNames In [Enum].GetValues(GetType(FrmParameterPopup.ParameterCtrlNames))
                 Frm.setParameterVisible(row, False)
             Next
 
-            RemoveHandler ParameterChanged, AddressOf Frm.OnParameterChanged
-            AddHandler ParameterChanged, AddressOf Frm.OnParameterChanged
+            Frm.BtnSend.Text = PRFrmMain.DeviceLng(31)
+            Frm.BtnReset.Text = PRFrmMain.DeviceLng(30)
+            Frm.BtnBlower.Text = PRFrmMain.PatLng(30) & PRFrmMain.DeviceLng(20)
         Catch ex As Exception
             log.Error("error in Method DesignView(FrmParameterPopup)", ex)
         End Try
@@ -633,10 +635,7 @@ Public MustInherit Class Device
             End If
 
             Dim result As Integer = model.PortCommunication.ReadData(CByte(devicecom.RCIcommand.THERAPY_DELETE.CmdValue), devicecom.RCISubCommand.EMPTY_COMMAND)
-            If result = 0 Then
-                TherapyData = False
-                Return True
-            End If
+            If result = 0 Then Return True
             If result <> 1111 Then
                 MsgBox(PRFrmMain.IniLng(4) & result & vbCrLf & PRFrmMain.IniLng(5), MsgBoxStyle.Exclamation, ProgName)
             End If

@@ -246,6 +246,8 @@ Partial Public Class VetT2
                 prFrmPatient.changeSendButtonFrame(curPara)
             ElseIf curParaIndex >= 0 Then
                 curPara = Device.DevicePara(curParaIndex)
+                ' Tells the listeners (parameter popup, VET views) about the new value.
+                RaiseParameterChanged(curPara)
                 Select Case curPara.Form
                     Case 0
                         prFrmSettings.changeSendButtonFrame(curPara)

@@ -44,6 +44,7 @@ Namespace DeviceStandIn
         Private m_micState As Integer
         Private m_micStart As DateTime
         Private m_micRunning As Boolean
+        Private ReadOnly m_answerDelay As Integer
         Private m_debugThread As Threading.Thread
         Private m_debugRunning As Boolean
 
@@ -52,6 +53,7 @@ Namespace DeviceStandIn
             m_line = line
             m_opState = state.SettingInt("overpressure_state", 6)      ' Ready
             m_opResult = state.SettingInt("overpressure_result", 1)    ' Successful
+            m_answerDelay = state.SettingInt("answer_delay_ms", 5)
         End Sub
 
         ''' <summary>Reads frames forever; bytes that start no valid frame are ignored.</summary>
@@ -105,9 +107,14 @@ Namespace DeviceStandIn
             Return False
         End Function
 
-        ''' <summary>Sends 01 ECHO SEQ LEN STATUS data CHK.</summary>
+        ''' <summary>
+        ''' Sends 01 ECHO SEQ LEN STATUS data CHK, after the device's processing time
+        ''' (answer_delay_ms, default 5 ms; therapy memory packages are served at once, so that
+        ''' pipelined requests do not pile up).
+        ''' </summary>
         Private Sub Answer(ByVal echo As Integer, ByVal seq As Integer, ByVal status As Byte, ByVal data As Byte())
             If data Is Nothing Then data = New Byte() {}
+            If (echo And &HFE) <> &H20 AndAlso m_answerDelay > 0 Then Threading.Thread.Sleep(m_answerDelay)
             Dim frame(5 + data.Length) As Byte
             frame(0) = 1
             frame(1) = CByte(echo)
@@ -444,11 +451,11 @@ Namespace DeviceStandIn
         End Sub
 
         ''' <summary>
-        ''' Motor voltage calibration: after the start the blower ramps up for 3 s (state 1), then it
-        ''' holds the demand value (state 0) until the program accepts (0x200) or rejects (0x300).
+        ''' Motor voltage calibration: after the start the blower ramps up for 1.5 s (state 1), then
+        ''' it holds the demand value (state 0) until the program accepts (0x200) or rejects (0x300).
         ''' </summary>
         Private Sub UpdateMotor()
-            If m_motorState = 1 AndAlso m_motorStart <> DateTime.MinValue AndAlso (DateTime.Now - m_motorStart).TotalSeconds >= 3 Then
+            If m_motorState = 1 AndAlso m_motorStart <> DateTime.MinValue AndAlso (DateTime.Now - m_motorStart).TotalSeconds >= 1.5 Then
                 m_motorState = 0
             End If
         End Sub
@@ -456,7 +463,7 @@ Namespace DeviceStandIn
         Private Function MotorActual() As Integer
             If m_motorStart = DateTime.MinValue Then Return 0
             Dim elapsed As Double = (DateTime.Now - m_motorStart).TotalSeconds
-            If m_motorState = 1 Then Return CInt(m_motorDemand * Math.Min(1.0, elapsed / 3.0))
+            If m_motorState = 1 Then Return CInt(m_motorDemand * Math.Min(1.0, elapsed / 1.5))
             Return m_motorDemand + CInt(10 * Math.Sin(elapsed * 3))
         End Function
 
