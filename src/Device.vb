@@ -725,7 +725,7 @@ Public MustInherit Class Device
 
     ''' <summary>
     ''' Languages of the device, from the bit mask ExistingLanguage (bit i = language i of
-    ''' PRFrmMain.LngLng): entries with Value = language index and DisplayValue = its name.
+    ''' PRFrmMain.LngLng): the names of the languages the device has.
     ''' </summary>
     Public Shared Function getExistingLanguagesList() As IList
         Dim list As New ArrayList
@@ -733,7 +733,7 @@ Public MustInherit Class Device
             Dim mask As Long = CLng(DevicePara(ParaNames.ExistingLanguage).Value)
             For i As Integer = 0 To Math.Min(UBound(PRFrmMain.LngLng), 31)
                 If (mask And (CLng(1) << i)) <> 0 Then
-                    list.Add(New devicedef.Value_NameEntry(i, PRFrmMain.LngLng(i)))
+                    list.Add(PRFrmMain.LngLng(i))
                 End If
             Next
         Catch ex As Exception

@@ -173,6 +173,11 @@ Namespace DeviceStandIn
 
                 Case &H10
                     WriteBlock(cmd, seq, index, payload, m_state.Parameters, m_state.ParameterBlocks, "parameters.bin")
+                    ' New parameters end a finished (accepted or rejected) motor calibration.
+                    If Not (m_motorState = 1 AndAlso m_motorStart <> DateTime.MinValue) Then
+                        m_motorState = 0
+                        m_motorStart = DateTime.MinValue
+                    End If
 
                 Case &H70
                     ReadBlock(cmd, seq, index, m_state.Patient, m_state.PatientBlocks)
