@@ -2224,8 +2224,8 @@ Public Class DeviceFileData
             'walk through all drives
             For Each drive As System.IO.DriveInfo In drives
                 If drive.IsReady Then
-                    If drive.VolumeLabel = "DATABOX" Or drive.VolumeLabel = "THERAPY-SD" Then
-                        Dim resultPath As String = drive.RootDirectory.FullName + "DEVDATA"
+                    If Mid(drive.VolumeLabel, InStrRev(drive.VolumeLabel, "/") + 1) = "DATABOX" Or Mid(drive.VolumeLabel, InStrRev(drive.VolumeLabel, "/") + 1) = "THERAPY-SD" Then 'Mono gives the mount path as label
+                        Dim resultPath As String = IO.Path.Combine(drive.RootDirectory.FullName, "DEVDATA")
                         Return resultPath
                     End If
                 End If
@@ -2246,8 +2246,8 @@ Public Class DeviceFileData
             'walk through all drives
             For Each drive As System.IO.DriveInfo In drives
                 If drive.IsReady Then
-                    If drive.VolumeLabel = "DATABOX" Or drive.VolumeLabel = "THERAPY-SD" Then
-                        Dim resultPath As String = drive.RootDirectory.FullName + "DEVDATA"
+                    If Mid(drive.VolumeLabel, InStrRev(drive.VolumeLabel, "/") + 1) = "DATABOX" Or Mid(drive.VolumeLabel, InStrRev(drive.VolumeLabel, "/") + 1) = "THERAPY-SD" Then 'Mono gives the mount path as label
+                        Dim resultPath As String = IO.Path.Combine(drive.RootDirectory.FullName, "DEVDATA")
                         Dim sdDirectoryInfo As IO.DirectoryInfo = New IO.DirectoryInfo(resultPath)
                         Dim FileInfoList() As IO.FileInfo
                         If sdDirectoryInfo.Exists Then 'Directory exists

@@ -19,7 +19,7 @@ Partial Public Class FrmMain
                 Progpath = Progpath & "\"
             End If
             ' Number indexes the Languages array filled by ReadIniFile, which must run first.
-            Progpath += Me.Languages(Number) + ".Asw.pap"
+            Progpath += Me.Languages(Number) + ".Asw.Pap"
 
             ' A missing file ends the whole process after the message. The Catch below is not used
             ' for this case.

@@ -63,6 +63,21 @@ Public Class FrmPrint
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The dialog sizes itself (AutoSize, GrowAndShrink) to its top-docked panels. Windows gives it
+    ''' the width of the widest such panel and never less than MinimumSize; Mono's layout counts no
+    ''' width for top-docked panels and ignores a form's MinimumSize, so the same rule is kept here.
+    ''' </summary>
+    Protected Overrides Sub SetBoundsCore(ByVal x As Integer, ByVal y As Integer, ByVal width As Integer, ByVal height As Integer, ByVal specified As System.Windows.Forms.BoundsSpecified)
+        width = Math.Max(width, Me.MinimumSize.Width)
+        For Each curControl As Control In Me.Controls
+            If curControl.Visible And (curControl.Dock = DockStyle.Top Or curControl.Dock = DockStyle.Bottom) Then
+                width = Math.Max(width, Me.SizeFromClientSize(curControl.PreferredSize).Width)
+            End If
+        Next
+        MyBase.SetBoundsCore(x, y, width, height, specified)
+    End Sub
+
     Private Sub BtnCancel_Click(sender As Object, e As EventArgs) Handles BtnCancel.Click
         closeThisDialog()
     End Sub

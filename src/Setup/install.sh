@@ -1,9 +1,10 @@
 #!/bin/sh
 # Puts the start files of TRENDset where the program looks for them.
 #  - Language files: <CommonApplicationData>/TRENDset/Languages/<Language>.Asw.Pap
+#  - Manuals (menu ? > Help): <CommonApplicationData>/TRENDset/Manuals/*.pdf; the program opens the
+#    one whose name holds the current language, else the English one, with the system's opener
+#    (under Mono: xdg-open, and a PDF viewer registered for application/pdf).
 #    (Mono: CommonApplicationData = /usr/share; give another root as $1, e.g. C:/ProgramData).
-#    The program lists *.Asw.Pap and opens *.Asw.pap; Linux names are case-sensitive, so both
-#    spellings are provided (the second as a link).
 #  - TRENDset.ini and TRENDset.exe.config are copied beside the exe by the build (ObdeRa.vbproj);
 #    on first start the program copies them to <Documents>/TRENDset/.
 set -e
@@ -12,8 +13,12 @@ root=${1:-/usr/share}
 dest="$root/TRENDset/Languages"
 mkdir -p "$dest"
 for f in "$here"/Languages/*.Asw.Pap; do
-    name=$(basename "$f" .Asw.Pap)
-    cp "$f" "$dest/$name.Asw.Pap"
-    ln -sf "$name.Asw.Pap" "$dest/$name.Asw.pap"
+    cp "$f" "$dest/"
 done
 echo "language files installed in $dest"
+dest="$root/TRENDset/Manuals"
+mkdir -p "$dest"
+for f in "$here"/Manuals/*.pdf; do
+    cp "$f" "$dest/"
+done
+echo "manuals installed in $dest"

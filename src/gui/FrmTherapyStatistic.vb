@@ -1352,12 +1352,12 @@ Public Class FrmTherapyStatistic
 	Private Sub createChart(ByVal aChartKind As ChartKind, ByVal chart As SimpleChart, ByVal statisticPanel As Panel)
 		chart.suspendLayout()
 
+		' Initial drawing area of 250 by 200. Dock Fill sizes the chart to its panel.
+		chart.ChartRectangle = New RectangleF(0, 0, 250, 200)
 		chart.Background = statisticPanel.BackColor
 		chart.ChartColor = Drawing.ColorTranslator.FromOle(FrmTherapyCalendar.COLOR_NIGHTLINES_BACKGROUND)
 		chart.LineColor = Color.Black
 		chart.FillColor = Color.Blue
-		' Initial drawing area of 250 by 200. Dock Fill sizes the chart to its panel.
-		chart.ChartRectangle = New RectangleF(0, 0, 250, 200)
 		chart.Dock = DockStyle.Fill
 		chart.PaintXGridLine = True
 		chart.PaintYGridLine = True

@@ -90,7 +90,7 @@ if [ "$REPLUG" = 1 ]; then
 fi
 
 if [ -z "$DEVICE" ]; then
-    sed -n '2,28p' "$0" | sed 's/^# \{0,1\}//'
+    sed -n '2,26p' "$0" | sed 's/^# \{0,1\}//'
     exit 2
 fi
 
@@ -98,10 +98,16 @@ fi
 stop_all
 
 # 1. Build the stand-in and the shim (output outside the source tree).
-dotnet build "$HERE/DeviceStandIn.vbproj" -nologo -v q -clp:NoSummary \
-    -p:BaseIntermediateOutputPath="$BASE/build/obj/" -o "$BASE/build/bin" >"$BASE/build.log" 2>&1 \
-    || { cat "$BASE/build.log" >&2; echo "building the stand-in failed" >&2; exit 1; }
-gcc -shared -fPIC -o "$BASE/libptyshim.so" "$HERE/ptyshim.c" -ldl
+# (one build at a time; each port runs its own copy, so a rebuild never touches a running one)
+(
+    flock 9
+    dotnet build "$HERE/DeviceStandIn.vbproj" -nologo -v q -clp:NoSummary \
+        -p:BaseIntermediateOutputPath="$BASE/build/obj/" -o "$BASE/build/bin" >"$BASE/build.log" 2>&1 \
+        || { cat "$BASE/build.log" >&2; echo "building the stand-in failed" >&2; exit 1; }
+    gcc -shared -fPIC -o "$BASE/libptyshim.so.new" "$HERE/ptyshim.c" -ldl
+    mv -f "$BASE/libptyshim.so.new" "$BASE/libptyshim.so"
+) 9>"$BASE/build.lock" || exit 1
+cp "$BASE/build/bin/DeviceStandIn.exe" "$WORK/DeviceStandIn.exe"
 
 # 2. The state folder.
 if [ -d "$DEVICE" ]; then
@@ -137,13 +143,13 @@ echo $! >> "$WORK/pids"
 ln -sfn "$PROG_PTS" "$PORT"
 
 # 4. The stand-in on the device's end (the command is kept for --replug).
-printf 'exec mono %q --state %q --line %q' "$BASE/build/bin/DeviceStandIn.exe" "$STATE" "$DEV_PTS" > "$WORK/standin.cmd"
+printf 'exec mono %q --state %q --line %q' "$WORK/DeviceStandIn.exe" "$STATE" "$DEV_PTS" > "$WORK/standin.cmd"
 for a in ${STANDIN_ARGS[@]+"${STANDIN_ARGS[@]}"}; do printf ' %q' "$a" >> "$WORK/standin.cmd"; done
 if [ "$BACKGROUND" = 1 ] && [ "${#COMMAND[@]}" = 0 ]; then
-    mono "$BASE/build/bin/DeviceStandIn.exe" --state "$STATE" --line "$DEV_PTS" ${STANDIN_ARGS[@]+"${STANDIN_ARGS[@]}"} \
+    mono "$WORK/DeviceStandIn.exe" --state "$STATE" --line "$DEV_PTS" ${STANDIN_ARGS[@]+"${STANDIN_ARGS[@]}"} \
         </dev/null >/dev/null 2>"$WORK/device.log" &
 else
-    mono "$BASE/build/bin/DeviceStandIn.exe" --state "$STATE" --line "$DEV_PTS" ${STANDIN_ARGS[@]+"${STANDIN_ARGS[@]}"} \
+    mono "$WORK/DeviceStandIn.exe" --state "$STATE" --line "$DEV_PTS" ${STANDIN_ARGS[@]+"${STANDIN_ARGS[@]}"} \
         </dev/null 2> >(tee "$WORK/device.log" >&2) &
 fi
 echo $! >> "$WORK/pids"

@@ -267,6 +267,18 @@ Module SelfTest
         para(15) = 1
         Check(WriteData(&H10, para, sizes) = 0, "parameter write 0x10 blocks " & args(3))
         Check(ReadData(&H0, d) = 0 AndAlso d(25) = &HE8 AndAlso d(26) = 3 AndAlso d(15) = 1, "parameter read-back shows the written values")
+        ' a write as DeviceParameters.prepareChangedDevicePara makes it: unchanged fields marked
+        Dim marked(para.Length - 1) As Byte
+        For i = 0 To marked.Length - 1 : marked(i) = &HFF : Next
+        For Each i32 In New Integer() {45, 49, 53, 57, 61, 65, 69, 73, 77, 145, 149, 153, 202}
+            If i32 + 3 < marked.Length Then marked(i32 + 3) = &H7F
+        Next
+        marked(25) = &H4C : marked(26) = 4 ' 1100 Pa
+        Check(WriteData(&H10, marked, sizes) = 0, "parameter write with 'not changed' markers")
+        Check(ReadData(&H0, d) = 0 AndAlso d(25) = &H4C AndAlso d(26) = 4 AndAlso d(15) = 1 AndAlso
+              Text.Encoding.ASCII.GetString(d.ToArray(), 113, 32).Trim() = serial AndAlso d(45) = para(45) AndAlso d(48) = para(48),
+              "only the changed field was taken, marked fields kept")
+        para(25) = &HE8 : para(26) = 3
         ' realtime with blower on
         Check(ReadData(&H40, d) = 0 And d.Count = 22, "realtime 0x40 22 bytes")
         Dim state = d(2) Or (CInt(d(3)) << 8)

@@ -234,6 +234,48 @@ Namespace DeviceStandIn
             End If
         End Sub
 
+        ''' <summary>
+        ''' Applies a parameter block written by the program. The program marks every field it does
+        ''' not change (DeviceParameters.prepareChangedDevicePara): a byte field with FF, a 2-byte
+        ''' field with FF FF, a 4-byte field with FF FF FF 7F, a text with FF bytes; those fields
+        ''' keep their value, all others take the written one. Bytes outside the field table are
+        ''' taken unless they are FF.
+        ''' </summary>
+        Public Sub ApplyParameterWrite(ByVal written As Byte())
+            Dim covered(written.Length - 1) As Boolean
+            For Each field As Object() In RciFields
+                Dim index As Integer = CInt(field(1))
+                Dim length As Integer = Math.Abs(CInt(field(2)))
+                If index + length > written.Length Then Continue For
+                Dim marker(length - 1) As Byte
+                For i As Integer = 0 To length - 1
+                    marker(i) = &HFF
+                Next
+                If CInt(field(2)) = 4 Then marker(3) = &H7F
+                Dim unchanged As Boolean = True
+                For i As Integer = 0 To length - 1
+                    covered(index + i) = True
+                    If written(index + i) <> marker(i) Then unchanged = False
+                Next
+                If Not unchanged Then Array.Copy(written, index, Parameters, index, length)
+            Next
+            For i As Integer = 0 To written.Length - 1
+                If Not covered(i) AndAlso written(i) <> &HFF Then Parameters(i) = written(i)
+            Next
+            ' A written date and time sets the device clock.
+            If written.Length > 7 AndAlso written(1) <> &HFF AndAlso written(5) <> &HFF AndAlso written(6) <> &HFF AndAlso written(7) <> &HFF Then
+                Try
+                    Dim clock As New DateTime(2000 + written(7), written(6), written(5), written(3), written(2), written(1))
+                    ClockOffset = clock - DateTime.Now
+                    Program.Log("device clock set to {0:yyyy-MM-dd HH:mm:ss}", clock)
+                Catch ex As ArgumentException
+                End Try
+            End If
+        End Sub
+
+        ''' <summary>Difference of the device clock to the computer's clock (set by the program).</summary>
+        Public ClockOffset As TimeSpan = TimeSpan.Zero
+
         ''' <summary>Builds the parameter block from parameters.txt (name=value lines).</summary>
         Private Function BuildRciParameters() As Byte()
             Dim block(ParameterSize - 1) As Byte
@@ -249,7 +291,7 @@ Namespace DeviceStandIn
         ''' month, year - 2000; CI: bytes 31..36 in BCD); it is set to the time of reading.
         ''' </summary>
         Public Sub UpdateClock()
-            Dim now As DateTime = DateTime.Now
+            Dim now As DateTime = DateTime.Now + ClockOffset
             If IsCI Then
                 ' CI block: hour, minute, weekday, day, month, year as BCD in bytes 31..36.
                 If Parameters.Length < 37 Then Return
@@ -307,16 +349,19 @@ Namespace DeviceStandIn
 #Region "CI parameter block"
 
         ''' <summary>
-        ''' The 96-byte CI parameter block answered to 'a'. Byte 8 = software × 10, bytes 37..38 =
-        ''' software × 1000 (big-endian), bytes 56..63 = serial (8 ASCII); ci_parameters.txt sets
-        ''' any other byte as "index=value".
+        ''' The 96-byte CI parameter block answered to 'a'. Byte 8 = software × 10, bytes 56..63 =
+        ''' serial (8 ASCII), for ST devices bytes 37..38 = software × 1000 (big-endian);
+        ''' ci_parameters.txt sets any other byte as "index=value".
         ''' </summary>
         Private Function BuildCiParameters() As Byte()
             Dim block(ParameterSize - 1) As Byte
             block(8) = CByte(Math.Round(SoftwareVersion * 10))
-            Dim thousandths As Integer = CInt(Math.Round(SoftwareVersion * 1000))
-            block(37) = CByte((thousandths >> 8) And &HFF)
-            block(38) = CByte(thousandths And &HFF)
+            If Setting("ci_type", "ML").ToUpperInvariant().StartsWith("ST") Then
+                ' ST devices (CALYPSO, TRENDLIFE) give the version in thousandths here.
+                Dim thousandths As Integer = CInt(Math.Round(SoftwareVersion * 1000))
+                block(37) = CByte((thousandths >> 8) And &HFF)
+                block(38) = CByte(thousandths And &HFF)
+            End If
             Dim serialBytes As Byte() = Encoding.ASCII.GetBytes(Serial.PadRight(8).Substring(0, 8))
             Array.Copy(serialBytes, 0, block, 56, 8)
             For Each pair In ReadPairs("ci_parameters.txt")

@@ -32,6 +32,7 @@ Namespace DeviceStandIn
 
         ' Writes in progress: index -> offset into the block.
         Private ReadOnly m_writeOffsets As New Dictionary(Of Integer, Integer)
+        Private m_writeBuffer As Byte()
 
         ' Service state (kept while the stand-in runs).
         Private m_motorState As Integer = 0          ' 0 running/idle, 1 ramping ("failed" until settled), 2 succeed
@@ -240,8 +241,11 @@ Namespace DeviceStandIn
         End Sub
 
         ''' <summary>
-        ''' Sequence k writes its payload behind what sequence k-1 wrote; a repeated sequence writes
-        ''' at the same place again. When the block is complete it is saved into the state folder.
+        ''' Sequence k carries the bytes behind what sequence k-1 carried; a repeated sequence
+        ''' carries the same place again. The received bytes are collected and applied when the
+        ''' block is complete, then the block is saved into the state folder. Parameter blocks are
+        ''' applied field by field (DeviceState.ApplyParameterWrite): a field holding the "not
+        ''' changed" marker keeps its value.
         ''' </summary>
         Private Sub WriteBlock(ByVal cmd As Integer, ByVal seq As Integer, ByVal index As Integer, ByVal payload As Byte(),
                                ByVal block As Byte(), ByVal sizes As Integer(), ByVal fileName As String)
@@ -249,7 +253,14 @@ Namespace DeviceStandIn
                 Answer(cmd, seq, If(index > 0, STATUS_END, STATUS_COUNT), Nothing)
                 Return
             End If
-            If index = 0 Then m_writeOffsets.Clear()
+            If index = 0 Then
+                m_writeOffsets.Clear()
+                m_writeBuffer = New Byte(block.Length - 1) {}
+            End If
+            If m_writeBuffer Is Nothing OrElse m_writeBuffer.Length <> block.Length Then
+                Answer(cmd, seq, STATUS_COUNT, Nothing)
+                Return
+            End If
             Dim offset As Integer
             If Not m_writeOffsets.TryGetValue(index, offset) Then
                 offset = 0
@@ -263,10 +274,15 @@ Namespace DeviceStandIn
                 Answer(cmd, seq, STATUS_COUNT, Nothing)
                 Return
             End If
-            payload.CopyTo(block, offset)
+            payload.CopyTo(m_writeBuffer, offset)
             m_writeOffsets(index + 1) = offset + payload.Length
             Answer(cmd, seq, STATUS_OK, Nothing)
             If offset + payload.Length = block.Length Then
+                If block Is m_state.Parameters Then
+                    m_state.ApplyParameterWrite(m_writeBuffer)
+                Else
+                    m_writeBuffer.CopyTo(block, 0)
+                End If
                 m_state.Save(fileName, block)
                 Program.Log("{0} written by the program ({1} bytes)", fileName, block.Length)
             End If

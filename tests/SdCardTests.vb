@@ -1,0 +1,324 @@
+Imports NUnit.Framework
+
+''' <summary>
+''' SD card jobs (J17 read, J18 initialise / write parameters, J19 format, J10 delete alerts) through
+''' the program's own menus and toolbar on a card made and mounted by stubs/sdcard/make-card.sh (a
+''' loop-mounted image at a mount point named THERAPY-SD; needs root). The program's dialogs are
+''' answered from a timer on the test thread while they are shown.
+''' </summary>
+<TestFixture, Apartment(Threading.ApartmentState.STA), NonParallelizable>
+Public Class SdCardTests
+
+    ''' <summary>The card's folder: no digits (the program reads a file's number from all digits of its path).</summary>
+    Private Const CARD_DIR As String = "/tmp/obdera-sdcard-test"
+    Private Const DEVDATA As String = CARD_DIR & "/THERAPY-SD/DEVDATA"
+
+    Private m_main As FrmMain
+    ''' <summary>Texts of the message boxes answered while a step ran.</summary>
+    Private m_messages As New List(Of String)
+    ''' <summary>What to answer in a message box (its button text).</summary>
+    Private m_answer As String = "OK"
+    ''' <summary>Picks the patient in FrmSDcard; Nothing leaves the dialog open for the step to handle.</summary>
+    Private m_sdCardAction As Action(Of FrmSDcard)
+    Private m_activated As New List(Of Form)
+
+#Region "program and card"
+
+    <OneTimeSetUp>
+    Public Sub StartProgram()
+        RemoveCard()
+        m_main = New FrmMain()
+        ' The start dialog (FrmStart) is closed unanswered, as a user who starts without a source.
+        m_sdCardAction = Nothing
+        Dim timer As Windows.Forms.Timer = StartAnswering()
+        m_main.Show()
+        PumpUntil(Function() m_main.Visible AndAlso Not Application.OpenForms.OfType(Of FrmStart)().Any() AndAlso m_closedStart, 60)
+        timer.Stop()
+    End Sub
+
+    <OneTimeTearDown>
+    Public Sub StopProgram()
+        RemoveCard()
+        If m_main IsNot Nothing Then
+            m_main.m_SDwatchTimer.Stop()
+            m_main.Hide()
+        End If
+    End Sub
+
+    <TearDown>
+    Public Sub PullCard()
+        m_main.m_SDwatchTimer.Stop()
+        RemoveCard()
+    End Sub
+
+    Private Shared Function Script() As String
+        Dim folder As New IO.DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+        While folder IsNot Nothing AndAlso Not IO.File.Exists(IO.Path.Combine(folder.FullName, "stubs/sdcard/make-card.sh"))
+            folder = folder.Parent
+        End While
+        Return IO.Path.Combine(folder.FullName, "stubs/sdcard/make-card.sh")
+    End Function
+
+    Private Shared Function RunScript(ByVal arguments As String) As String
+        Dim start As New ProcessStartInfo("bash", """" & Script() & """ --dir " & CARD_DIR & " " & arguments)
+        start.UseShellExecute = False
+        start.RedirectStandardOutput = True
+        start.RedirectStandardError = True
+        start.EnvironmentVariables("OBDERA_EXE") = GetType(FrmMain).Assembly.Location
+        Using p As Process = Process.Start(start)
+            Dim output As String = p.StandardOutput.ReadToEnd() & p.StandardError.ReadToEnd()
+            p.WaitForExit()
+            Assert.That(p.ExitCode, Iz.EqualTo(0), output)
+            Return output
+        End Using
+    End Function
+
+    Private Shared Sub MakeCard(ByVal arguments As String)
+        RunScript(arguments)
+    End Sub
+
+    Private Shared Sub RemoveCard()
+        RunScript("--remove")
+    End Sub
+
+    Private Const ANNA As String = "--patient vett2,first=Anna,last=Berg,id=P-A"
+    Private Const CARL As String = "--patient vett2,serial=VA213-000999,first=Carl,last=Dorn"
+
+#End Region
+
+#Region "answering the dialogs"
+
+    Private m_closedStart As Boolean
+
+    Private Function StartAnswering() As Windows.Forms.Timer
+        m_messages.Clear()
+        Dim timer As New Windows.Forms.Timer()
+        timer.Interval = 100
+        AddHandler timer.Tick, AddressOf Answer
+        timer.Start()
+        Return timer
+    End Function
+
+    Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs)
+        For Each form As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            If Not form.Visible Then Continue For
+            If TypeOf form Is FrmStart Then
+                m_closedStart = True
+                form.Close()
+            ElseIf TypeOf form Is FrmSDcard Then
+                Dim card As FrmSDcard = CType(form, FrmSDcard)
+                If Not m_activated.Contains(form) Then
+                    ' The window system raises Activated when the dialog gets the focus; an X
+                    ' server without a window manager never does, so it is raised here once.
+                    m_activated.Add(form)
+                    GetType(Form).GetMethod("OnActivated", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form, New Object() {EventArgs.Empty})
+                ElseIf m_sdCardAction IsNot Nothing Then
+                    Dim action As Action(Of FrmSDcard) = m_sdCardAction
+                    m_sdCardAction = Nothing
+                    action(card)
+                End If
+            ElseIf form.GetType().Name = "MessageBoxForm" Then
+                Dim text As Object = form.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form)
+                m_messages.Add(CStr(text))
+                For Each button As Button In form.Controls.OfType(Of Button)()
+                    If button.Text = m_answer OrElse (m_answer <> "No" AndAlso button.Text = "OK") Then
+                        button.PerformClick()
+                        Exit For
+                    End If
+                Next
+            End If
+        Next
+    End Sub
+
+    ''' <summary>Runs the program's message loop until the condition holds (False after the timeout).</summary>
+    Private Shared Function PumpUntil(ByVal condition As Func(Of Boolean), ByVal seconds As Integer) As Boolean
+        Dim until As DateTime = DateTime.Now.AddSeconds(seconds)
+        While DateTime.Now < until
+            Application.DoEvents()
+            If condition() Then Return True
+            Threading.Thread.Sleep(20)
+        End While
+        Return condition()
+    End Function
+
+    ''' <summary>Runs a user action (a click) with the dialogs answered, and waits for what follows.</summary>
+    Private Sub RunAction(ByVal action As Action, ByVal sdCard As Action(Of FrmSDcard))
+        m_sdCardAction = sdCard
+        Dim timer As Windows.Forms.Timer = StartAnswering()
+        Try
+            action()
+            PumpUntil(Function() False, 2)
+        Finally
+            timer.Stop()
+        End Try
+    End Sub
+
+    ''' <summary>FrmSDcard: check the row whose first name is given and press OK.</summary>
+    Private Shared Function ChoosePatient(ByVal firstName As String, ByVal rows As List(Of String)) As Action(Of FrmSDcard)
+        Return Sub(card As FrmSDcard)
+                   For Each item As ListViewItem In card.ListView.Items
+                       rows.Add(item.SubItems(3).Text)
+                   Next
+                   For Each item As ListViewItem In card.ListView.Items
+                       If item.SubItems(3).Text = firstName Then item.Checked = True
+                   Next
+                   card.BtnOK.PerformClick()
+               End Sub
+    End Function
+
+    Private ReadOnly Property CurrentPatient As DeviceFileData.PatientDataSet
+        Get
+            Return DeviceFileData.RunningInstance.CurrentPatient
+        End Get
+    End Property
+
+    Private Shared Function WaitForCalendar() As Boolean
+        Return PumpUntil(Function() devicelog.DeviceModel.getInstance().CurrentDevice IsNot Nothing AndAlso
+                                        devicelog.DeviceModel.getInstance().CurrentDevice.DeviceLogs.ComplianceDaysList IsNot Nothing AndAlso
+                                        devicelog.DeviceModel.getInstance().CurrentDevice.DeviceLogs.ComplianceDaysList.Count > 0, 20)
+    End Function
+
+#End Region
+
+    ''' <summary>
+    ''' J17: the toolbar's SD button lists the card's patients; the chosen one's therapy reaches the
+    ''' calendar and the patient view; pulling the card makes the watch timer close the session.
+    ''' </summary>
+    <Test>
+    Public Sub J17_ReadCard_ShowsChosenPatientsTherapy_ThenClosesWhenCardIsPulled()
+        MakeCard(ANNA & " " & CARL)
+        Dim rows As New List(Of String)
+        RunAction(Sub() m_main.TSButtonSDreading.PerformClick(), ChoosePatient("Carl", rows))
+
+        Assert.That(rows, Iz.EquivalentTo(New String() {"Anna", "Carl"}), "FrmSDcard lists both patients")
+        Assert.That(WaitForCalendar(), Iz.True, "compliance days of the card reach the calendar")
+        Assert.That(CurrentPatient.SerialNumber, Iz.EqualTo("VA213-000999"))
+        Assert.That(devicelog.DeviceModel.getInstance().CurrentDevice.DataSource.ID, Iz.EqualTo(devicedef.DeviceGroupId.SD_Device))
+        RunAction(Sub() m_main.MnuPatient.PerformClick(), Nothing)
+        Assert.That(prFrmPatient.Visible, Iz.True, "patient view shown")
+        Assert.That(prFrmPatient.TxtFName.Text, Iz.EqualTo("Carl"))
+        Assert.That(prFrmPatient.TxtLName.Text, Iz.EqualTo("Dorn"))
+        Assert.That(m_main.m_SDwatchTimer.Enabled, Iz.True, "the watch timer runs while the card is read")
+
+        RemoveCard()
+        Dim timer As Windows.Forms.Timer = StartAnswering()
+        Try
+            Assert.That(PumpUntil(Function() m_messages.Count > 0, 5), Iz.True, "a message tells that the card is gone")
+        Finally
+            timer.Stop()
+        End Try
+        Assert.That(CurrentPatient, Iz.Null, "the session of the card is closed")
+    End Sub
+
+    ''' <summary>
+    ''' J17: a damaged file is set aside as *.cs~ and named in the program's report; the intact
+    ''' files are still read.
+    ''' </summary>
+    <Test>
+    Public Sub J17_DamagedFile_IsSetAsideAsCsTilde_AndNamed()
+        MakeCard(ANNA & " --corrupt")
+        Dim report As String = Nothing
+        RunAction(Sub() m_main.MnuSDsearch.PerformClick(),
+                  Sub(card As FrmSDcard)
+                      report = DeviceFileData.RunningInstance.InfoBoxText
+                      Assert.That(card.ListView.Items.Count, Iz.EqualTo(1), "the intact file is listed")
+                      card.BtnCancel.PerformClick()
+                  End Sub)
+
+        Dim damaged As String = DEVDATA & "/DAT00002.csw"
+        Assert.That(IO.File.Exists(damaged), Iz.False)
+        Assert.That(IO.File.Exists(DEVDATA & "/DAT00002.cs~"), Iz.True)
+        Assert.That(IO.File.Exists(DEVDATA & "/DAT00001.csw"), Iz.True)
+        Assert.That(report, Does.Contain("changed to cs~: " & damaged))
+    End Sub
+
+    ''' <summary>
+    ''' J18: sending parameters of a card's patient writes PAR00001.csw (made by the PC) into DEVDATA;
+    ''' reading the card again finds it among the patient's files.
+    ''' </summary>
+    <Test>
+    Public Sub J18_SendParametersToSD_WritesPar00001_ReadBackWithThePatient()
+        MakeCard(ANNA)
+        Dim rows As New List(Of String)
+        RunAction(Sub() m_main.TSButtonSDreading.PerformClick(), ChoosePatient("Anna", rows))
+        Assert.That(WaitForCalendar(), Iz.True)
+
+        RunAction(Sub() m_main.MnuDeviceSettings.PerformClick(), Nothing)
+        Assert.That(prFrmSettings.BtnSend.Visible, Iz.True, "the settings view offers sending")
+        RunAction(Sub() prFrmSettings.BtnSend.PerformClick(), Nothing)
+        Dim par As String = DEVDATA & "/PAR00001.csw"
+        Assert.That(IO.File.Exists(par), Iz.True, "PAR00001.csw written")
+        Dim fileId() As Byte = IO.File.ReadAllBytes(par).Skip(6).Take(11).ToArray()
+        Assert.That(fileId(0), Iz.EqualTo(5), "file version 5")
+        Assert.That(fileId(4), Iz.EqualTo(DeviceFileData.FileSource.createdByPC))
+        Assert.That(DeviceFileData.RunningInstance.IsFileChecksumCorrect(par), Iz.True)
+
+        rows.Clear()
+        RunAction(Sub() m_main.TSButtonSDreading.PerformClick(), ChoosePatient("Anna", rows))
+        Assert.That(rows, Iz.EquivalentTo(New String() {"Anna"}), "the PAR file belongs to the card's patient")
+        Assert.That(CurrentPatient.getPARfileList().Cast(Of String)().Select(Function(f) IO.Path.GetFileName(f.Replace("\"c, "/"c))), Iz.EquivalentTo(New String() {"PAR00001.csw"}))
+    End Sub
+
+    ''' <summary>
+    ''' J18: initialising starts with formatting a removable drive. Mono reports no drive as
+    ''' removable (DriveType comes from the file system type), so on this machine the dialog
+    ''' finds none, the initialisation ends there and the empty card stays empty.
+    ''' </summary>
+    <Test>
+    Public Sub J18_InitialiseEmptyCard_EndsAtTheDriveChoice_WhenNoDriveIsRemovable()
+        MakeCard("")
+        Dim head As String = Nothing
+        Dim cancelVisible As Boolean
+        RunAction(Sub() m_main.MnuSDInit.PerformClick(),
+                  Sub(card As FrmSDcard)
+                      head = card.LblHead.Text
+                      cancelVisible = card.BtnCancel.Visible
+                      card.BtnCancel.PerformClick()
+                  End Sub)
+        Assert.That(head, Iz.EqualTo(common.ResourceTools.getResourceString(PRFrmMain.IniLng, 72, "No removable medium found.")))
+        Assert.That(cancelVisible, Iz.True)
+        Assert.That(IO.Directory.GetFiles(DEVDATA), Iz.Empty, "nothing written on the card")
+        Assert.That(Application.OpenForms.OfType(Of FrmSDinit)().Any(), Iz.False, "FrmSDinit is not reached")
+    End Sub
+
+    ''' <summary>
+    ''' J19: formatting lists removable drives only; on this machine there is none, the dialog says
+    ''' so and the card is left as it was.
+    ''' </summary>
+    <Test>
+    Public Sub J19_Format_FindsNoRemovableDrive_AndLeavesTheCard()
+        MakeCard(ANNA)
+        Dim head As String = Nothing
+        RunAction(Sub() m_main.MnuSDFormat.PerformClick(),
+                  Sub(card As FrmSDcard)
+                      head = card.LblHead.Text
+                      Assert.That(card.BtnClosebutton.Visible, Iz.True)
+                      card.BtnClosebutton.PerformClick()
+                  End Sub)
+        Assert.That(head, Iz.EqualTo(common.ResourceTools.getResourceString(PRFrmMain.IniLng, 72, "No changeable drives found.")))
+        Assert.That(IO.File.Exists(DEVDATA & "/DAT00001.csw"), Iz.True)
+    End Sub
+
+    ''' <summary>J10: on a card read as an SD source, deleting alerts removes its APC file after the Yes.</summary>
+    <Test>
+    Public Sub J10_DeleteAlerts_RemovesTheApcFileOfTheCard()
+        MakeCard(ANNA & " --apc")
+        Dim rows As New List(Of String)
+        RunAction(Sub() m_main.MnuSDsearch.PerformClick(), ChoosePatient("Anna", rows))
+        Assert.That(WaitForCalendar(), Iz.True)
+        Assert.That(m_main.MnuSD_APCdelete.Visible, Iz.True, "offered for an SD source")
+        Dim apc As String = DEVDATA & "/APC00001.csw"
+        Assert.That(IO.Path.GetFileName(CurrentPatient.getAPCfileName().Replace("\"c, "/"c)), Iz.EqualTo("APC00001.csw"))
+
+        m_answer = "Yes"
+        Try
+            RunAction(Sub() m_main.MnuSD_APCdelete.PerformClick(), Nothing)
+        Finally
+            m_answer = "OK"
+        End Try
+        Assert.That(m_messages.Count, Iz.EqualTo(1), "one question, no error")
+        Assert.That(IO.File.Exists(apc), Iz.False)
+        Assert.That(IO.File.Exists(DEVDATA & "/DAT00001.csw"), Iz.True)
+    End Sub
+
+End Class

@@ -1,0 +1,268 @@
+Imports System.IO
+Imports System.Reflection
+Imports NUnit.Framework
+
+''' <summary>
+''' The start of the program and the jobs of the main window that need no device (issue 9): start
+''' dialog (J1), language (J23), displayed events (J11), login/logout (J22), help and about (J24),
+''' close and exit (J25). One FrmMain is started as the program starts it; the menu items are clicked
+''' with PerformClick, and the modal dialogs they open are worked like a user by a timer that runs
+''' in the dialog's own message loop.
+''' Needs an X display, MONO_IOMAP=all, and the language files and manuals installed
+''' (src/Setup/install.sh, run here when they are missing). The user's
+''' Documents/TRENDset/TRENDset.ini is set aside for the run and put back afterwards.
+''' </summary>
+<TestFixture, Apartment(Threading.ApartmentState.STA), NonParallelizable>
+Public Class StartTests
+
+    Private Shared frm As FrmMain
+    Private Shared iniPath As String
+    Private Shared savedIni As Byte()
+
+    <OneTimeSetUp>
+    Public Sub StartProgram()
+        Dim common As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData)
+        If Not File.Exists(Path.Combine(common, "TRENDset", "Languages", "English.Asw.Pap")) OrElse
+           Not Directory.Exists(Path.Combine(common, "TRENDset", "Manuals")) Then
+            ' Without language files the program ends its own process, so they are installed first.
+            Dim dir As New DirectoryInfo(TestContext.CurrentContext.TestDirectory)
+            While dir IsNot Nothing AndAlso Not File.Exists(Path.Combine(dir.FullName, "src", "Setup", "install.sh"))
+                dir = dir.Parent
+            End While
+            Assume.That(dir, [Is].Not.Null, "src/Setup/install.sh not found")
+            Using setup As Process = Process.Start("sh", """" & Path.Combine(dir.FullName, "src", "Setup", "install.sh") & """")
+                setup.WaitForExit()
+            End Using
+        End If
+
+        ' A clean start: no ini in Documents, so the program copies the one beside the exe.
+        iniPath = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "TRENDset", "TRENDset.ini")
+        If File.Exists(iniPath) Then
+            savedIni = File.ReadAllBytes(iniPath)
+            File.Delete(iniPath)
+        End If
+
+        frm = New FrmMain()
+        ' What showing the main window does before Shown: the handle, then Load (views, menus).
+        Dim handle As IntPtr = frm.Handle
+        GetType(FrmMain).GetMethod("FrmMain_Load", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, New Object() {frm, EventArgs.Empty})
+    End Sub
+
+    <OneTimeTearDown>
+    Public Sub PutIniBack()
+        If frm IsNot Nothing AndAlso Not frm.IsDisposed Then
+            frm.LoadingCanceledByUser = True
+            frm.Dispose()
+        End If
+        If savedIni IsNot Nothing Then
+            File.WriteAllBytes(iniPath, savedIni)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Runs click, which shows a modal dialog of type T. Once the dialog is up, answer works it and
+    ''' closes it; a dialog still open afterwards is closed, so the test cannot hang.
+    ''' </summary>
+    Private Shared Function ClickWithDialog(Of T As Form)(ByVal click As Action, ByVal answer As Action(Of T)) As T
+        Dim seen As T = Nothing
+        Dim failure As Exception = Nothing
+        Dim timer As New Timer()
+        timer.Interval = 200
+        AddHandler timer.Tick,
+            Sub()
+                For Each openForm As Form In Application.OpenForms
+                    If TypeOf openForm Is T AndAlso openForm.Visible Then
+                        timer.Stop()
+                        seen = DirectCast(openForm, T)
+                        Try
+                            answer(seen)
+                        Catch ex As Exception
+                            failure = ex
+                        End Try
+                        If seen.Visible Then seen.Close()
+                        Exit For
+                    End If
+                Next
+            End Sub
+        timer.Start()
+        Try
+            click()
+        Finally
+            timer.Dispose()
+        End Try
+        If failure IsNot Nothing Then Throw New Exception("while working the dialog", failure)
+        Assert.That(seen, [Is].Not.Null, GetType(T).Name & " was not shown")
+        Return seen
+    End Function
+
+    Private Shared Function LanguageItem(ByVal name As String) As MenuItem
+        For Each item As MenuItem In frm.MnuLanguage.MenuItems
+            If item.Text = name Then Return item
+        Next
+        Assert.Fail("no language menu item " & name)
+        Return Nothing
+    End Function
+
+    <Test, Order(1)>
+    Public Sub Start_ShowsStartDialogAtFullWidthAndClosingItLeavesMainWindowOffline()
+        Dim widthShown, minimumWidth As Integer
+        Dim title As String = Nothing
+        ' Shown starts the automatic search and shows the start dialog modally; the user closes it.
+        ClickWithDialog(Of FrmStart)(
+            Sub() GetType(FrmMain).GetMethod("FrmMain_Shown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, New Object() {frm, EventArgs.Empty}),
+            Sub(dialog)
+                widthShown = dialog.Width
+                minimumWidth = dialog.MinimumSize.Width
+                title = dialog.Text
+                dialog.Close()
+            End Sub)
+
+        Assert.That(frm.Text, [Is].EqualTo("TRENDset"))
+        Assert.That(title, [Is].EqualTo("TRENDset Start"))
+        Assert.That(widthShown, [Is].GreaterThanOrEqualTo(minimumWidth))
+        Assert.That(devicelog.DeviceModel.getInstance().CurrentDevice, [Is].Null)
+    End Sub
+
+    <Test, Order(2)>
+    Public Sub Language_SwitchesAllTextsAndIsKeptInIni()
+        LanguageItem("Deutsch").PerformClick()
+        Assert.That(frm.MnuLng(0), [Is].EqualTo("Datei"))
+        Assert.That(frm.MnuLanguage.Text, [Is].EqualTo("Sprache"))
+        ' The next start reads the choice back from the ini.
+        frm.CurrentLanguage = Array.IndexOf(frm.Languages, "English")
+        frm.OpenIniFile()
+        Assert.That(frm.Languages(frm.CurrentLanguage), [Is].EqualTo("Deutsch"))
+
+        LanguageItem("English").PerformClick()
+        Assert.That(frm.MnuLng(0), [Is].EqualTo("File"))
+        frm.OpenIniFile()
+        Assert.That(frm.Languages(frm.CurrentLanguage), [Is].EqualTo("English"))
+    End Sub
+
+    <Test, Order(3)>
+    Public Sub EventsLimit_TenSecondsIsKeptInIniAndCancelKeepsIt()
+        ClickWithDialog(Of FrmEventsLimit)(AddressOf frm.MnuLimits.PerformClick,
+            Sub(dialog)
+                dialog.RdBtnTenSeconds.Checked = True
+                dialog.BtnOK.PerformClick()
+            End Sub)
+        Assert.That(EventLimit, [Is].EqualTo(10))
+        Assert.That(devicelog.DeviceLogs.EventFilterMode, [Is].EqualTo(devicelog.EnumEventTimeFilter.TenSeconds))
+        EventLimit = 0
+        frm.OpenIniFile()
+        Assert.That(EventLimit, [Is].EqualTo(10))
+
+        ' Cancel changes neither the limit nor the ini.
+        ClickWithDialog(Of FrmEventsLimit)(AddressOf frm.MnuLimits.PerformClick,
+            Sub(dialog)
+                Assert.That(dialog.RdBtnTenSeconds.Checked, [Is].True)
+                dialog.RdBtnZeroSeconds.Checked = True
+                dialog.BtnCancel.PerformClick()
+            End Sub)
+        Assert.That(EventLimit, [Is].EqualTo(10))
+        frm.OpenIniFile()
+        Assert.That(EventLimit, [Is].EqualTo(10))
+
+        ClickWithDialog(Of FrmEventsLimit)(AddressOf frm.MnuLimits.PerformClick,
+            Sub(dialog)
+                dialog.RdBtnZeroSeconds.Checked = True
+                dialog.BtnOK.PerformClick()
+            End Sub)
+        frm.OpenIniFile()
+        Assert.That(EventLimit, [Is].EqualTo(0))
+        Assert.That(devicelog.DeviceLogs.EventFilterMode, [Is].EqualTo(devicelog.EnumEventTimeFilter.None))
+    End Sub
+
+    <Test, Order(4)>
+    Public Sub Login_SetsServiceLevelForMenusAndIniAndLogoutReturnsToUser()
+        ClickWithDialog(Of FrmService)(AddressOf frm.MnuLogin.PerformClick,
+            Sub(dialog)
+                dialog.CboLevel.SelectedIndex = 2
+                dialog.ChkAuto.Checked = True
+                dialog.BtnOK.PerformClick()
+            End Sub)
+        Assert.That(ServiceMode, [Is].EqualTo(2))
+        Assert.That(frm.MnuUpdate.Visible, [Is].True)
+        Assert.That(devicelog.DeviceLogs.TherapyTimeFilter, [Is].EqualTo(devicelog.EnumTherapyTimeFilter.INTERN))
+        ' Kept: the next start opens at the same level.
+        ServiceMode = 0
+        frm.OpenIniFile()
+        Assert.That(ServiceMode, [Is].EqualTo(2))
+
+        frm.MnuLogout.PerformClick()
+        Assert.That(ServiceMode, [Is].EqualTo(0))
+        Assert.That(frm.MnuUpdate.Visible, [Is].False)
+        Assert.That(devicelog.DeviceLogs.TherapyTimeFilter, [Is].EqualTo(devicelog.EnumTherapyTimeFilter.NORMAL))
+        frm.OpenIniFile()
+        Assert.That(ServiceMode, [Is].EqualTo(0))
+
+        ' Cancel leaves the level as it is.
+        ClickWithDialog(Of FrmService)(AddressOf frm.MnuLogin.PerformClick,
+            Sub(dialog)
+                dialog.CboLevel.SelectedIndex = 1
+                dialog.BtnCancel.PerformClick()
+            End Sub)
+        Assert.That(ServiceMode, [Is].EqualTo(0))
+        Assert.That(frm.MnuUpdate.Visible, [Is].False)
+    End Sub
+
+    <Test, Order(5)>
+    Public Sub Help_OpensManualOfCurrentLanguageAndAboutShowsNameAndVersion()
+        ' A stand-in for the system's opener records what it is asked to open.
+        Dim fakeBin As String = Path.Combine(Path.GetTempPath(), "starttests_opener_" & Process.GetCurrentProcess().Id)
+        Directory.CreateDirectory(fakeBin)
+        Dim opened As String = Path.Combine(fakeBin, "opened.txt")
+        File.WriteAllText(Path.Combine(fakeBin, "xdg-open"), "#!/bin/sh" & vbLf & "printf '%s' ""$1"" > '" & opened & "'" & vbLf)
+        Process.Start("chmod", "+x """ & Path.Combine(fakeBin, "xdg-open") & """").WaitForExit()
+        Environment.SetEnvironmentVariable("PATH", fakeBin & ":" & Environment.GetEnvironmentVariable("PATH"))
+
+        Dim openedBy = Function(item As MenuItem) As String
+                           If File.Exists(opened) Then File.Delete(opened)
+                           item.PerformClick()
+                           Dim waited As New Stopwatch()
+                           waited.Start()
+                           While Not File.Exists(opened) AndAlso waited.ElapsedMilliseconds < 10000
+                               Threading.Thread.Sleep(100)
+                           End While
+                           Threading.Thread.Sleep(200)
+                           Return If(File.Exists(opened), File.ReadAllText(opened), Nothing)
+                       End Function
+
+        Assert.That(openedBy(frm.MnuHelp), Does.EndWith("Manuals/TRENDset_Manual_English.pdf"))
+        LanguageItem("Deutsch").PerformClick()
+        Assert.That(openedBy(frm.MnuHelp), Does.EndWith("Manuals/TRENDset_Handbuch_Deutsch.pdf"))
+        LanguageItem("English").PerformClick()
+
+        Dim name As String = Nothing, version As String = Nothing
+        ClickWithDialog(Of FrmInfo)(AddressOf frm.MnuAbout.PerformClick,
+            Sub(dialog)
+                name = dialog.LblProgName.Text
+                version = dialog.LblVersion.Text
+                dialog.BtnOK.PerformClick()
+            End Sub)
+        Assert.That(name, [Is].EqualTo("TRENDset"))
+        Assert.That(version, Does.StartWith("Version "))
+    End Sub
+
+    <Test, Order(6)>
+    Public Sub CloseAndExit_DeleteTempFolderAndExitWritesIni()
+        Dim temp As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "TRENDset", "Temp")
+        Directory.CreateDirectory(temp)
+        frm.MnuClose.PerformClick()
+        Assert.That(Directory.Exists(temp), [Is].False)
+        Directory.CreateDirectory(temp)
+        frm.TSButtonClose.PerformClick()
+        Assert.That(Directory.Exists(temp), [Is].False)
+
+        ' A setting changed without writing the ini is written on the way out.
+        EventLimit = 10
+        Directory.CreateDirectory(temp)
+        frm.MnuExit.PerformClick()
+        Assert.That(frm.IsDisposed, [Is].True)
+        Assert.That(Directory.Exists(temp), [Is].False)
+        EventLimit = 0
+        frm.OpenIniFile()
+        Assert.That(EventLimit, [Is].EqualTo(10))
+    End Sub
+
+End Class
