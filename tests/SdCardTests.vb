@@ -27,10 +27,11 @@ Public Class SdCardTests
     <OneTimeSetUp>
     Public Sub StartProgram()
         RemoveCard()
-        m_main = New FrmMain()
-        ' The start dialog (FrmStart) is closed unanswered, as a user who starts without a source.
+        ' The start dialog (FrmStart) is closed unanswered, as a user who starts without a source;
+        ' messages while the program starts (e.g. about its settings file) are confirmed.
         m_sdCardAction = Nothing
         Dim timer As Windows.Forms.Timer = StartAnswering()
+        m_main = New FrmMain()
         m_main.Show()
         PumpUntil(Function() m_main.Visible AndAlso Not Application.OpenForms.OfType(Of FrmStart)().Any() AndAlso m_closedStart, 60)
         timer.Stop()
