@@ -10,7 +10,7 @@ Imports NUnit.Framework
 ''' in the dialog's own message loop.
 ''' Needs an X display, MONO_IOMAP=all, and the language files and manuals installed
 ''' (src/Setup/install.sh, run here when they are missing). The user's
-''' Documents/TRENDset/TRENDset.ini is set aside for the run and put back afterwards.
+''' Documents/TRENDset/TRENDset.ini is replaced by the shipped one for the run and put back afterwards.
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA), NonParallelizable>
 Public Class StartTests
@@ -35,12 +35,14 @@ Public Class StartTests
             End Using
         End If
 
-        ' A clean start: no ini in Documents, so the program copies the one beside the exe.
+        ' A clean start: the ini that the first start copies from beside the exe to Documents (beside
+        ' the test host the program would not find it).
         iniPath = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "TRENDset", "TRENDset.ini")
         If File.Exists(iniPath) Then
             savedIni = File.ReadAllBytes(iniPath)
-            File.Delete(iniPath)
         End If
+        Directory.CreateDirectory(Path.GetDirectoryName(iniPath))
+        File.Copy(Path.Combine(TestContext.CurrentContext.TestDirectory, "TRENDset.ini"), iniPath, True)
 
         frm = New FrmMain()
         ' What showing the main window does before Shown: the handle, then Load (views, menus).
