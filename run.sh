@@ -26,11 +26,19 @@ if [ -z "$DISPLAY" ]; then
     done
     Xvfb ":$n" -screen 0 1280x1024x24 -nolisten tcp >/dev/null 2>&1 &
     xvfb=$!
-    trap 'kill "$xvfb" 2>/dev/null' EXIT INT TERM
+    trap 'kill "$xvfb" 2>/dev/null' EXIT
     export DISPLAY=":$n"
     sleep 1
     echo "no DISPLAY set: running on private Xvfb display $DISPLAY"
-    mono "$exe" "$@"
+    set +e
+    mono "$exe" "$@" &
+    prog=$!
+    # stopping the script stops the program, then the display
+    trap 'kill "$prog" 2>/dev/null' INT TERM
+    wait "$prog"
+    status=$?
+    wait "$prog" 2>/dev/null
+    exit $status
 else
     exec mono "$exe" "$@"
 fi

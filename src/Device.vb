@@ -342,6 +342,7 @@ Public MustInherit Class Device
         Try
             If prFrmParameterPopup IsNot Nothing AndAlso prFrmParameterPopup.IsInitialized Then
                 DesignView(prFrmParameterPopup)
+                mirrorPopupLists(prFrmParameterPopup)
             End If
             Frm.PnlGraphic.Invalidate()
         Catch ex As Exception
@@ -658,10 +659,52 @@ Public MustInherit Class Device
                 prFrmParameterPopup = New FrmParameterPopup()
             End If
             DesignView(prFrmParameterPopup)
+            mirrorPopupLists(prFrmParameterPopup)
             prFrmParameterPopup.Show()
             prFrmParameterPopup.BringToFront()
         Catch ex As Exception
             log.Error("error in Method showParameterView", ex)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The popup forwards a choice to the settings view's handler of the same name, which mirrors
+    ''' the index into its own list (FrmParameterPopup.CboPress1_SelectedIndexChanged,
+    ''' FrmSettings.CboPress1_SelectedIndexChanged). Families that show their settings only in the
+    ''' popup leave those lists empty, so each popup list is copied into the settings list of the
+    ''' same name where that one differs, with the settings view's handlers idle meanwhile.
+    ''' </summary>
+    Public Sub mirrorPopupLists(ByVal popup As FrmParameterPopup)
+        If popup Is Nothing OrElse prFrmSettings Is Nothing OrElse prFrmSettings.IsDisposed Then Exit Sub
+        Dim wasInitialized As Boolean = prFrmSettings.IsInitialized
+        Try
+            prFrmSettings.IsInitialized = False
+            Dim pending As New Stack(Of Control)
+            pending.Push(popup)
+            Do While pending.Count > 0
+                Dim ctl As Control = pending.Pop()
+                For Each child As Control In ctl.Controls
+                    pending.Push(child)
+                Next
+                If TypeOf ctl Is ComboBox AndAlso ctl.Name <> String.Empty Then
+                    Dim found() As Control = prFrmSettings.Controls.Find(ctl.Name, True)
+                    If found.Length > 0 AndAlso TypeOf found(0) Is ComboBox Then
+                        Dim source As ComboBox = DirectCast(ctl, ComboBox)
+                        Dim target As ComboBox = DirectCast(found(0), ComboBox)
+                        If target.Items.Count <> source.Items.Count Then
+                            target.Items.Clear()
+                            For Each item As Object In source.Items
+                                target.Items.Add(item)
+                            Next
+                        End If
+                        If target.SelectedIndex <> source.SelectedIndex Then target.SelectedIndex = source.SelectedIndex
+                    End If
+                End If
+            Loop
+        Catch ex As Exception
+            log.Error("error in Method mirrorPopupLists", ex)
+        Finally
+            prFrmSettings.IsInitialized = wasInitialized
         End Try
     End Sub
 

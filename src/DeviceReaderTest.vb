@@ -77,6 +77,11 @@ Public Class DeviceReaderTest
             ' Only the first listed interface is used. Its baud rate comes from its type, not
             ' from a fixed value.
             Dim peri As CommDeviceInfo = DirectCast(devices(0), CommDeviceInfo)
+            ' A device under test on another port is named by the environment variable
+            ' OBDERA_DEVICE_PORT (e.g. /dev/ttyUSB9, where the stand-in device is attached).
+            For Each cdi As CommDeviceInfo In devices
+                If cdi.Serial.Equals(Environment.GetEnvironmentVariable("OBDERA_DEVICE_PORT")) Then peri = cdi
+            Next
             baudrate = CommFactory.getCorrectBaudrate(peri.Type, True)
             m_deviceReader.Open(peri, _
                                baudrate, _

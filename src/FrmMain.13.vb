@@ -470,6 +470,8 @@ Partial Public Class FrmMain
                     myProcess.StartInfo.Verb = "open"
                     myProcess.StartInfo.WindowStyle = ProcessWindowStyle.Normal
                     myProcess.StartInfo.ErrorDialog = True
+                    ' Mono's shell execute opens no documents; there the desktop's opener is started.
+                    If Environment.OSVersion.Platform = PlatformID.Unix Then myProcess.StartInfo.Arguments = """" & appData & """" : myProcess.StartInfo.FileName = "xdg-open"
                     myProcess.Start()
                     Exit Sub
                 End If
@@ -481,6 +483,7 @@ Partial Public Class FrmMain
                 myProcess.StartInfo.Verb = "open"
                 myProcess.StartInfo.WindowStyle = ProcessWindowStyle.Normal
                 myProcess.StartInfo.ErrorDialog = True
+                If Environment.OSVersion.Platform = PlatformID.Unix Then myProcess.StartInfo.Arguments = """" & englishPdf & """" : myProcess.StartInfo.FileName = "xdg-open"
                 myProcess.Start()
             End If
         Catch ex As Exception

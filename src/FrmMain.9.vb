@@ -62,6 +62,9 @@ Partial Public Class FrmMain
             ReDim PrintCheck(15)
             ReDim StatisticCheck(7)
             ReDim TherapyCheck(1)
+            ' Block 145 may hold no value bytes (written while the APC filters were never set); the
+            ' four APC flags then read as unset instead of failing on an empty array.
+            ReDim APCCheck(3)
 
             ' English is the fallback. If it is not among Languages, CurrentLanguage keeps the
             ' value it had.

@@ -53,6 +53,9 @@ Partial Class FrmMain
         m_Splashscreen = New FrmSplashScreen()
         m_Splashscreen.Show()
         m_Splashscreen.Refresh()
+        ' Under Mono the new window paints only once its messages are handled; the constructor
+        ' pumps none before its 3 s wait.
+        Application.DoEvents()
         Deklarationen.PRFrmMain = Me
         Deklarationen.Main()
         Text = Deklarationen.ProgName

@@ -218,6 +218,7 @@ Partial Public Class FrmParameterPopup
 
                     ' refresh the the view
                     prDeviceHandle.DesignView(prFrmParameterPopup)
+                    prDeviceHandle.mirrorPopupLists(prFrmParameterPopup)
 
                     'search the value control
                 Else

@@ -150,7 +150,9 @@ Public Class FrmStart
     ''' </summary>
     Private Sub OnSetProgressMaxValue(ByVal aPortsIndexList As System.Collections.IList)
         Try
-            If (StatusStrip1.InvokeRequired = False) Then
+            ' Without a window (not shown yet, or closed: ShowDialog destroys it) nothing can be posted;
+            ' Windows then reports no invoke required, Mono still does once a window had existed.
+            If (StatusStrip1.InvokeRequired = False Or Not StatusStrip1.IsHandleCreated) Then
                 m_PortIndizes = CType(aPortsIndexList, ArrayList)
                 Me.ToolStripProgressBar.Maximum = m_PortIndizes.Count * Me.ToolStripProgressBar.Step
                 If (ToolStripProgressBar.Maximum <= ToolStripProgressBar.Value) Then
@@ -173,7 +175,7 @@ Public Class FrmStart
     ''' </summary>
     Private Sub OnRaiseProgressPortSteps(ByVal curPortIndex As Integer)
         Try
-            If (StatusStrip1.InvokeRequired = False) Then
+            If (StatusStrip1.InvokeRequired = False Or Not StatusStrip1.IsHandleCreated) Then
                 If (StatusStrip1.Visible) Then
                     If (m_PortIndizes.Contains(curPortIndex)) Then
                         Me.ToolStripProgressBar.PerformStep()
@@ -213,7 +215,7 @@ Public Class FrmStart
 
     Private Sub OnDeviceInformationReceived(ByVal aDevicePCPortInformation As DeviceIdentity)
         Try
-            If (PnlDevices.InvokeRequired = False) Then
+            If (PnlDevices.InvokeRequired = False Or Not PnlDevices.IsHandleCreated) Then
                 If (Me.canDevicePanelBeAdded(aDevicePCPortInformation)) Then
                     Me.arrangeNewDevicePanel(aDevicePCPortInformation)
                 End If

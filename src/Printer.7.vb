@@ -537,7 +537,7 @@ Partial Public Class Printer
                 Dim myDrawArea As New Rectangle(0, 0, m_ContentFrame.Height - 60, m_ContentFrame.Width)
 
                 ' Clears any earlier transform so the rotation is not stacked on top of it.
-                e.Graphics.ResetTransform()
+                setPageUnits(e.Graphics)
                 ' Moves the origin to the bottom left of the content frame and turns by -90
                 ' degrees, so x runs up the page and y to the right. The area, Height - 60 long
                 ' and Width wide, fills the frame below the 60 units used by the title.
@@ -554,7 +554,7 @@ Partial Public Class Printer
 
                     ' Back to page coordinates so the start time prints upright at the top of the
                     ' curve area.
-                    e.Graphics.ResetTransform()
+                    setPageUnits(e.Graphics)
                     e.Graphics.DrawString(timestring, FontLittle, Brushes.Black, m_ContentFrame.Left, startY)
 
                 End If

@@ -148,6 +148,8 @@ Partial Public Class Printer
             'increase the counter
             m_curPrintingPageNumber += 1
 
+            setPageUnits(e.Graphics)
+
             'start the printing of the head
             If printHead(e, m_curPrintingPageNumber) = False Then
                 Dim errorMessage As String = getResourceString(m_FormMain.IniLng, 4, "Error: ") 'Error: 
@@ -175,6 +177,20 @@ Partial Public Class Printer
                 If (m_DocumentSelection.Count + m_additionalDocumentCnt) > m_curPrintingPageNumber Then
                     e.HasMorePages = True
                 End If
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' Clears the page's transform so that one drawing unit is a hundredth of an inch, the unit of
+        ''' PageBounds and MarginBounds that the whole layout uses. Windows' printer Graphics counts in
+        ''' these units (PageUnit Display). Mono's printer Graphics (a PostScript page) reports the same
+        ''' bounds but counts one unit as one point (1/72 inch) and ignores PageScale for text, so there
+        ''' the page is scaled by 72/100.
+        ''' </summary>
+        Private Sub setPageUnits(ByVal g As Graphics)
+            g.ResetTransform()
+            If Type.GetType("Mono.Runtime") IsNot Nothing Then
+                g.ScaleTransform(0.72F, 0.72F)
             End If
         End Sub
 

@@ -338,8 +338,11 @@ Partial Public Class VetT2
                 ' x86/x64 Windows that .NET Framework runs on. That matches the manual
                 ' low-byte-first decoding above. Minimum and maximum inspiration times take bytes
                 ' 179..180 and 181..182.
-                DevicePara(ParaNames.MinimumInspirationTime).Value = BitConverter.ToUInt16(Data, 179)
-                DevicePara(ParaNames.MaximumInspirationTime).Value = BitConverter.ToUInt16(Data, 181)
+                ' The two times are parameters of this device from 2.14 on (index -1 before).
+                If ParaNames.MinimumInspirationTime <> -1 Then
+                    DevicePara(ParaNames.MinimumInspirationTime).Value = BitConverter.ToUInt16(Data, 179)
+                    DevicePara(ParaNames.MaximumInspirationTime).Value = BitConverter.ToUInt16(Data, 181)
+                End If
             End If
             If devicelog.DeviceModel.getInstance().CurrentDevice.SoftwareVersion >= 2.14F Then
                 DevicePara(ParaNames.EDS).Value = Data(198)

@@ -21,23 +21,28 @@ Partial Public Class FrmSettings
     End Enum
 
     ''' <summary>
-    ''' Device kinds compared with GetDeviceBigType in the pressure handlers (FrmSettings.9.vb).
-    ''' No source gives their numbers, so the members are appended in order of use.
+    ''' Device kinds compared with GetDeviceBigType in the pressure handlers (FrmSettings.9.vb);
+    ''' the numbers are those GetDeviceBigType gives (Deklarationen.vb), matched by what each
+    ''' branch of the handler sets: Iridium/iVent201ST the auto CPAP devices (0 AutoTREND, 12 the
+    ''' Point2/VET auto and flex models: start pressure in APAP mode), PremiumPC the BiLevel (2:
+    ''' inspiration pressure and slopes), Concerto/span/LODEM the CPAP and Flex devices (1, 3, 5),
+    ''' the ATMO group the S/ST devices (13 S/ST20, 14 PointS20, 15 ST30 = Fund30 with its ST30
+    ''' slope rule) and the other bilevel families (6, 7, 11), VarioSoft TRENDevent (4).
     ''' </summary>
     Enum devType
-        Iridium
-        iVent201ST
-        PremiumPC
-        VarioSoft
-        Concerto
-        span
-        LODEM
-        ATMOSTDSV1
-        ATMOST20
-        ATMOIVORYS20
-        Fund25
-        Beta
-        Fund30
+        Iridium = 0
+        iVent201ST = 12
+        PremiumPC = 2
+        VarioSoft = 4
+        Concerto = 1
+        span = 3
+        LODEM = 5
+        ATMOSTDSV1 = 6
+        ATMOST20 = 13
+        ATMOIVORYS20 = 14
+        Fund25 = 7
+        Beta = 11
+        Fund30 = 15
     End Enum
 
     ''' <summary>

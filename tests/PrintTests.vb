@@ -2,16 +2,57 @@ Imports System.IO
 Imports System.Reflection
 Imports NUnit.Framework
 
+''' <summary>
+''' Printing reports (J20, issue 14). One FrmMain is started as the program starts it and opens
+''' tests/data/autotrend.csw, a file the program wrote after reading the stand-in AUTOTREND
+''' (stubs/device). The print menu item opens FrmPrint; a timer in the dialog's message loop ticks
+''' the boxes and presses OK like a user, and the pages land as a PDF through the CUPS queue of
+''' stubs/printer/setup-pdf-printer.sh (run here when the queue is missing). The PDF's text is read
+''' with pdftotext (poppler-utils).
+''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA), NonParallelizable>
 Public Class PrintTests
 
+    Private Const Queue As String = "PDF"
+    Private Const PdfDir As String = "/var/spool/cups-pdf/out"
+
     Private Shared frm As FrmMain
+    Private Shared repoRoot As String
+    Private Shared iniPath As String
+    Private Shared savedIni As Byte()
 
     <OneTimeSetUp>
-    Public Sub StartProgram()
+    Public Sub StartProgramWithFile()
+        Dim dir As New DirectoryInfo(TestContext.CurrentContext.TestDirectory)
+        While dir IsNot Nothing AndAlso Not File.Exists(Path.Combine(dir.FullName, "stubs", "printer", "setup-pdf-printer.sh"))
+            dir = dir.Parent
+        End While
+        Assume.That(dir, [Is].Not.Null, "stubs/printer/setup-pdf-printer.sh not found")
+        repoRoot = dir.FullName
+
+        Dim common As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData)
+        If Not File.Exists(Path.Combine(common, "TRENDset", "Languages", "English.Asw.Pap")) Then
+            ' Without language files the program ends its own process.
+            Run("sh", """" & Path.Combine(repoRoot, "src", "Setup", "install.sh") & """")
+        End If
+        If Run("lpstat", "-p " & Queue) <> 0 Then
+            Run("bash", """" & Path.Combine(repoRoot, "stubs", "printer", "setup-pdf-printer.sh") & """")
+        End If
+        Assume.That(Run("lpstat", "-p " & Queue), [Is].EqualTo(0), "no printer queue " & Queue)
+
+        ' A clean start: the program copies the ini beside the exe, so no stored print choices.
+        iniPath = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "TRENDset", "TRENDset.ini")
+        If File.Exists(iniPath) Then
+            savedIni = File.ReadAllBytes(iniPath)
+            File.Delete(iniPath)
+        End If
+
         frm = New FrmMain()
         Dim handle As IntPtr = frm.Handle
         GetType(FrmMain).GetMethod("FrmMain_Load", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, New Object() {frm, EventArgs.Empty})
+        ' What File > Open does once the user has picked the file.
+        GetType(FrmMain).GetMethod("OpenFileFromAPath", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, New Object() {Path.Combine(repoRoot, "tests", "data", "autotrend.csw")})
+        Assume.That(devicelog.DeviceModel.getInstance.CurrentDevice, [Is].Not.Null, "the data file did not open")
     End Sub
 
     <OneTimeTearDown>
@@ -20,32 +61,159 @@ Public Class PrintTests
             frm.LoadingCanceledByUser = True
             frm.Dispose()
         End If
+        If savedIni IsNot Nothing Then
+            File.WriteAllBytes(iniPath, savedIni)
+        ElseIf iniPath IsNot Nothing AndAlso File.Exists(iniPath) Then
+            File.Delete(iniPath)
+        End If
     End Sub
 
-    <Test>
-    Public Sub Diag()
-        Dim seen As String = ""
+    Private Shared Function Run(ByVal fileName As String, ByVal args As String, Optional ByRef output As String = Nothing) As Integer
+        Dim info As New ProcessStartInfo(fileName, args)
+        info.UseShellExecute = False
+        info.RedirectStandardOutput = True
+        info.RedirectStandardError = True
+        Using p As Process = Process.Start(info)
+            output = p.StandardOutput.ReadToEnd()
+            p.StandardError.ReadToEnd()
+            p.WaitForExit()
+            Return p.ExitCode
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Runs click, which shows modal dialogs. Each dialog of type T or a message box that comes up
+    ''' is handed to answer (once it is visible); a dialog still open afterwards is closed, so the
+    ''' test cannot hang. Returns the names of the dialogs seen.
+    ''' </summary>
+    Private Shared Function ClickWithDialogs(ByVal click As Action, ByVal answer As Action(Of Form)) As List(Of Form)
+        Dim seen As New List(Of Form)
+        Dim failure As Exception = Nothing
         Dim timer As New Timer()
         timer.Interval = 200
         AddHandler timer.Tick,
             Sub()
+                Dim openForms As New List(Of Form)
                 For Each openForm As Form In Application.OpenForms
-                    seen &= openForm.GetType.Name & "(" & openForm.Visible & ") "
-                    If TypeOf openForm Is FrmPrint AndAlso openForm.Visible Then
-                        timer.Stop()
-                        seen &= " size " & openForm.Size.ToString
-                        Dim bmp As New Bitmap(openForm.Width, openForm.Height)
-                        openForm.DrawToBitmap(bmp, New Rectangle(0, 0, openForm.Width, openForm.Height))
-                        bmp.Save("/tmp/prt/frmprint.png")
-                        openForm.Close()
+                    openForms.Add(openForm)
+                Next
+                For Each openForm As Form In openForms
+                    If openForm IsNot frm AndAlso openForm.Visible AndAlso openForm.Modal AndAlso Not seen.Contains(openForm) Then
+                        seen.Add(openForm)
+                        Try
+                            answer(openForm)
+                        Catch ex As Exception
+                            failure = ex
+                        End Try
+                        If openForm.Visible Then openForm.Close()
                         Exit For
                     End If
                 Next
             End Sub
         timer.Start()
-        Dim t0 = DateTime.Now
-        frm.MnuPrint.PerformClick()
-        timer.Dispose()
-        TestContext.Progress.WriteLine("took " & (DateTime.Now - t0).TotalSeconds & " seen " & seen)
+        Try
+            click()
+        Finally
+            timer.Dispose()
+        End Try
+        If failure IsNot Nothing Then Throw New Exception("while working the dialog", failure)
+        Return seen
+    End Function
+
+    ''' <summary>The text of a message box (Mono keeps it in the form's field msgbox_text).</summary>
+    Private Shared Function MessageText(ByVal box As Form) As String
+        Dim field As FieldInfo = box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+        If field Is Nothing Then Return box.Text
+        Return CStr(field.GetValue(box))
+    End Function
+
+    Private Shared Function NewestPdf(ByVal after As DateTime) As String
+        ' cups-pdf writes the file when the job has gone through the queue.
+        Dim deadline As DateTime = DateTime.Now.AddSeconds(20)
+        Do
+            Dim newest As FileInfo = Nothing
+            If Directory.Exists(PdfDir) Then
+                For Each f As FileInfo In New DirectoryInfo(PdfDir).GetFiles("*.pdf")
+                    If f.LastWriteTime >= after AndAlso f.Length > 0 AndAlso (newest Is Nothing OrElse f.LastWriteTime > newest.LastWriteTime) Then newest = f
+                Next
+            End If
+            If newest IsNot Nothing AndAlso Run("lpstat", "-o " & Queue, Nothing) = 0 Then
+                Dim jobs As String = Nothing
+                Run("lpstat", "-o " & Queue, jobs)
+                If jobs.Trim.Length = 0 Then Return newest.FullName
+            End If
+            Threading.Thread.Sleep(500)
+        Loop While DateTime.Now < deadline
+        Return Nothing
+    End Function
+
+    Private Shared Function PdfText(ByVal pdf As String) As String
+        Dim text As String = Nothing
+        Run("pdftotext", "-layout """ & pdf & """ -", text)
+        Return text
+    End Function
+
+    Private Shared Function PrintDialogField(Of T)(ByVal dialog As Form, ByVal name As String) As T
+        Return CType(GetType(FrmPrint).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dialog), T)
+    End Function
+
+    <Test, Order(1)>
+    Public Sub Print_AllSectionsOfTheFile_LandInThePdfWithTheDevicesData()
+        Dim started As DateTime = DateTime.Now.AddSeconds(-1)
+        Dim printer As String = Nothing
+        ClickWithDialogs(AddressOf frm.MnuPrint.PerformClick,
+            Sub(dialog)
+                If TypeOf dialog Is FrmPrint Then
+                    Dim choice As ComboBox = PrintDialogField(Of ComboBox)(dialog, "CboPrinterNames")
+                    printer = CStr(choice.SelectedItem)
+                    ' Every document the dialog offers for this device.
+                    For Each box As CheckBox In PrintDialogField(Of CheckBox())(dialog, "ChkBoxList")
+                        box.Checked = True
+                    Next
+                    PrintDialogField(Of Button)(dialog, "BtnOK").PerformClick()
+                End If
+            End Sub)
+        Assert.That(printer, [Is].EqualTo(Queue))
+
+        Dim pdf As String = NewestPdf(started)
+        Assert.That(pdf, [Is].Not.Null, "no PDF in " & PdfDir)
+        Dim text As String = PdfText(pdf)
+        ' The sections, in the program's order, and the data of the device in the file.
+        Dim device = devicelog.DeviceModel.getInstance.CurrentDevice
+        StringAssert.Contains("AT1750-00042", text, "serial number in the page head")
+        StringAssert.Contains("Patient Data", text)
+        StringAssert.Contains("Device Settings", text)
+        StringAssert.Contains("Times and Counters", text)
+        StringAssert.Contains("Filter Change Interval", text)
+        StringAssert.Contains("Evaluation", text)
+        StringAssert.Contains("Recording Period", text)
+        StringAssert.Contains("Protocol of the Therapy Calendar", text)
+        StringAssert.Contains("Frequency of Central Sleep Apneas", text)
+
+        ' The choices are kept for the next time (ini block 130 is written from them).
+        Dim states As Boolean() = CType(GetType(FrmMain).GetField("m_IniData", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm), IniData).PrintChkStates
+        Assert.That(states, [Is].All.True)
     End Sub
+
+    <Test, Order(2)>
+    Public Sub Print_ToAPrinterThatIsNotInstalled_ShowsTheProgramsMessage()
+        Dim printDialog As PrintDialog = CType(GetType(FrmMain).GetField("m_PrinterModel", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm), Printer).m_PrintDialog
+        Dim messages As New List(Of String)
+        Try
+            ClickWithDialogs(AddressOf frm.MnuPrint.PerformClick,
+                Sub(dialog)
+                    If TypeOf dialog Is FrmPrint Then
+                        ' The printer chosen earlier has been removed since.
+                        printDialog.PrinterSettings.PrinterName = "RemovedPrinter"
+                        PrintDialogField(Of Button)(dialog, "BtnOK").PerformClick()
+                    Else
+                        messages.Add(MessageText(dialog))
+                    End If
+                End Sub)
+        Finally
+            printDialog.PrinterSettings.PrinterName = Queue
+        End Try
+        Assert.That(messages, [Is].EqualTo(New String() {"The Printer is not available."}))
+    End Sub
+
 End Class

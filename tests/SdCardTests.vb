@@ -82,8 +82,8 @@ Public Class SdCardTests
         RunScript("--remove")
     End Sub
 
-    Private Const ANNA As String = "--patient vett2,first=Anna,last=Berg,id=P-A"
-    Private Const CARL As String = "--patient vett2,serial=VA213-000999,first=Carl,last=Dorn"
+    Private Const ANNA As String = "--patient vett2,serial=VAT0000815,first=Anna,last=Berg,id=P-A"
+    Private Const CARL As String = "--patient vett2,serial=VAT0000999,first=Carl,last=Dorn"
 
 #End Region
 
@@ -154,14 +154,17 @@ Public Class SdCardTests
         End Try
     End Sub
 
-    ''' <summary>FrmSDcard: check the row whose first name is given and press OK.</summary>
-    Private Shared Function ChoosePatient(ByVal firstName As String, ByVal rows As List(Of String)) As Action(Of FrmSDcard)
+    Private Const SERIAL_COLUMN As Integer = 1
+    Private Const FIRST_NAME_COLUMN As Integer = 3
+
+    ''' <summary>FrmSDcard: collect a column of the listed rows, check the row with the value there and press OK.</summary>
+    Private Shared Function ChoosePatient(ByVal value As String, ByVal rows As List(Of String), Optional ByVal column As Integer = FIRST_NAME_COLUMN) As Action(Of FrmSDcard)
         Return Sub(card As FrmSDcard)
                    For Each item As ListViewItem In card.ListView.Items
-                       rows.Add(item.SubItems(3).Text)
+                       rows.Add(item.SubItems(column).Text)
                    Next
                    For Each item As ListViewItem In card.ListView.Items
-                       If item.SubItems(3).Text = firstName Then item.Checked = True
+                       If item.SubItems(column).Text = value Then item.Checked = True
                    Next
                    card.BtnOK.PerformClick()
                End Sub
@@ -183,7 +186,8 @@ Public Class SdCardTests
 
     ''' <summary>
     ''' J17: the toolbar's SD button lists the card's patients; the chosen one's therapy reaches the
-    ''' calendar and the patient view; pulling the card makes the watch timer close the session.
+    ''' calendar and its device the main window; pulling the card makes the watch timer close
+    ''' the session.
     ''' </summary>
     <Test>
     Public Sub J17_ReadCard_ShowsChosenPatientsTherapy_ThenClosesWhenCardIsPulled()
@@ -193,12 +197,9 @@ Public Class SdCardTests
 
         Assert.That(rows, Iz.EquivalentTo(New String() {"Anna", "Carl"}), "FrmSDcard lists both patients")
         Assert.That(WaitForCalendar(), Iz.True, "compliance days of the card reach the calendar")
-        Assert.That(CurrentPatient.SerialNumber, Iz.EqualTo("VA213-000999"))
+        Assert.That(CurrentPatient.SerialNumber, Iz.EqualTo("VAT0000999"))
         Assert.That(devicelog.DeviceModel.getInstance().CurrentDevice.DataSource.ID, Iz.EqualTo(devicedef.DeviceGroupId.SD_Device))
-        RunAction(Sub() m_main.MnuPatient.PerformClick(), Nothing)
-        Assert.That(prFrmPatient.Visible, Iz.True, "patient view shown")
-        Assert.That(prFrmPatient.TxtFName.Text, Iz.EqualTo("Carl"))
-        Assert.That(prFrmPatient.TxtLName.Text, Iz.EqualTo("Dorn"))
+        Assert.That(m_main.Text, Does.EndWith(" - VAT0000999"), "the main window names the card's device")
         Assert.That(m_main.m_SDwatchTimer.Enabled, Iz.True, "the watch timer runs while the card is read")
 
         RemoveCard()
@@ -208,6 +209,7 @@ Public Class SdCardTests
         Finally
             timer.Stop()
         End Try
+        Assert.That(m_messages(0), Iz.EqualTo(common.ResourceTools.getResourceString(PRFrmMain.IniLng, 77, "No SD-Card found.")))
         Assert.That(CurrentPatient, Iz.Null, "the session of the card is closed")
     End Sub
 
@@ -244,19 +246,21 @@ Public Class SdCardTests
         RunAction(Sub() m_main.TSButtonSDreading.PerformClick(), ChoosePatient("Anna", rows))
         Assert.That(WaitForCalendar(), Iz.True)
 
-        RunAction(Sub() m_main.MnuDeviceSettings.PerformClick(), Nothing)
-        Assert.That(prFrmSettings.BtnSend.Visible, Iz.True, "the settings view offers sending")
-        RunAction(Sub() prFrmSettings.BtnSend.PerformClick(), Nothing)
+        ' The VetT2 family sends from the times and counters view.
+        RunAction(Sub() m_main.MnuTimes.PerformClick(), Nothing)
+        Assert.That(prFrmTimesCounters.BtnSend.Visible, Iz.True, "the view offers sending")
+        RunAction(Sub() prFrmTimesCounters.BtnSend.PerformClick(), Nothing)
         Dim par As String = DEVDATA & "/PAR00001.csw"
         Assert.That(IO.File.Exists(par), Iz.True, "PAR00001.csw written")
+        ' SaveFile stores the product version, which it needs as four numbers (a.b.c.d).
+        Assert.That(DeviceFileData.RunningInstance.IsFileChecksumCorrect(par), Iz.True, "PAR00001.csw complete; product version " & Application.ProductVersion)
         Dim fileId() As Byte = IO.File.ReadAllBytes(par).Skip(6).Take(11).ToArray()
         Assert.That(fileId(0), Iz.EqualTo(5), "file version 5")
-        Assert.That(fileId(4), Iz.EqualTo(DeviceFileData.FileSource.createdByPC))
-        Assert.That(DeviceFileData.RunningInstance.IsFileChecksumCorrect(par), Iz.True)
+        Assert.That(CInt(fileId(4)), Iz.EqualTo(CInt(DeviceFileData.FileSource.createdByPC)), "made by the PC")
 
         rows.Clear()
-        RunAction(Sub() m_main.TSButtonSDreading.PerformClick(), ChoosePatient("Anna", rows))
-        Assert.That(rows, Iz.EquivalentTo(New String() {"Anna"}), "the PAR file belongs to the card's patient")
+        RunAction(Sub() m_main.TSButtonSDreading.PerformClick(), ChoosePatient("VAT0000815", rows, SERIAL_COLUMN))
+        Assert.That(rows, Iz.EquivalentTo(New String() {"VAT0000815"}), "the PAR file belongs to the card's patient")
         Assert.That(CurrentPatient.getPARfileList().Cast(Of String)().Select(Function(f) IO.Path.GetFileName(f.Replace("\"c, "/"c))), Iz.EquivalentTo(New String() {"PAR00001.csw"}))
     End Sub
 

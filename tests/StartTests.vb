@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Reflection
 Imports NUnit.Framework
 
 ''' <summary>
@@ -18,6 +17,9 @@ Public Class StartTests
     Private Shared frm As FrmMain
     Private Shared iniPath As String
     Private Shared savedIni As Byte()
+    Private Shared startDialogWidth, startDialogMinimumWidth As Integer
+    Private Shared startDialogTitle As String
+    Private Shared startErrors As List(Of String)
 
     <OneTimeSetUp>
     Public Sub StartProgram()
@@ -44,10 +46,28 @@ Public Class StartTests
         Directory.CreateDirectory(Path.GetDirectoryName(iniPath))
         File.Copy(Path.Combine(TestContext.CurrentContext.TestDirectory, "TRENDset.ini"), iniPath, True)
 
+        ' The main window is shown as the application shows it: Load builds the views and menus,
+        ' Shown starts the automatic search and shows the start dialog modally, which the user
+        ' closes here.
         frm = New FrmMain()
-        ' What showing the main window does before Shown: the handle, then Load (views, menus).
-        Dim handle As IntPtr = frm.Handle
-        GetType(FrmMain).GetMethod("FrmMain_Load", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, New Object() {frm, EventArgs.Empty})
+        ' What the start writes to the log from here on (the constructor configured log4net).
+        Dim startLog As New log4net.Appender.MemoryAppender()
+        CType(log4net.LogManager.GetRepository(), log4net.Repository.Hierarchy.Hierarchy).Root.AddAppender(startLog)
+        ClickWithDialog(Of FrmStart)(AddressOf frm.Show,
+            Sub(dialog)
+                startDialogWidth = dialog.Width
+                startDialogMinimumWidth = dialog.MinimumSize.Width
+                startDialogTitle = dialog.Text
+                dialog.Close()
+            End Sub)
+        ' Errors of the port probing (devicecom) depend on the serial ports of the machine.
+        startErrors = New List(Of String)
+        For Each logged As log4net.Core.LoggingEvent In startLog.GetEvents()
+            If logged.Level >= log4net.Core.Level.Error AndAlso Not logged.LoggerName.StartsWith("ObdeRa.devicecom.") Then
+                startErrors.Add(logged.LoggerName & ": " & logged.RenderedMessage)
+            End If
+        Next
+        CType(log4net.LogManager.GetRepository(), log4net.Repository.Hierarchy.Hierarchy).Root.RemoveAppender(startLog)
     End Sub
 
     <OneTimeTearDown>
@@ -106,23 +126,14 @@ Public Class StartTests
     End Function
 
     <Test, Order(1)>
-    Public Sub Start_ShowsStartDialogAtFullWidthAndClosingItLeavesMainWindowOffline()
-        Dim widthShown, minimumWidth As Integer
-        Dim title As String = Nothing
-        ' Shown starts the automatic search and shows the start dialog modally; the user closes it.
-        ClickWithDialog(Of FrmStart)(
-            Sub() GetType(FrmMain).GetMethod("FrmMain_Shown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, New Object() {frm, EventArgs.Empty}),
-            Sub(dialog)
-                widthShown = dialog.Width
-                minimumWidth = dialog.MinimumSize.Width
-                title = dialog.Text
-                dialog.Close()
-            End Sub)
-
+    Public Sub Start_ShowsMainWindowAndStartDialogAtFullWidthAndClosingItLeavesMainWindowOffline()
+        Assert.That(frm.Visible, [Is].True)
         Assert.That(frm.Text, [Is].EqualTo("TRENDset"))
-        Assert.That(title, [Is].EqualTo("TRENDset Start"))
-        Assert.That(widthShown, [Is].GreaterThanOrEqualTo(minimumWidth))
+        Assert.That(startDialogTitle, [Is].EqualTo("TRENDset Start"))
+        Assert.That(startDialogWidth, [Is].GreaterThanOrEqualTo(startDialogMinimumWidth))
         Assert.That(devicelog.DeviceModel.getInstance().CurrentDevice, [Is].Null)
+        ' Loading the views, showing and closing the start dialog log no error.
+        Assert.That(startErrors, [Is].Empty)
     End Sub
 
     <Test, Order(2)>
@@ -256,15 +267,19 @@ Public Class StartTests
         frm.TSButtonClose.PerformClick()
         Assert.That(Directory.Exists(temp), [Is].False)
 
-        ' A setting changed without writing the ini is written on the way out.
+        ' Settings changed without writing the ini are written on the way out, and the next start
+        ' reads the whole file back (block 150 comes after the APC block that was never set).
         EventLimit = 10
+        FrmParaLocation = New Point(12, 34)
         Directory.CreateDirectory(temp)
         frm.MnuExit.PerformClick()
         Assert.That(frm.IsDisposed, [Is].True)
         Assert.That(Directory.Exists(temp), [Is].False)
         EventLimit = 0
+        FrmParaLocation = Point.Empty
         frm.OpenIniFile()
         Assert.That(EventLimit, [Is].EqualTo(10))
+        Assert.That(FrmParaLocation, [Is].EqualTo(New Point(12, 34)))
     End Sub
 
 End Class

@@ -1728,7 +1728,7 @@ Namespace devicecom
                 Dim sendData() As Byte
 
                 Dim progressComment As String
-                progressComment = ResourceTools.getResourceString(Deklarationen.PRFrmMain.IniLng, 17, "Reading Device Memory")
+                progressComment = ResourceTools.getResourceString(If(Deklarationen.PRFrmMain IsNot Nothing, Deklarationen.PRFrmMain.IniLng, Nothing), 17, "Reading Device Memory")
                 RaiseEvent SetProgressComment(progressComment)
 
                 Dim cmda(0) As Byte

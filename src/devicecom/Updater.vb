@@ -1276,7 +1276,7 @@ Public Class Updater
         m_resource45 = ResourceTools.getResourceString(bootStrings, 45, "Reading FLASH data from file......")
         m_resource46 = ResourceTools.getResourceString(bootStrings, 46, "The new softwareversion of the updated device is")
         m_resource47 = ResourceTools.getResourceString(bootStrings, 48, "Transferring firmware versionnumber to device .....")
-        m_resource48 = ResourceTools.getResourceString(PRFrmMain.MnuLng, 29, "Read Device Parameters") & "....."
+        m_resource48 = ResourceTools.getResourceString(If(PRFrmMain IsNot Nothing, PRFrmMain.MnuLng, Nothing), 29, "Read Device Parameters") & "....."
         m_resource49 = ResourceTools.getResourceString(bootStrings, 49, "The device will be updated to version ??E .")
         m_resource50 = ResourceTools.getResourceString(bootStrings, 50, "In order to speed up the update process, remove the SD card if inserted.")
         m_resource51 = ResourceTools.getResourceString(bootStrings, 51, "If an SD card was removed before the update, please insert it again.")

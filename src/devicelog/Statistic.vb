@@ -260,12 +260,12 @@ End Namespace
 		' second names of the main form (selectMainView, showMainView), matched by their captions
 		PatientView = Patient
 		SettingsView = ParameterSettings
-		CalendarView = TherapyCalendar
+		CalendarView = TherapyStatistics
 		InformationView = TherapyInformations
 		TherapyInformation = TherapyInformations
 		CleaningView = AlertParameterChanges
 		APC = AlertParameterChanges
-		StatisticView = TherapyStatistics
+		StatisticView = TherapyCalendar
 		TherapyStatistic = TherapyStatistics
 		DiagnosticsView = TimesAndCounters
 		NoDeviceView = offline
