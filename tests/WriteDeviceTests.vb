@@ -73,6 +73,9 @@ Public Class WriteDeviceTests
         GetType(Form).GetEvent("Shown").RemoveEventHandler(frm, shownHandler)
         frm.Show()
 
+        ' The search the start runs (Load) ends first: it probes the stand-in's port as well.
+        frm.m_DeviceSearcher.joinWithAllSearchingThreads()
+
         ' Communication - manual search: the port dialog, the stand-in's port, OK.
         ClickWithDialog(Of FrmComPorts)(AddressOf frm.MnuMSearch.PerformClick,
             Sub(dialog)
