@@ -184,12 +184,14 @@ Partial Public Class Printer
         ''' Clears the page's transform so that one drawing unit is a hundredth of an inch, the unit of
         ''' PageBounds and MarginBounds that the whole layout uses. Windows' printer Graphics counts in
         ''' these units (PageUnit Display). Mono's printer Graphics (a PostScript page) reports the same
-        ''' bounds but counts one unit as one point (1/72 inch) and ignores PageScale for text, so there
-        ''' the page is scaled by 72/100.
+        ''' bounds and converts Display units for lines and shapes, but draws text as if one unit were
+        ''' one point (1/72 inch). There both are put on points and the page is scaled by 72/100, so
+        ''' text and shapes land where the layout puts them (fonts print at 72/100 of their size).
         ''' </summary>
         Private Sub setPageUnits(ByVal g As Graphics)
             g.ResetTransform()
             If Type.GetType("Mono.Runtime") IsNot Nothing Then
+                g.PageUnit = GraphicsUnit.Point
                 g.ScaleTransform(0.72F, 0.72F)
             End If
         End Sub

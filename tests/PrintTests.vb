@@ -40,18 +40,32 @@ Public Class PrintTests
         End If
         Assume.That(Run("lpstat", "-p " & Queue), [Is].EqualTo(0), "no printer queue " & Queue)
 
-        ' A clean start: the program copies the ini beside the exe, so no stored print choices.
-        iniPath = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "TRENDset", "TRENDset.ini")
+        ' A clean start: the ini the program ships, so no stored print choices. The program would copy
+        ' it and its config from beside its exe, which is the test host here.
+        Dim userFolder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "TRENDset")
+        iniPath = Path.Combine(userFolder, "TRENDset.ini")
+        If Not File.Exists(Path.Combine(userFolder, "TRENDset.exe.config")) Then
+            Directory.CreateDirectory(userFolder)
+            File.Copy(Path.Combine(repoRoot, "src", "Setup", "TRENDset.exe.config"), Path.Combine(userFolder, "TRENDset.exe.config"))
+        End If
         If File.Exists(iniPath) Then
             savedIni = File.ReadAllBytes(iniPath)
-            File.Delete(iniPath)
         End If
+        File.Copy(Path.Combine(repoRoot, "src", "Setup", "TRENDset.ini"), iniPath, True)
 
-        frm = New FrmMain()
-        Dim handle As IntPtr = frm.Handle
-        GetType(FrmMain).GetMethod("FrmMain_Load", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, New Object() {frm, EventArgs.Empty})
-        ' What File > Open does once the user has picked the file.
-        GetType(FrmMain).GetMethod("OpenFileFromAPath", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, New Object() {Path.Combine(repoRoot, "tests", "data", "autotrend.csw")})
+        Dim messages As New List(Of String)
+        ClickWithDialogs(
+            Sub()
+                frm = New FrmMain()
+                Dim handle As IntPtr = frm.Handle
+                GetType(FrmMain).GetMethod("FrmMain_Load", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, New Object() {frm, EventArgs.Empty})
+                ' What File > Open does once the user has picked the file.
+                GetType(FrmMain).GetMethod("OpenFileFromAPath", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, New Object() {Path.Combine(repoRoot, "tests", "data", "autotrend.csw")})
+            End Sub,
+            Sub(dialog) messages.Add(MessageText(dialog)))
+        For Each message As String In messages
+            TestContext.Progress.WriteLine("message while opening the file: " & message)
+        Next
         Assume.That(devicelog.DeviceModel.getInstance.CurrentDevice, [Is].Not.Null, "the data file did not open")
     End Sub
 
@@ -127,9 +141,9 @@ Public Class PrintTests
         Return CStr(field.GetValue(box))
     End Function
 
-    Private Shared Function NewestPdf(ByVal after As DateTime) As String
-        ' cups-pdf writes the file when the job has gone through the queue.
-        Dim deadline As DateTime = DateTime.Now.AddSeconds(20)
+    Private Shared Function NewestPdf(ByVal after As DateTime, ByVal waitSeconds As Integer) As String
+        ' cups-pdf writes the file once the job has gone through the queue.
+        Dim deadline As DateTime = DateTime.Now.AddSeconds(waitSeconds)
         Do
             Dim newest As FileInfo = Nothing
             If Directory.Exists(PdfDir) Then
@@ -137,11 +151,9 @@ Public Class PrintTests
                     If f.LastWriteTime >= after AndAlso f.Length > 0 AndAlso (newest Is Nothing OrElse f.LastWriteTime > newest.LastWriteTime) Then newest = f
                 Next
             End If
-            If newest IsNot Nothing AndAlso Run("lpstat", "-o " & Queue, Nothing) = 0 Then
-                Dim jobs As String = Nothing
-                Run("lpstat", "-o " & Queue, jobs)
-                If jobs.Trim.Length = 0 Then Return newest.FullName
-            End If
+            Dim jobs As String = Nothing
+            Run("lpstat", "-o " & Queue, jobs)
+            If newest IsNot Nothing AndAlso jobs.Trim.Length = 0 Then Return newest.FullName
             Threading.Thread.Sleep(500)
         Loop While DateTime.Now < deadline
         Return Nothing
@@ -154,6 +166,9 @@ Public Class PrintTests
     End Function
 
     Private Shared Function PrintDialogField(Of T)(ByVal dialog As Form, ByVal name As String) As T
+        ' Controls (WithEvents) are properties, the others fields.
+        Dim member As PropertyInfo = GetType(FrmPrint).GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance)
+        If member IsNot Nothing Then Return CType(member.GetValue(dialog), T)
         Return CType(GetType(FrmPrint).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dialog), T)
     End Function
 
@@ -175,7 +190,7 @@ Public Class PrintTests
             End Sub)
         Assert.That(printer, [Is].EqualTo(Queue))
 
-        Dim pdf As String = NewestPdf(started)
+        Dim pdf As String = NewestPdf(started, 30)
         Assert.That(pdf, [Is].Not.Null, "no PDF in " & PdfDir)
         Dim text As String = PdfText(pdf)
         ' The sections, in the program's order, and the data of the device in the file.
@@ -196,24 +211,35 @@ Public Class PrintTests
     End Sub
 
     <Test, Order(2)>
-    Public Sub Print_ToAPrinterThatIsNotInstalled_ShowsTheProgramsMessage()
-        Dim printDialog As PrintDialog = CType(GetType(FrmMain).GetField("m_PrinterModel", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm), Printer).m_PrintDialog
+    Public Sub Print_WithNoPrinterInstalled_ShowsTheProgramsMessage()
+        Dim printerModel As Printer = CType(GetType(FrmMain).GetField("m_PrinterModel", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm), Printer)
+        Dim setup As String = """" & Path.Combine(repoRoot, "stubs", "printer", "setup-pdf-printer.sh") & """"
+        Dim printers As New List(Of String)
         Dim messages As New List(Of String)
+        Dim started As DateTime = DateTime.Now.AddSeconds(-1)
+        Assume.That(Run("bash", setup & " --remove"), [Is].EqualTo(0))
         Try
-            ClickWithDialogs(AddressOf frm.MnuPrint.PerformClick,
+            ' The printer settings the program has when it starts on a machine without printers.
+            printerModel.m_PrintDialog.PrinterSettings = New Drawing.Printing.PrinterSettings()
+            ClickWithDialogs(AddressOf frm.TSButtonPrint.PerformClick,
                 Sub(dialog)
                     If TypeOf dialog Is FrmPrint Then
-                        ' The printer chosen earlier has been removed since.
-                        printDialog.PrinterSettings.PrinterName = "RemovedPrinter"
+                        For Each name As String In PrintDialogField(Of ComboBox)(dialog, "CboPrinterNames").Items
+                            printers.Add(name)
+                        Next
+                        PrintDialogField(Of CheckBox)(dialog, "ChkPatientdata").Checked = True
                         PrintDialogField(Of Button)(dialog, "BtnOK").PerformClick()
                     Else
                         messages.Add(MessageText(dialog))
                     End If
                 End Sub)
         Finally
-            printDialog.PrinterSettings.PrinterName = Queue
+            Run("bash", setup)
+            printerModel.m_PrintDialog.PrinterSettings = New Drawing.Printing.PrinterSettings()
         End Try
+        Assert.That(printers, [Is].Empty)
         Assert.That(messages, [Is].EqualTo(New String() {"The Printer is not available."}))
+        Assert.That(NewestPdf(started, 3), [Is].Null)
     End Sub
 
 End Class
