@@ -169,10 +169,12 @@ Public Class FrmADU
 
     Private Sub BtnPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnPrint.Click
         Try
+            ' The print dialog without IniData lists no documents and prints the ADU test page of
+            ' this form (FrmPrint.tellPrintWithChecklist), with the dialog's page images.
             Dim aduPrinter As New Printer(PRFrmMain, Me)
-            Dim documents As New ArrayList
-            documents.Add(Printer.Document.ADU_test)
-            aduPrinter.print(documents, Nothing, False, 0)
+            Using printView As New FrmPrint(Nothing, aduPrinter)
+                printView.ShowDialog(Me)
+            End Using
         Catch ex As Exception
             log.ErrorFormat("error in Method BtnPrint_Click " & ex.ToString, ex.StackTrace)
         End Try

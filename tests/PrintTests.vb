@@ -62,7 +62,10 @@ Public Class PrintTests
                 ' What File > Open does once the user has picked the file.
                 GetType(FrmMain).GetMethod("OpenFileFromAPath", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, New Object() {Path.Combine(repoRoot, "tests", "data", "autotrend.csw")})
             End Sub,
-            Sub(dialog) messages.Add(MessageText(dialog)))
+            Sub(dialog)
+                messages.Add(MessageText(dialog))
+                dialog.Close()
+            End Sub)
         For Each message As String In messages
             TestContext.Progress.WriteLine("message while opening the file: " & message)
         Next
@@ -96,12 +99,12 @@ Public Class PrintTests
     End Function
 
     ''' <summary>
-    ''' Runs click, which shows modal dialogs. Each dialog of type T or a message box that comes up
-    ''' is handed to answer (once it is visible); a dialog still open afterwards is closed, so the
-    ''' test cannot hang. Returns the names of the dialogs seen.
+    ''' Runs click, which shows modal dialogs. Each dialog that comes up (FrmPrint, a message box) is
+    ''' handed to answer once it is visible; answer works it like a user and lets its own buttons
+    ''' close it. A dialog still open 20 s later is closed, so the test cannot hang.
     ''' </summary>
-    Private Shared Function ClickWithDialogs(ByVal click As Action, ByVal answer As Action(Of Form)) As List(Of Form)
-        Dim seen As New List(Of Form)
+    Private Shared Sub ClickWithDialogs(ByVal click As Action, ByVal answer As Action(Of Form))
+        Dim seen As New Dictionary(Of Form, DateTime)
         Dim failure As Exception = Nothing
         Dim timer As New Timer()
         timer.Interval = 200
@@ -112,15 +115,21 @@ Public Class PrintTests
                     openForms.Add(openForm)
                 Next
                 For Each openForm As Form In openForms
-                    If openForm IsNot frm AndAlso openForm.Visible AndAlso openForm.Modal AndAlso Not seen.Contains(openForm) Then
-                        seen.Add(openForm)
-                        Try
-                            answer(openForm)
-                        Catch ex As Exception
-                            failure = ex
-                        End Try
-                        If openForm.Visible Then openForm.Close()
-                        Exit For
+                    If openForm Is frm OrElse Not openForm.Visible OrElse Not openForm.Modal Then Continue For
+                    If Not seen.ContainsKey(openForm) Then
+                        seen.Add(openForm, DateTime.Now)
+                        Dim current As Form = openForm
+                        ' Worked after this tick returns, so that the dialogs it opens get ticks too.
+                        current.BeginInvoke(New MethodInvoker(
+                            Sub()
+                                Try
+                                    answer(current)
+                                Catch ex As Exception
+                                    failure = ex
+                                End Try
+                            End Sub))
+                    ElseIf DateTime.Now - seen(openForm) > TimeSpan.FromSeconds(20) Then
+                        openForm.Close()
                     End If
                 Next
             End Sub
@@ -131,8 +140,7 @@ Public Class PrintTests
             timer.Dispose()
         End Try
         If failure IsNot Nothing Then Throw New Exception("while working the dialog", failure)
-        Return seen
-    End Function
+    End Sub
 
     ''' <summary>The text of a message box (Mono keeps it in the form's field msgbox_text).</summary>
     Private Shared Function MessageText(ByVal box As Form) As String
@@ -216,7 +224,7 @@ Public Class PrintTests
         Dim setup As String = """" & Path.Combine(repoRoot, "stubs", "printer", "setup-pdf-printer.sh") & """"
         Dim printers As New List(Of String)
         Dim messages As New List(Of String)
-        Dim started As DateTime = DateTime.Now.AddSeconds(-1)
+        Dim before As New List(Of String)(Directory.GetFiles(PdfDir))
         Assume.That(Run("bash", setup & " --remove"), [Is].EqualTo(0))
         Try
             ' The printer settings the program has when it starts on a machine without printers.
@@ -231,6 +239,7 @@ Public Class PrintTests
                         PrintDialogField(Of Button)(dialog, "BtnOK").PerformClick()
                     Else
                         messages.Add(MessageText(dialog))
+                        dialog.Close()
                     End If
                 End Sub)
         Finally
@@ -239,7 +248,44 @@ Public Class PrintTests
         End Try
         Assert.That(printers, [Is].Empty)
         Assert.That(messages, [Is].EqualTo(New String() {"The Printer is not available."}))
-        Assert.That(NewestPdf(started, 3), [Is].Null)
+        Threading.Thread.Sleep(3000)
+        Assert.That(Directory.GetFiles(PdfDir), [Is].EquivalentTo(before), "no page went anywhere")
+    End Sub
+
+    <Test, Order(3)>
+    Public Sub Print_DriftTest_FromTheADUDialog_PrintsItsDriftAndDiagram()
+        ' The dialog the times and counters view opens at the service level; the readings are what
+        ' CalibrationAndTests.PressureValueDetermined reports during the test (measured, set).
+        Using aduForm As New FrmADU
+            Dim reading As MethodInfo = GetType(FrmADU).GetMethod("OnPressureValueDetermined", BindingFlags.NonPublic Or BindingFlags.Instance)
+            reading.Invoke(aduForm, New Object() {4.1F, 4.0F})
+            reading.Invoke(aduForm, New Object() {9.8F, 10.0F})
+            reading.Invoke(aduForm, New Object() {15.3F, 15.0F})
+            Dim started As DateTime = DateTime.Now.AddSeconds(-1)
+            Dim messages As New List(Of String)
+            Dim printButton As Button = CType(GetType(FrmADU).GetProperty("BtnPrint", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(aduForm), Button)
+            aduForm.Show(frm)
+            ' As the end of a test run leaves it when there are readings.
+            printButton.Enabled = True
+            Dim documentsShown As Boolean = True
+            ClickWithDialogs(AddressOf printButton.PerformClick,
+                Sub(dialog)
+                    If TypeOf dialog Is FrmPrint Then
+                        documentsShown = PrintDialogField(Of Panel)(dialog, "PnlMiddle").Visible
+                        PrintDialogField(Of Button)(dialog, "BtnOK").PerformClick()
+                    Else
+                        messages.Add(MessageText(dialog))
+                        dialog.Close()
+                    End If
+                End Sub)
+            Assert.That(documentsShown, [Is].False, "the print dialog of the drift test lists no documents")
+            Assert.That(messages, [Is].Empty)
+            Dim pdf As String = NewestPdf(started, 30)
+            Assert.That(pdf, [Is].Not.Null, "no PDF in " & PdfDir)
+            Dim text As String = PdfText(pdf)
+            StringAssert.Contains("ADU Test", text)
+            StringAssert.Contains("Max Drift: -0.2/ 0.3 hPa", text)
+        End Using
     End Sub
 
 End Class

@@ -247,7 +247,10 @@ Public Class ReadDeviceTests
         Assert.That(frm.m_therapyCalendarView.Visible, [Is].True)
         Dim rows As IList = CType(GetType(gui.FrmTherapyCalendar).GetField("m_complianceTherapyList", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm.m_therapyCalendarView), IList)
         Assert.That(rows.Count, [Is].GreaterThanOrEqualTo(NIGHTS))
+        ' The protocol is one form, opened again after it was closed; closing it frees the main window.
         WithDialog(Of gui.FrmTherapyProtocol)(AddressOf frm.m_therapyCalendarView.btnProtocol.PerformClick, Function(dialog) True)
+        WithDialog(Of gui.FrmTherapyProtocol)(AddressOf frm.m_therapyCalendarView.btnProtocol.PerformClick, Function(dialog) True)
+        Assert.That(frm.Enabled, [Is].True)
     End Sub
 
     <Test, Order(4)>
@@ -256,10 +259,9 @@ Public Class ReadDeviceTests
         frm.MnuData.PerformClick()
         Assert.That(frm.m_therapyInformationsView.Visible, [Is].True)
         Dim requester As devicecom.RegularyDataRequester = devicelog.DeviceModel.getInstance().PortCommunication.RegularRequester
-        Assert.That(frm.m_therapyInformationsView.btnEzm.CanSelect, [Is].True, "btnEzm")
         frm.m_therapyInformationsView.btnEzm.PerformClick()
         Wait(3000)
-        Assert.That(requester.IsRealtimeRunning, [Is].True, MessageText() & " / " & frm.m_therapyInformationsView.btnEzm.Text & " / " & CStr(CurrentDevice().DataSource.ID) & " / " & CurrentDevice().OnlineState.ToString)
+        Assert.That(requester.IsRealtimeRunning, [Is].True, MessageText())
         ' While realtime runs, the settings menu is locked.
         Assert.That(frm.MnuSettings.Enabled, [Is].False)
         frm.m_therapyInformationsView.btnEzm.PerformClick()

@@ -1782,7 +1782,7 @@ Namespace devicecom
                         RaiseEvent RaiseProgressBar()
                     End If
 
-                    If Deklarationen.PRFrmMain.LoadingCanceledByUser() Then
+                    If Deklarationen.PRFrmMain IsNot Nothing AndAlso Deklarationen.PRFrmMain.LoadingCanceledByUser() Then
                         ResultValue = 1111
                         Exit While
                     End If

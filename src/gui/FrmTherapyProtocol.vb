@@ -1096,7 +1096,10 @@ Partial Public Class FrmTherapyProtocol
 
     Private Sub FrmTherapyProtocol_Closing(ByVal sender As Object, ByVal e As CancelEventArgs) Handles Me.Closing
         ' Closing is cancelled and the form hidden, so the same instance is reused with its
-        ' buffers and DeviceModel handlers. Escape goes through here as well.
+        ' buffers and DeviceModel handlers. Escape goes through here as well. A modal dialog
+        ' is kept by its Close anyway (and under Mono a hidden modal dialog leaves its owner
+        ' disabled), so only a form shown without ShowDialog is hidden here.
+        If Me.Modal Then Return
         e.Cancel = True
         Me.Hide()
     End Sub

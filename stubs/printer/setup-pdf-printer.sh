@@ -66,11 +66,13 @@ if ! command -v cupsd >/dev/null || ! command -v lpadmin >/dev/null || [ ! -f "$
         || { apt-get update >/dev/null && apt-get install -y --no-install-recommends $pkgs >/dev/null; }
 fi
 
-# 2. where cups-pdf writes: one folder for every user, so that a print is found in one place
+# 2. where cups-pdf writes: one folder for every user, so that a print is found in one place.
+#    (cups-pdf's Ghostscript call turns a page whose text runs mostly sideways, e.g. the program's
+#    rotated Data and Events diagram, to landscape in the PDF.)
 mkdir -p "$OUT"
 chmod 1777 "$OUT"
-if ! grep -qx "Out $OUT" "$CONF"; then
-    sed -i -e '/^Out /d' -e '/^AnonDirName /d' "$CONF"
+if ! grep -qx "Out $OUT" "$CONF" || grep -q "^GSCall " "$CONF"; then
+    sed -i -e '/^Out /d' -e '/^AnonDirName /d' -e '/^GSCall /d' "$CONF"
     printf 'Out %s\nAnonDirName %s\n' "$OUT" "$OUT" >> "$CONF"
 fi
 
