@@ -60,6 +60,10 @@ Public Class FilesTests
         If File.Exists(iniPath) Then savedIni = File.ReadAllBytes(iniPath)
         Directory.CreateDirectory(storeDir)
         File.Copy(Path.Combine(TestContext.CurrentContext.TestDirectory, "TRENDset.ini"), iniPath, True)
+        ' The log configuration the installed program copies there as well (the program's log).
+        If Not File.Exists(Path.Combine(storeDir, "TRENDset.exe.config")) Then
+            File.Copy(Path.Combine(TestContext.CurrentContext.TestDirectory, "TRENDset.exe.config"), Path.Combine(storeDir, "TRENDset.exe.config"))
+        End If
 
         answerer = New Timer()
         answerer.Interval = 150
@@ -108,7 +112,9 @@ Public Class FilesTests
     ''' </summary>
     Private Shared Sub AnswerDialogs(ByVal sender As Object, ByVal e As EventArgs)
         Try
-            For Each dialog As FileDialog In New FileDialog() {frm.OpenFileDlg, frm.SaveFileDlg}
+            Dim fileDialogs As FileDialog() = New FileDialog() {}
+            If frm IsNot Nothing Then fileDialogs = New FileDialog() {frm.OpenFileDlg, frm.SaveFileDlg}
+            For Each dialog As FileDialog In fileDialogs
                 If dialog Is Nothing Then Continue For
                 Dim button As Button = CType(GetType(FileDialog).GetField("openSaveButton", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dialog), Button)
                 If button Is Nothing OrElse button.FindForm() Is Nothing OrElse Not button.FindForm().Visible Then Continue For
