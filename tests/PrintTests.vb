@@ -202,7 +202,6 @@ Public Class PrintTests
         Assert.That(pdf, [Is].Not.Null, "no PDF in " & PdfDir)
         Dim text As String = PdfText(pdf)
         ' The sections, in the program's order, and the data of the device in the file.
-        Dim device = devicelog.DeviceModel.getInstance.CurrentDevice
         StringAssert.Contains("AT1750-00042", text, "serial number in the page head")
         StringAssert.Contains("Patient Data", text)
         StringAssert.Contains("Device Settings", text)
