@@ -312,14 +312,16 @@ Partial Public Class VetT2
                     ParaSend(197) = CByte(DevicePara(ParaNames.AlarmApnea).Value)
                 End If
 
-                If DevicePara(ParaNames.MinimumInspirationTime).Changed = 1 Then
+                ' A parameter of this device from 2.14 on (index -1 before).
+                If ParaNames.MinimumInspirationTime <> -1 AndAlso DevicePara(ParaNames.MinimumInspirationTime).Changed = 1 Then
                     ' This is written low byte first like the pressures, but only on firmware 2.13
                     ' and later.
                     ParaSend(179) = (DevicePara(ParaNames.MinimumInspirationTime).Value) Mod 256
                     ParaSend(180) = (DevicePara(ParaNames.MinimumInspirationTime).Value) \ 256
                 End If
 
-                If DevicePara(ParaNames.MaximumInspirationTime).Changed = 1 Then
+                ' A parameter of this device from 2.14 on (index -1 before).
+                If ParaNames.MaximumInspirationTime <> -1 AndAlso DevicePara(ParaNames.MaximumInspirationTime).Changed = 1 Then
                     ParaSend(181) = (DevicePara(ParaNames.MaximumInspirationTime).Value) Mod 256
                     ParaSend(182) = (DevicePara(ParaNames.MaximumInspirationTime).Value) \ 256
                 End If

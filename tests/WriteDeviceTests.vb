@@ -73,8 +73,13 @@ Public Class WriteDeviceTests
         GetType(Form).GetEvent("Shown").RemoveEventHandler(frm, shownHandler)
         frm.Show()
 
-        ' The search the start runs (Load) ends first: it probes the stand-in's port as well.
-        frm.m_DeviceSearcher.joinWithAllSearchingThreads()
+        ' The search the start runs (Load) is cancelled as closing the start dialog does, and
+        ' ends first: it probes the stand-in's port as well.
+        frm.LoadingCanceledByUser = True
+        Dim join As New Threading.Thread(AddressOf frm.m_DeviceSearcher.joinWithAllSearchingThreads)
+        join.Start()
+        join.Join(60000)
+        frm.LoadingCanceledByUser = False
 
         ' Communication - manual search: the port dialog, the stand-in's port, OK.
         ClickWithDialog(Of FrmComPorts)(AddressOf frm.MnuMSearch.PerformClick,
