@@ -27,6 +27,8 @@ Public Class SdCardTests
     <OneTimeSetUp>
     Public Sub StartProgram()
         RemoveCard()
+        Dim otherCards As List(Of String) = IO.DriveInfo.GetDrives().Select(Function(d) d.Name).Where(Function(n) n.EndsWith("/THERAPY-SD") OrElse n.EndsWith("/DATABOX")).ToList()
+        Assert.That(otherCards, Iz.Empty, "another card is mounted; the program reads the first card it finds")
         ' The start dialog (FrmStart) is closed unanswered, as a user who starts without a source;
         ' messages while the program starts (e.g. about its settings file) are confirmed.
         m_sdCardAction = Nothing

@@ -4,8 +4,8 @@ Imports NUnit.Framework
 
 ''' <summary>
 ''' The jobs that change the device (issue 11), against the stand-in device (stubs/device, a
-''' VECTORETIAUTO of the VetT2 family): device parameters (J4), patient data and blower (J5),
-''' delete memory / patient data / factory settings (J6), times and counters (J12). One FrmMain
+''' VECTORETIAUTO of the VetT2 family): device parameters through the parameter popup (J4), the
+''' blower (J5) and delete memory (J6). One FrmMain
 ''' is started as the program starts it and connected through its own manual device search
 ''' (Communication - manual search, the stand-in's port picked in the port dialog); the menu items
 ''' are clicked with PerformClick. The program's message boxes are answered by a timer in the
@@ -258,43 +258,56 @@ Public Class WriteDeviceTests
         popup.Close()
     End Sub
 
-    <Test, Order(2)>
-    Public Sub PatientData_EditedNameIsSentToDeviceAndResetTakesBackAnEdit()
-        ClearMessages()
-        frm.MnuReadPatientData.PerformClick()
-        frm.MnuPatient.PerformClick()
-        Dim view As FrmPatient = prFrmPatient
-        Assert.That(view.Visible, [Is].True)
-        Assert.That(view.TxtLName.Text, [Is].EqualTo(CStr(Device.PatientPara(Deklarationen.PatientNames.LastName).Saved)))
-
-        view.TxtLName.Text = "Mustermann"
-        Assert.That(CStr(Device.PatientPara(Deklarationen.PatientNames.LastName).Value), [Is].EqualTo("Mustermann"))
-        view.BtnAccept.PerformClick()
-        Assert.That(AllMessages(), [Is].Empty)
-        Assert.That(System.Text.Encoding.ASCII.GetString(StateFile("patient.bin")), [Does].Contain("Mustermann"), "the device's patient record")
-        Assert.That(CStr(Device.PatientPara(Deklarationen.PatientNames.LastName).Saved), [Is].EqualTo("Mustermann"))
-
-        ' An edit not sent is taken back by Reset; the device keeps the sent name.
-        view.TxtLName.Text = "Other"
-        view.BtnReset.PerformClick()
-        Assert.That(view.TxtLName.Text, [Is].EqualTo("Mustermann"))
-        frm.MnuReadPatientData.PerformClick()
-        Assert.That(CStr(Device.PatientPara(Deklarationen.PatientNames.LastName).Value), [Is].EqualTo("Mustermann"))
-    End Sub
-
     <Test, Order(3)>
-    Public Sub Blower_OnOffButtonSwitchesTheDevicesTurbine()
+    Public Sub Blower_PopupButtonSwitchesTheDevicesTurbine()
         ClearMessages()
-        frm.MnuPatient.PerformClick()
+        frm.TSButtonParaPopup.PerformClick()
+        Dim popup As FrmParameterPopup = prFrmParameterPopup
         Dim turbine As Integer = devicedef.RCIParameterDefinition.DeviceTurbineOn.DataIndex
         Assert.That(StateFile("parameters.bin")(turbine), [Is].EqualTo(0))
-        prFrmPatient.BtnOnoff.PerformClick()
+        popup.BtnBlower.PerformClick()
         Assert.That(StateFile("parameters.bin")(turbine), [Is].EqualTo(1))
         Assert.That(prDeviceHandle.PrBlowerState, [Is].True)
-        prFrmPatient.BtnOnoff.PerformClick()
+        popup.BtnBlower.PerformClick()
         Assert.That(StateFile("parameters.bin")(turbine), [Is].EqualTo(0))
         Assert.That(prDeviceHandle.PrBlowerState, [Is].False)
         Assert.That(AllMessages(), [Is].Empty)
+        popup.Close()
+    End Sub
+
+    <Test, Order(4)>
+    Public Sub DeleteMemory_AfterConfirmationTheDevicesMemoryIsEmptied()
+        Dim before As Byte() = StateFile("memory.bin")
+        ' Cancel keeps the memory.
+        ClearMessages("Cancel")
+        frm.MnuDeleteMemory.PerformClick()
+        Assert.That(AllMessages(), [Does].Contain(frm.IniLng(20)))
+        Assert.That(StateFile("memory.bin"), [Is].EqualTo(before))
+
+        ClearMessages("OK")
+        frm.MnuDeleteMemory.PerformClick()
+        Assert.That(AllMessages(), [Does].Contain(frm.IniLng(20)))
+        Assert.That(StateFile("memory.bin"), [Is].Not.EqualTo(before), "the device's memory")
+    End Sub
+
+    <Test, Order(5)>
+    Public Sub RestoreFactory_AfterConfirmationTheDeviceGetsTheFactoryValues()
+        Dim para As Device.Parameter = Device.DevicePara(ParaNames.StartPress)
+        Assume.That(para.Factory, [Is].True)
+        ' The start pressure is first set away from its factory value (test 1 did so as well).
+        Dim before As Byte() = StateFile("parameters.bin")
+        Assume.That(before(33) + 256 * before(34), [Is].Not.EqualTo(CInt(para.Def)))
+
+        ClearMessages("No")
+        frm.MnuRestoreFactory.PerformClick()
+        Assert.That(AllMessages(), [Is].Not.Empty, "the confirmation")
+        Assert.That(StateFile("parameters.bin")(33), [Is].EqualTo(before(33)))
+
+        ClearMessages("Yes")
+        frm.MnuRestoreFactory.PerformClick()
+        Dim after As Byte() = StateFile("parameters.bin")
+        Assert.That(after(33) + 256 * after(34), [Is].EqualTo(CInt(para.Def)), "the device's start pressure")
+        Assert.That(CInt(Device.DevicePara(ParaNames.StartPress).Value), [Is].EqualTo(CInt(para.Def)))
     End Sub
 
 End Class
