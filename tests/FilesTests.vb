@@ -1,6 +1,3 @@
-Imports System.IO
-Imports System.Reflection
-Imports NUnit.Framework
 
 ''' <summary>
 ''' Data files (issue 12): open a .csw (new block format and the old chunk format), a .csa SD

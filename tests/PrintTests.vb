@@ -1,6 +1,3 @@
-Imports System.IO
-Imports System.Reflection
-Imports NUnit.Framework
 
 ''' <summary>
 ''' Printing reports (J20, issue 14). One FrmMain is started as the program starts it and opens

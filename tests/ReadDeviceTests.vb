@@ -1,6 +1,3 @@
-Imports System.IO
-Imports System.Reflection
-Imports NUnit.Framework
 
 ''' <summary>
 ''' The jobs that find a device and read and show its data (issue 10), against the stand-in device

@@ -1,4 +1,3 @@
-Imports NUnit.Framework
 
 ''' <summary>
 ''' SD card jobs (J17 read, J18 initialise / write parameters, J19 format, J10 delete alerts) through

@@ -1,5 +1,3 @@
-Imports System.IO
-Imports NUnit.Framework
 
 ''' <summary>
 ''' The start of the program and the jobs of the main window that need no device (issue 9): start

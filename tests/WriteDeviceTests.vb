@@ -1,6 +1,3 @@
-Imports System.IO
-Imports System.Reflection
-Imports NUnit.Framework
 
 ''' <summary>
 ''' The jobs that change the device (issue 11), against the stand-in device (stubs/device, a
