@@ -335,6 +335,13 @@ Public Class ReadDeviceTests
 
     <Test, Order(9)>
     Public Sub J2J3J7_ManualSearchFindsTheCiDeviceAndTheCalendarShowsItsDays()
+        ' A search still running from the reconnect above probes the CI port as well: it is
+        ' cancelled as closing the start dialog does, and ends first.
+        frm.LoadingCanceledByUser = True
+        Dim join As New Threading.Thread(AddressOf frm.m_DeviceSearcher.joinWithAllSearchingThreads)
+        join.Start()
+        join.Join(60000)
+        frm.LoadingCanceledByUser = False
         WithDialog(Of FrmComPorts)(AddressOf frm.MnuMSearch.PerformClick,
             Function(dialog)
                 Dim index As Integer = -1
