@@ -412,6 +412,7 @@ Partial Public Class FrmMain
 
                 Case MainViews.PatientView
                     setHeadlineText(PRFrmMain.MnuLng(17))
+                    If prDeviceHandle IsNot Nothing Then prDeviceHandle.DesignView(PRFrmPatient)
                     PRFrmPatient.Visible = True
 
                 Case MainViews.SettingsView
@@ -438,6 +439,7 @@ Partial Public Class FrmMain
 
                 Case MainViews.DiagnosticsView
                     setHeadlineText(PRFrmMain.MnuLng(21))
+                    If prDeviceHandle IsNot Nothing Then prDeviceHandle.DesignView(PRFrmTimesCounters)
                     PRFrmTimesCounters.Visible = True
 
                 Case MainViews.NoDeviceView

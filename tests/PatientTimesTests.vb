@@ -1,0 +1,275 @@
+
+''' <summary>
+''' Patient data (J5) and times and counters (J12) against the stand-in device (stubs/device, a
+''' VECTORETIAUTO of the VetT2 family), started and connected as in WriteDeviceTests. Named to run
+''' after WriteDeviceTests: that fixture's parameter test fails when another program start precedes it.
+''' </summary>
+<TestFixture, Apartment(Threading.ApartmentState.STA), NonParallelizable>
+Public Class WriteTimesAndPatientTests
+
+    Private Const PORT As String = "/dev/ttyUSB49"
+    Private Shared frm As FrmMain
+    Private Shared iniPath As String
+    Private Shared savedIni As Byte()
+    Private Shared stubDir As String
+    Private Shared workDir As String
+    Private Shared stateDir As String
+    ''' <summary>Texts of the message boxes the program showed since the last Clear.</summary>
+    Private Shared ReadOnly messages As New List(Of String)
+    ''' <summary>Button pressed in the next message boxes ("Yes", "No", "OK").</summary>
+    Private Shared answer As String = "Yes"
+    Private Shared closer As Timer
+
+    <OneTimeSetUp>
+    Public Sub StartProgramAndDevice()
+        Dim dir As New DirectoryInfo(TestContext.CurrentContext.TestDirectory)
+        While dir IsNot Nothing AndAlso Not File.Exists(Path.Combine(dir.FullName, "src", "Setup", "install.sh"))
+            dir = dir.Parent
+        End While
+        Assume.That(dir, [Is].Not.Null, "src/Setup/install.sh not found")
+        Assume.That(Environment.GetEnvironmentVariable("LD_PRELOAD"), [Is].Not.Null.And.Contains("ptyshim"), "the stand-in's pty shim must be preloaded")
+        Dim common As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData)
+        If Not File.Exists(Path.Combine(common, "TRENDset", "Languages", "English.Asw.Pap")) Then
+            RunShell("sh """ & Path.Combine(dir.FullName, "src", "Setup", "install.sh") & """")
+        End If
+
+        ' The stand-in on a port of its own, fresh state.
+        stubDir = Path.Combine(dir.FullName, "stubs", "device")
+        workDir = Path.Combine(Path.GetTempPath(), "obdera-patienttests")
+        StartDevice("")
+
+        iniPath = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "TRENDset", "TRENDset.ini")
+        If File.Exists(iniPath) Then
+            savedIni = File.ReadAllBytes(iniPath)
+        End If
+        ' The user's ini as the installed program leaves it (the copy of the one beside the exe;
+        ' the test host's folder holds none).
+        Directory.CreateDirectory(Path.GetDirectoryName(iniPath))
+        File.Copy(Path.Combine(TestContext.CurrentContext.TestDirectory, "TRENDset.ini"), iniPath, True)
+
+        closer = New Timer()
+        closer.Interval = 150
+        AddHandler closer.Tick, AddressOf AnswerMessageBoxes
+        closer.Start()
+
+        frm = New FrmMain()
+        Dim handle As IntPtr = frm.Handle
+        GetType(FrmMain).GetMethod("FrmMain_Load", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, New Object() {frm, EventArgs.Empty})
+        ' The window is shown (buttons click only on visible forms), without the automatic search
+        ' of the start dialog that Shown opens (it would probe every port of the machine): the
+        ' device is picked through the manual search below.
+        Dim shownHandler As [Delegate] = [Delegate].CreateDelegate(GetType(EventHandler), frm, "FrmMain_Shown")
+        GetType(Form).GetEvent("Shown").RemoveEventHandler(frm, shownHandler)
+        frm.Show()
+
+        ' The search the start runs (Load) is cancelled as closing the start dialog does, and
+        ' ends first: it probes the stand-in's port as well.
+        frm.LoadingCanceledByUser = True
+        Dim join As New Threading.Thread(AddressOf frm.m_DeviceSearcher.joinWithAllSearchingThreads)
+        join.Start()
+        join.Join(60000)
+        frm.LoadingCanceledByUser = False
+
+        ' Communication - manual search: the port dialog, the stand-in's port, OK.
+        ClickWithDialog(Of FrmComPorts)(AddressOf frm.MnuMSearch.PerformClick,
+            Sub(dialog)
+                Dim index As Integer = -1
+                For i As Integer = 0 To dialog.CboComPorts.Items.Count - 1
+                    If CStr(dialog.CboComPorts.Items(i)).StartsWith(PORT) Then index = i
+                Next
+                Assert.That(index, [Is].GreaterThanOrEqualTo(0), PORT & " not offered")
+                dialog.CboComPorts.SelectedIndex = index
+                dialog.BtnOK.PerformClick()
+            End Sub)
+        Assert.That(devicelog.DeviceModel.getInstance().CurrentDevice, [Is].Not.Null, "no device connected")
+        Assert.That(TypeOf prDeviceHandle Is VetT2, [Is].True)
+    End Sub
+
+    <OneTimeTearDown>
+    Public Sub StopProgramAndDevice()
+        If frm IsNot Nothing AndAlso Not frm.IsDisposed Then
+            frm.LoadingCanceledByUser = True
+            Try
+                devicelog.DeviceModel.getInstance().PortCommunication.close()
+            Catch
+            End Try
+            frm.Dispose()
+        End If
+        If closer IsNot Nothing Then closer.Dispose()
+        If savedIni IsNot Nothing Then
+            File.WriteAllBytes(iniPath, savedIni)
+        Else
+            File.Delete(iniPath)
+        End If
+        RunShell("STANDIN_WORK=" & workDir & " """ & Path.Combine(stubDir, "run-device.sh") & """ --stop --port " & PORT)
+    End Sub
+
+#Region "Helpers"
+
+    Private Shared Sub RunShell(ByVal command As String)
+        Dim info As New ProcessStartInfo("bash", "-c '" & command.Replace("'", "'\''") & " >/dev/null 2>&1'")
+        info.UseShellExecute = False
+        Using p As Process = Process.Start(info)
+            p.WaitForExit(180000)
+        End Using
+    End Sub
+
+    Private Shared Sub StartDevice(ByVal options As String)
+        RunShell("STANDIN_WORK=" & workDir & " """ & Path.Combine(stubDir, "run-device.sh") & """ vett2 --port " & PORT & " --background --quiet " & options)
+        stateDir = Path.Combine(workDir, Path.GetFileName(PORT), "state-vett2")
+        Assume.That(File.Exists(PORT), [Is].True, "the stand-in did not start")
+    End Sub
+
+    ''' <summary>
+    ''' Answers the program's message boxes (Mono's MessageBox is a form of its own) with the
+    ''' button named in answer and keeps their texts.
+    ''' </summary>
+    Private Shared Sub AnswerMessageBoxes(ByVal sender As Object, ByVal e As EventArgs)
+        Try
+            AnswerMessageBox()
+        Catch ex As Exception
+            SyncLock messages
+                messages.Add("(closer: " & ex.Message & ")")
+            End SyncLock
+        End Try
+    End Sub
+
+    Private Shared Sub AnswerMessageBox()
+        For Each openForm As Form In Application.OpenForms
+            If openForm.GetType().Name = "MessageBoxForm" AndAlso openForm.Visible Then
+                Dim fld As FieldInfo = openForm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                Dim text As String = If(fld IsNot Nothing, CStr(fld.GetValue(openForm)), openForm.Text)
+                SyncLock messages
+                    messages.Add(text)
+                End SyncLock
+                Dim pressed As Boolean = False
+                For Each ctl As Control In openForm.Controls
+                    If TypeOf ctl Is Button AndAlso ctl.Text.Replace("&", "") = answer Then
+                        DirectCast(ctl, Button).PerformClick()
+                        pressed = True
+                        Exit For
+                    End If
+                Next
+                If Not pressed Then openForm.Close()
+                Exit For
+            End If
+        Next
+    End Sub
+
+    Private Shared Function ClickWithDialog(Of T As Form)(ByVal click As Action, ByVal work As Action(Of T)) As T
+        Dim seen As T = Nothing
+        Dim failure As Exception = Nothing
+        Dim timer As New Timer()
+        timer.Interval = 200
+        AddHandler timer.Tick,
+            Sub()
+                For Each openForm As Form In Application.OpenForms
+                    If TypeOf openForm Is T AndAlso openForm.Visible Then
+                        timer.Stop()
+                        seen = DirectCast(openForm, T)
+                        Try
+                            work(seen)
+                        Catch ex As Exception
+                            failure = ex
+                        End Try
+                        If seen.Visible AndAlso seen.Modal Then seen.Close()
+                        Exit For
+                    End If
+                Next
+            End Sub
+        timer.Start()
+        Try
+            click()
+        Finally
+            timer.Dispose()
+        End Try
+        If failure IsNot Nothing Then Throw New Exception("while working the dialog", failure)
+        Assert.That(seen, [Is].Not.Null, GetType(T).Name & " was not shown")
+        Return seen
+    End Function
+
+    Private Shared Sub ClearMessages(Optional ByVal pressed As String = "Yes")
+        SyncLock messages
+            messages.Clear()
+        End SyncLock
+        answer = pressed
+    End Sub
+
+    Private Shared Function AllMessages() As String
+        SyncLock messages
+            Return String.Join(" | ", messages.ToArray())
+        End SyncLock
+    End Function
+
+    Private Shared Function StateFile(ByVal name As String) As Byte()
+        Return File.ReadAllBytes(Path.Combine(stateDir, name))
+    End Function
+
+#End Region
+
+    ''' <summary>UTF-16 text of the device's patient record (patient.bin) at offset, 32 characters.</summary>
+    Private Shared Function PatientText(ByVal offset As Integer) As String
+        Return System.Text.Encoding.Unicode.GetString(StateFile("patient.bin"), offset, 64).TrimEnd(ChrW(0))
+    End Function
+
+    <Test, Order(1)>
+    Public Sub Patient_ReadEditAcceptSendsToDeviceAndResetTakesBack()
+        ClearMessages()
+        frm.MnuReadPatientData.PerformClick()
+        Assert.That(AllMessages(), [Is].Empty)
+        Dim p As FrmPatient = prFrmPatient
+        Assert.That(p.Visible, [Is].True)
+        Assert.That(p.PnlPatient.Visible, [Is].True, "the patient view is laid out")
+        Assert.That(p.BtnAccept.Visible, [Is].True)
+        Assert.That(p.TxtLName.Text, [Is].EqualTo(PatientText(64)), "the device's last name")
+
+        ' Edit the last name, Accept: the device's patient record holds it, read back as saved.
+        p.TxtLName.Text = "Miller"
+        Assert.That(prDeviceHandle.PatientPara(PatientNames.LastName).Changed, [Is].EqualTo(1))
+        p.BtnAccept.PerformClick()
+        Assert.That(AllMessages(), [Is].Empty)
+        Assert.That(PatientText(64), [Is].EqualTo("Miller"))
+        Assert.That(CStr(prDeviceHandle.PatientPara(PatientNames.LastName).Saved), [Is].EqualTo("Miller"))
+        Assert.That(prDeviceHandle.PatientPara(PatientNames.LastName).Changed, [Is].EqualTo(0))
+
+        ' A change not sent is taken back by Reset; the device keeps the sent name.
+        p.TxtLName.Text = "Smith"
+        Assert.That(prDeviceHandle.PatientPara(PatientNames.LastName).Changed, [Is].EqualTo(1))
+        p.BtnReset.PerformClick()
+        Assert.That(p.TxtLName.Text, [Is].EqualTo("Miller"))
+        Assert.That(prDeviceHandle.PatientPara(PatientNames.LastName).Changed, [Is].EqualTo(0))
+        Assert.That(PatientText(64), [Is].EqualTo("Miller"))
+    End Sub
+
+    <Test, Order(2)>
+    Public Sub Times_ServiceLevelOneSendsSerialNumberAndWarnsOfAWrongOne()
+        ' Service level 1 through the login dialog, then the times and counters view.
+        ClickWithDialog(Of FrmService)(AddressOf frm.MnuLogin.PerformClick,
+            Sub(dialog)
+                dialog.CboLevel.SelectedIndex = 1
+                dialog.BtnOK.PerformClick()
+            End Sub)
+        Try
+            Assert.That(ServiceMode, [Is].EqualTo(1))
+            ClearMessages("OK")
+            frm.MnuTimes.PerformClick()
+            Dim t As FrmTimesCounters = prFrmTimesCounters
+            Assert.That(t.Visible, [Is].True)
+            Dim serial As String = Trim(Left(CStr(Device.DevicePara(ParaNames.SerialNumber).Saved), 16))
+            Assert.That(t.TxtSN.Text, [Is].EqualTo(serial), "the device's serial number")
+            Assert.That(t.PnlSNSerivce.Visible, [Is].True, "level 1 offers the serial number panel")
+
+            ' A wrong serial number is sent, with the program's warning; the device keeps it.
+            t.TxtSNPnl.Text = "X12"
+            t.BtnSNPnl.PerformClick()
+            Assert.That(AllMessages(), Does.Contain("Incorrect serial number!"))
+            ClearMessages()
+            frm.MnuReadParameters.PerformClick()
+            Assert.That(CStr(Device.DevicePara(ParaNames.SerialNumber).Saved), Does.StartWith("X12 "))
+        Finally
+            frm.MnuLogout.PerformClick()
+        End Try
+        Assert.That(ServiceMode, [Is].EqualTo(0))
+    End Sub
+
+End Class
