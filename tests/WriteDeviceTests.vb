@@ -2,7 +2,8 @@
 ''' <summary>
 ''' The jobs that change the device (issue 11), against the stand-in device (stubs/device, a
 ''' VECTORETIAUTO of the VetT2 family): device parameters through the parameter popup (J4), the
-''' blower (J5) and delete memory (J6). One FrmMain
+''' blower and patient data (J5), delete memory and factory settings (J6) and times and counters
+''' (J12). One FrmMain
 ''' is started as the program starts it and connected through its own manual device search
 ''' (Communication - manual search, the stand-in's port picked in the port dialog); the menu items
 ''' are clicked with PerformClick. The program's message boxes are answered by a timer in the
@@ -306,5 +307,71 @@ Public Class WriteDeviceTests
         Assert.That(after(33) + 256 * after(34), [Is].EqualTo(CInt(para.Def)), "the device's start pressure")
         Assert.That(CInt(Device.DevicePara(ParaNames.StartPress).Value), [Is].EqualTo(CInt(para.Def)))
     End Sub
+
+    ''' <summary>UTF-16 text of the device's patient record (patient.bin) at offset, 32 characters.</summary>
+    Private Shared Function PatientText(ByVal offset As Integer) As String
+        Return System.Text.Encoding.Unicode.GetString(StateFile("patient.bin"), offset, 64).TrimEnd(ChrW(0))
+    End Function
+
+    <Test, Order(6)>
+    Public Sub Patient_ReadEditAcceptSendsToDeviceAndResetTakesBack()
+        ClearMessages()
+        frm.MnuReadPatientData.PerformClick()
+        Assert.That(AllMessages(), [Is].Empty)
+        Dim p As FrmPatient = prFrmPatient
+        Assert.That(p.Visible, [Is].True)
+        Assert.That(p.PnlPatient.Visible, [Is].True, "the patient view is laid out")
+        Assert.That(p.BtnAccept.Visible, [Is].True)
+        Assert.That(p.TxtLName.Text, [Is].EqualTo(PatientText(64)), "the device's last name")
+
+        ' Edit the last name, Accept: the device's patient record holds it, read back as saved.
+        p.TxtLName.Text = "Miller"
+        Assert.That(prDeviceHandle.PatientPara(PatientNames.LastName).Changed, [Is].EqualTo(1))
+        p.BtnAccept.PerformClick()
+        Assert.That(AllMessages(), [Is].Empty)
+        Assert.That(PatientText(64), [Is].EqualTo("Miller"))
+        Assert.That(CStr(prDeviceHandle.PatientPara(PatientNames.LastName).Saved), [Is].EqualTo("Miller"))
+        Assert.That(prDeviceHandle.PatientPara(PatientNames.LastName).Changed, [Is].EqualTo(0))
+
+        ' A change not sent is taken back by Reset; the device keeps the sent name.
+        p.TxtLName.Text = "Smith"
+        Assert.That(prDeviceHandle.PatientPara(PatientNames.LastName).Changed, [Is].EqualTo(1))
+        p.BtnReset.PerformClick()
+        Assert.That(p.TxtLName.Text, [Is].EqualTo("Miller"))
+        Assert.That(prDeviceHandle.PatientPara(PatientNames.LastName).Changed, [Is].EqualTo(0))
+        Assert.That(PatientText(64), [Is].EqualTo("Miller"))
+    End Sub
+
+    <Test, Order(7)>
+    Public Sub Times_ServiceLevelOneSendsSerialNumberAndWarnsOfAWrongOne()
+        ' Service level 1 through the login dialog, then the times and counters view.
+        ClickWithDialog(Of FrmService)(AddressOf frm.MnuLogin.PerformClick,
+            Sub(dialog)
+                dialog.CboLevel.SelectedIndex = 1
+                dialog.BtnOK.PerformClick()
+            End Sub)
+        Try
+            Assert.That(ServiceMode, [Is].EqualTo(1))
+            ClearMessages("OK")
+            frm.MnuTimes.PerformClick()
+            Dim t As FrmTimesCounters = prFrmTimesCounters
+            Assert.That(t.Visible, [Is].True)
+            Dim serial As String = Trim(Left(CStr(Device.DevicePara(ParaNames.SerialNumber).Saved), 16))
+            Assert.That(t.TxtSN.Text, [Is].EqualTo(serial), "the device's serial number")
+            Assert.That(t.PnlSNSerivce.Visible, [Is].True, "level 1 offers the serial number panel")
+
+            ' A wrong serial number is sent, with the program's warning; the device keeps it.
+            t.TxtSNPnl.Text = "X12"
+            t.BtnSNPnl.PerformClick()
+            Assert.That(AllMessages(), Does.Contain("Incorrect serial number!"))
+            ClearMessages()
+            frm.MnuReadParameters.PerformClick()
+            Assert.That(CStr(Device.DevicePara(ParaNames.SerialNumber).Saved), Does.StartWith("X12 "))
+        Finally
+            frm.MnuLogout.PerformClick()
+        End Try
+        Assert.That(ServiceMode, [Is].EqualTo(0))
+    End Sub
+
 
 End Class
