@@ -8,7 +8,7 @@ Partial Public Class FrmPatient
     ''' Each LostFocus handler range-checks its box. When the entry is out of range, it selects the
     ''' text and shows the allowed range as that box's tooltip.
     ''' </summary>
-    Private AToolTip As System.Windows.Forms.ToolTip
+    Private AToolTip As New System.Windows.Forms.ToolTip
     Private decimalChar As Char
 
     Friend WithEvents LblBMIValue As System.Windows.Forms.Label
