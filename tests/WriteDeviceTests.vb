@@ -373,5 +373,128 @@ Public Class WriteDeviceTests
         Assert.That(ServiceMode, [Is].EqualTo(0))
     End Sub
 
+    ''' <summary>Runs the program's message loop for ms milliseconds (its timers tick).</summary>
+    Private Shared Sub Pump(ByVal ms As Integer)
+        Dim until As DateTime = DateTime.Now.AddMilliseconds(ms)
+        While DateTime.Now < until
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+    End Sub
+
+    Private Shared Sub Login(ByVal level As Integer)
+        ClickWithDialog(Of FrmService)(AddressOf frm.MnuLogin.PerformClick,
+            Sub(dialog)
+                dialog.CboLevel.SelectedIndex = level
+                dialog.BtnOK.PerformClick()
+            End Sub)
+        Assert.That(ServiceMode, [Is].EqualTo(level))
+    End Sub
+
+    <Test, Order(8)>
+    Public Sub DeletePatientData_AfterConfirmationTheDevicesPatientRecordIsEmptied()
+        Assume.That(PatientText(64), [Is].EqualTo("Miller"), "test 6 sent a last name")
+        ClearMessages("Cancel")
+        frm.MnuDeletePatientData.PerformClick()
+        Assert.That(AllMessages(), [Does].Contain(frm.IniLng(11)))
+        Assert.That(PatientText(64), [Is].EqualTo("Miller"))
+
+        ClearMessages("OK")
+        frm.MnuDeletePatientData.PerformClick()
+        Assert.That(AllMessages(), [Does].Contain(frm.IniLng(11)).And.Not.Contain(frm.IniLng(4)))
+        Assert.That(PatientText(64), [Is].Empty, "the device's last name")
+        Assert.That(CStr(prDeviceHandle.PatientPara(PatientNames.LastName).Saved), [Is].Empty)
+    End Sub
+
+    <Test, Order(9)>
+    Public Sub DeleteAndFactory_AfterConfirmationTheDeviceGetsTheFactoryValues()
+        ' At service level 1, which sends the service values (the filter cycle) as well.
+        Login(1)
+        Try
+            Dim before As Byte() = StateFile("parameters.bin")
+            Dim factory As Integer = CInt(Device.DevicePara(ParaNames.FilterCycle).Def)
+            Assume.That(BitConverter.ToInt32(before, 69), [Is].Not.EqualTo(factory))
+            ClearMessages("Cancel")
+            frm.MnuDeleteAndFactory.PerformClick()
+            Assert.That(AllMessages(), [Does].Contain(frm.IniLng(20)))
+            Assert.That(StateFile("parameters.bin"), [Is].EqualTo(before))
+
+            ClearMessages("OK")
+            frm.MnuDeleteAndFactory.PerformClick()
+            Assert.That(AllMessages(), [Does].Contain(frm.IniLng(20)).And.Not.Contain(frm.IniLng(4)))
+            Assert.That(BitConverter.ToInt32(StateFile("parameters.bin"), 69), [Is].EqualTo(factory), "the device's filter cycle")
+        Finally
+            frm.MnuLogout.PerformClick()
+        End Try
+    End Sub
+
+    <Test, Order(10)>
+    Public Sub Times_ServiceLevelOneResetsCountersAndSetsTheDevicesClock()
+        Login(1)
+        Try
+            ClearMessages("OK")
+            frm.MnuTimes.PerformClick()
+            Dim t As FrmTimesCounters = prFrmTimesCounters
+            ' The date picked three years back reaches the device's clock (year byte 7).
+            Dim picker As DateTimePicker = DirectCast(t.Controls.Find("DatePicker", True)(0), DateTimePicker)
+            picker.Focus()
+            picker.Value = Now.AddYears(-3)
+            Pump(1500)
+            t.BtnSend.PerformClick()
+            Assert.That(StateFile("parameters.bin")(7), [Is].EqualTo((Now.Year - 3) Mod 100), "the device's year")
+
+            ' The standby and blower counters reset; Reset takes a reset not yet sent back.
+            Dim before As Byte() = StateFile("parameters.bin")
+            Assume.That(BitConverter.ToInt32(before, 45), [Is].Not.EqualTo(0))
+            t.BtnSBDelete.PerformClick()
+            Assert.That(Device.DevicePara(ParaNames.StandByTime).Changed, [Is].EqualTo(1))
+            t.BtnReset.PerformClick()
+            Assert.That(Device.DevicePara(ParaNames.StandByTime).Changed, [Is].EqualTo(0))
+            t.BtnSBDelete.PerformClick()
+            t.BtnBlowerRDelete.PerformClick()
+            ' The PC's time, sent with them.
+            t.BtnSendPCTime.PerformClick()
+            t.BtnSend.PerformClick()
+            Dim after As Byte() = StateFile("parameters.bin")
+            Assert.That(BitConverter.ToInt32(after, 45), [Is].EqualTo(0), "the device's standby counter")
+            Assert.That(BitConverter.ToInt32(after, 49), [Is].EqualTo(0), "the device's blower counter")
+            Assert.That(after(7), [Is].EqualTo(Now.Year Mod 100), "the device's year")
+            Assert.That(AllMessages(), [Is].Empty)
+        Finally
+            frm.MnuLogout.PerformClick()
+        End Try
+    End Sub
+
+    <Test, Order(11)>
+    Public Sub Mistakes_ValuesOutOfRangeAreRefusedByTheForms()
+        ' (Times and counters: the wrong serial number of test 7; the parameter popup checks
+        ' nothing of its own for this device.)
+        ' Patient: a height above 254 cm gets the range as hint and is not sent.
+        ClearMessages("OK")
+        frm.MnuPatient.PerformClick()
+        Dim p As FrmPatient = prFrmPatient
+        Dim before As Byte() = StateFile("patient.bin")
+        p.TxtHeight.Focus()
+        p.TxtHeight.Text = "300"
+        p.TxtLName.Focus()
+        Dim tip As ToolTip = CType(GetType(FrmPatient).GetField("AToolTip", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(p), ToolTip)
+        Assert.That(tip.GetToolTip(p.TxtHeight), [Is].EqualTo("0-254 cm"))
+        p.BtnAccept.PerformClick()
+        Assert.That(StateFile("patient.bin"), [Is].EqualTo(before), "the device's patient record")
+        p.BtnReset.PerformClick()
+
+        ' Settings: a start pressure above the maximum pressure is taken back to the maximum.
+        frm.TSButtonParaPopup.PerformClick()
+        Dim popup As FrmParameterPopup = prFrmParameterPopup
+        Dim maxPress As Integer = CInt(Device.DevicePara(ParaNames.MaxPress).Value)
+        Dim start As Device.Parameter = Device.DevicePara(ParaNames.StartPress)
+        Dim above As Integer = (maxPress - start.Min) \ start.VStep + 1
+        popup.CboPress1.SelectedIndex = above
+        Assert.That(CInt(Device.DevicePara(ParaNames.StartPress).Value), [Is].EqualTo(maxPress))
+        Assert.That(prFrmSettings.CboPress1.SelectedIndex, [Is].EqualTo(above - 1))
+        popup.BtnReset.PerformClick()
+        popup.Close()
+        Assert.That(AllMessages(), [Is].Empty)
+    End Sub
 
 End Class
