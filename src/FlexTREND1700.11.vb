@@ -90,11 +90,25 @@ Partial Public Class FlexTREND1700
         Return 0
     End Function
 
+    ' The 2604-byte patient record is the VetT2 family's as well (VetT2.23.vb): its code is held
+    ' once, in the shared members below.
+    Public Overrides Sub WritePatientData(ByVal ChangeSavedValues As Boolean, ByVal PatientRawData As Byte())
+        WritePatientRecord(ChangeSavedValues, PatientRawData)
+    End Sub
+
+    Public Overrides Function IniPatientSend() As Object
+        Return IniPatientRecordSend()
+    End Function
+
+    Public Overrides Function WritePatientSend() As Object
+        Return WritePatientRecordSend()
+    End Function
+
     ''' <summary>
     ''' With False, decodes the raw record into Saved. With True, copies Saved into Value for every
     ''' parameter, whatever its type.
     ''' </summary>
-    Public Overrides Sub WritePatientData(ByVal ChangeSavedValues As Boolean, ByVal PatientRawData As Byte())
+    Public Shared Sub WritePatientRecord(ByVal ChangeSavedValues As Boolean, ByVal PatientRawData As Byte())
         ' This local hides the class field of the same name, so decoding never changes the stored
         ' record.
         Dim PatientData As Byte()
@@ -314,7 +328,7 @@ Partial Public Class FlexTREND1700
     ''' Replaces ParaSend with a 2604-byte buffer, the same size as a patient record. This
     ''' overwrites the buffer built by IniParaSend.
     ''' </summary>
-    Public Overrides Function IniPatientSend()
+    Public Shared Function IniPatientRecordSend()
         Dim BCounter As Long
         Dim ByLen As Long
 

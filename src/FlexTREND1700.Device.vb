@@ -8,7 +8,7 @@ Inherits Device
     ' Object WritePatientSend
     ' ----------------------
     ' only writes vars into ParaSend
-    Public Overrides Function WritePatientSend() As Object
+    Public Shared Function WritePatientRecordSend() As Object
 
         ' ParaSend byte layout: names at 0, 64 and 128; charge fields at 192 and 256, plus a
         ' 32-byte one at 320; ID at 352; birth date 353-356; birth weight 357-358; breed 359;
