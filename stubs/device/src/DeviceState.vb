@@ -30,6 +30,8 @@ Namespace DeviceStandIn
         Public Memory As Byte()
         ''' <summary>CI only: the short block answered to 'p' and written by 'P'.</summary>
         Public PressureBlock As Byte()
+        ''' <summary>RCI only: the program flash (the application image the updater writes).</summary>
+        Public Flash As Byte()
 
         ''' <summary>The lock every protocol handler takes while it touches the state.</summary>
         Public ReadOnly SyncRoot As New Object
@@ -92,6 +94,9 @@ Namespace DeviceStandIn
                 Parameters = LoadOrBuild("parameters.bin", reset, AddressOf BuildRciParameters)
                 Patient = LoadOrBuild("patient.bin", reset, AddressOf BuildPatient)
                 Memory = LoadOrBuild("memory.bin", reset, Function() MemoryImages.BuildRciImage(Me, TherapyDescription.Load(Path.Combine(Folder, "therapy.txt"))))
+                Flash = LoadOrBuild("flash.bin", reset, AddressOf BuildFlash)
+                ' The device runs the application its flash holds.
+                If FlashValid() Then SoftwareVersion = FlashVersion() / 1000
             End If
         End Sub
 
@@ -141,6 +146,49 @@ Namespace DeviceStandIn
             Array.Copy(serialBytes, 0, result, 32, Math.Min(32, serialBytes.Length))
             Return result
         End Function
+
+#Region "RCI program flash"
+
+        ''' <summary>
+        ''' The flash image (flash_size bytes, default 16384): the application's code, at size-8 its
+        ''' version × 1000 (Int32 little-endian; the bytes the program's updater calls the version,
+        ''' Updater.readDeviceSoftwareFromFile), at size-2 the image checksum (see FlashValid).
+        ''' </summary>
+        Private Function BuildFlash() As Byte()
+            Dim image(SettingInt("flash_size", 16384) - 1) As Byte
+            For i As Integer = 0 To image.Length - 9
+                image(i) = CByte((i * 31 + 7) And &HFF)
+            Next
+            BitConverter.GetBytes(CInt(Math.Round(SoftwareVersion * 1000))).CopyTo(image, image.Length - 8)
+            image(image.Length - 4) = &HFF
+            image(image.Length - 3) = &HFF
+            Dim sum As Integer = FlashSum(image)
+            image(image.Length - 2) = CByte(sum And &HFF)
+            image(image.Length - 1) = CByte(sum >> 8)
+            Return image
+        End Function
+
+        Public Function FlashVersion() As Integer
+            Return BitConverter.ToInt32(Flash, Flash.Length - 8)
+        End Function
+
+        ''' <summary>
+        ''' The image is valid (the updater may start it) when its last two bytes hold the 16-bit
+        ''' sum of all bytes before them, little-endian.
+        ''' </summary>
+        Public Function FlashValid() As Boolean
+            Return FlashSum(Flash) = (Flash(Flash.Length - 2) Or (CInt(Flash(Flash.Length - 1)) << 8))
+        End Function
+
+        Private Shared Function FlashSum(ByVal image As Byte()) As Integer
+            Dim sum As Integer = 0
+            For i As Integer = 0 To image.Length - 3
+                sum = (sum + image(i)) And &HFFFF
+            Next
+            Return sum
+        End Function
+
+#End Region
 
 #Region "RCI parameter block"
 

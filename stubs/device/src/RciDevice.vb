@@ -1,6 +1,7 @@
 ' Stands in for the RCI side of a therapy device (framed protocol): identify, parameters, patient
 ' data, realtime values, therapy memory (sequential, addressed and pipelined "Uni III" reads),
-' memory delete, the debug stream and the calibration/service subcommands.
+' memory delete, the debug stream and the calibration/service subcommands; its updater (update
+' mode: flash read, erase and write, restart into the application the flash holds).
 '
 ' Request: 01 CMD' SEQ LEN [payload] CHK     (CMD' = CMD for SEQ 0, CMD + 1 after; CHK = byte sum)
 ' Answer:  01 ECHO SEQ LEN STATUS [data(LEN-1)] CHK
@@ -48,6 +49,8 @@ Namespace DeviceStandIn
         Private ReadOnly m_answerDelay As Integer
         Private m_debugThread As Threading.Thread
         Private m_debugRunning As Boolean
+        ''' <summary>The updater runs instead of the application (0xA0 until 0xFC).</summary>
+        Private m_updateMode As Boolean
 
         Public Sub New(ByVal state As DeviceState, ByVal line As SerialLink)
             m_state = state
@@ -104,6 +107,8 @@ Namespace DeviceStandIn
             Select Case cmd
                 Case &H0, &H10, &H20, &H30, &H40, &H50, &H60, &H70, &H80, &HD0
                     Return True
+                Case &HA0, &HE4, &HF0, &HF4, &HFC
+                    Return True
             End Select
             Return False
         End Function
@@ -155,6 +160,11 @@ Namespace DeviceStandIn
         Private Sub Handle(ByVal cmd As Integer, ByVal seq As Integer, ByVal payload As Byte())
             Dim command As Integer = cmd And &HFE
             Dim index As Integer = TransferIndex(command, seq, payload)
+            If m_updateMode OrElse command = &HA0 OrElse command = &HFC Then
+                Updater(cmd, seq, index, payload)
+                Return
+            End If
+
             Select Case command
                 Case &H50
                     ' Identify; an identify also ends a running debug stream.
@@ -487,6 +497,94 @@ Namespace DeviceStandIn
             If m_motorState = 1 Then Return CInt(m_motorDemand * Math.Min(1.0, elapsed / 1.5))
             Return m_motorDemand + CInt(10 * Math.Sin(elapsed * 3))
         End Function
+
+#End Region
+
+#Region "Updater (0xA0, 0x50, 0xF0, 0xE4, 0xF4, 0xFC)"
+
+        Private Const FLASH_SECTOR As Integer = 4096
+        Private Const FLASH_BLOCK As Integer = 128
+        Private Const STATUS_RANGE As Byte = 8
+
+        ''' <summary>
+        ''' 0xA0 starts the updater (the application stops; each sequence is answered OK). In
+        ''' update mode: 0x50 answers the updater's identity and then the application's (with the
+        ''' version its flash image holds), 0xF0 reads the flash in 128-byte frames, 0xE4 erases one
+        ''' 4096-byte sector per sequence (status 1 when all are erased), 0xF4 programs one 128-byte
+        ''' block per sequence (flash bits only go from 1 to 0; what does not read back as written
+        ''' gets status 8). 0xFC (also from the application) restarts into the application when the
+        ''' image's checksum is right, else status 64. Other commands get status 64.
+        ''' </summary>
+        Private Sub Updater(ByVal cmd As Integer, ByVal seq As Integer, ByVal index As Integer, ByVal payload As Byte())
+            Dim flash As Byte() = m_state.Flash
+            Select Case cmd And &HFE
+                Case &HA0
+                    If Not m_updateMode Then Program.Log("updater started")
+                    m_updateMode = True
+                    Answer(cmd, seq, STATUS_OK, Nothing)
+                Case &H50
+                    If index = 0 Then
+                        Dim boot(63) As Byte
+                        Encoding.ASCII.GetBytes("UPDATER").CopyTo(boot, 0)
+                        BitConverter.GetBytes(1000).CopyTo(boot, 29)    ' updater version 1.000
+                        Answer(cmd, seq, STATUS_OK, boot)
+                    ElseIf index = 1 Then
+                        Dim application As Byte() = m_state.Identity()
+                        Array.Copy(flash, flash.Length - 8, application, 29, 3)
+                        Answer(cmd, seq, STATUS_OK, application)
+                    Else
+                        Answer(cmd, seq, STATUS_END, Nothing)
+                    End If
+                Case &HF0
+                    If index * FLASH_BLOCK >= flash.Length Then
+                        Answer(cmd, seq, STATUS_END, Nothing)
+                    Else
+                        Dim data(FLASH_BLOCK - 1) As Byte
+                        Array.Copy(flash, index * FLASH_BLOCK, data, 0, FLASH_BLOCK)
+                        Answer(cmd, seq, STATUS_OK, data)
+                    End If
+                Case &HE4
+                    If index * FLASH_SECTOR >= flash.Length Then
+                        Answer(cmd, seq, STATUS_END, Nothing)
+                    Else
+                        For i As Integer = index * FLASH_SECTOR To Math.Min(flash.Length, (index + 1) * FLASH_SECTOR) - 1
+                            flash(i) = &HFF
+                        Next
+                        m_state.Save("flash.bin", flash)
+                        Program.Log("flash sector {0} erased", index)
+                        Answer(cmd, seq, STATUS_OK, Nothing)
+                    End If
+                Case &HF4
+                    Dim address As Integer = index * FLASH_BLOCK
+                    If payload.Length <> FLASH_BLOCK Then
+                        Answer(cmd, seq, STATUS_COUNT, Nothing)
+                    ElseIf address + FLASH_BLOCK > flash.Length Then
+                        Answer(cmd, seq, STATUS_RANGE, Nothing)
+                    Else
+                        Dim verified As Boolean = True
+                        For i As Integer = 0 To FLASH_BLOCK - 1
+                            flash(address + i) = flash(address + i) And payload(i)
+                            If flash(address + i) <> payload(i) Then verified = False
+                        Next
+                        m_state.Save("flash.bin", flash)
+                        If Not verified Then Program.Log("flash block {0}: verify failed (not erased)", index)
+                        Answer(cmd, seq, If(verified, STATUS_OK, STATUS_RANGE), Nothing)
+                    End If
+                Case &HFC
+                    If m_state.FlashValid() Then
+                        m_updateMode = False
+                        m_state.SoftwareVersion = m_state.FlashVersion() / 1000
+                        Program.Log("application started, software {0:0.000}", m_state.SoftwareVersion)
+                        Answer(cmd, seq, STATUS_OK, Nothing)
+                    Else
+                        Program.Log("restart refused: the flash image's checksum is wrong")
+                        Answer(cmd, seq, STATUS_IMPOSSIBLE, Nothing)
+                    End If
+                Case Else
+                    Program.Log("request {0:x2} seq {1}: not served by the updater", cmd, seq)
+                    Answer(cmd, seq, STATUS_IMPOSSIBLE, Nothing)
+            End Select
+        End Sub
 
 #End Region
 
