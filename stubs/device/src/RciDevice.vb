@@ -324,6 +324,94 @@ Namespace DeviceStandIn
             Answer(cmd, seq, STATUS_OK, data)
         End Sub
 
+#Region "Updater (0xA0, 0x50, 0xF0, 0xE4, 0xF4, 0xFC)"
+
+        Private Const FLASH_SECTOR As Integer = 4096
+        Private Const FLASH_BLOCK As Integer = 128
+        Private Const STATUS_RANGE As Byte = 8
+
+        ''' <summary>
+        ''' 0xA0 starts the updater (the application stops; each sequence is answered OK). In
+        ''' update mode: 0x50 answers the updater's identity and then the application's (with the
+        ''' version its flash image holds), 0xF0 reads the flash in 128-byte frames, 0xE4 erases one
+        ''' 4096-byte sector per sequence (status 1 when all are erased), 0xF4 programs one 128-byte
+        ''' block per sequence (flash bits only go from 1 to 0; what does not read back as written
+        ''' gets status 8). 0xFC (also from the application) restarts into the application when the
+        ''' image's checksum is right, else status 64. Other commands get status 64.
+        ''' </summary>
+        Private Sub Updater(ByVal cmd As Integer, ByVal seq As Integer, ByVal index As Integer, ByVal payload As Byte())
+            Dim flash As Byte() = m_state.Flash
+            Select Case cmd And &HFE
+                Case &HA0
+                    If Not m_updateMode Then Program.Log("updater started")
+                    m_updateMode = True
+                    Answer(cmd, seq, STATUS_OK, Nothing)
+                Case &H50
+                    If index = 0 Then
+                        Dim boot(63) As Byte
+                        Encoding.ASCII.GetBytes("UPDATER").CopyTo(boot, 0)
+                        BitConverter.GetBytes(1000).CopyTo(boot, 29)    ' updater version 1.000
+                        Answer(cmd, seq, STATUS_OK, boot)
+                    ElseIf index = 1 Then
+                        Dim application As Byte() = m_state.Identity()
+                        Array.Copy(flash, flash.Length - 8, application, 29, 3)
+                        Answer(cmd, seq, STATUS_OK, application)
+                    Else
+                        Answer(cmd, seq, STATUS_END, Nothing)
+                    End If
+                Case &HF0
+                    If index * FLASH_BLOCK >= flash.Length Then
+                        Answer(cmd, seq, STATUS_END, Nothing)
+                    Else
+                        Dim data(FLASH_BLOCK - 1) As Byte
+                        Array.Copy(flash, index * FLASH_BLOCK, data, 0, FLASH_BLOCK)
+                        Answer(cmd, seq, STATUS_OK, data)
+                    End If
+                Case &HE4
+                    If index * FLASH_SECTOR >= flash.Length Then
+                        Answer(cmd, seq, STATUS_END, Nothing)
+                    Else
+                        For i As Integer = index * FLASH_SECTOR To Math.Min(flash.Length, (index + 1) * FLASH_SECTOR) - 1
+                            flash(i) = &HFF
+                        Next
+                        m_state.Save("flash.bin", flash)
+                        Program.Log("flash sector {0} erased", index)
+                        Answer(cmd, seq, STATUS_OK, Nothing)
+                    End If
+                Case &HF4
+                    Dim address As Integer = index * FLASH_BLOCK
+                    If payload.Length <> FLASH_BLOCK Then
+                        Answer(cmd, seq, STATUS_COUNT, Nothing)
+                    ElseIf address + FLASH_BLOCK > flash.Length Then
+                        Answer(cmd, seq, STATUS_RANGE, Nothing)
+                    Else
+                        Dim verified As Boolean = True
+                        For i As Integer = 0 To FLASH_BLOCK - 1
+                            flash(address + i) = flash(address + i) And payload(i)
+                            If flash(address + i) <> payload(i) Then verified = False
+                        Next
+                        m_state.Save("flash.bin", flash)
+                        If Not verified Then Program.Log("flash block {0}: verify failed (not erased)", index)
+                        Answer(cmd, seq, If(verified, STATUS_OK, STATUS_RANGE), Nothing)
+                    End If
+                Case &HFC
+                    If m_state.FlashValid() Then
+                        m_updateMode = False
+                        m_state.SoftwareVersion = m_state.FlashVersion() / 1000
+                        Program.Log("application started, software {0:0.000}", m_state.SoftwareVersion)
+                        Answer(cmd, seq, STATUS_OK, Nothing)
+                    Else
+                        Program.Log("restart refused: the flash image's checksum is wrong")
+                        Answer(cmd, seq, STATUS_IMPOSSIBLE, Nothing)
+                    End If
+                Case Else
+                    Program.Log("request {0:x2} seq {1}: not served by the updater", cmd, seq)
+                    Answer(cmd, seq, STATUS_IMPOSSIBLE, Nothing)
+            End Select
+        End Sub
+
+#End Region
+
         ''' <summary>
         ''' Realtime record (22 bytes, little-endian u16: algorithm, state, display pressure, breath
         ''' flow (signed), system flow, mask pressure, relative volume, resistance short/long, snore
@@ -497,94 +585,6 @@ Namespace DeviceStandIn
             If m_motorState = 1 Then Return CInt(m_motorDemand * Math.Min(1.0, elapsed / 1.5))
             Return m_motorDemand + CInt(10 * Math.Sin(elapsed * 3))
         End Function
-
-#End Region
-
-#Region "Updater (0xA0, 0x50, 0xF0, 0xE4, 0xF4, 0xFC)"
-
-        Private Const FLASH_SECTOR As Integer = 4096
-        Private Const FLASH_BLOCK As Integer = 128
-        Private Const STATUS_RANGE As Byte = 8
-
-        ''' <summary>
-        ''' 0xA0 starts the updater (the application stops; each sequence is answered OK). In
-        ''' update mode: 0x50 answers the updater's identity and then the application's (with the
-        ''' version its flash image holds), 0xF0 reads the flash in 128-byte frames, 0xE4 erases one
-        ''' 4096-byte sector per sequence (status 1 when all are erased), 0xF4 programs one 128-byte
-        ''' block per sequence (flash bits only go from 1 to 0; what does not read back as written
-        ''' gets status 8). 0xFC (also from the application) restarts into the application when the
-        ''' image's checksum is right, else status 64. Other commands get status 64.
-        ''' </summary>
-        Private Sub Updater(ByVal cmd As Integer, ByVal seq As Integer, ByVal index As Integer, ByVal payload As Byte())
-            Dim flash As Byte() = m_state.Flash
-            Select Case cmd And &HFE
-                Case &HA0
-                    If Not m_updateMode Then Program.Log("updater started")
-                    m_updateMode = True
-                    Answer(cmd, seq, STATUS_OK, Nothing)
-                Case &H50
-                    If index = 0 Then
-                        Dim boot(63) As Byte
-                        Encoding.ASCII.GetBytes("UPDATER").CopyTo(boot, 0)
-                        BitConverter.GetBytes(1000).CopyTo(boot, 29)    ' updater version 1.000
-                        Answer(cmd, seq, STATUS_OK, boot)
-                    ElseIf index = 1 Then
-                        Dim application As Byte() = m_state.Identity()
-                        Array.Copy(flash, flash.Length - 8, application, 29, 3)
-                        Answer(cmd, seq, STATUS_OK, application)
-                    Else
-                        Answer(cmd, seq, STATUS_END, Nothing)
-                    End If
-                Case &HF0
-                    If index * FLASH_BLOCK >= flash.Length Then
-                        Answer(cmd, seq, STATUS_END, Nothing)
-                    Else
-                        Dim data(FLASH_BLOCK - 1) As Byte
-                        Array.Copy(flash, index * FLASH_BLOCK, data, 0, FLASH_BLOCK)
-                        Answer(cmd, seq, STATUS_OK, data)
-                    End If
-                Case &HE4
-                    If index * FLASH_SECTOR >= flash.Length Then
-                        Answer(cmd, seq, STATUS_END, Nothing)
-                    Else
-                        For i As Integer = index * FLASH_SECTOR To Math.Min(flash.Length, (index + 1) * FLASH_SECTOR) - 1
-                            flash(i) = &HFF
-                        Next
-                        m_state.Save("flash.bin", flash)
-                        Program.Log("flash sector {0} erased", index)
-                        Answer(cmd, seq, STATUS_OK, Nothing)
-                    End If
-                Case &HF4
-                    Dim address As Integer = index * FLASH_BLOCK
-                    If payload.Length <> FLASH_BLOCK Then
-                        Answer(cmd, seq, STATUS_COUNT, Nothing)
-                    ElseIf address + FLASH_BLOCK > flash.Length Then
-                        Answer(cmd, seq, STATUS_RANGE, Nothing)
-                    Else
-                        Dim verified As Boolean = True
-                        For i As Integer = 0 To FLASH_BLOCK - 1
-                            flash(address + i) = flash(address + i) And payload(i)
-                            If flash(address + i) <> payload(i) Then verified = False
-                        Next
-                        m_state.Save("flash.bin", flash)
-                        If Not verified Then Program.Log("flash block {0}: verify failed (not erased)", index)
-                        Answer(cmd, seq, If(verified, STATUS_OK, STATUS_RANGE), Nothing)
-                    End If
-                Case &HFC
-                    If m_state.FlashValid() Then
-                        m_updateMode = False
-                        m_state.SoftwareVersion = m_state.FlashVersion() / 1000
-                        Program.Log("application started, software {0:0.000}", m_state.SoftwareVersion)
-                        Answer(cmd, seq, STATUS_OK, Nothing)
-                    Else
-                        Program.Log("restart refused: the flash image's checksum is wrong")
-                        Answer(cmd, seq, STATUS_IMPOSSIBLE, Nothing)
-                    End If
-                Case Else
-                    Program.Log("request {0:x2} seq {1}: not served by the updater", cmd, seq)
-                    Answer(cmd, seq, STATUS_IMPOSSIBLE, Nothing)
-            End Select
-        End Sub
 
 #End Region
 
