@@ -3,218 +3,36 @@
 ''' The jobs that change the device (issue 11), against the stand-in device (stubs/device, a
 ''' VECTORETIAUTO of the VetT2 family): device parameters through the parameter popup (J4), the
 ''' blower and patient data (J5), delete memory and factory settings (J6) and times and counters
-''' (J12). One FrmMain
-''' is started as the program starts it and connected through its own manual device search
-''' (Communication - manual search, the stand-in's port picked in the port dialog); the menu items
-''' are clicked with PerformClick. The program's message boxes are answered by a timer in the
-''' dialog's own message loop, which records their texts.
-''' Needs an X display, MONO_IOMAP=all, root (the stand-in makes a serial port in /dev) and the
-''' stand-in's pty shim preloaded: LD_PRELOAD=/tmp/obdera-standin/libptyshim.so (run
-''' stubs/device/run-device.sh once to build it). The user's Documents/TRENDset/TRENDset.ini is
-''' set aside for the run and put back afterwards.
+''' (J12). One FrmMain is started as the program starts it (ProgramHarness) and connected through
+''' its own manual device search; the menu items are clicked with PerformClick.
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA), NonParallelizable>
 Public Class WriteDeviceTests
 
     Private Const PORT As String = "/dev/ttyUSB48"
+    Private Shared ReadOnly workDir As String = Path.Combine(Path.GetTempPath(), "obdera-writetests")
     Private Shared frm As FrmMain
-    Private Shared iniPath As String
-    Private Shared savedIni As Byte()
-    Private Shared stubDir As String
-    Private Shared workDir As String
     Private Shared stateDir As String
-    ''' <summary>Texts of the message boxes the program showed since the last Clear.</summary>
-    Private Shared ReadOnly messages As New List(Of String)
-    ''' <summary>Button pressed in the next message boxes ("Yes", "No", "OK").</summary>
-    Private Shared answer As String = "Yes"
-    Private Shared closer As Timer
 
     <OneTimeSetUp>
     Public Sub StartProgramAndDevice()
-        Dim dir As New DirectoryInfo(TestContext.CurrentContext.TestDirectory)
-        While dir IsNot Nothing AndAlso Not File.Exists(Path.Combine(dir.FullName, "src", "Setup", "install.sh"))
-            dir = dir.Parent
-        End While
-        Assume.That(dir, [Is].Not.Null, "src/Setup/install.sh not found")
-        Assume.That(Environment.GetEnvironmentVariable("LD_PRELOAD"), [Is].Not.Null.And.Contains("ptyshim"), "the stand-in's pty shim must be preloaded")
-        Dim common As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData)
-        If Not File.Exists(Path.Combine(common, "TRENDset", "Languages", "English.Asw.Pap")) Then
-            RunShell("sh """ & Path.Combine(dir.FullName, "src", "Setup", "install.sh") & """")
-        End If
-
-        ' The stand-in on a port of its own, fresh state.
-        stubDir = Path.Combine(dir.FullName, "stubs", "device")
-        workDir = Path.Combine(Path.GetTempPath(), "obdera-writetests")
-        StartDevice("")
-
-        iniPath = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "TRENDset", "TRENDset.ini")
-        If File.Exists(iniPath) Then
-            savedIni = File.ReadAllBytes(iniPath)
-        End If
-        ' The user's ini as the installed program leaves it (the copy of the one beside the exe;
-        ' the test host's folder holds none).
-        Directory.CreateDirectory(Path.GetDirectoryName(iniPath))
-        File.Copy(Path.Combine(TestContext.CurrentContext.TestDirectory, "TRENDset.ini"), iniPath, True)
-
-        closer = New Timer()
-        closer.Interval = 150
-        AddHandler closer.Tick, AddressOf AnswerMessageBoxes
-        closer.Start()
-
-        frm = New FrmMain()
-        Dim handle As IntPtr = frm.Handle
-        GetType(FrmMain).GetMethod("FrmMain_Load", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, New Object() {frm, EventArgs.Empty})
-        ' The window is shown (buttons click only on visible forms), without the automatic search
-        ' of the start dialog that Shown opens (it would probe every port of the machine): the
-        ' device is picked through the manual search below.
-        Dim shownHandler As [Delegate] = [Delegate].CreateDelegate(GetType(EventHandler), frm, "FrmMain_Shown")
-        GetType(Form).GetEvent("Shown").RemoveEventHandler(frm, shownHandler)
-        frm.Show()
-
-        ' The search the start runs (Load) is cancelled as closing the start dialog does, and
-        ' ends first: it probes the stand-in's port as well.
-        frm.LoadingCanceledByUser = True
-        Dim join As New Threading.Thread(AddressOf frm.m_DeviceSearcher.joinWithAllSearchingThreads)
-        join.Start()
-        join.Join(60000)
-        frm.LoadingCanceledByUser = False
-
-        ' Communication - manual search: the port dialog, the stand-in's port, OK.
-        ClickWithDialog(Of FrmComPorts)(AddressOf frm.MnuMSearch.PerformClick,
-            Sub(dialog)
-                Dim index As Integer = -1
-                For i As Integer = 0 To dialog.CboComPorts.Items.Count - 1
-                    If CStr(dialog.CboComPorts.Items(i)).StartsWith(PORT) Then index = i
-                Next
-                Assert.That(index, [Is].GreaterThanOrEqualTo(0), PORT & " not offered")
-                dialog.CboComPorts.SelectedIndex = index
-                dialog.BtnOK.PerformClick()
-            End Sub)
+        stateDir = StartStandIn("vett2", PORT, workDir)
+        frm = StartProgram()
+        ConnectManually(frm, PORT)
         Assert.That(devicelog.DeviceModel.getInstance().CurrentDevice, [Is].Not.Null, "no device connected")
         Assert.That(TypeOf prDeviceHandle Is VetT2, [Is].True)
     End Sub
 
     <OneTimeTearDown>
     Public Sub StopProgramAndDevice()
-        If frm IsNot Nothing AndAlso Not frm.IsDisposed Then
-            frm.LoadingCanceledByUser = True
-            Try
-                devicelog.DeviceModel.getInstance().PortCommunication.close()
-            Catch
-            End Try
-            frm.Dispose()
-        End If
-        If closer IsNot Nothing Then closer.Dispose()
-        If savedIni IsNot Nothing Then
-            File.WriteAllBytes(iniPath, savedIni)
-        Else
-            File.Delete(iniPath)
-        End If
-        RunShell("STANDIN_WORK=" & workDir & " """ & Path.Combine(stubDir, "run-device.sh") & """ --stop --port " & PORT)
+        StopProgram(frm)
+        StandInCommand("--stop", PORT, workDir)
     End Sub
-
-#Region "Helpers"
-
-    Private Shared Sub RunShell(ByVal command As String)
-        Dim info As New ProcessStartInfo("bash", "-c '" & command.Replace("'", "'\''") & " >/dev/null 2>&1'")
-        info.UseShellExecute = False
-        Using p As Process = Process.Start(info)
-            p.WaitForExit(180000)
-        End Using
-    End Sub
-
-    Private Shared Sub StartDevice(ByVal options As String)
-        RunShell("STANDIN_WORK=" & workDir & " """ & Path.Combine(stubDir, "run-device.sh") & """ vett2 --port " & PORT & " --background --quiet " & options)
-        stateDir = Path.Combine(workDir, Path.GetFileName(PORT), "state-vett2")
-        Assume.That(File.Exists(PORT), [Is].True, "the stand-in did not start")
-    End Sub
-
-    ''' <summary>
-    ''' Answers the program's message boxes (Mono's MessageBox is a form of its own) with the
-    ''' button named in answer and keeps their texts.
-    ''' </summary>
-    Private Shared Sub AnswerMessageBoxes(ByVal sender As Object, ByVal e As EventArgs)
-        Try
-            AnswerMessageBox()
-        Catch ex As Exception
-            SyncLock messages
-                messages.Add("(closer: " & ex.Message & ")")
-            End SyncLock
-        End Try
-    End Sub
-
-    Private Shared Sub AnswerMessageBox()
-        For Each openForm As Form In Application.OpenForms
-            If openForm.GetType().Name = "MessageBoxForm" AndAlso openForm.Visible Then
-                Dim fld As FieldInfo = openForm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-                Dim text As String = If(fld IsNot Nothing, CStr(fld.GetValue(openForm)), openForm.Text)
-                SyncLock messages
-                    messages.Add(text)
-                End SyncLock
-                Dim pressed As Boolean = False
-                For Each ctl As Control In openForm.Controls
-                    If TypeOf ctl Is Button AndAlso ctl.Text.Replace("&", "") = answer Then
-                        DirectCast(ctl, Button).PerformClick()
-                        pressed = True
-                        Exit For
-                    End If
-                Next
-                If Not pressed Then openForm.Close()
-                Exit For
-            End If
-        Next
-    End Sub
-
-    Private Shared Function ClickWithDialog(Of T As Form)(ByVal click As Action, ByVal work As Action(Of T)) As T
-        Dim seen As T = Nothing
-        Dim failure As Exception = Nothing
-        Dim timer As New Timer()
-        timer.Interval = 200
-        AddHandler timer.Tick,
-            Sub()
-                For Each openForm As Form In Application.OpenForms
-                    If TypeOf openForm Is T AndAlso openForm.Visible Then
-                        timer.Stop()
-                        seen = DirectCast(openForm, T)
-                        Try
-                            work(seen)
-                        Catch ex As Exception
-                            failure = ex
-                        End Try
-                        If seen.Visible AndAlso seen.Modal Then seen.Close()
-                        Exit For
-                    End If
-                Next
-            End Sub
-        timer.Start()
-        Try
-            click()
-        Finally
-            timer.Dispose()
-        End Try
-        If failure IsNot Nothing Then Throw New Exception("while working the dialog", failure)
-        Assert.That(seen, [Is].Not.Null, GetType(T).Name & " was not shown")
-        Return seen
-    End Function
-
-    Private Shared Sub ClearMessages(Optional ByVal pressed As String = "Yes")
-        SyncLock messages
-            messages.Clear()
-        End SyncLock
-        answer = pressed
-    End Sub
-
-    Private Shared Function AllMessages() As String
-        SyncLock messages
-            Return String.Join(" | ", messages.ToArray())
-        End SyncLock
-    End Function
 
     Private Shared Function StateFile(ByVal name As String) As Byte()
         Return File.ReadAllBytes(Path.Combine(stateDir, name))
     End Function
 
-#End Region
 
     <Test, Order(1)>
     Public Sub Parameters_ValueChosenInPopupIsSentToDeviceAndComesBackOnRead()
@@ -345,11 +163,12 @@ Public Class WriteDeviceTests
     <Test, Order(7)>
     Public Sub Times_ServiceLevelOneSendsSerialNumberAndWarnsOfAWrongOne()
         ' Service level 1 through the login dialog, then the times and counters view.
-        ClickWithDialog(Of FrmService)(AddressOf frm.MnuLogin.PerformClick,
-            Sub(dialog)
+        WithDialog(Of FrmService)(AddressOf frm.MnuLogin.PerformClick,
+            Function(dialog)
                 dialog.CboLevel.SelectedIndex = 1
                 dialog.BtnOK.PerformClick()
-            End Sub)
+                Return True
+            End Function)
         Try
             Assert.That(ServiceMode, [Is].EqualTo(1))
             ClearMessages("OK")
