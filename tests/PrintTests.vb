@@ -20,18 +20,8 @@ Public Class PrintTests
 
     <OneTimeSetUp>
     Public Sub StartProgramWithFile()
-        Dim dir As New DirectoryInfo(TestContext.CurrentContext.TestDirectory)
-        While dir IsNot Nothing AndAlso Not File.Exists(Path.Combine(dir.FullName, "stubs", "printer", "setup-pdf-printer.sh"))
-            dir = dir.Parent
-        End While
-        Assume.That(dir, [Is].Not.Null, "stubs/printer/setup-pdf-printer.sh not found")
-        repoRoot = dir.FullName
-
-        Dim common As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData)
-        If Not File.Exists(Path.Combine(common, "TRENDset", "Languages", "English.Asw.Pap")) Then
-            ' Without language files the program ends its own process.
-            Run("sh", """" & Path.Combine(repoRoot, "src", "Setup", "install.sh") & """")
-        End If
+        ' Without language files the program ends its own process: they are installed first.
+        repoRoot = ProgramHarness.RepoRoot()
         If Run("lpstat", "-p " & Queue) <> 0 Then
             Run("bash", """" & Path.Combine(repoRoot, "stubs", "printer", "setup-pdf-printer.sh") & """")
         End If

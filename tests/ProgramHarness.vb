@@ -17,7 +17,7 @@ Friend Module ProgramHarness
     Private iniPath As String
     Private savedIni As Byte()
 
-    ''' <summary>The repository's folder (the one holding src/Setup/install.sh); the language files installed.</summary>
+    ''' <summary>The repository's folder (the one holding src/Setup/install.sh); the language files and manuals installed.</summary>
     Public Function RepoRoot() As String
         Dim dir As New DirectoryInfo(TestContext.CurrentContext.TestDirectory)
         While dir IsNot Nothing AndAlso Not File.Exists(Path.Combine(dir.FullName, "src", "Setup", "install.sh"))
@@ -25,7 +25,8 @@ Friend Module ProgramHarness
         End While
         Assume.That(dir, [Is].Not.Null, "src/Setup/install.sh not found")
         Dim common As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData)
-        If Not File.Exists(Path.Combine(common, "TRENDset", "Languages", "English.Asw.Pap")) Then
+        If Not File.Exists(Path.Combine(common, "TRENDset", "Languages", "English.Asw.Pap")) OrElse
+           Not Directory.Exists(Path.Combine(common, "TRENDset", "Manuals")) Then
             RunShell("sh """ & Path.Combine(dir.FullName, "src", "Setup", "install.sh") & """")
         End If
         Return dir.FullName

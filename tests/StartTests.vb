@@ -13,51 +13,29 @@
 Public Class StartTests
 
     Private Shared frm As FrmMain
-    Private Shared iniPath As String
-    Private Shared savedIni As Byte()
     Private Shared startDialogWidth, startDialogMinimumWidth As Integer
     Private Shared startDialogTitle As String
     Private Shared startErrors As List(Of String)
 
     <OneTimeSetUp>
     Public Sub StartProgram()
-        Dim common As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData)
-        If Not File.Exists(Path.Combine(common, "TRENDset", "Languages", "English.Asw.Pap")) OrElse
-           Not Directory.Exists(Path.Combine(common, "TRENDset", "Manuals")) Then
-            ' Without language files the program ends its own process, so they are installed first.
-            Dim dir As New DirectoryInfo(TestContext.CurrentContext.TestDirectory)
-            While dir IsNot Nothing AndAlso Not File.Exists(Path.Combine(dir.FullName, "src", "Setup", "install.sh"))
-                dir = dir.Parent
-            End While
-            Assume.That(dir, [Is].Not.Null, "src/Setup/install.sh not found")
-            Using setup As Process = Process.Start("sh", """" & Path.Combine(dir.FullName, "src", "Setup", "install.sh") & """")
-                setup.WaitForExit()
-            End Using
-        End If
-
-        ' A clean start: the ini that the first start copies from beside the exe to Documents (beside
-        ' the test host the program would not find it).
-        iniPath = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "TRENDset", "TRENDset.ini")
-        If File.Exists(iniPath) Then
-            savedIni = File.ReadAllBytes(iniPath)
-        End If
-        Directory.CreateDirectory(Path.GetDirectoryName(iniPath))
-        File.Copy(Path.Combine(TestContext.CurrentContext.TestDirectory, "TRENDset.ini"), iniPath, True)
-
+        ' Without language files the program ends its own process, so they are installed first.
+        RepoRoot()
         ' The main window is shown as the application shows it: Load builds the views and menus,
         ' Shown starts the automatic search and shows the start dialog modally, which the user
         ' closes here.
-        frm = New FrmMain()
+        frm = ProgramHarness.StartProgram(True)
         ' What the start writes to the log from here on (the constructor configured log4net).
         Dim startLog As New log4net.Appender.MemoryAppender()
         CType(log4net.LogManager.GetRepository(), log4net.Repository.Hierarchy.Hierarchy).Root.AddAppender(startLog)
-        ClickWithDialog(Of FrmStart)(AddressOf frm.Show,
-            Sub(dialog)
+        WithDialog(Of FrmStart)(AddressOf frm.Show,
+            Function(dialog)
                 startDialogWidth = dialog.Width
                 startDialogMinimumWidth = dialog.MinimumSize.Width
                 startDialogTitle = dialog.Text
                 dialog.Close()
-            End Sub)
+                Return True
+            End Function)
         ' Errors of the port probing (devicecom) depend on the serial ports of the machine.
         startErrors = New List(Of String)
         For Each logged As log4net.Core.LoggingEvent In startLog.GetEvents()
@@ -70,50 +48,8 @@ Public Class StartTests
 
     <OneTimeTearDown>
     Public Sub PutIniBack()
-        If frm IsNot Nothing AndAlso Not frm.IsDisposed Then
-            frm.LoadingCanceledByUser = True
-            frm.Dispose()
-        End If
-        If savedIni IsNot Nothing Then
-            File.WriteAllBytes(iniPath, savedIni)
-        End If
+        StopProgram(frm)
     End Sub
-
-    ''' <summary>
-    ''' Runs click, which shows a modal dialog of type T. Once the dialog is up, answer works it and
-    ''' closes it; a dialog still open afterwards is closed, so the test cannot hang.
-    ''' </summary>
-    Private Shared Function ClickWithDialog(Of T As Form)(ByVal click As Action, ByVal answer As Action(Of T)) As T
-        Dim seen As T = Nothing
-        Dim failure As Exception = Nothing
-        Dim timer As New Timer()
-        timer.Interval = 200
-        AddHandler timer.Tick,
-            Sub()
-                For Each openForm As Form In Application.OpenForms
-                    If TypeOf openForm Is T AndAlso openForm.Visible Then
-                        timer.Stop()
-                        seen = DirectCast(openForm, T)
-                        Try
-                            answer(seen)
-                        Catch ex As Exception
-                            failure = ex
-                        End Try
-                        If seen.Visible Then seen.Close()
-                        Exit For
-                    End If
-                Next
-            End Sub
-        timer.Start()
-        Try
-            click()
-        Finally
-            timer.Dispose()
-        End Try
-        If failure IsNot Nothing Then Throw New Exception("while working the dialog", failure)
-        Assert.That(seen, [Is].Not.Null, GetType(T).Name & " was not shown")
-        Return seen
-    End Function
 
     Private Shared Function LanguageItem(ByVal name As String) As MenuItem
         For Each item As MenuItem In frm.MnuLanguage.MenuItems
@@ -152,11 +88,12 @@ Public Class StartTests
 
     <Test, Order(3)>
     Public Sub EventsLimit_TenSecondsIsKeptInIniAndCancelKeepsIt()
-        ClickWithDialog(Of FrmEventsLimit)(AddressOf frm.MnuLimits.PerformClick,
-            Sub(dialog)
+        WithDialog(Of FrmEventsLimit)(AddressOf frm.MnuLimits.PerformClick,
+            Function(dialog)
                 dialog.RdBtnTenSeconds.Checked = True
                 dialog.BtnOK.PerformClick()
-            End Sub)
+                Return True
+            End Function)
         Assert.That(EventLimit, [Is].EqualTo(10))
         Assert.That(devicelog.DeviceLogs.EventFilterMode, [Is].EqualTo(devicelog.EnumEventTimeFilter.TenSeconds))
         EventLimit = 0
@@ -164,21 +101,23 @@ Public Class StartTests
         Assert.That(EventLimit, [Is].EqualTo(10))
 
         ' Cancel changes neither the limit nor the ini.
-        ClickWithDialog(Of FrmEventsLimit)(AddressOf frm.MnuLimits.PerformClick,
-            Sub(dialog)
+        WithDialog(Of FrmEventsLimit)(AddressOf frm.MnuLimits.PerformClick,
+            Function(dialog)
                 Assert.That(dialog.RdBtnTenSeconds.Checked, [Is].True)
                 dialog.RdBtnZeroSeconds.Checked = True
                 dialog.BtnCancel.PerformClick()
-            End Sub)
+                Return True
+            End Function)
         Assert.That(EventLimit, [Is].EqualTo(10))
         frm.OpenIniFile()
         Assert.That(EventLimit, [Is].EqualTo(10))
 
-        ClickWithDialog(Of FrmEventsLimit)(AddressOf frm.MnuLimits.PerformClick,
-            Sub(dialog)
+        WithDialog(Of FrmEventsLimit)(AddressOf frm.MnuLimits.PerformClick,
+            Function(dialog)
                 dialog.RdBtnZeroSeconds.Checked = True
                 dialog.BtnOK.PerformClick()
-            End Sub)
+                Return True
+            End Function)
         frm.OpenIniFile()
         Assert.That(EventLimit, [Is].EqualTo(0))
         Assert.That(devicelog.DeviceLogs.EventFilterMode, [Is].EqualTo(devicelog.EnumEventTimeFilter.None))
@@ -186,12 +125,13 @@ Public Class StartTests
 
     <Test, Order(4)>
     Public Sub Login_SetsServiceLevelForMenusAndIniAndLogoutReturnsToUser()
-        ClickWithDialog(Of FrmService)(AddressOf frm.MnuLogin.PerformClick,
-            Sub(dialog)
+        WithDialog(Of FrmService)(AddressOf frm.MnuLogin.PerformClick,
+            Function(dialog)
                 dialog.CboLevel.SelectedIndex = 2
                 dialog.ChkAuto.Checked = True
                 dialog.BtnOK.PerformClick()
-            End Sub)
+                Return True
+            End Function)
         Assert.That(ServiceMode, [Is].EqualTo(2))
         Assert.That(frm.MnuUpdate.Visible, [Is].True)
         Assert.That(devicelog.DeviceLogs.TherapyTimeFilter, [Is].EqualTo(devicelog.EnumTherapyTimeFilter.INTERN))
@@ -208,11 +148,12 @@ Public Class StartTests
         Assert.That(ServiceMode, [Is].EqualTo(0))
 
         ' Cancel leaves the level as it is.
-        ClickWithDialog(Of FrmService)(AddressOf frm.MnuLogin.PerformClick,
-            Sub(dialog)
+        WithDialog(Of FrmService)(AddressOf frm.MnuLogin.PerformClick,
+            Function(dialog)
                 dialog.CboLevel.SelectedIndex = 1
                 dialog.BtnCancel.PerformClick()
-            End Sub)
+                Return True
+            End Function)
         Assert.That(ServiceMode, [Is].EqualTo(0))
         Assert.That(frm.MnuUpdate.Visible, [Is].False)
     End Sub
@@ -245,12 +186,13 @@ Public Class StartTests
         LanguageItem("English").PerformClick()
 
         Dim name As String = Nothing, version As String = Nothing
-        ClickWithDialog(Of FrmInfo)(AddressOf frm.MnuAbout.PerformClick,
-            Sub(dialog)
+        WithDialog(Of FrmInfo)(AddressOf frm.MnuAbout.PerformClick,
+            Function(dialog)
                 name = dialog.LblProgName.Text
                 version = dialog.LblVersion.Text
                 dialog.BtnOK.PerformClick()
-            End Sub)
+                Return True
+            End Function)
         Assert.That(name, [Is].EqualTo("TRENDset"))
         Assert.That(version, Does.StartWith("Version "))
     End Sub
