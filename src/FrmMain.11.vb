@@ -136,6 +136,14 @@ Partial Public Class FrmMain
             Deklarationen.prDeviceHandle.WritePresetParameters(SecondaryDeviceFileData.CurrentPatient.memoryDevicePara)
             Deklarationen.prDeviceHandle.DesignView(prFrmSettings)
             Deklarationen.prDeviceHandle.WritePresetParameters(SecondaryDeviceFileData.CurrentPatient.memoryDevicePara)
+            ' What the settings controls do when a value is set in them (saveParaChanges): a value
+            ' other than the device's is marked to be sent.
+            For k As Integer = 0 To UBound(Device.DevicePara)
+                Try
+                    If Device.DevicePara(k).Value <> Device.DevicePara(k).Saved Then Device.DevicePara(k).Changed = 1
+                Catch
+                End Try
+            Next
         Catch e As Exception
             log.ErrorFormat("error in Method GetPresetData " + e.ToString, e.StackTrace)
         End Try

@@ -155,7 +155,9 @@ Partial Public Class FrmMain
                 ' Spaces are removed so the suggested file name contains none. For example, "A
                 ' B_2.150" becomes "AB_2.150".
                 FilenNameType = FilenNameType.Replace(" ", "")
-                SaveFileDlg.FileName = FilenNameType
+                ' With the extension: the version's dot ("_2.150") reads as an extension, which a
+                ' dialog that adds only missing extensions keeps.
+                SaveFileDlg.FileName = FilenNameType & ".csp"
                 SaveFileDlg.Filter = "csp (*.csp)|*.csp"
                 SaveFileDlg.InitialDirectory = PresetPath
                 If SaveFileDlg.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then

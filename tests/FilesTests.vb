@@ -30,7 +30,7 @@ Public Class FilesTests
     Private Shared ReadOnly messages As New List(Of String)
     ''' <summary>Button pressed in the message boxes ("OK", "Yes", "No").</summary>
     Private Shared answer As String = "OK"
-    ''' <summary>What is typed into the next file dialog (Nothing: Cancel).</summary>
+    ''' <summary>What is typed into the next file dialog (Nothing: Cancel, "": the suggested name).</summary>
     Private Shared typedFileName As String
     Private Shared deviceStarted As Boolean
 
@@ -117,6 +117,10 @@ Public Class FilesTests
                 If button Is Nothing OrElse button.FindForm() Is Nothing OrElse Not button.FindForm().Visible Then Continue For
                 If typedFileName Is Nothing Then
                     button.FindForm().Close()
+                ElseIf typedFileName = "" Then
+                    ' the name the program suggests
+                    typedFileName = Nothing
+                    button.PerformClick()
                 Else
                     Dim nameBox As ComboBox = CType(GetType(FileDialog).GetField("fileNameComboBox", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dialog), ComboBox)
                     nameBox.Text = typedFileName
@@ -286,7 +290,9 @@ Public Class FilesTests
                             If CStr(dialog.CboComPorts.Items(i)).StartsWith(PORT) Then dialog.CboComPorts.SelectedIndex = i
                         Next
                         chosen = True
+                        ' OK closes the dialog, which changes OpenForms: no further step.
                         dialog.BtnOK.PerformClick()
+                        Return
                     End If
                 Next
             End Sub
@@ -400,7 +406,7 @@ Public Class FilesTests
         Dim saved As String = Path.Combine(storeDir, "filestests-device.csw")
         If File.Exists(saved) Then File.Delete(saved)
         ClickWithFile(AddressOf frm.MnuSaveAs.PerformClick, "filestests-device.csw", "Yes")
-        Assert.That(frm.SaveFileDlg.InitialDirectory, [Is].EqualTo(storeDir.Replace("/", "\")).Or.EqualTo(storeDir))
+        Assert.That(frm.SaveFileDlg.InitialDirectory.Replace("\", "/"), [Is].EqualTo(storeDir))
         Assert.That(File.Exists(saved), [Is].True, "saved into the storage folder: " & AllMessages())
         Dim firstWrite As DateTime = File.GetLastWriteTimeUtc(saved)
 
@@ -441,29 +447,45 @@ Public Class FilesTests
     End Sub
 
     ''' <summary>
-    ''' J16: File - Save preset writes the connected device's parameters as a .csp into the
-    ''' storage folder's Presets; opening it while online sets those values again (to be sent).
+    ''' J16: File - Save preset writes the connected device's parameters as a .csp under the name
+    ''' the program suggests into the storage folder's Presets; the device's start pressure is then
+    ''' changed (parameter popup, Send); opening the preset while online sets the saved pressure
+    ''' again and Send writes it to the device, which the program's read-back confirms.
     ''' </summary>
     <Test, Order(6)>
-    Public Sub J16_SavePreset_ThenOpenOnline_AppliesItsParameters()
+    Public Sub J16_SavePreset_ThenOpenOnline_AppliesItsParametersToTheDevice()
         ConnectStandIn()
         Assert.That(frm.MnuSavePreset.Visible, [Is].True, "Save preset offered for the VetT2 family")
-        Dim press As Object = Device.DevicePara(ParaNames.PressCPAP).Value
-        Dim preset As String = System.IO.Path.Combine(storeDir, "Presets", "filestests.csp")
-        If File.Exists(preset) Then File.Delete(preset)
-        ClickWithFile(AddressOf frm.MnuSavePreset.PerformClick, "filestests.csp", "Yes")
-        Assert.That(frm.SaveFileDlg.InitialDirectory.Replace("\", "/"), [Is].EqualTo(System.IO.Path.Combine(storeDir, "Presets")))
-        Assert.That(File.Exists(preset), [Is].True, "preset written: " & AllMessages())
-        Dim blocks As List(Of KeyValuePair(Of Short, Byte())) = ReadBlocks(preset)
-        Assert.That(blocks.ConvertAll(Function(b) b.Key), [Is].EqualTo(New Short() {108, 109, 110}))
+        Dim press As Integer = CInt(Device.DevicePara(ParaNames.StartPress).Value)
+        Dim presets As String = Path.Combine(storeDir, "Presets")
+        If Directory.Exists(presets) Then Directory.Delete(presets, True)
+        ClickWithFile(AddressOf frm.MnuSavePreset.PerformClick, "", "Yes")
+        Assert.That(frm.SaveFileDlg.InitialDirectory.Replace("\", "/"), [Is].EqualTo(presets))
+        Dim saved As String() = Directory.GetFiles(presets)
+        Assert.That(saved.Length, [Is].EqualTo(1), "preset written: " & AllMessages())
+        Assert.That(saved(0), Does.EndWith(".csp"), "the suggested name with the preset's extension")
+        Assert.That(ReadBlocks(saved(0)).ConvertAll(Function(b) b.Key), [Is].EqualTo(New Short() {108, 109, 110}))
 
-        ' The device's setting as if changed since: read and saved, nothing pending.
-        Device.DevicePara(ParaNames.PressCPAP).Value = CInt(press) + 100
-        Device.DevicePara(ParaNames.PressCPAP).Saved = CInt(press) + 100
-        ClickWithFile(AddressOf frm.MnuOpen.PerformClick, preset, "No")
-        Assert.That(AllMessages(), Does.Not.Contain("Preset data cannot be used"))
+        ' The device's start pressure changed since.
+        frm.TSButtonParaPopup.PerformClick()
+        prFrmParameterPopup.CboPress1.SelectedIndex += 2
+        prFrmParameterPopup.BtnSend.PerformClick()
+        prFrmParameterPopup.Close()
+        Dim stateDir As String = Path.Combine(workDir, "standin", Path.GetFileName(PORT), "state-vett2")
+        Dim block As Byte() = File.ReadAllBytes(Path.Combine(stateDir, "parameters.bin"))
+        Assert.That(block(33) + 256 * block(34), [Is].Not.EqualTo(press))
+
+        ClickWithFile(AddressOf frm.MnuOpen.PerformClick, saved(0), "No")
         Assert.That(CurrentDevice.OnlineState, [Is].EqualTo(devicedef.OnlineState.ONLINE), "a preset keeps the device online")
-        Assert.That(Device.DevicePara(ParaNames.PressCPAP).Value, [Is].EqualTo(press), "the preset's pressure")
+        Assert.That(CInt(Device.DevicePara(ParaNames.StartPress).Value), [Is].EqualTo(press), "the preset's pressure")
+        Assert.That(Device.DevicePara(ParaNames.StartPress).Changed, [Is].EqualTo(1), "to be sent")
+        frm.TSButtonParaPopup.PerformClick()
+        ClickWithFile(AddressOf prFrmParameterPopup.BtnSend.PerformClick, Nothing)
+        prFrmParameterPopup.Close()
+        Assert.That(AllMessages(), [Is].Empty)
+        block = File.ReadAllBytes(Path.Combine(stateDir, "parameters.bin"))
+        Assert.That(block(33) + 256 * block(34), [Is].EqualTo(press), "the device's parameter block")
+        Assert.That(Device.DevicePara(ParaNames.StartPress).Changed, [Is].EqualTo(0), "confirmed by the read-back")
     End Sub
 
 End Class
