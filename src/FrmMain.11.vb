@@ -139,10 +139,7 @@ Partial Public Class FrmMain
             ' What the settings controls do when a value is set in them (saveParaChanges): a value
             ' other than the device's is marked to be sent.
             For k As Integer = 0 To UBound(Device.DevicePara)
-                Try
-                    If Device.DevicePara(k).Value <> Device.DevicePara(k).Saved Then Device.DevicePara(k).Changed = 1
-                Catch
-                End Try
+                If Device.DevicePara(k).Value <> Device.DevicePara(k).Saved Then Device.DevicePara(k).Changed = 1
             Next
         Catch e As Exception
             log.ErrorFormat("error in Method GetPresetData " + e.ToString, e.StackTrace)
