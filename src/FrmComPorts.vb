@@ -10,17 +10,20 @@ Public Class FrmComPorts
     ''' </summary>
     Private m_comPortList As IList = New ArrayList
 
-    Public Sub New(ByVal okText As String, ByVal cancelText As String, ByVal portLabel As String, ByVal caption As String)
+    Protected Sub New()
         InitializeComponent()
         ' fügt der Titelleiste ein Icon hinzu
         Me.Icon = gui.ViewUtils.GetEmbeddedIcon()
+    End Sub
 
+    Public Sub New(ByVal okText As String, ByVal cancelText As String, ByVal portLabel As String, ByVal caption As String)
+        Me.New()
         BtnOK.Text = okText
         BtnCancel.Text = cancelText
         LblComPort.Text = portLabel
         Me.Text = caption
 
-        fillPortList()
+        fillPortList(False)
     End Sub
 
     Public ReadOnly Property ComPortList() As IList
@@ -30,11 +33,12 @@ Public Class FrmComPorts
     End Property
 
     ''' <summary>
-    ''' Offers the same ports the automatic search probes. OK stays disabled while no port exists.
+    ''' Offers the ports the automatic search probes, or with forUpdate those the updater searches
+    ''' (devicecom.CommFactory.getComInterfaceList). OK stays disabled while no port exists.
     ''' </summary>
-    Private Sub fillPortList()
+    Protected Sub fillPortList(ByVal forUpdate As Boolean)
         Try
-            m_comPortList = devicecom.CommFactory.getComInterfaceList(False)
+            m_comPortList = devicecom.CommFactory.getComInterfaceList(forUpdate)
             If m_comPortList Is Nothing Then
                 m_comPortList = New ArrayList
             End If
