@@ -192,21 +192,13 @@ Public Class WriteDeviceTests
         Assert.That(ServiceMode, [Is].EqualTo(0))
     End Sub
 
-    ''' <summary>Runs the program's message loop for ms milliseconds (its timers tick).</summary>
-    Private Shared Sub Pump(ByVal ms As Integer)
-        Dim until As DateTime = DateTime.Now.AddMilliseconds(ms)
-        While DateTime.Now < until
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        End While
-    End Sub
-
     Private Shared Sub Login(ByVal level As Integer)
-        ClickWithDialog(Of FrmService)(AddressOf frm.MnuLogin.PerformClick,
-            Sub(dialog)
+        WithDialog(Of FrmService)(AddressOf frm.MnuLogin.PerformClick,
+            Function(dialog)
                 dialog.CboLevel.SelectedIndex = level
                 dialog.BtnOK.PerformClick()
-            End Sub)
+                Return True
+            End Function)
         Assert.That(ServiceMode, [Is].EqualTo(level))
     End Sub
 
@@ -258,7 +250,7 @@ Public Class WriteDeviceTests
             Dim picker As DateTimePicker = DirectCast(t.Controls.Find("DatePicker", True)(0), DateTimePicker)
             picker.Focus()
             picker.Value = Now.AddYears(-3)
-            Pump(1500)
+            Wait(3000, Function() Device.DevicePara(ParaNames.DateYear).Changed = 1)
             t.BtnSend.PerformClick()
             Assert.That(StateFile("parameters.bin")(7), [Is].EqualTo((Now.Year - 3) Mod 100), "the device's year")
 
