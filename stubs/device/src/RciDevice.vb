@@ -37,7 +37,6 @@ Namespace DeviceStandIn
         ' Service state (kept while the stand-in runs).
         Private m_motorState As Integer = 0          ' 0 running/idle, 1 ramping ("failed" until settled), 2 succeed
         Private m_motorStart As DateTime
-        Private m_motorDemand As Integer = 2400
         Private m_opState As Integer                 ' overpressure calibration state
         Private m_opResult As Integer
         Private m_opStart As DateTime
@@ -45,6 +44,11 @@ Namespace DeviceStandIn
         Private m_micState As Integer
         Private m_micStart As DateTime
         Private m_micRunning As Boolean
+        ' The air outlet (flow resistor) the technician closes for the tests: air_outlet=open in
+        ' device.ini plays one left open, so the device sees a flow where none should be. Read
+        ' again at each test start, so that a tester may open or close it while the stand-in runs.
+        Private m_outletOpen As Boolean
+        Private ReadOnly m_service As New SortedDictionary(Of String, String)
         Private ReadOnly m_answerDelay As Integer
         Private m_debugThread As Threading.Thread
         Private m_debugRunning As Boolean
@@ -382,6 +386,7 @@ Namespace DeviceStandIn
                     ' RCI protocol version, u16 little-endian.
                     data = New Byte() {CByte(m_state.ProtocolVersion And &HFF), CByte((m_state.ProtocolVersion >> 8) And &HFF)}
                 Case &H3
+                    m_outletOpen = OutletOpen()
                     m_opRunning = True
                     m_opStart = DateTime.Now
                     m_opResult = 0
@@ -399,7 +404,9 @@ Namespace DeviceStandIn
                     BitConverter.GetBytes(pressure).CopyTo(data, 1)
                     BitConverter.GetBytes(temperature).CopyTo(data, 5)
                 Case &H6
-                    m_micRunning = True
+                    m_outletOpen = OutletOpen()
+                    m_micRunning = m_state.ReadField("deviceTurbineOn") = 0
+                    m_micState = If(m_micRunning, 0, 12)
                     m_micStart = DateTime.Now
                     Program.Log("microphone test started")
                     data = New Byte() {}
@@ -410,19 +417,22 @@ Namespace DeviceStandIn
                     UpdateMotor()
                     Dim actual As Integer = MotorActual()
                     data = New Byte() {CByte(m_motorState), CByte(actual And &HFF), CByte((actual >> 8) And &HFF),
-                                       CByte(m_motorDemand And &HFF), CByte((m_motorDemand >> 8) And &HFF)}
+                                       CByte(MotorDemand() And &HFF), CByte((MotorDemand() >> 8) And &HFF)}
                 Case &H101
+                    m_outletOpen = OutletOpen()
                     m_motorState = 1
                     m_motorStart = DateTime.Now
                     Program.Log("motor voltage calibration started")
                     data = New Byte() {}
                 Case &H200
                     m_motorState = 2
+                    Record("motor_calibration", MotorDemand().ToString())
                     Program.Log("motor voltage calibration accepted")
                     data = New Byte() {}
                 Case &H300
                     m_motorState = 1
                     m_motorStart = DateTime.MinValue
+                    Record("motor_calibration", "rejected")
                     Program.Log("motor voltage calibration rejected")
                     data = New Byte() {}
                 Case Else
@@ -442,38 +452,58 @@ Namespace DeviceStandIn
 
         ''' <summary>
         ''' Overpressure calibration: Cal_Start(1) → Cal_Run_1(2) → Cal_Wait_Flow(3) → Cal_Run_2(4)
-        ''' → Cal_Finishing(5), one second each, then Ready(6) with result Successful(1).
+        ''' → Cal_Finishing(5), one second each, then Ready(6) with result Successful(1). With the
+        ''' air outlet open, the run without flow (2) ends in Not_Calibrated(0) with
+        ''' Flow_Detected_TimeOut(2). The state reached is kept in service.txt.
         ''' </summary>
         Private Sub UpdateOverpressure()
             If Not m_opRunning Then Return
             Dim stepNumber As Integer = CInt(Math.Floor((DateTime.Now - m_opStart).TotalSeconds)) + 1
-            If stepNumber <= 5 Then
+            If m_outletOpen AndAlso stepNumber > 2 Then
+                m_opState = 0
+                m_opResult = 2
+            ElseIf stepNumber <= 5 Then
                 m_opState = stepNumber
                 m_opResult = 0
+                Return
             Else
                 m_opState = 6
                 m_opResult = 1
-                m_opRunning = False
             End If
+            m_opRunning = False
+            Record("overpressure_state", m_opState.ToString())
+            Record("overpressure_result", m_opResult.ToString())
         End Sub
 
         ''' <summary>
-        ''' Microphone test: INIT(1) … OPEN_RUN(5), one second each, then COMPLETE(6).
+        ''' Microphone test: INIT(1) … OPEN_RUN(5), one second each, then COMPLETE(6). With the air
+        ''' outlet open the run with closed outlet (3) ends in ERROR_FLOW_DETECTED(7); started while
+        ''' the blower runs (therapy) it answers ERROR_THERAPY_RUN(12). The state reached is kept in
+        ''' service.txt.
         ''' </summary>
         Private Sub UpdateMic()
-            If Not m_micRunning Then Return
+            If Not m_micRunning Then
+                If m_micState = 12 Then Record("mic_test", "12")
+                Return
+            End If
             Dim stepNumber As Integer = CInt(Math.Floor((DateTime.Now - m_micStart).TotalSeconds)) + 1
-            If stepNumber <= 5 Then
+            If m_outletOpen AndAlso stepNumber >= 3 Then
+                m_micState = 7
+            ElseIf stepNumber <= 5 Then
                 m_micState = stepNumber
+                Return
             Else
                 m_micState = 6
-                m_micRunning = False
             End If
+            m_micRunning = False
+            Record("mic_test", m_micState.ToString())
         End Sub
 
         ''' <summary>
         ''' Motor voltage calibration: after the start the blower ramps up for 1.5 s (state 1), then
-        ''' it holds the demand value (state 0) until the program accepts (0x200) or rejects (0x300).
+        ''' it holds the demand value (state 0) until the program accepts (0x200, the demand is kept
+        ''' as motor_calibration in service.txt) or rejects (0x300). With the air outlet open the
+        ''' blower runs free while ramping (a value above 10000: flow).
         ''' </summary>
         Private Sub UpdateMotor()
             If m_motorState = 1 AndAlso m_motorStart <> DateTime.MinValue AndAlso (DateTime.Now - m_motorStart).TotalSeconds >= 1.5 Then
@@ -482,18 +512,36 @@ Namespace DeviceStandIn
         End Sub
 
         Private Function MotorActual() As Integer
-            If m_motorStart = DateTime.MinValue Then Return 0
+            If m_motorStart = DateTime.MinValue OrElse m_state.ReadField("deviceTurbineOn") = 0 Then Return 0
             Dim elapsed As Double = (DateTime.Now - m_motorStart).TotalSeconds
-            If m_motorState = 1 Then Return CInt(m_motorDemand * Math.Min(1.0, elapsed / 1.5))
-            Return m_motorDemand + CInt(10 * Math.Sin(elapsed * 3))
+            If m_motorState = 1 AndAlso m_outletOpen Then Return 5 * MotorDemand()
+            If m_motorState = 1 Then Return CInt(MotorDemand() * Math.Min(1.0, elapsed / 1.5))
+            Return MotorDemand() + CInt(10 * Math.Sin(elapsed * 3))
         End Function
+
+        ''' <summary>The motor value that holds the CPAP pressure set (2400 at 600 Pa).</summary>
+        Private Function MotorDemand() As Integer
+            Return 1200 + 2 * m_state.ReadField("pressureSetPointCpap")
+        End Function
+
+        Private Function OutletOpen() As Boolean
+            Dim line As String = File.ReadAllLines(Path.Combine(m_state.Folder, "device.ini")).LastOrDefault(Function(l) l.StartsWith("air_outlet="))
+            Return If(line Is Nothing, m_state.Setting("air_outlet", ""), line.Substring(11)).Trim() = "open"
+        End Function
+
+        ''' <summary>Keeps a result of the service tests in the state folder (service.txt, key=value).</summary>
+        Private Sub Record(ByVal key As String, ByVal value As String)
+            m_service(key) = value
+            File.WriteAllLines(Path.Combine(m_state.Folder, "service.txt"), m_service.Select(Function(p) p.Key & "=" & p.Value).ToArray())
+        End Sub
 
 #End Region
 
 #Region "Debug stream (0x60 0x88)"
 
         ''' <summary>
-        ''' Streams 18-byte packets every 20 ms until the next identify: bytes 4..5 turbine value,
+        ''' Streams 18-byte packets every 20 ms until the next identify: bytes 4..5 turbine value (the
+        ''' motor value of the CPAP pressure set while the blower runs),
         ''' 6..7 resistance, 8..9 snore (big-endian), byte 17 = sum of bytes 0..16.
         ''' </summary>
         Private Sub StartDebugStream()
@@ -505,7 +553,7 @@ Namespace DeviceStandIn
                     While m_debugRunning
                         Dim packet(17) As Byte
                         Dim t As Double = count * 0.02
-                        Dim turbine As Integer = 2000 + CInt(50 * Math.Sin(t))
+                        Dim turbine As Integer = If(m_state.ReadField("deviceTurbineOn") = 0, 0, MotorDemand() + CInt(50 * Math.Sin(t)))
                         Dim resistance As Integer = 100 + CInt(10 * Math.Sin(t * 2 * Math.PI / 4))
                         Dim snore As Integer = If((count \ 250) Mod 4 = 0, 40, 5)
                         packet(0) = CByte(count And &HFF)
