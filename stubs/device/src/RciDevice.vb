@@ -541,19 +541,21 @@ Namespace DeviceStandIn
 
         ''' <summary>
         ''' Streams 18-byte packets every 20 ms until the next identify: bytes 4..5 turbine value (the
-        ''' motor value of the CPAP pressure set while the blower runs),
+        ''' motor value of the CPAP pressure set while the blower runs, in 10-bit AD steps of
+        ''' 6 × 5000/1024, before software 2 6 × 4096/1024),
         ''' 6..7 resistance, 8..9 snore (big-endian), byte 17 = sum of bytes 0..16.
         ''' </summary>
         Private Sub StartDebugStream()
             StopDebugStream()
             m_debugRunning = True
+            Dim lsb As Double = 6 * If(m_state.SoftwareVersion >= 2, 5000, 4096) / 1024.0
             m_debugThread = New Threading.Thread(
                 Sub()
                     Dim count As Integer = 0
                     While m_debugRunning
                         Dim packet(17) As Byte
                         Dim t As Double = count * 0.02
-                        Dim turbine As Integer = If(m_state.ReadField("deviceTurbineOn") = 0, 0, MotorDemand() + CInt(50 * Math.Sin(t)))
+                        Dim turbine As Integer = If(m_state.ReadField("deviceTurbineOn") = 0, 0, CInt((MotorDemand() + 30 * Math.Sin(t)) / lsb))
                         Dim resistance As Integer = 100 + CInt(10 * Math.Sin(t * 2 * Math.PI / 4))
                         Dim snore As Integer = If((count \ 250) Mod 4 = 0, 40, 5)
                         packet(0) = CByte(count And &HFF)
