@@ -3,8 +3,10 @@
 ''' The service tests (issue 11, J13) against the stand-in device (stubs/device, vett2): end
 ''' check, motor voltage calibration and drift (ADU) test of a VECTORETIAUTO, then overpressure
 ''' calibration and sensor test of the same stand-in as a POINT2AUTOCPAP. FrmMain is started as
-''' the program starts it (ProgramHarness), connected through its own manual search and logged in
-''' at service level 2; each test opens its form from the times and counters view. The mistakes
+''' the program starts it (ProgramHarness), logged in at service level 2 (1 for the POINT2) and
+''' connected through its own manual search; each test opens its form from the times and counters
+''' view (the dialog's default options: the end check also deletes the memory and restores the
+''' factory settings). The mistakes
 ''' leave the stand-in's air outlet open (air_outlet=open in its device.ini), type a wrong serial
 ''' number or pull the cable.
 ''' </summary>
@@ -113,9 +115,11 @@ Public Class ServiceTests
 
     <Test, Order(1)>
     Public Sub EndCheck_WritesSerialNumberAndZeroesCountersInTheDevice()
+        Dim memory As Byte() = File.ReadAllBytes(Path.Combine(stateDir, "memory.bin"))
         ClearMessages()
         Dim dialog As FrmEndcheck = EndCheck("A12B3456")
         Assert.That(AllMessages(), [Is].Empty)
+        Assert.That(File.ReadAllBytes(Path.Combine(stateDir, "memory.bin")), [Is].Not.EqualTo(memory), "the device's memory deleted")
         Dim block As Byte() = Parameters()
         Assert.That(Text.Encoding.ASCII.GetString(block, 113, 32).Trim(), [Is].EqualTo("A12B3456"), "the device's serial number")
         Assert.That(BitConverter.ToInt32(block, 53), [Is].EqualTo(0), "the device's therapy time")
@@ -164,10 +168,7 @@ Public Class ServiceTests
         AddHandler ValueMeasuring.CalibrationAndTests.PressureValueDetermined, handler
         ClearMessages()
         Try
-            ' No family's layout shows BtnADU; its Click is raised as the button would.
-            Dim dialog As FrmADU = WithDialog(Of FrmADU)(
-                Sub() GetType(Button).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(t.BtnADU, New Object() {EventArgs.Empty}),
-                Once(Of FrmADU)(AddressOf PressStart), 50000)
+            Dim dialog As FrmADU = WithDialog(Of FrmADU)(Sub() ClickHidden(t.BtnADU), Once(Of FrmADU)(AddressOf PressStart), 50000)
             Assert.That(dialog.LblDrift.Text, Does.Contain(" hPa"))
         Finally
             RemoveHandler ValueMeasuring.CalibrationAndTests.PressureValueDetermined, handler
@@ -179,6 +180,11 @@ Public Class ServiceTests
         Next
         Assert.That(readings(1)(1) - readings(0)(1), [Is].EqualTo(0.5))
         Assert.That(Settings(), [Is].EqualTo(before), "the device's parameters set back")
+    End Sub
+
+    ''' <summary>No family's layout shows BtnADU: its Click is raised as the button's own would be.</summary>
+    Private Shared Sub ClickHidden(ByVal button As Button)
+        GetType(Button).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(button, New Object() {EventArgs.Empty})
     End Sub
 
     Private Shared Sub PressStart(ByVal dialog As FrmADU)
@@ -239,9 +245,7 @@ Public Class ServiceTests
         StandInCommand("--unplug", PORT, workDir)
         ClearMessages()
         Try
-            WithDialog(Of FrmADU)(
-                Sub() GetType(Button).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(t.BtnADU, New Object() {EventArgs.Empty}),
-                Once(Of FrmADU)(AddressOf PressStart), 40000)
+            WithDialog(Of FrmADU)(Sub() ClickHidden(t.BtnADU), Once(Of FrmADU)(AddressOf PressStart), 40000)
         Finally
             StandInCommand("--replug", PORT, workDir)
         End Try
