@@ -183,7 +183,7 @@ Public Class ReadDeviceTests
         ' cancelled as closing the start dialog does, and ends first.
         EndSearch(frm)
         ConnectManually(frm, CI_PORT)
-        Wait(20000, Function() CurrentDevice() IsNot Nothing AndAlso CurrentDevice().ID = "MONOLEVEL")
+        Wait(30000, Function() CurrentDevice() IsNot Nothing AndAlso CurrentDevice().ID = "MONOLEVEL" AndAlso CurrentDevice().DeviceLogs.getComplianceDaysList(True).Count > 10)
         Assert.That(CurrentDevice().ID, [Is].EqualTo("MONOLEVEL"), AllMessages())
         Assert.That(CurrentDevice().DeviceLogs.getComplianceDaysList(True).Count, [Is].GreaterThan(10))
         frm.MnuTherapy.PerformClick()

@@ -219,8 +219,9 @@ Public Class WriteDeviceTests
 
     <Test, Order(9)>
     Public Sub DeleteAndFactory_AfterConfirmationTheDeviceGetsTheFactoryValues()
-        ' At service level 1, which sends the service values (the filter cycle) as well.
-        Login(1)
+        ' At service level 2 (from 1 on the service values, the filter cycle, are sent as well);
+        ' its login switches the therapy filter while connected, which repaints the hidden views.
+        Login(2)
         Try
             Dim before As Byte() = StateFile("parameters.bin")
             Dim factory As Integer = CInt(Device.DevicePara(ParaNames.FilterCycle).Def)

@@ -386,8 +386,9 @@ Partial Public Class FrmTherapyInformations
 
     Private Sub pnlTherapyInformations_Paint(ByVal sender As Object, _
                                              ByVal e As PaintEventArgs) Handles pnlTherapyInformations.Paint
-        ' Every paint of the panel redraws all views.
-        PaintAllViews()
+        ' Every paint of the panel redraws all views, while the form is shown (Mono paints hidden
+        ' forms as well, before their activation has set up the view definition).
+        If Me.Visible Then PaintAllViews()
     End Sub
 
     Private Sub btnFoldPressure_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnFoldPressure.Click
