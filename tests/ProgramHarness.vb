@@ -113,6 +113,17 @@ Friend Module ProgramHarness
             End Function)
     End Sub
 
+    ''' <summary>Service login: the level chosen in the login dialog, OK.</summary>
+    Public Sub Login(ByVal frm As FrmMain, ByVal level As Integer)
+        WithDialog(Of FrmService)(AddressOf frm.MnuLogin.PerformClick,
+            Function(dialog)
+                dialog.CboLevel.SelectedIndex = level
+                dialog.BtnOK.PerformClick()
+                Return True
+            End Function)
+        Assert.That(ServiceMode, [Is].EqualTo(level))
+    End Sub
+
     ''' <summary>Closes the port and the main window, stops answering and puts the user's ini back.</summary>
     Public Sub StopProgram(ByVal frm As FrmMain)
         If frm IsNot Nothing AndAlso Not frm.IsDisposed Then

@@ -22,7 +22,7 @@ Public Class ServiceTests
     Public Sub StartProgramAndDevice()
         stateDir = StartStandIn("vett2", PORT, workDir)
         frm = StartProgram()
-        Login(2)
+        Login(frm, 2)
         Reconnect(Nothing)
         Assert.That(TypeOf prDeviceHandle Is VetT2, [Is].True)
     End Sub
@@ -32,20 +32,6 @@ Public Class ServiceTests
         If frm IsNot Nothing Then frm.MnuLogout.PerformClick()
         StopProgram(frm)
         StandInCommand("--stop", PORT, workDir)
-    End Sub
-
-    ''' <summary>
-    ''' Service level through the login dialog, before a connection (the therapy view repainted
-    ''' at the new level while connected closes the port: FrmTherapyInformations.paintEmptyCurve).
-    ''' </summary>
-    Private Shared Sub Login(ByVal level As Integer)
-        WithDialog(Of FrmService)(AddressOf frm.MnuLogin.PerformClick,
-            Function(dialog)
-                dialog.CboLevel.SelectedIndex = level
-                dialog.BtnOK.PerformClick()
-                Return True
-            End Function)
-        Assert.That(ServiceMode, [Is].EqualTo(level))
     End Sub
 
     ''' <summary>The stand-in started afresh with options, the program connected to it.</summary>
@@ -194,7 +180,7 @@ Public Class ServiceTests
     <Test, Order(5)>
     Public Sub Overpressure_CalibrationRunsToReadyInTheDevice()
         ' Level 1 (level 2 lays out rows of the times view that this family lacks).
-        Login(1)
+        Login(frm, 1)
         Reconnect("--set id=POINT2AUTOCPAP")
         Assert.That(TypeOf prDeviceHandle Is Point2AutoCPAP, [Is].True)
         Dim t As FrmTimesCounters = Times()

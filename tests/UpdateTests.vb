@@ -21,12 +21,7 @@ Public Class UpdateTests
         stateDir = StartStandIn("vett2", PORT, Path.Combine(Path.GetTempPath(), "obdera-updatetests"))
         frm = StartProgram()
         ConnectManually(frm, PORT)
-        WithDialog(Of FrmService)(AddressOf frm.MnuLogin.PerformClick,
-            Function(dialog)
-                dialog.CboLevel.SelectedIndex = 1
-                dialog.BtnOK.PerformClick()
-                Return True
-            End Function)
+        Login(frm, 1)
         Assert.That(frm.MnuUpdate.Visible, [Is].True, "service level 1 shows Update")
         updateDir = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), ProgName, "Update")
     End Sub

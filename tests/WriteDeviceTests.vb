@@ -163,12 +163,7 @@ Public Class WriteDeviceTests
     <Test, Order(7)>
     Public Sub Times_ServiceLevelOneSendsSerialNumberAndWarnsOfAWrongOne()
         ' Service level 1 through the login dialog, then the times and counters view.
-        WithDialog(Of FrmService)(AddressOf frm.MnuLogin.PerformClick,
-            Function(dialog)
-                dialog.CboLevel.SelectedIndex = 1
-                dialog.BtnOK.PerformClick()
-                Return True
-            End Function)
+        Login(frm, 1)
         Try
             Assert.That(ServiceMode, [Is].EqualTo(1))
             ClearMessages("OK")
@@ -192,16 +187,6 @@ Public Class WriteDeviceTests
         Assert.That(ServiceMode, [Is].EqualTo(0))
     End Sub
 
-    Private Shared Sub Login(ByVal level As Integer)
-        WithDialog(Of FrmService)(AddressOf frm.MnuLogin.PerformClick,
-            Function(dialog)
-                dialog.CboLevel.SelectedIndex = level
-                dialog.BtnOK.PerformClick()
-                Return True
-            End Function)
-        Assert.That(ServiceMode, [Is].EqualTo(level))
-    End Sub
-
     <Test, Order(8)>
     Public Sub DeletePatientData_AfterConfirmationTheDevicesPatientRecordIsEmptied()
         Assume.That(PatientText(64), [Is].EqualTo("Miller"), "test 6 sent a last name")
@@ -221,7 +206,7 @@ Public Class WriteDeviceTests
     Public Sub DeleteAndFactory_AfterConfirmationTheDeviceGetsTheFactoryValues()
         ' At service level 2 (from 1 on the service values, the filter cycle, are sent as well);
         ' its login switches the therapy filter while connected, which repaints the hidden views.
-        Login(2)
+        Login(frm, 2)
         Try
             Dim before As Byte() = StateFile("parameters.bin")
             Dim factory As Integer = CInt(Device.DevicePara(ParaNames.FilterCycle).Def)
@@ -242,7 +227,7 @@ Public Class WriteDeviceTests
 
     <Test, Order(10)>
     Public Sub Times_ServiceLevelOneResetsCountersAndSetsTheDevicesClock()
-        Login(1)
+        Login(frm, 1)
         Try
             ClearMessages("OK")
             frm.MnuTimes.PerformClick()
