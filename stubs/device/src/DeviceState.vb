@@ -121,9 +121,14 @@ Namespace DeviceStandIn
             Return data
         End Function
 
-        ''' <summary>Writes one state file back into the folder (called after the program wrote).</summary>
+        ''' <summary>
+        ''' Writes one state file back into the folder (called after the program wrote), whole: a
+        ''' reader of the folder never sees it half written.
+        ''' </summary>
         Public Sub Save(ByVal fileName As String, ByVal data As Byte())
-            File.WriteAllBytes(Path.Combine(Folder, fileName), data)
+            Dim full As String = Path.Combine(Folder, fileName)
+            File.WriteAllBytes(full & ".new", data)
+            File.Replace(full & ".new", full, Nothing)
         End Sub
 
         ''' <summary>

@@ -257,9 +257,10 @@ Namespace DeviceStandIn
         ''' <summary>
         ''' Sequence k carries the bytes behind what sequence k-1 carried; a repeated sequence
         ''' carries the same place again. The received bytes are collected and applied when the
-        ''' block is complete, then the block is saved into the state folder. Parameter blocks are
-        ''' applied field by field (DeviceState.ApplyParameterWrite): a field holding the "not
-        ''' changed" marker keeps its value.
+        ''' block is complete, then the block is saved into the state folder before the last
+        ''' sequence is acknowledged. Parameter blocks are applied field by field
+        ''' (DeviceState.ApplyParameterWrite): a field holding the "not changed" marker keeps its
+        ''' value.
         ''' </summary>
         Private Sub WriteBlock(ByVal cmd As Integer, ByVal seq As Integer, ByVal index As Integer, ByVal payload As Byte(),
                                ByVal block As Byte(), ByVal sizes As Integer(), ByVal fileName As String)
@@ -290,7 +291,7 @@ Namespace DeviceStandIn
             End If
             payload.CopyTo(m_writeBuffer, offset)
             m_writeOffsets(index + 1) = offset + payload.Length
-            Answer(cmd, seq, STATUS_OK, Nothing)
+            ' The last sequence is acknowledged once the block is applied and kept.
             If offset + payload.Length = block.Length Then
                 If block Is m_state.Parameters Then
                     m_state.ApplyParameterWrite(m_writeBuffer)
@@ -300,6 +301,7 @@ Namespace DeviceStandIn
                 m_state.Save(fileName, block)
                 Program.Log("{0} written by the program ({1} bytes)", fileName, block.Length)
             End If
+            Answer(cmd, seq, STATUS_OK, Nothing)
         End Sub
 
         ''' <summary>
