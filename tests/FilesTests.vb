@@ -169,17 +169,6 @@ Public Class FilesTests
         End SyncLock
     End Function
 
-    ''' <summary>Runs the program's message loop until the condition holds (False after the timeout).</summary>
-    Private Shared Function PumpUntil(ByVal condition As Func(Of Boolean), ByVal seconds As Integer) As Boolean
-        Dim until As DateTime = DateTime.Now.AddSeconds(seconds)
-        While DateTime.Now < until
-            Application.DoEvents()
-            If condition() Then Return True
-            Threading.Thread.Sleep(20)
-        End While
-        Return condition()
-    End Function
-
     Private Shared ReadOnly Property CurrentDevice As devicedef.BreathDevice
         Get
             Return devicelog.DeviceModel.getInstance().CurrentDevice
@@ -197,12 +186,12 @@ Public Class FilesTests
                 If CurrentDevice Is Nothing OrElse CurrentDevice.DeviceLogs Is Nothing Then Return 0
                 Return CurrentDevice.DeviceLogs.getTherapyDaysList(True).Count + CurrentDevice.DeviceLogs.ComplianceDaysList.Count
             End Function
-        PumpUntil(Function() count() > 0, 20)
+        Wait(20000, Function() count() > 0)
         ' The loader thread may still add days: wait until the count stays.
         Dim last As Integer = -1
         While count() <> last
             last = count()
-            PumpUntil(Function() False, 1)
+            Wait(1000)
         End While
         If CurrentDevice Is Nothing Then Return days
         For Each day As devicelog.ComplianceDay In CurrentDevice.DeviceLogs.getTherapyDaysList(True)

@@ -227,13 +227,16 @@ Friend Module ProgramHarness
         Return seen
     End Function
 
-    ''' <summary>Keeps the message loop going for ms milliseconds, or until until() holds.</summary>
-    Public Sub Wait(ByVal ms As Integer, Optional ByVal until As Func(Of Boolean) = Nothing)
+    ''' <summary>
+    ''' Keeps the message loop going for ms milliseconds, or until until() holds; whether it holds.
+    ''' </summary>
+    Public Function Wait(ByVal ms As Integer, Optional ByVal until As Func(Of Boolean) = Nothing) As Boolean
         Dim watch As Stopwatch = Stopwatch.StartNew()
         While watch.ElapsedMilliseconds < ms AndAlso (until Is Nothing OrElse Not until())
             Application.DoEvents()
             Threading.Thread.Sleep(20)
         End While
-    End Sub
+        Return until Is Nothing OrElse until()
+    End Function
 
 End Module

@@ -34,7 +34,7 @@ Public Class SdCardTests
         Dim timer As Windows.Forms.Timer = StartAnswering()
         m_main = New FrmMain()
         m_main.Show()
-        PumpUntil(Function() m_main.Visible AndAlso Not Application.OpenForms.OfType(Of FrmStart)().Any() AndAlso m_closedStart, 60)
+        Wait(60000, Function() m_main.Visible AndAlso Not Application.OpenForms.OfType(Of FrmStart)().Any() AndAlso m_closedStart)
         timer.Stop()
     End Sub
 
@@ -132,24 +132,13 @@ Public Class SdCardTests
         Next
     End Sub
 
-    ''' <summary>Runs the program's message loop until the condition holds (False after the timeout).</summary>
-    Private Shared Function PumpUntil(ByVal condition As Func(Of Boolean), ByVal seconds As Integer) As Boolean
-        Dim until As DateTime = DateTime.Now.AddSeconds(seconds)
-        While DateTime.Now < until
-            Application.DoEvents()
-            If condition() Then Return True
-            Threading.Thread.Sleep(20)
-        End While
-        Return condition()
-    End Function
-
     ''' <summary>Runs a user action (a click) with the dialogs answered, and waits for what follows.</summary>
     Private Sub RunAction(ByVal action As Action, ByVal sdCard As Action(Of FrmSDcard))
         m_sdCardAction = sdCard
         Dim timer As Windows.Forms.Timer = StartAnswering()
         Try
             action()
-            PumpUntil(Function() False, 2)
+            Wait(2000)
         Finally
             timer.Stop()
         End Try
@@ -178,9 +167,9 @@ Public Class SdCardTests
     End Property
 
     Private Shared Function WaitForCalendar() As Boolean
-        Return PumpUntil(Function() devicelog.DeviceModel.getInstance().CurrentDevice IsNot Nothing AndAlso
+        Return Wait(20000, Function() devicelog.DeviceModel.getInstance().CurrentDevice IsNot Nothing AndAlso
                                         devicelog.DeviceModel.getInstance().CurrentDevice.DeviceLogs.ComplianceDaysList IsNot Nothing AndAlso
-                                        devicelog.DeviceModel.getInstance().CurrentDevice.DeviceLogs.ComplianceDaysList.Count > 0, 20)
+                                        devicelog.DeviceModel.getInstance().CurrentDevice.DeviceLogs.ComplianceDaysList.Count > 0)
     End Function
 
 #End Region
@@ -206,7 +195,7 @@ Public Class SdCardTests
         RemoveCard()
         Dim timer As Windows.Forms.Timer = StartAnswering()
         Try
-            Assert.That(PumpUntil(Function() m_messages.Count > 0, 5), Iz.True, "a message tells that the card is gone")
+            Assert.That(Wait(5000, Function() m_messages.Count > 0), Iz.True, "a message tells that the card is gone")
         Finally
             timer.Stop()
         End Try
