@@ -101,6 +101,7 @@ stop_all
 # (one build at a time; each port runs its own copy, so a rebuild never touches a running one)
 (
     flock 9
+    unset LD_PRELOAD  # the shim is built below; a caller may already preload it
     dotnet build "$HERE/DeviceStandIn.vbproj" -nologo -v q -clp:NoSummary \
         -p:BaseIntermediateOutputPath="$BASE/build/obj/" -o "$BASE/build/bin" >"$BASE/build.log" 2>&1 \
         || { cat "$BASE/build.log" >&2; echo "building the stand-in failed" >&2; exit 1; }
