@@ -111,4 +111,17 @@ Public Class UpdateTests
         Assert.That(devicelog.DeviceModel.getInstance().Updater.ProcessorInUpdateMode, [Is].False, "the device runs its application again")
     End Sub
 
+    <Test>
+    Public Sub Update_ConfirmationAndProgressAreReadableInEachLanguage()
+        For Each language As String In {"Deutsch", "English"}
+            frm.MnuLanguage.MenuItems.Cast(Of MenuItem)().First(Function(item) item.Text = language).PerformClick()
+            WriteUpdateFile(File.ReadAllBytes(Path.Combine(stateDir, "flash.bin")), "2.990", "AUTOTREND")
+            Dim dialog As FrmUpdate = RunUpdate()
+            ' A text that the language file gives as "-" is shown as "-", alone or before the step's result.
+            Dim shown As New List(Of String)(Info(dialog).Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries))
+            shown.AddRange(AllMessages().Split({" | "}, StringSplitOptions.None))
+            Assert.That(shown, Has.None.StartsWith("-"), language & ": " & String.Join(" / ", shown))
+        Next
+    End Sub
+
 End Class
