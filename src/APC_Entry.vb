@@ -247,10 +247,20 @@ Public Class APC_Entry
 #Region "Static (shared) interface"
 
     ''' <summary>
-    ''' The FAT date comes first and the FAT time second. A nonzero return means success. The
-    ''' callers ignore the return value and rely on the output staying 0 on failure.
+    ''' The FAT date comes first and the FAT time second (date: years since 1980 in bits 9-15,
+    ''' month 5-8, day 0-4; time: hour 11-15, minute 5-10, seconds / 2 in 0-4), as the Win32 call
+    ''' of this name takes them; it is computed here, as Mono has no kernel32 to call. A nonzero
+    ''' return means success. The callers ignore the return value and rely on the output staying
+    ''' 0 on failure.
     ''' </summary>
-    Private Declare Ansi Function DosDateTimeToFileTime Lib "kernel32.dll" (ByVal wFatDate As UInt16, ByVal wFatTime As UInt16, ByRef lpFileTime As Int64) As Int32
+    Private Shared Function DosDateTimeToFileTime(ByVal wFatDate As UInt16, ByVal wFatTime As UInt16, ByRef lpFileTime As Int64) As Int32
+        Try
+            lpFileTime = New Date(1980 + (wFatDate >> 9), (wFatDate >> 5) And 15, wFatDate And 31, wFatTime >> 11, (wFatTime >> 5) And 63, (wFatTime And 31) * 2).ToFileTimeUtc()
+            Return 1
+        Catch ex As ArgumentOutOfRangeException
+            Return 0
+        End Try
+    End Function
 
 #Region "static helper methods"
 

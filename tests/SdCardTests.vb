@@ -294,6 +294,50 @@ Public Class SdCardTests
         Assert.That(IO.File.Exists(DEVDATA & "/DAT00001.csw"), Iz.True)
     End Sub
 
+    ''' <summary>The rows the alerts view lists (shown, oldest first): time and text.</summary>
+    Private Shared Function ListedEvents(ByVal view As FrmAPC) As List(Of String)
+        Return view.PnlAPCListLeft.Controls.Cast(Of Control)().Reverse().Where(Function(row) row.Visible).Select(Function(row) String.Join(" | ", row.Controls("APCinfoPanel").Controls.OfType(Of Label)().Select(Function(l) l.Text))).ToList()
+    End Function
+
+    ''' <summary>
+    ''' J10: the alerts and parameter changes of a card made as the README says (a VetT2 device from
+    ''' software 2.14 on, its device folder's apc.txt) are listed at their times with their texts;
+    ''' the filter boxes show only the kinds checked; deleting the APC file empties the list.
+    ''' </summary>
+    <Test>
+    Public Sub J10_AlertsView_ListsTheCardsEvents_FiltersThem_AndDeleteEmptiesIt()
+        MakeCard("--patient ""vett2,software=2.140,param_blocks=61 52 64 23,first=Anna"" --apc")
+        Dim rows As New List(Of String)
+        RunAction(Sub() m_main.MnuSDsearch.PerformClick(), ChoosePatient("Anna", rows))
+        Assert.That(WaitForCalendar(), Iz.True)
+        RunAction(Sub() m_main.MnuAlertsNEvents.PerformClick(), Nothing)
+        Dim view As FrmAPC = m_main.m_APCView
+        For Each box As CheckBox In New CheckBox() {view.ChkAlert, view.ChkDelete, view.ChkParameter, view.ChkTime}
+            box.Checked = True
+        Next
+        Dim day As Func(Of Integer, String, String) = Function(d, t) Date.Today.AddDays(d).Add(TimeSpan.Parse(t)).ToString()
+        Dim parameter As String = day(-6, "21:30:00") & " | Max. Pressure 13.0 hPa"
+        Dim alertOn As String = day(-5, "23:12:10") & " | Alarm Mask active"
+        Dim alertOff As String = day(-5, "23:14:40") & " | Alarm Mask inactive"
+        Dim counter As String = day(-3, "08:00:00") & " | Filter Age counters reset"
+        Dim clock As String = day(-2, "20:15:00") & " | Time 21:15:00"
+        Assert.That(ListedEvents(view), Iz.EqualTo(New String() {parameter, alertOn, alertOff, counter, clock}), "stubs/device/devices/vett2/apc.txt")
+
+        view.ChkAlert.Checked = False
+        view.ChkTime.Checked = False
+        Assert.That(ListedEvents(view), Iz.EqualTo(New String() {parameter, counter}), "alerts and time changes filtered out")
+
+        m_answer = "Yes"
+        Try
+            RunAction(Sub() m_main.MnuSD_APCdelete.PerformClick(), Nothing)
+        Finally
+            m_answer = "OK"
+        End Try
+        view.ChkAlert.Checked = True
+        view.ChkTime.Checked = True
+        Assert.That(ListedEvents(view), Iz.Empty, "the deleted APC file's events")
+    End Sub
+
     ''' <summary>J10: on a card read as an SD source, deleting alerts removes its APC file after the Yes.</summary>
     <Test>
     Public Sub J10_DeleteAlerts_RemovesTheApcFileOfTheCard()

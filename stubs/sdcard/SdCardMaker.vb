@@ -6,10 +6,12 @@
 ' The PAR files are not made here: the program writes them (SD initialisation, sending to SD).
 '
 ' Usage: mono SdCardMaker.exe DEVDATA_FOLDER [--patient SPEC]... [--apc] [--corrupt]
-'   SPEC = DEVICE_FOLDER[,serial=S][,first=F][,last=L][,id=I][,params=SIZE]   (one patient each, e.g.
-'          ../device/devices/vett2; params: size of the parameter block on the card, default 220;
+'   SPEC = DEVICE_FOLDER[,first=F][,last=L][,id=I][,params=SIZE][,KEY=VALUE]...   (one patient
+'          each, e.g. ../device/devices/vett2; params: size of the parameter block on the card,
+'          default 220; KEY=VALUE overrides a device.ini setting, e.g. serial=S, software=2.140;
 '          without --patient the card is empty: DEVDATA only)
-'   --apc      also an APCnnnnn.csw with a few alerts/parameter changes for the last patient
+'   --apc      also an APCnnnnn.csw for the last patient with the alerts/parameter changes of its
+'              device folder's apc.txt
 '   --corrupt  also a DAT file whose contents do not match its checksum (a damaged file)
 
 Imports ObdeRa
@@ -33,7 +35,7 @@ Namespace SdCardStandIn
 
         Public Function Main(ByVal args As String()) As Integer
             If args.Length < 1 Then
-                Console.Error.WriteLine("usage: SdCardMaker.exe DEVDATA_FOLDER [--patient DEVICE_FOLDER[,serial=S][,first=F][,last=L][,id=I][,params=SIZE]]... [--apc] [--corrupt]")
+                Console.Error.WriteLine("usage: SdCardMaker.exe DEVDATA_FOLDER [--patient DEVICE_FOLDER[,first=F][,last=L][,id=I][,params=SIZE][,KEY=VALUE]...]... [--apc] [--corrupt]")
                 Return 2
             End If
             Dim devdata As String = args(0)
@@ -69,7 +71,7 @@ Namespace SdCardStandIn
                 Console.WriteLine("{0}: {1} {2}", lastFile, last.ID, last.Serial)
             Next
             If apc Then
-                Dim apcFile As String = WriteApc(devdata, last)
+                Dim apcFile As String = WriteApc(devdata, last, specs.Last().Split(","c)(0), lastFile)
                 Console.WriteLine("{0}: alerts and parameter changes of {1} {2}", apcFile, last.ID, last.Serial)
             End If
             If corrupt Then
@@ -99,7 +101,7 @@ Namespace SdCardStandIn
                 Dim eq As Integer = parts(k).IndexOf("="c)
                 Dim key As String = parts(k).Substring(0, eq)
                 Dim value As String = parts(k).Substring(eq + 1)
-                If key.Equals("serial", StringComparison.OrdinalIgnoreCase) Then settingOverrides(key) = value Else names(key) = value
+                If {"first", "last", "id", "params"}.Contains(key.ToLowerInvariant()) Then names(key) = value Else settingOverrides(key) = value
             Next
             Dim state As New DeviceStandIn.DeviceState(work)
             state.Load(settingOverrides, True)
@@ -164,16 +166,11 @@ Namespace SdCardStandIn
         ''' out of the checksum, as the program reads it) and the ring pointer (bytes 6..9: file
         ''' offset where the oldest record starts).
         ''' </summary>
-        Private Function WriteApc(ByVal devdata As String, ByVal state As DeviceStandIn.DeviceState) As String
+        Private Function WriteApc(ByVal devdata As String, ByVal state As DeviceStandIn.DeviceState, ByVal folder As String, ByVal datFile As String) As String
             Dim fileName As String = NextName(devdata, "APC")
             Dim idBlock As Byte() = Block(TAG_FILEID, FileId(state))
             Dim devBlock As Byte() = Block(TAG_DEVICEID, state.Identity())
-            ' APC records: 13 bytes each; an erased ring (0xFF) holds no entries.
-            Dim ring(13 * 4 - 1) As Byte
-            For k As Integer = 0 To ring.Length - 1
-                ring(k) = &HFF
-            Next
-            Dim apcBlock As Byte() = Block(TAG_APCDATA, ring)
+            Dim apcBlock As Byte() = Block(TAG_APCDATA, ApcRing(folder, Integer.Parse(Path.GetFileNameWithoutExtension(datFile).Substring(3))))
             Dim ignoreBlock As Byte() = Block(TAG_APC_IGNORE, New Byte(7) {})
             Dim pointer(9) As Byte
             BitConverter.GetBytes(idBlock.Length + devBlock.Length + 6).CopyTo(pointer, 6)
@@ -183,6 +180,53 @@ Namespace SdCardStandIn
             Dim summed As New ArrayList From {idBlock, devBlock, apcBlock, ignoreBlock.Take(6).ToArray(), pointerBlock}
             WriteBlocks(fileName, written, summed)
             Return fileName
+        End Function
+
+        ''' <summary>
+        ''' The APC ring, oldest record first: the record the device logs when it saves its DAT file
+        ''' (DATfileSaved, new value = the file's number), then one record a line of the device
+        ''' folder's apc.txt (DAY TIME EVENT OLD NEW, described at its top), then four erased
+        ''' records (0xFF, the ring's free part). A record: ID, FAT time and date of the event (UInt16
+        ''' each), old and new value (Int32 each; a TimeChange/DateChange: old and new FAT time and
+        ''' date), all little-endian.
+        ''' </summary>
+        Private Function ApcRing(ByVal folder As String, ByVal datNumber As Integer) As Byte()
+            Dim description As String = Path.Combine(folder, "apc.txt")
+            Dim lines As String() = If(File.Exists(description), File.ReadAllLines(description), New String() {})
+            Dim records As New List(Of Byte())
+            For Each line As String In lines.Select(Function(l) l.Trim()).Where(Function(l) l <> "" AndAlso Not l.StartsWith("#"))
+                Dim p As String() = line.Split(New Char() {" "c, ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries)
+                Dim at As DateTime = ParseDay(p(0)).Add(TimeSpan.Parse(p(1)))
+                Dim id As APC_Entry_ID = CType([Enum].Parse(GetType(APC_Entry_ID), p(2), True), APC_Entry_ID)
+                If records.Count = 0 Then records.Add(Record(APC_Entry_ID.DATfileSaved, at, BitConverter.GetBytes(0), BitConverter.GetBytes(datNumber)))
+                Select Case id
+                    Case APC_Entry_ID.TimeChange
+                        records.Add(Record(id, at, Fat(at.Date.Add(TimeSpan.Parse(p(3)))), Fat(at.Date.Add(TimeSpan.Parse(p(4))))))
+                    Case APC_Entry_ID.DateChange
+                        records.Add(Record(id, at, Fat(ParseDay(p(3)).Add(at.TimeOfDay)), Fat(ParseDay(p(4)).Add(at.TimeOfDay))))
+                    Case Else
+                        records.Add(Record(id, at, BitConverter.GetBytes(Integer.Parse(p(3))), BitConverter.GetBytes(Integer.Parse(p(4)))))
+                End Select
+            Next
+            For k As Integer = 1 To 4
+                records.Add(Enumerable.Repeat(CByte(&HFF), 13).ToArray())
+            Next
+            Return records.SelectMany(Function(r) r).ToArray()
+        End Function
+
+        ''' <summary>DAY of a description line: days before today (-3) or a date (2026-11-30).</summary>
+        Private Function ParseDay(ByVal text As String) As DateTime
+            If text.StartsWith("-") OrElse text = "0" Then Return DateTime.Today.AddDays(Integer.Parse(text))
+            Return DateTime.ParseExact(text, "yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture)
+        End Function
+
+        ''' <summary>FAT time and date words (time: hour, minute, second / 2; date: year - 1980, month, day).</summary>
+        Private Function Fat(ByVal at As DateTime) As Byte()
+            Return BitConverter.GetBytes(CUShort(at.Hour << 11 Or at.Minute << 5 Or at.Second \ 2)).Concat(BitConverter.GetBytes(CUShort((at.Year - 1980) << 9 Or at.Month << 5 Or at.Day))).ToArray()
+        End Function
+
+        Private Function Record(ByVal id As APC_Entry_ID, ByVal at As DateTime, ByVal oldValue As Byte(), ByVal newValue As Byte()) As Byte()
+            Return New Byte() {CByte(id)}.Concat(Fat(at)).Concat(oldValue).Concat(newValue).ToArray()
         End Function
 
         ''' <summary>[Int16 tag][Int32 length][data], little-endian, as the program's writer lays a block out.</summary>

@@ -6,9 +6,11 @@
 #
 # Usage (as root):
 #   make-card.sh [--dir DIR] [--label THERAPY-SD|DATABOX] [--patient SPEC]... [--apc] [--corrupt]
-#     SPEC = DEVICE_FOLDER[,serial=S][,first=F][,last=L][,id=I][,params=SIZE], DEVICE_FOLDER e.g. vett2 (a folder
-#            under ../device/devices) or a path; no --patient: an empty card (DEVDATA only)
-#     --apc      an APC00001.csw (alerts and parameter changes) for the last patient
+#     SPEC = DEVICE_FOLDER[,first=F][,last=L][,id=I][,params=SIZE][,KEY=VALUE]..., DEVICE_FOLDER e.g.
+#            vett2 (a folder under ../device/devices) or a path; KEY=VALUE overrides a device.ini
+#            setting (serial=S, software=2.140); no --patient: an empty card (DEVDATA only)
+#     --apc      an APC00001.csw for the last patient (the alerts and parameter changes of its
+#                device folder's apc.txt)
 #     --corrupt  a damaged DAT file as well
 #   make-card.sh --add [--dir DIR] [--label L] --patient SPEC ...   more files on a mounted card
 #   make-card.sh --remove [--dir DIR] [--label L]                  pull the card (unmount, delete)
