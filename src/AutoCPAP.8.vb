@@ -233,9 +233,11 @@ Partial Public Class AutoCPAP
             Text = ResourceTools.getResourceString(PRFrmMain.ServiceLng, 8, "Send Original Factory Parameters")
             ChangeProgressComment(Text)
             ' Factory parameters are set to their defaults and marked changed so the send hooks
-            ' include them. The check below relies on these marks.
+            ' include them. The check below relies on these marks. LCD (byte 14) is written by none
+            ' of the family's write paths, FilterCycle and BlowerCycle only from ServiceMode 1 on
+            ' (WriteServiceParaSend): they are not reset, so the check does not cover them.
             For i = 0 To UBound(Device.DevicePara)
-                If Device.DevicePara(i).Factory Then
+                If Device.DevicePara(i).Factory And i <> ParaNames.LCD And (ServiceMode >= 1 Or (i <> ParaNames.FilterCycle And i <> ParaNames.BlowerCycle)) Then
                     Device.DevicePara(i).Changed = ParaChangedState.Changed
                     Device.DevicePara(i).Value = Device.DevicePara(i).Def
                 End If

@@ -1803,9 +1803,9 @@ Public Class AutoTREND1700
     End Function
 
     ''' <summary>
-    ''' Factory reset. Clears the patient record, sets every Factory parameter to Def and marks it
-    ''' changed, then writes the full block with the PC clock. It reads the block back and checks
-    ''' each Factory entry against Def.
+    ''' Factory reset. Clears the patient record, sets every Factory parameter it sends to Def and
+    ''' marks it changed, then writes the full block with the PC clock. It reads the block back and
+    ''' checks each of those entries against Def.
     ''' </summary>
     Function SendFactory1502()
 
@@ -1825,8 +1825,11 @@ Public Class AutoTREND1700
             s = ResourceTools.getResourceString(PRFrmMain.ServiceLng, 8, "Send Original Factory Parameters")
             ChangeProgressComment(s)
 
+            ' LCD (byte 14) is written by none of the family's write paths, FilterCycle and
+            ' BlowerCycle only from ServiceMode 1 on (WriteServiceParaSend): they are not reset, so
+            ' the check below does not cover them.
             For j = 0 To UBound(Device.DevicePara)
-                If Device.DevicePara(j).Factory Then
+                If Device.DevicePara(j).Factory And j <> ParaNames.LCD And (ServiceMode >= 1 Or (j <> ParaNames.FilterCycle And j <> ParaNames.BlowerCycle)) Then
                     Device.DevicePara(j).Changed = 1
                     Device.DevicePara(j).Value = Device.DevicePara(j).Def
                 End If

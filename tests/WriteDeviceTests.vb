@@ -10,6 +10,7 @@
 Public Class WriteDeviceTests
 
     Private Const PORT As String = "/dev/ttyUSB48"
+    Private Const AUTOTREND_PORT As String = "/dev/ttyUSB49"
     Private Shared ReadOnly workDir As String = Path.Combine(Path.GetTempPath(), "obdera-writetests")
     Private Shared frm As FrmMain
     Private Shared stateDir As String
@@ -124,6 +125,37 @@ Public Class WriteDeviceTests
         Dim after As Byte() = StateFile("parameters.bin")
         Assert.That(after(33) + 256 * after(34), [Is].EqualTo(CInt(para.Def)), "the device's start pressure")
         Assert.That(CInt(Device.DevicePara(ParaNames.StartPress).Value), [Is].EqualTo(CInt(para.Def)))
+    End Sub
+
+    ''' <summary>
+    ''' J6 on an AUTOTREND (AutoTREND1700, a second stand-in) at user level: Restore Factory and
+    ''' Delete Memory and Factory Settings end without an error message, the device holding the
+    ''' factory values sent (the brightness, which the family never writes, and the filter cycle,
+    ''' written from service level 1 on, keep the device's values and are not checked).
+    ''' </summary>
+    <Test, Order(5)>
+    Public Sub RestoreFactory_OnAnAutoTrend_EndsWithoutErrorWithTheFactoryValues()
+        Dim autotrend As String = StartStandIn("autotrend", AUTOTREND_PORT, workDir)
+        Try
+            ConnectManually(frm, AUTOTREND_PORT)
+            Assert.That(TypeOf prDeviceHandle Is AutoTREND1700, [Is].True)
+            Dim start As Integer = CInt(Device.DevicePara(ParaNames.StartPress).Def)
+            Dim before As Byte() = File.ReadAllBytes(Path.Combine(autotrend, "parameters.bin"))
+            Assume.That(before(33) + 256 * before(34), [Is].Not.EqualTo(start))
+
+            ClearMessages("Yes")
+            frm.MnuRestoreFactory.PerformClick()
+            Assert.That(AllMessages(), [Does].Not.Contain(frm.IniLng(4)), "Restore Factory")
+            Dim after As Byte() = File.ReadAllBytes(Path.Combine(autotrend, "parameters.bin"))
+            Assert.That(after(33) + 256 * after(34), [Is].EqualTo(start), "the device's start pressure")
+
+            ClearMessages("OK")
+            frm.MnuDeleteAndFactory.PerformClick()
+            Assert.That(AllMessages(), [Does].Contain(frm.IniLng(20)).And.Not.Contain(frm.IniLng(4)), "Delete Memory and Factory Settings")
+        Finally
+            StandInCommand("--stop", AUTOTREND_PORT, workDir)
+            ConnectManually(frm, PORT)
+        End Try
     End Sub
 
     ''' <summary>UTF-16 text of the device's patient record (patient.bin) at offset, 32 characters.</summary>
