@@ -104,6 +104,28 @@ Public Class ReadDeviceTests
         Assert.That(frm.Enabled, [Is].True)
     End Sub
 
+    <Test, Order(3)>
+    Public Sub J7_ComplianceOverviewButtonIsReachableAndTheOverviewHasOneRowPerSession()
+        Assume.That(CurrentDevice(), [Is].Not.Null)
+        ' The main window maximized to the screen (1280x1024), as a window manager does.
+        frm.Bounds = Screen.PrimaryScreen.Bounds
+        frm.MnuTherapy.PerformClick()
+        Dim button As Button = frm.m_therapyCalendarView.btnProtocol
+        ' A mouse click at the button's centre reaches the button, not a label over it.
+        Dim centre As New Point(button.Left + button.Width \ 2, button.Top + button.Height \ 2)
+        Assert.That(button.Parent.GetChildAtPoint(centre), [Is].SameAs(button))
+        WithDialog(Of gui.FrmTherapyProtocol)(AddressOf button.PerformClick,
+            Function(dialog)
+                ' Its texts are loaded, and rows of the height the table expects (18 + 2) do not
+                ' all fit: the scroll bar goes through the NIGHTS sessions.
+                Assert.That(dialog.Text, [Is].EqualTo(button.Text))
+                Assert.That(dialog.vscrollProt.Visible, [Is].True, "all rows fit the panel")
+                Assert.That(dialog.vscrollProt.Maximum, [Is].EqualTo(NIGHTS - 1))
+                Assert.That(dialog.vscrollProt.LargeChange * 20, [Is].LessThanOrEqualTo(dialog.pnlProtocol.Height))
+                Return True
+            End Function)
+    End Sub
+
     <Test, Order(4)>
     Public Sub J8_DataViewStartsAndStopsRealtimeMonitoring()
         Assume.That(CurrentDevice(), [Is].Not.Null)

@@ -603,7 +603,9 @@ Partial Class FrmTherapyCalendar
         '
         'FrmTherapyCalendar
         '
-        Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
+        ' Not scaled to the font: Mono scaled the base size (5, 13) to its wider font, and the widened
+        ' spacers, button and auto-sized radio buttons put the filter row's labels over btnProtocol.
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
         Me.ClientSize = New System.Drawing.Size(1284, 512)
         Me.Controls.Add(Me.pnlTherapyL0)
         Me.Controls.Add(Me.pnlSpacerLeft)

@@ -1048,6 +1048,17 @@ Partial Public Class FrmTherapyProtocol
 #End Region
 
 
+    Public Sub New()
+        MyBase.New()
+
+        InitializeComponent()
+
+        ' The row height is 1.4 times the height of a date label: a 13-pixel label gives 18.
+        m_lineHeight = ViewUtils.getLabelSize(pnlProtocol, Date.Now.ToString("dd.MM.yyyy")).Height * 1.4
+
+        getCurrentResourceStrings()
+    End Sub
+
     Private Sub FrmTherapyProtocol_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Listeners are added on Load. Closing only hides the form, so they stay attached while it
         ' exists.
