@@ -46,6 +46,8 @@ Partial Public Class FrmPatient
 
         'This call is required by the Windows Form Designer.
         InitializeComponent()
+        ' The separator of the culture that Format and CDbl use for the weight.
+        decimalChar = Threading.Thread.CurrentThread.CurrentCulture.NumberFormat.NumberDecimalSeparator
 
         MdiParent = PRFrmMain
         FormBorderStyle = System.Windows.Forms.FormBorderStyle.None

@@ -160,6 +160,25 @@ Public Class WriteDeviceTests
         Assert.That(PatientText(64), [Is].EqualTo("Miller"))
     End Sub
 
+    ''' <summary>Runs after test 8, which needs the name that test 6 sent.</summary>
+    <Test, Order(9)>
+    Public Sub Patient_WeightTypedWithItsSeparatorIsSentInTenthsOfAKilogram()
+        ClearMessages()
+        frm.MnuPatient.PerformClick()
+        Dim p As FrmPatient = prFrmPatient
+        p.TxtWeight.Focus()
+        p.TxtWeight.SelectAll()
+        ' Typed as the box's character messages (WM_CHAR); the second separator is refused.
+        For Each key As Char In "85.5."
+            GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(p.TxtWeight, New Object() {Message.Create(p.TxtWeight.Handle, &H102, New IntPtr(AscW(key)), IntPtr.Zero)})
+        Next
+        Assert.That(p.TxtWeight.Text, [Is].EqualTo("85.5"))
+        p.BtnAccept.PerformClick()
+        Assert.That(AllMessages(), [Is].Empty)
+        Dim weight As Integer = BitConverter.ToUInt16(StateFile("patient.bin"), 357)
+        Assert.That(weight, [Is].EqualTo(855), "the device's weight in 0.1 kg")
+    End Sub
+
     <Test, Order(7)>
     Public Sub Times_ServiceLevelOneSendsSerialNumberAndWarnsOfAWrongOne()
         ' Service level 1 through the login dialog, then the times and counters view.
