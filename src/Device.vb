@@ -335,19 +335,43 @@ Public MustInherit Class Device
     End Function
 
     ''' <summary>
-    ''' Writes the parameter values into the settings view. Families without an own settings view
-    ''' show their settings in the parameter popup, which is refreshed here.
+    ''' Writes the parameter values into the settings view of the families that have no own
+    ''' (AutoCPAP, VetT2, ...): its boxes and buttons are shown (scrolled where the window is
+    ''' smaller), the parameter popup is designed and the settings rows of the same name take its
+    ''' rows (setParameterVisible, mirrorPopupLists), the family's changeAllPressureUnits fills the
+    ''' pressure lists the popup lacks, and the other lists take their parameter's values (Min to
+    ''' Max by VStep, as the settings handlers count them). PnlGraphic stays hidden: no family
+    ''' draws its canvas.
     ''' </summary>
     Public Overridable Function WriteValuesOfView(ByVal Frm As FrmSettings) As Object
+        Dim wasInitialized As Boolean = Frm.IsInitialized
         Try
-            If prFrmParameterPopup IsNot Nothing AndAlso prFrmParameterPopup.IsInitialized Then
-                DesignView(prFrmParameterPopup)
-                mirrorPopupLists(prFrmParameterPopup)
-            End If
-            Frm.PnlGraphic.Invalidate()
+            For Each box As Control In New Control() {Frm.PnlTherapy, Frm.PnlPressure, Frm.PnlSoftstart, Frm.PnlMaskAlarm, Frm.PnlDevice, Frm.PnlAccuracy, Frm.BtnSend, Frm.BtnReset}
+                box.Visible = True
+            Next
+            Frm.AutoScroll = True
+            DesignView(prFrmParameterPopup)
+            mirrorPopupLists(prFrmParameterPopup)
+            Frm.IsInitialized = False
+            Dim handle As Object = Me
+            handle.changeAllPressureUnits()
+            gui.ViewUtils.initializeLanguageCombo(Frm.CboLanguage, getExistingLanguagesList())
+            gui.ViewUtils.initParameterControl(Frm.CboSTime, DevicePara(ParaNames.SoftStartTime))
+            gui.ViewUtils.initParameterControl(Frm.CboMaskTest, DevicePara(ParaNames.MaskTestTime))
+            gui.ViewUtils.initParameterControl(Frm.CboDelay, DevicePara(ParaNames.AutoTime))
+            gui.ViewUtils.initParameterControl(Frm.CboAutomatic, DevicePara(ParaNames.AutoState))
+            gui.ViewUtils.initParameterControl(Frm.CboMaskAlertOnOff, DevicePara(ParaNames.MaskAlarmState))
+            gui.ViewUtils.initParameterControl(Frm.CboAlarmDelay, DevicePara(ParaNames.MaskAlarmTime))
+            Frm.ChkPINActive.Checked = (DevicePara(ParaNames.PinState).Value = 1)
+            Frm.TxtPINCode.Text = CStr(DevicePara(ParaNames.PinCode).Value)
+            ' The texts BtnAutomatic_Click gives for automatic start on (1) and off (0).
+            Frm.LblAutomaticValue.Text = PRFrmMain.DeviceLng(19 - DevicePara(ParaNames.AutoState).Value)
+            Frm.BtnAutomatic.Text = PRFrmMain.DeviceLng(18 + DevicePara(ParaNames.AutoState).Value)
         Catch ex As Exception
             log.Error("error in Method WriteValuesOfView(FrmSettings)", ex)
         End Try
+        Frm.IsInitialized = wasInitialized
+        Frm.PnlGraphic.Invalidate()
         Return Nothing
     End Function
 
@@ -670,9 +694,10 @@ Public MustInherit Class Device
     ''' <summary>
     ''' The popup forwards a choice to the settings view's handler of the same name, which mirrors
     ''' the index into its own list (FrmParameterPopup.CboPress1_SelectedIndexChanged,
-    ''' FrmSettings.CboPress1_SelectedIndexChanged). Families that show their settings only in the
-    ''' popup leave those lists empty, so each popup list is copied into the settings list of the
-    ''' same name where that one differs, with the settings view's handlers idle meanwhile.
+    ''' FrmSettings.CboPress1_SelectedIndexChanged). The families without an own settings view
+    ''' fill no settings list, so each popup list (with its choice) is copied into the settings
+    ''' list of the same name where that one differs, and each popup caption into the settings
+    ''' label of the same name, with the settings view's handlers idle meanwhile.
     ''' </summary>
     Public Sub mirrorPopupLists(ByVal popup As FrmParameterPopup)
         If popup Is Nothing OrElse prFrmSettings Is Nothing OrElse prFrmSettings.IsDisposed Then Exit Sub
@@ -692,6 +717,7 @@ Public MustInherit Class Device
                         Dim source As ComboBox = DirectCast(ctl, ComboBox)
                         Dim target As ComboBox = DirectCast(found(0), ComboBox)
                         If target.Items.Count <> source.Items.Count Then
+                            target.DisplayMember = source.DisplayMember
                             target.Items.Clear()
                             For Each item As Object In source.Items
                                 target.Items.Add(item)
@@ -699,6 +725,10 @@ Public MustInherit Class Device
                         End If
                         If target.SelectedIndex <> source.SelectedIndex Then target.SelectedIndex = source.SelectedIndex
                     End If
+                ElseIf TypeOf ctl Is Label Then
+                    For Each target As Control In prFrmSettings.Controls.Find(ctl.Name, True)
+                        target.Text = ctl.Text
+                    Next
                 End If
             Loop
         Catch ex As Exception

@@ -711,11 +711,14 @@ Partial Public Class FrmParameterPopup
 
     ''' <summary>
     ''' The key must be registered in addParameterCtrls. A changed row only moves on screen at the
-    ''' next alignControls call.
+    ''' next alignControls call. The settings view's row of the same name is shown or hidden with it.
     ''' </summary>
     Public Sub setParameterVisible(ByVal parameterCtrlKey As ParameterCtrlNames, Optional ByVal visible As Boolean = True)
         Dim aParameterCtrl As ParameterControl = CType(Me.m_parameterCtrlList.Item(parameterCtrlKey), ParameterControl)
         aParameterCtrl.Visible = visible
+        For Each row As Control In prFrmSettings.Controls.Find(aParameterCtrl.PanelControl.Name, True)
+            row.Visible = visible
+        Next
     End Sub
 
     Private Function getMinimalHeight() As Integer

@@ -74,6 +74,37 @@ Public Class WriteDeviceTests
         popup.Close()
     End Sub
 
+    <Test, Order(2)>
+    Public Sub Settings_ViewShowsThePopupsRowsAndSendsAValueChosenThere()
+        ClearMessages()
+        frm.MnuDeviceSettings.PerformClick()
+        Dim view As FrmSettings = prFrmSettings
+        Assert.That(view.PnlPressure.Visible AndAlso view.PnlMode.Visible AndAlso view.BtnSend.Visible, [Is].True, "the view's rows and buttons")
+        ' The rows, captions and choices the popup shows.
+        frm.TSButtonParaPopup.PerformClick()
+        Dim popup As FrmParameterPopup = prFrmParameterPopup
+        For Each row As String In New String() {"Mode", "Press1", "Press2", "Press3", "Press4"}
+            Assert.That(view.Controls.Find("Pnl" & row, True)(0).Visible, [Is].EqualTo(popup.Controls.Find("Pnl" & row, True)(0).Visible), row)
+            Assert.That(view.Controls.Find("Lbl" & row, True)(0).Text, [Is].EqualTo(popup.Controls.Find("Lbl" & row, True)(0).Text), row)
+            Assert.That(CType(view.Controls.Find("Cbo" & row, True)(0), ComboBox).SelectedIndex, [Is].EqualTo(CType(popup.Controls.Find("Cbo" & row, True)(0), ComboBox).SelectedIndex), row)
+        Next
+        popup.Close()
+
+        ' A start pressure chosen in the view is sent; Reset takes back one not yet sent.
+        Dim startPress As Device.Parameter = Device.DevicePara(ParaNames.StartPress)
+        Dim index As Integer = view.CboPress1.SelectedIndex + 1
+        view.CboPress1.SelectedIndex = index
+        view.BtnSend.PerformClick()
+        Assert.That(AllMessages(), [Is].Empty)
+        Dim block As Byte() = StateFile("parameters.bin")
+        Assert.That(block(33) + 256 * block(34), [Is].EqualTo(startPress.Min + index * startPress.VStep), "the device's parameter block")
+        view.CboPress1.SelectedIndex = index + 1
+        Assert.That(Device.DevicePara(ParaNames.StartPress).Changed, [Is].EqualTo(1))
+        view.BtnReset.PerformClick()
+        Assert.That(Device.DevicePara(ParaNames.StartPress).Changed, [Is].EqualTo(0))
+        Assert.That(view.CboPress1.SelectedIndex, [Is].EqualTo(index))
+    End Sub
+
     <Test, Order(3)>
     Public Sub Blower_PopupButtonSwitchesTheDevicesTurbine()
         ClearMessages()
