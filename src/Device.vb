@@ -367,6 +367,13 @@ Public MustInherit Class Device
             ' The texts BtnAutomatic_Click gives for automatic start on (1) and off (0).
             Frm.LblAutomaticValue.Text = PRFrmMain.DeviceLng(19 - DevicePara(ParaNames.AutoState).Value)
             Frm.BtnAutomatic.Text = PRFrmMain.DeviceLng(18 + DevicePara(ParaNames.AutoState).Value)
+            ' Red where a value is not yet sent, as the popup colours its rows (mirrorPopupLists).
+            For Each row As Object() In New Object()() {New Object() {Frm.CboLanguage, ParaNames.Language}, New Object() {Frm.CboSTime, ParaNames.SoftStartTime}, _
+                    New Object() {Frm.CboMaskTest, ParaNames.MaskTestTime}, New Object() {Frm.CboDelay, ParaNames.AutoTime}, New Object() {Frm.LblAutomaticValue, ParaNames.AutoState}, _
+                    New Object() {Frm.CboMaskAlertOnOff, ParaNames.MaskAlarmState}, New Object() {Frm.CboAlarmDelay, ParaNames.MaskAlarmTime}, New Object() {Frm.CboThreshold, ParaNames.AutoPress}, _
+                    New Object() {Frm.CboAccuracy, ParaNames.AutoPress2}, New Object() {Frm.CboPressDiff, ParaNames.MaskAlarmPress}, New Object() {Frm.TxtPINCode, ParaNames.PinCode}}
+                gui.ViewUtils.colorControl(row(0), row(1))
+            Next
         Catch ex As Exception
             log.Error("error in Method WriteValuesOfView(FrmSettings)", ex)
         End Try
@@ -696,8 +703,8 @@ Public MustInherit Class Device
     ''' the index into its own list (FrmParameterPopup.CboPress1_SelectedIndexChanged,
     ''' FrmSettings.CboPress1_SelectedIndexChanged). The families without an own settings view
     ''' fill no settings list, so each popup list (with its choice) is copied into the settings
-    ''' list of the same name where that one differs, and each popup caption into the settings
-    ''' label of the same name, with the settings view's handlers idle meanwhile.
+    ''' list of the same name where that one differs (with its colour), and each popup caption into
+    ''' the settings label of the same name, with the settings view's handlers idle meanwhile.
     ''' </summary>
     Public Sub mirrorPopupLists(ByVal popup As FrmParameterPopup)
         If popup Is Nothing OrElse prFrmSettings Is Nothing OrElse prFrmSettings.IsDisposed Then Exit Sub
@@ -724,6 +731,7 @@ Public MustInherit Class Device
                             Next
                         End If
                         If target.SelectedIndex <> source.SelectedIndex Then target.SelectedIndex = source.SelectedIndex
+                        target.ForeColor = source.ForeColor
                     End If
                 ElseIf TypeOf ctl Is Label Then
                     For Each target As Control In prFrmSettings.Controls.Find(ctl.Name, True)
