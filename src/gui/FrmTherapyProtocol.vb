@@ -1055,6 +1055,8 @@ Partial Public Class FrmTherapyProtocol
 
         ' The row height is 1.4 times the height of a date label: a 13-pixel label gives 18.
         m_lineHeight = ViewUtils.getLabelSize(pnlProtocol, Date.Now.ToString("dd.MM.yyyy")).Height * 1.4
+        ' The rows and the totals are filled with the program's panel colour, taken as an ARGB value.
+        COLOR_PANEL = ColorTranslator.FromOle(Deklarationen.COLOR_PANEL).ToArgb()
 
         getCurrentResourceStrings()
     End Sub
