@@ -157,8 +157,11 @@ Partial Public Class VetT2
 			'Insert IF for older versions than 2.13 if necessary (no parameters for ST,S,PC and VC)
 			If devicelog.DeviceModel.getInstance.CurrentDevice.SoftwareVersion >= Convert.ToSingle(2.13) And UBound(RawData) >= 197 Then
 				'hinzugefügt MinimumInspirationTime 16.10.2003
-				DevicePara(ParaNames.MinimumInspirationTime).Value = BitConverter.ToUInt16(RawData, 179)
-				DevicePara(ParaNames.MaximumInspirationTime).Value = BitConverter.ToUInt16(RawData, 181)
+				' The two times are parameters of this device from 2.14 on (index -1 before).
+				If ParaNames.MinimumInspirationTime <> -1 Then
+					DevicePara(ParaNames.MinimumInspirationTime).Value = BitConverter.ToUInt16(RawData, 179)
+					DevicePara(ParaNames.MaximumInspirationTime).Value = BitConverter.ToUInt16(RawData, 181)
+				End If
 				DevicePara(ParaNames.AZV).Value = RawData(190)
 				DevicePara(ParaNames.InspirationPerTime).Value = RawData(191)
 				DevicePara(ParaNames.SafetyFrequency).Value = RawData(192)

@@ -455,14 +455,20 @@ Public Class FilesTests
         Assert.That(saved(0), Does.EndWith(".csp"), "the suggested name with the preset's extension")
         Assert.That(ReadBlocks(saved(0)).ConvertAll(Function(b) b.Key), [Is].EqualTo(New Short() {108, 109, 110}))
 
-        ' The device's start pressure changed since.
+        Dim stateDir As String = Path.Combine(workDir, "standin", Path.GetFileName(PORT), "state-vett2")
+        Dim presetBlock As Byte() = File.ReadAllBytes(Path.Combine(stateDir, "parameters.bin"))
+
+        ' The device's start pressure and its apnoea alarm (byte 197, behind the inspiration
+        ' times, which this software has not) changed since.
         frm.TSButtonParaPopup.PerformClick()
         prFrmParameterPopup.CboPress1.SelectedIndex += 2
+        Dim apnea As Device.Parameter = Device.DevicePara(ParaNames.AlarmApnea)
+        Deklarationen.prDeviceHandle.saveParaChanges(ParaNames.AlarmApnea, If(apnea.Value = apnea.Min, 1, 0))
         prFrmParameterPopup.BtnSend.PerformClick()
         prFrmParameterPopup.Close()
-        Dim stateDir As String = Path.Combine(workDir, "standin", Path.GetFileName(PORT), "state-vett2")
         Dim block As Byte() = File.ReadAllBytes(Path.Combine(stateDir, "parameters.bin"))
         Assert.That(block(33) + 256 * block(34), [Is].Not.EqualTo(press))
+        Assert.That(block(197), [Is].Not.EqualTo(presetBlock(197)))
 
         ClickWithFile(AddressOf frm.MnuOpen.PerformClick, saved(0), "No")
         Assert.That(CurrentDevice.OnlineState, [Is].EqualTo(devicedef.OnlineState.ONLINE), "a preset keeps the device online")
@@ -474,6 +480,7 @@ Public Class FilesTests
         Assert.That(AllMessages(), [Is].Empty)
         block = File.ReadAllBytes(Path.Combine(stateDir, "parameters.bin"))
         Assert.That(block(33) + 256 * block(34), [Is].EqualTo(press), "the device's parameter block")
+        Assert.That(block.Skip(8), [Is].EqualTo(presetBlock.Skip(8)), "every preset value (the clock left out)")
         Assert.That(Device.DevicePara(ParaNames.StartPress).Changed, [Is].EqualTo(0), "confirmed by the read-back")
     End Sub
 
