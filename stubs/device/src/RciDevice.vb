@@ -25,7 +25,6 @@ Namespace DeviceStandIn
         ' Sequence tracking: the wire carries SEQ mod 256, transfers can be longer.
         Private m_lastCommand As Integer = -1
         Private m_lastIndex As Integer
-        Private m_lastTime As DateTime
 
         ' Therapy memory read: start address and chunk size of the running transfer.
         Private m_memoryBase As Integer
@@ -141,14 +140,15 @@ Namespace DeviceStandIn
         End Sub
 
         ''' <summary>
-        ''' Turns the wire's SEQ (mod 256) into the index within the running transfer: SEQ 0 starts
-        ''' a transfer (unless it follows SEQ 255 of the same command at once); a repeated SEQ gives
-        ''' the same index again.
+        ''' Turns the wire's SEQ (mod 256) into the index within the running transfer: a request
+        ''' with CMD starts a transfer, one with CMD + 1 (all after the first) continues the
+        ''' running transfer of that command, however late it comes (pipelined requests wait while
+        ''' the answers before them are sent); a repeated SEQ gives the same index again.
         ''' </summary>
-        Private Function TransferIndex(ByVal command As Integer, ByVal seq As Integer, ByVal payload As Byte()) As Integer
+        Private Function TransferIndex(ByVal cmd As Integer, ByVal seq As Integer) As Integer
+            Dim command As Integer = cmd And &HFE
             Dim index As Integer
-            Dim recent As Boolean = (DateTime.Now - m_lastTime).TotalMilliseconds < 1500
-            If command = m_lastCommand AndAlso recent AndAlso Not (seq = 0 AndAlso (payload.Length > 0 OrElse (m_lastIndex And &HFF) <> 255)) Then
+            If command = m_lastCommand AndAlso (cmd And 1) = 1 Then
                 Dim delta As Integer = (seq - (m_lastIndex And &HFF) + 256) And &HFF
                 If delta > 128 Then delta -= 256
                 index = Math.Max(0, m_lastIndex + delta)
@@ -157,13 +157,12 @@ Namespace DeviceStandIn
             End If
             m_lastCommand = command
             m_lastIndex = index
-            m_lastTime = DateTime.Now
             Return index
         End Function
 
         Private Sub Handle(ByVal cmd As Integer, ByVal seq As Integer, ByVal payload As Byte())
             Dim command As Integer = cmd And &HFE
-            Dim index As Integer = TransferIndex(command, seq, payload)
+            Dim index As Integer = TransferIndex(cmd, seq)
             If m_updateMode OrElse command = &HA0 OrElse command = &HFC Then
                 Updater(cmd, seq, index, payload)
                 Return
