@@ -12,6 +12,7 @@ Public Class ReadDeviceTests
 
     Private Const PORT As String = "/dev/ttyUSB56"
     Private Const CI_PORT As String = "/dev/ttyUSB57"
+    Private Const VETT2_PORT As String = "/dev/ttyUSB58"
     ''' <summary>Nights of therapy the AUTOTREND holds: more than 30, for the statistic's question.</summary>
     Private Const NIGHTS As Integer = 34
     Private Shared ReadOnly workDir As String = Path.Combine(Path.GetTempPath(), "obdera-readtests")
@@ -42,6 +43,7 @@ Public Class ReadDeviceTests
         StopProgram(frm)
         StandInCommand("--stop", PORT, workDir)
         StandInCommand("--stop", CI_PORT, workDir)
+        StandInCommand("--stop", VETT2_PORT, workDir)
     End Sub
 
     ''' <summary>The start dialog's entry for the device on aPort, Nothing while it is not listed.</summary>
@@ -144,6 +146,39 @@ Public Class ReadDeviceTests
         Assume.That(CurrentDevice(), [Is].Not.Null)
         ' An AUTOTREND read online has no alerts and parameter changes (FrmMain.16).
         Assert.That(frm.MnuViews.MenuItems.Contains(frm.MnuAlertsNEvents), [Is].False)
+    End Sub
+
+    ''' <summary>
+    ''' A VECTORETIAUTO, whose memory the program reads in pipelined packages: the memory read is
+    ''' the device's, the calendar lists its nights in date order, newest first, one row a night
+    ''' (also the night of two sessions), and the statistic's recording period ends at the newest
+    ''' night.
+    ''' </summary>
+    <Test, Order(10)>
+    Public Sub J3J7J9_VetT2CalendarListsTheNightsInDateOrderAndTheRecordingPeriodEndsAtTheLast()
+        Dim state As String = StartStandIn("vett2", VETT2_PORT, workDir)
+        EndSearch(frm)
+        ' Whether the data read before is to be saved: No.
+        ClearMessages("No")
+        ConnectManually(frm, VETT2_PORT)
+        Wait(60000, Function() CurrentDevice() IsNot Nothing AndAlso CurrentDevice().ID = "VECTORETIAUTO" AndAlso CurrentDevice().DeviceLogs.THStherapyDaysList.Count > 0)
+        Assert.That(CurrentDevice().ID, [Is].EqualTo("VECTORETIAUTO"), AllMessages())
+        Assert.That(Deklarationen.Memory, [Is].EqualTo(File.ReadAllBytes(Path.Combine(state, "memory.bin"))), "the memory read")
+        frm.MnuTherapy.PerformClick()
+        Dim rows As IList = CType(GetType(gui.FrmTherapyCalendar).GetField("m_complianceTherapyList", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm.m_therapyCalendarView), IList)
+        Dim nights As New List(Of Date)
+        For Each row As devicelog.ComplianceDay In rows
+            nights.Add(row.Start.Date)
+        Next
+        Assert.That(nights, [Is].EqualTo(nights.Distinct().OrderByDescending(Function(night) night).ToList()))
+        frm.MnuStatistic.PerformClick()
+        Dim period As String = Nothing
+        WithDialog(Of FrmStatisticProtocol)(AddressOf frm.m_statisticView.btnStatistic.PerformClick,
+            Function(dialog)
+                period = dialog.LblRecordingPeriodData.Text
+                Return True
+            End Function)
+        StringAssert.Contains(" - " & nights(0).ToString("dd.MM.yyyy"), period)
     End Sub
 
     <Test, Order(7)>
