@@ -295,23 +295,7 @@ Namespace DeviceStandIn
         ''' taken unless they are FF.
         ''' </summary>
         Public Sub ApplyParameterWrite(ByVal written As Byte())
-            Dim covered(written.Length - 1) As Boolean
-            For Each field As Object() In RciFields
-                Dim index As Integer = CInt(field(1))
-                Dim length As Integer = Math.Abs(CInt(field(2)))
-                If index + length > written.Length Then Continue For
-                Dim marker(length - 1) As Byte
-                For i As Integer = 0 To length - 1
-                    marker(i) = &HFF
-                Next
-                If CInt(field(2)) = 4 Then marker(3) = &H7F
-                Dim unchanged As Boolean = True
-                For i As Integer = 0 To length - 1
-                    covered(index + i) = True
-                    If written(index + i) <> marker(i) Then unchanged = False
-                Next
-                If Not unchanged Then Array.Copy(written, index, Parameters, index, length)
-            Next
+            Dim covered As Boolean() = ApplyFields(written, Parameters, RciFields)
             For i As Integer = 0 To written.Length - 1
                 If Not covered(i) AndAlso written(i) <> &HFF Then Parameters(i) = written(i)
             Next
@@ -325,6 +309,51 @@ Namespace DeviceStandIn
                 End Try
             End If
         End Sub
+
+        ''' <summary>
+        ''' The patient record's fields as the program decodes them (FlexTREND1700.WritePatientRecord):
+        ''' name, offset, length (texts of 16-bit characters with a negative length).
+        ''' </summary>
+        Public Shared ReadOnly PatientFields As Object()() = {
+            New Object() {"id", 0, -64}, New Object() {"lastName", 64, -64}, New Object() {"firstName", 128, -64},
+            New Object() {"street", 192, -64}, New Object() {"city", 256, -64}, New Object() {"zip", 320, -32},
+            New Object() {"sex", 352, 1}, New Object() {"birthday", 353, 4}, New Object() {"weight", 357, 2},
+            New Object() {"height", 359, 1}, New Object() {"bpSys", 360, 2}, New Object() {"bpDias", 362, 2},
+            New Object() {"phone", 364, -64}, New Object() {"insurance", 428, -64}, New Object() {"physician", 492, -64},
+            New Object() {"comment", 556, -2048}}
+
+        ''' <summary>
+        ''' Applies a patient record written by the program, field by field as a parameter block:
+        ''' the program marks the fields it does not change in the same way (IniPatientSend).
+        ''' </summary>
+        Public Sub ApplyPatientWrite(ByVal written As Byte())
+            ApplyFields(written, Patient, PatientFields)
+        End Sub
+
+        ''' <summary>
+        ''' Copies each field of the table from written into target unless it holds the "not
+        ''' changed" marker; returns which bytes the fields cover.
+        ''' </summary>
+        Private Shared Function ApplyFields(ByVal written As Byte(), ByVal target As Byte(), ByVal fields As Object()()) As Boolean()
+            Dim covered(written.Length - 1) As Boolean
+            For Each field As Object() In fields
+                Dim index As Integer = CInt(field(1))
+                Dim length As Integer = Math.Abs(CInt(field(2)))
+                If index + length > written.Length Then Continue For
+                Dim marker(length - 1) As Byte
+                For i As Integer = 0 To length - 1
+                    marker(i) = &HFF
+                Next
+                If CInt(field(2)) = 4 Then marker(3) = &H7F
+                Dim unchanged As Boolean = True
+                For i As Integer = 0 To length - 1
+                    covered(index + i) = True
+                    If written(index + i) <> marker(i) Then unchanged = False
+                Next
+                If Not unchanged Then Array.Copy(written, index, target, index, length)
+            Next
+            Return covered
+        End Function
 
         ''' <summary>Difference of the device clock to the computer's clock (set by the program).</summary>
         Public ClockOffset As TimeSpan = TimeSpan.Zero

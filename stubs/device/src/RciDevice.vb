@@ -257,9 +257,9 @@ Namespace DeviceStandIn
         ''' Sequence k carries the bytes behind what sequence k-1 carried; a repeated sequence
         ''' carries the same place again. The received bytes are collected and applied when the
         ''' block is complete, then the block is saved into the state folder before the last
-        ''' sequence is acknowledged. Parameter blocks are applied field by field
-        ''' (DeviceState.ApplyParameterWrite): a field holding the "not changed" marker keeps its
-        ''' value.
+        ''' sequence is acknowledged. Parameter and patient blocks are applied field by field
+        ''' (DeviceState.ApplyParameterWrite, ApplyPatientWrite): a field holding the "not changed"
+        ''' marker keeps its value.
         ''' </summary>
         Private Sub WriteBlock(ByVal cmd As Integer, ByVal seq As Integer, ByVal index As Integer, ByVal payload As Byte(),
                                ByVal block As Byte(), ByVal sizes As Integer(), ByVal fileName As String)
@@ -295,7 +295,7 @@ Namespace DeviceStandIn
                 If block Is m_state.Parameters Then
                     m_state.ApplyParameterWrite(m_writeBuffer)
                 Else
-                    m_writeBuffer.CopyTo(block, 0)
+                    m_state.ApplyPatientWrite(m_writeBuffer)
                 End If
                 m_state.Save(fileName, block)
                 Program.Log("{0} written by the program ({1} bytes)", fileName, block.Length)
