@@ -578,8 +578,7 @@ Public Class FrmEndcheck
     End Sub
 
     Private Sub BtnClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnClose.Click
-        ' EndCheckResult is a plain field, so it can still be read after Dispose.
-        Me.Dispose()
+        Me.Close()
 
         If Me.EndCheckResult Then
             If GetDeviceBigType() <> 9 Then prDeviceHandle.WriteValuesOfView(prFrmTimesCounters)

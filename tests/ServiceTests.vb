@@ -116,6 +116,25 @@ Public Class ServiceTests
     End Sub
 
     <Test, Order(2)>
+    Public Sub EndCheck_CloseButtonEndsTheDialogAndTheMainWindowGoesOn()
+        ' Closed without sending, opened again, sent and closed; then the views are switched.
+        For Each send As Boolean In New Boolean() {False, True}
+            Dim t As FrmTimesCounters = Times()
+            ClearMessages()
+            WithDialog(Of FrmEndcheck)(AddressOf t.BtnEndcheck.PerformClick,
+                Once(Of FrmEndcheck)(
+                    Sub(d)
+                        If send Then d.BtnSend.PerformClick()
+                        d.BtnClose.PerformClick()
+                    End Sub))
+            Assert.That(AllMessages(), [Is].Empty)
+        Next
+        frm.MnuPatient.PerformClick()
+        Assert.That(prFrmPatient.Visible, [Is].True, "the main window switches views")
+        Assert.That(Times().TxtSN.Text, [Is].EqualTo(Text.Encoding.ASCII.GetString(Parameters(), 113, 32).Trim()))
+    End Sub
+
+    <Test, Order(2)>
     Public Sub Calibration_MotorValueIsAcceptedAndTheParametersComeBack()
         Dim before As Byte() = Settings()
         Dim t As FrmTimesCounters = Times()
