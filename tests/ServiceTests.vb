@@ -134,6 +134,32 @@ Public Class ServiceTests
         Assert.That(Times().TxtSN.Text, [Is].EqualTo(Text.Encoding.ASCII.GetString(Parameters(), 113, 32).Trim()))
     End Sub
 
+    ''' <summary>Whether control lies whole within the client areas of its parents, up to its form.</summary>
+    Private Shared Function InView(ByVal control As Control) As Boolean
+        Dim area As Rectangle = control.RectangleToScreen(control.ClientRectangle)
+        Dim parent As Control = control.Parent
+        While parent IsNot Nothing
+            If Not parent.RectangleToScreen(parent.ClientRectangle).Contains(area) Then Return False
+            parent = parent.Parent
+        End While
+        Return Not area.IsEmpty
+    End Function
+
+    <Test, Order(3)>
+    Public Sub Calibration_DialogShowsItsControls()
+        Dim t As FrmTimesCounters = Times()
+        Dim hidden As New List(Of String)
+        WithDialog(Of FrmCalibration)(AddressOf t.BtnCalibration.PerformClick,
+            Once(Of FrmCalibration)(
+                Sub(d)
+                    For Each c As Control In New Control() {d.LblPressure, d.CboPressure, d.LblMotorValue, d.LblCalibration,
+                                                            d.BtnCalibrationStart, d.LblCalibrationActualValue, d.LblCalibrationDemandValue}
+                        If Not InView(c) Then hidden.Add(c.Name & " (dialog " & d.Size.ToString() & ")")
+                    Next
+                End Sub))
+        Assert.That(hidden, [Is].Empty, "controls out of view")
+    End Sub
+
     <Test, Order(2)>
     Public Sub Calibration_MotorValueIsAcceptedAndTheParametersComeBack()
         Dim before As Byte() = Settings()
