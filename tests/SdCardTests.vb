@@ -302,7 +302,8 @@ Public Class SdCardTests
     ''' <summary>
     ''' J10: the alerts and parameter changes of a card made as the README says (a VetT2 device from
     ''' software 2.14 on, its device folder's apc.txt) are listed at their times with their texts;
-    ''' the filter boxes show only the kinds checked; deleting the APC file empties the list.
+    ''' the filter boxes show only the kinds checked; deleting, after the Yes, removes the card's APC
+    ''' file (its DAT file stays) and empties the list.
     ''' </summary>
     <Test>
     Public Sub J10_AlertsView_ListsTheCardsEvents_FiltersThem_AndDeleteEmptiesIt()
@@ -327,28 +328,9 @@ Public Class SdCardTests
         view.ChkTime.Checked = False
         Assert.That(ListedEvents(view), Iz.EqualTo(New String() {parameter, counter}), "alerts and time changes filtered out")
 
-        m_answer = "Yes"
-        Try
-            RunAction(Sub() m_main.MnuSD_APCdelete.PerformClick(), Nothing)
-        Finally
-            m_answer = "OK"
-        End Try
-        view.ChkAlert.Checked = True
-        view.ChkTime.Checked = True
-        Assert.That(ListedEvents(view), Iz.Empty, "the deleted APC file's events")
-    End Sub
-
-    ''' <summary>J10: on a card read as an SD source, deleting alerts removes its APC file after the Yes.</summary>
-    <Test>
-    Public Sub J10_DeleteAlerts_RemovesTheApcFileOfTheCard()
-        MakeCard(ANNA & " --apc")
-        Dim rows As New List(Of String)
-        RunAction(Sub() m_main.MnuSDsearch.PerformClick(), ChoosePatient("Anna", rows))
-        Assert.That(WaitForCalendar(), Iz.True)
         Assert.That(m_main.MnuSD_APCdelete.Visible, Iz.True, "offered for an SD source")
         Dim apc As String = DEVDATA & "/APC00001.csw"
         Assert.That(IO.Path.GetFileName(CurrentPatient.getAPCfileName().Replace("\"c, "/"c)), Iz.EqualTo("APC00001.csw"))
-
         m_answer = "Yes"
         Try
             RunAction(Sub() m_main.MnuSD_APCdelete.PerformClick(), Nothing)
@@ -358,6 +340,9 @@ Public Class SdCardTests
         Assert.That(m_messages.Count, Iz.EqualTo(1), "one question, no error")
         Assert.That(IO.File.Exists(apc), Iz.False)
         Assert.That(IO.File.Exists(DEVDATA & "/DAT00001.csw"), Iz.True)
+        view.ChkAlert.Checked = True
+        view.ChkTime.Checked = True
+        Assert.That(ListedEvents(view), Iz.Empty, "the deleted APC file's events")
     End Sub
 
 End Class
