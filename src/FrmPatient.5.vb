@@ -93,7 +93,7 @@ Partial Public Class FrmPatient
                         End If
                     End If
 
-                ElseIf prDeviceHandle.PatientPara(j).Name = "Weigth" Then
+                ElseIf prDeviceHandle.PatientPara(j).Name = "Weight" Then
                     If TxtWeight.Text <> "" Then
                         If RBtnKg.Checked Then
                             XY = CType(Single.Parse(TxtWeight.Text) * prDeviceHandle.PatientPara(j).Convert, Integer)

@@ -242,6 +242,19 @@ Public Class WriteDeviceTests
         Assert.That(weight, [Is].EqualTo(855), "the device's weight in 0.1 kg")
     End Sub
 
+    <Test, Order(9)>
+    Public Sub Patient_WeightOutOfRangeIsRefusedBeforeAnythingIsSent()
+        ClearMessages()
+        frm.MnuPatient.PerformClick()
+        Dim p As FrmPatient = prFrmPatient
+        Dim before As Byte() = StateFile("patient.bin")
+        p.TxtWeight.Text = "7000"
+        p.BtnAccept.PerformClick()
+        Assert.That(AllMessages(), [Is].Empty, "no transmission error")
+        Assert.That(StateFile("patient.bin"), [Is].EqualTo(before), "nothing reached the device")
+        p.TxtWeight.Text = "85.5"
+    End Sub
+
     <Test, Order(7)>
     Public Sub Times_ServiceLevelOneSendsSerialNumberAndWarnsOfAWrongOne()
         ' Service level 1 through the login dialog, then the times and counters view.
