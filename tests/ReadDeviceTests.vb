@@ -176,7 +176,7 @@ Public Class ReadDeviceTests
     ''' (also the night of two sessions), and the statistic's recording period ends at the newest
     ''' night.
     ''' </summary>
-    <Test, Order(10)>
+    <Test, Order(11)>
     Public Sub J3J7J9_VetT2CalendarListsTheNightsInDateOrderAndTheRecordingPeriodEndsAtTheLast()
         Dim state As String = StartStandIn("vett2", VETT2_PORT, workDir)
         EndSearch(frm)
@@ -245,6 +245,29 @@ Public Class ReadDeviceTests
         Assert.That(CurrentDevice().DeviceLogs.getComplianceDaysList(True).Count, [Is].GreaterThan(10))
         frm.MnuTherapy.PerformClick()
         Assert.That(frm.m_therapyCalendarView.Visible, [Is].True)
+    End Sub
+
+    ''' <summary>
+    ''' Realtime on the MONOLEVEL with its blower on: the day box shows the device's date (its
+    ''' clock is the stand-in's, the PC's) and the pressure points lie in the diagram's window.
+    ''' </summary>
+    <Test, Order(10)>
+    Public Sub J8_CiDeviceRealtimeDrawsThePressureInTheWindowOfTheDeviceClock()
+        Assume.That(CurrentDevice(), [Is].Not.Null.And.Property("ID").EqualTo("MONOLEVEL"))
+        frm.MnuPatient.PerformClick()
+        prFrmPatient.BtnOnoff.PerformClick()
+        Assume.That(Wait(5000, Function() CurrentDevice().IsBlowerRunning), [Is].True, "blower not on")
+        frm.MnuData.PerformClick()
+        Dim view As gui.FrmTherapyInformations = frm.m_therapyInformationsView
+        view.btnEzm.PerformClick()
+        Wait(10000, Function() view.getCurveData(gui.KindOfCurveView.Pressure).Count > 0 AndAlso CType(view.getCurveData(gui.KindOfCurveView.Pressure)(0), IList).Count > 1)
+        view.btnEzm.PerformClick()
+        prFrmPatient.BtnOnoff.PerformClick()
+        Dim points As IList = CType(view.getCurveData(gui.KindOfCurveView.Pressure)(0), IList)
+        Assert.That(points.Count, [Is].GreaterThan(1), AllMessages())
+        Assert.That(view.comboTherapyDays.Text, [Is].EqualTo(Date.Now.ToString("dd.MM.yyyy")))
+        Dim last As gui.FrmTherapyInformations.DataSet = points(points.Count - 1)
+        Assert.That(last.TimeStamp, [Is].InRange(view.getCurrentLeftTimeEdge(), view.getCurrentLeftTimeEdge() + view.CurrentROItimeSize))
     End Sub
 
 End Class

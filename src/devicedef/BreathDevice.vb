@@ -272,15 +272,12 @@ Public Class BreathDevice
         If Not prDeviceHandle Is Nothing Then
             Try
                 ' The stamp is taken before the values are read, so Time counts from the moment of
-                ' reading. It is also set when the current device is CI, in which case m_time ends
-                ' up as the default Date.
+                ' reading.
                 m_timeStampOfParameterRead = DateTime.Now
                 ' The protocol check uses the model's current device, not Me. If there is no
-                ' current device, or it is CI, no clock parameters are read.
-                If DeviceModel.getInstance.CurrentDevice Is Nothing = False _
-                    AndAlso DeviceModel.getInstance.CurrentDevice.IsCIProtocoll = False Then
-                    devicePara = prDeviceHandle.DevicePara(ParaNames.TimeSecond)
-                    second = CInt(devicePara.Value)
+                ' current device, no clock parameters are read; a CI device has no seconds.
+                If DeviceModel.getInstance.CurrentDevice Is Nothing = False Then
+                    If DeviceModel.getInstance.CurrentDevice.IsCIProtocoll = False Then second = CInt(prDeviceHandle.DevicePara(ParaNames.TimeSecond).Value)
                     devicePara = prDeviceHandle.DevicePara(ParaNames.TimeMinute)
                     minute = CInt(devicePara.Value)
                     devicePara = prDeviceHandle.DevicePara(ParaNames.TimeHour)
