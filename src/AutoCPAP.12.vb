@@ -81,8 +81,10 @@ Partial Public Class AutoCPAP
 					DevicePara(ParaNames.EEPROMStorage).Factory = True
 					DevicePara(ParaNames.DisplayParameter).Factory = True
 
+					' LCD (byte 14) is written by none of the family's write paths: it is not reset, so
+					' the check below does not cover it.
 					For Index = 0 To UBound(DevicePara)
-						If DevicePara(Index).Factory Then
+						If DevicePara(Index).Factory And Index <> ParaNames.LCD Then
 							DevicePara(Index).Changed = 1
 							DevicePara(Index).Value = DevicePara(Index).Def
 						End If

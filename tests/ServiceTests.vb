@@ -2,7 +2,8 @@
 ''' <summary>
 ''' The service tests (issue 11, J13) against the stand-in device (stubs/device, vett2): end
 ''' check, motor voltage calibration and drift (ADU) test of a VECTORETIAUTO, then overpressure
-''' calibration and sensor test of the same stand-in as a POINT2AUTOCPAP. FrmMain is started as
+''' calibration and sensor test of the same stand-in as a POINT2AUTOCPAP, last the end check of an
+''' AUTOTREND (stand-in autotrend). FrmMain is started as
 ''' the program starts it (ProgramHarness), logged in at service level 2 (1 for the POINT2) and
 ''' connected through its own manual search; each test opens its form from the times and counters
 ''' view (the dialog's default options: the end check also deletes the memory and restores the
@@ -34,9 +35,9 @@ Public Class ServiceTests
         StandInCommand("--stop", PORT, workDir)
     End Sub
 
-    ''' <summary>The stand-in started afresh with options, the program connected to it.</summary>
-    Private Shared Sub Reconnect(ByVal options As String)
-        If options IsNot Nothing Then stateDir = StartStandIn("vett2", PORT, workDir, options)
+    ''' <summary>The stand-in (device) started afresh with options, the program connected to it.</summary>
+    Private Shared Sub Reconnect(ByVal options As String, Optional ByVal device As String = "vett2")
+        If options IsNot Nothing Then stateDir = StartStandIn(device, PORT, workDir, options)
         ConnectManually(frm, PORT)
         ' The memory read that follows the connection is cancelled as the user may, and has
         ' ended; the connection check has read the device's state (blower on or off).
@@ -298,6 +299,23 @@ Public Class ServiceTests
         Assert.That(sensor.TextBoxResults.Text, [Is].EqualTo(frm.ADULng(53)))
         Assert.That(sensor.LblMICTestResultValue.Text, [Is].EqualTo(frm.BootLng(7)))
         Assert.That(Service(), Does.Contain("mic_test=7"))
+    End Sub
+
+    ''' <summary>
+    ''' The end check on an AUTOTREND (AutoCPAP family) ends without an error message, the device
+    ''' holding the factory values sent (the brightness, which the family never writes, is not reset).
+    ''' </summary>
+    <Test, Order(8)>
+    Public Sub EndCheck_OnAnAutoTrendEndsWithoutErrorWithTheFactoryValues()
+        Login(frm, 2)
+        Reconnect("", "autotrend")
+        Assert.That(TypeOf prDeviceHandle Is AutoTREND1700, [Is].True)
+        ClearMessages()
+        EndCheck("A12B3456")
+        Assert.That(AllMessages(), [Is].Empty)
+        Dim block As Byte() = Parameters()
+        Assert.That(block(33) + 256 * block(34), [Is].EqualTo(CInt(Device.DevicePara(ParaNames.StartPress).Def)), "the device's start pressure")
+        Assert.That(Text.Encoding.ASCII.GetString(block, 113, 32).Trim(), [Is].EqualTo("A12B3456"), "the device's serial number")
     End Sub
 
 End Class
