@@ -359,19 +359,54 @@ Public MustInherit Class Device
             gui.ViewUtils.initParameterControl(Frm.CboSTime, DevicePara(ParaNames.SoftStartTime))
             gui.ViewUtils.initParameterControl(Frm.CboMaskTest, DevicePara(ParaNames.MaskTestTime))
             gui.ViewUtils.initParameterControl(Frm.CboDelay, DevicePara(ParaNames.AutoTime))
-            gui.ViewUtils.initParameterControl(Frm.CboAutomatic, DevicePara(ParaNames.AutoState))
-            gui.ViewUtils.initParameterControl(Frm.CboMaskAlertOnOff, DevicePara(ParaNames.MaskAlarmState))
             gui.ViewUtils.initParameterControl(Frm.CboAlarmDelay, DevicePara(ParaNames.MaskAlarmTime))
+            ' The rows the popup lacks take their parameter's list (with the texts Off/On of
+            ' BtnAutomatic_Click, basic/advanced and the units) and value, each shown where the
+            ' device has its parameter (index not -1) and the family sends it: the AutoCPAP family
+            ' its menu type, the VetT2 family unit, brightness (LCD), ramp, heating level, mask type
+            ' and breath status (its menu type list saves the unit, CboMenuType_SelectedIndexChanged).
+            Dim onOff As String() = {PRFrmMain.DeviceLng(19), PRFrmMain.DeviceLng(18)}
+            Dim vet As Boolean = TypeOf Me Is VetT2
+            For Each row As Object() In New Object()() {New Object() {Frm.CboAutomatic, ParaNames.AutoState, True, onOff}, New Object() {Frm.CboMaskAlertOnOff, ParaNames.MaskAlarmState, True, onOff}, _
+                    New Object() {Frm.CboMenuType, ParaNames.MenuType, TypeOf Me Is AutoCPAP, New String() {PRFrmMain.DeviceLng(34), PRFrmMain.DeviceLng(35)}}, _
+                    New Object() {Frm.CboUnit, ParaNames.PressureUnit, vet, New String() {"hPa", "mbar", gui.ViewUtils.getUnitString(2)}}, New Object() {Frm.CboHeating, ParaNames.LCD, vet, New String() {}}, _
+                    New Object() {Frm.CboRampP, ParaNames.RampAtPressureChange, vet, New String() {}}, New Object() {Frm.CboHeatingStep, ParaNames.HeatingStep, vet, New String() {}}, _
+                    New Object() {Frm.CboMaskType, ParaNames.MaskType, vet, New String() {}}, New Object() {Frm.CboAZV, ParaNames.AZV, vet, New String() {}}}
+                Dim shown As Boolean = row(2) AndAlso row(1) <> -1
+                row(0).Parent.Visible = shown
+                If shown Then
+                    Dim values As IList = DevicePara(row(1)).getAvailableValues(False)
+                    For i As Integer = 0 To Math.Min(values.Count, row(3).Length) - 1
+                        values(i) = New devicedef.Value_NameEntry(values(i).Value, row(3)(i))
+                    Next
+                    gui.ViewUtils.initParameterControl(row(0), DevicePara(row(1)), values)
+                    gui.ViewUtils.colorControl(row(0), row(1))
+                End If
+            Next
+            ' The intro text in the two lines of 16 characters TxtIntro1_TextChanged joins, and the
+            ' intro list with its own text chosen (CboIntroText_SelectedIndexChanged).
+            Frm.TxtIntro1.Text = RTrim(Left(CStr(DevicePara(ParaNames.IntroText).Value), 16))
+            Frm.TxtIntro2.Text = RTrim(Mid(CStr(DevicePara(ParaNames.IntroText).Value), 17, 16))
+            Frm.CboIntroText.Items.Clear()
+            For i As Integer = 1 To 18
+                Frm.CboIntroText.Items.Add("Intro" & i)
+            Next
+            Frm.CboIntroText.Items.Add(PRFrmMain.DeviceLng(32))
+            Frm.CboIntroText.SelectedIndex = 18
             Frm.ChkPINActive.Checked = (DevicePara(ParaNames.PinState).Value = 1)
             Frm.TxtPINCode.Text = CStr(DevicePara(ParaNames.PinCode).Value)
             ' The texts BtnAutomatic_Click gives for automatic start on (1) and off (0).
             Frm.LblAutomaticValue.Text = PRFrmMain.DeviceLng(19 - DevicePara(ParaNames.AutoState).Value)
             Frm.BtnAutomatic.Text = PRFrmMain.DeviceLng(18 + DevicePara(ParaNames.AutoState).Value)
-            ' Red where a value is not yet sent, as the popup colours its rows (mirrorPopupLists).
+            ' Red where a value is not yet sent, as the popup colours its rows (mirrorPopupLists);
+            ' the soft start pressure is the mode's (CboSPress_SelectedIndexChanged).
+            Dim softPress As Integer = ParaNames.SoftPressBIPAP
+            If DevicePara(ParaNames.Mode).Value < 3 Then softPress = New Integer() {ParaNames.SoftPressCPAP, ParaNames.SoftPressAPAP, ParaNames.SoftPressFlex}(CInt(DevicePara(ParaNames.Mode).Value))
             For Each row As Object() In New Object()() {New Object() {Frm.CboLanguage, ParaNames.Language}, New Object() {Frm.CboSTime, ParaNames.SoftStartTime}, _
                     New Object() {Frm.CboMaskTest, ParaNames.MaskTestTime}, New Object() {Frm.CboDelay, ParaNames.AutoTime}, New Object() {Frm.LblAutomaticValue, ParaNames.AutoState}, _
                     New Object() {Frm.CboMaskAlertOnOff, ParaNames.MaskAlarmState}, New Object() {Frm.CboAlarmDelay, ParaNames.MaskAlarmTime}, New Object() {Frm.CboThreshold, ParaNames.AutoPress}, _
-                    New Object() {Frm.CboAccuracy, ParaNames.AutoPress2}, New Object() {Frm.CboPressDiff, ParaNames.MaskAlarmPress}, New Object() {Frm.TxtPINCode, ParaNames.PinCode}}
+                    New Object() {Frm.CboAccuracy, ParaNames.AutoPress2}, New Object() {Frm.CboPressDiff, ParaNames.MaskAlarmPress}, New Object() {Frm.TxtPINCode, ParaNames.PinCode}, _
+                    New Object() {Frm.CboSPress, softPress}, New Object() {Frm.TxtIntro1, ParaNames.IntroText}, New Object() {Frm.TxtIntro2, ParaNames.IntroText}}
                 gui.ViewUtils.colorControl(row(0), row(1))
             Next
         Catch ex As Exception

@@ -47,15 +47,19 @@ Partial Public Class FrmSettings
 
     ''' <summary>
     ''' Device kinds compared with GetDeviceBigType in FrmSettings.19.vb and FrmSettings.21.vb.
-    ''' No source gives their numbers, so the members are appended in order of use.
+    ''' No source gives their numbers; they are matched by what the brightness handler
+    ''' (CboHeating_SelectedIndexChanged) saves: LCD for the first six, the kinds whose parameter
+    ''' tables hold it (0 AutoTREND, 12 to 15 the VET, Point2 and S/ST devices, 5 PointCPAP), and
+    ''' HeatingDisplay for the others (1 MonoLevel, 2 BiLevel, the tables that hold it). VCO, SVOM
+    ''' and PCO keep 6 to 8.
     ''' </summary>
     Enum DeviceBigType
         ColorAnalyzer
-        UnitComOnBox
+        UnitComOnBox = 12
         Refractometer
         SEditor
         Polarimeter
-        PlusPoStar
+        PlusPoStar = 5
         VCO
         SVOM
         PCO

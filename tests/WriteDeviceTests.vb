@@ -376,4 +376,40 @@ Public Class WriteDeviceTests
         Assert.That(AllMessages(), [Is].Empty)
     End Sub
 
+    ''' <summary>
+    ''' Issue 28: the Device Settings view shows the rows of the VetT2 family that the popup lacks
+    ''' with the device's values; a heating level, brightness and soft start pressure chosen there
+    ''' reach the device and their rows are black again after Send; the Device Settings page (its
+    ''' texts as Printer.Printsession takes them from the view) has a value in every row.
+    ''' </summary>
+    <Test, Order(12)>
+    Public Sub Settings_ViewHoldsEveryRowThePagePrintsAndSendsItsChoices()
+        ClearMessages()
+        frm.MnuReadParameters.PerformClick()
+        frm.MnuDeviceSettings.PerformClick()
+        Dim view As FrmSettings = prFrmSettings
+        Dim before As Byte() = StateFile("parameters.bin")
+        Assert.That(view.CboHeatingStep.Text.Trim(), [Is].EqualTo(CStr(before(13))), "heating level")
+        Assert.That(view.CboHeating.Text, [Is].EqualTo(before(14) & " %"), "brightness")
+        view.CboHeatingStep.SelectedIndex += 1
+        view.CboHeating.SelectedIndex -= 1
+        view.CboSPress.SelectedIndex += 1
+        Assert.That(view.CboSPress.ForeColor, [Is].Not.EqualTo(Color.Black))
+        view.BtnSend.PerformClick()
+        Dim after As Byte() = StateFile("parameters.bin")
+        Assert.That(after(13), [Is].EqualTo(before(13) + 1), "the device's heating level")
+        Assert.That(after(14), [Is].EqualTo(before(14) - 10), "the device's brightness")
+        Assert.That(New Color() {view.CboSPress.ForeColor, view.CboHeatingStep.ForeColor, view.CboHeating.ForeColor}, [Is].All.EqualTo(Color.Black))
+
+        Dim session As Object = Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(Printer.Printsession))
+        GetType(Printer.Printsession).GetField("m_FormMain", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(session, frm)
+        Dim texts As MethodInfo = GetType(Printer.Printsession).GetMethod("getDeviceSettingTexts", BindingFlags.NonPublic Or BindingFlags.Instance)
+        For Each row As Object In CType(GetType(Printer.Printsession).GetProperty("PrintingOfDeviceSpecificParameters", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(session), ArrayList)
+            Dim captionAndValue As Object() = {row, "", ""}
+            texts.Invoke(session, captionAndValue)
+            Assert.That(CStr(captionAndValue(2)).Trim(), [Is].Not.Empty, CStr(captionAndValue(1)))
+        Next
+        Assert.That(AllMessages(), [Is].Empty)
+    End Sub
+
 End Class
