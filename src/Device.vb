@@ -369,7 +369,7 @@ Public MustInherit Class Device
             Dim vet As Boolean = TypeOf Me Is VetT2
             For Each row As Object() In New Object()() {New Object() {Frm.CboAutomatic, ParaNames.AutoState, True, onOff}, New Object() {Frm.CboMaskAlertOnOff, ParaNames.MaskAlarmState, True, onOff}, _
                     New Object() {Frm.CboMenuType, ParaNames.MenuType, TypeOf Me Is AutoCPAP, New String() {PRFrmMain.DeviceLng(34), PRFrmMain.DeviceLng(35)}}, _
-                    New Object() {Frm.CboUnit, ParaNames.PressureUnit, vet, New String() {"hPa", "mbar", gui.ViewUtils.getUnitString(2)}}, New Object() {Frm.CboHeating, ParaNames.LCD, vet, New String() {}}, _
+                    New Object() {Frm.CboUnit, ParaNames.PressureUnit, vet, New String() {gui.ViewUtils.getUnitString(0), gui.ViewUtils.getUnitString(1), gui.ViewUtils.getUnitString(2)}}, New Object() {Frm.CboHeating, ParaNames.LCD, vet, New String() {}}, _
                     New Object() {Frm.CboRampP, ParaNames.RampAtPressureChange, vet, New String() {}}, New Object() {Frm.CboHeatingStep, ParaNames.HeatingStep, vet, New String() {}}, _
                     New Object() {Frm.CboMaskType, ParaNames.MaskType, vet, New String() {}}, New Object() {Frm.CboAZV, ParaNames.AZV, vet, New String() {}}}
                 Dim shown As Boolean = row(2) AndAlso row(1) <> -1
