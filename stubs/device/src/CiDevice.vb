@@ -7,7 +7,8 @@
 '   'p'  -> the pressure block + checksum
 '   't'  -> the memory image in 16 blocks of 128 bytes, each + checksum, each acknowledged by the
 '           program with ACK (0x06) before the next one is sent
-'   'A'  -> 0x01, then receives 80 parameter bytes + checksum, stores them, answers ACK (0x06)
+'   'A'  -> 0x01, then receives 80 parameter bytes + checksum, stores them from byte 16 on (the
+'           program writes bytes 16..95 of the 'a' block), answers ACK (0x06)
 '           (NAK 0x15 on a wrong checksum or a short payload)
 '   'P'  -> the same handshake for the pressure block
 '   '!'  -> switches the blower on/off (parameter byte 16, bit 4); no answer
@@ -57,7 +58,7 @@ Namespace DeviceStandIn
                 Case AscW("A"c)
                     Dim received As Byte() = ReceiveWrite(m_state.SettingInt("ci_write_bytes", 80))
                     If received IsNot Nothing Then
-                        Array.Copy(received, m_state.Parameters, Math.Min(received.Length, m_state.Parameters.Length))
+                        Array.Copy(received, 0, m_state.Parameters, 16, Math.Min(received.Length, m_state.Parameters.Length - 16))
                         m_state.Save("parameters.bin", m_state.Parameters)
                         Program.Log("parameters written by the program ({0} bytes)", received.Length)
                     End If
