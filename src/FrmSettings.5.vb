@@ -78,6 +78,8 @@ Partial Public Class FrmSettings
 					 6, _
 					 7, _
 					 11, _
+					 12, _
+					 13, _
 					 14, _
 					 15
 					' Empty text is skipped here. Any exception from CLng, such as pasted

@@ -50,10 +50,10 @@ Partial Public Class VetT2
 			ChangeProgressComment(TextComment)
 
 
-			' Factory entries are reset to Def and flagged Changed = 1, which the read-back
-			' check below depends on.
+			' Factory entries sent at this service level are reset to Def and flagged Changed = 1,
+			' which the read-back check below depends on.
 			For n = 0 To UBound(DevicePara)
-				If DevicePara(n).Factory Then
+				If DevicePara(n).Factory And Not isFactoryValueKeptAtThisLevel(n) Then
 					DevicePara(n).Changed = 1
 					DevicePara(n).Value = DevicePara(n).Def
 				End If

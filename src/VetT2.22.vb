@@ -13,6 +13,23 @@ Partial Public Class VetT2
     ' Declaration of Logger   
 #End Region
 
+    ''' <summary>
+    ''' True for a factory parameter that the write paths do not send at this ServiceMode, so it is
+    ''' neither reset nor checked (SendFactory1502, DeleteFactory).
+    ''' </summary>
+    Private Function isFactoryValueKeptAtThisLevel(ByVal Index As Integer) As Boolean
+        Dim ServiceParameters As New List(Of Integer)(New Integer() {ParaNames.StandByTime, ParaNames.BlowerTime, ParaNames.TherapyTime, ParaNames.BlowerCycle, ParaNames.FilterCycle, ParaNames.StandByServiceTime, ParaNames.BlowerServiceTime, _
+          ParaNames.SerialNumber, ParaNames.MenuType, ParaNames.MenuTypeChangeBlocked})
+        Dim EpromParameters As New List(Of Integer)(New Integer() {ParaNames.DisplayIntro, ParaNames.DisplaySWVersion, ParaNames.DisplayTherapy, ParaNames.EEPROMStorage, _
+          ParaNames.DisplayParameter, ParaNames.StandByCycle, ParaNames.StandByRealTime, ParaNames.BlowerRealTime, ParaNames.SerialNumber, ParaNames.SalesVersion, ParaNames.IntroDeviceNameTimeout, ParaNames.BacteriaFilterUsage, _
+          ParaNames.ResistanceOscillation})
+
+        ' A service parameter is reset only when ServiceMode is at least 1, an EEPROM
+        ' parameter only when it is at least 2; SerialNumber is in both lists, so it
+        ' needs 2.
+        Return (ServiceParameters.Contains(Index) And ServiceMode < 1) Or (EpromParameters.Contains(Index) And ServiceMode < 2)
+    End Function
+
     Function SendFactory1502()
         Dim SerialChanged As Boolean = False
         Dim ModeChanged As Boolean = False
@@ -27,17 +44,8 @@ Partial Public Class VetT2
             Dim message As String = ResourceTools.getResourceString(PRFrmMain.ServiceLng, 8, "Send Original Factory Parameters")
             ChangeProgressComment(message)
 
-            Dim ServiceParameters As New List(Of Integer)(New Integer() {ParaNames.StandByTime, ParaNames.BlowerTime, ParaNames.TherapyTime, ParaNames.BlowerCycle, ParaNames.FilterCycle, ParaNames.StandByServiceTime, ParaNames.BlowerServiceTime, _
-              ParaNames.SerialNumber, ParaNames.MenuType, ParaNames.MenuTypeChangeBlocked})
-            Dim EpromParameters As New List(Of Integer)(New Integer() {ParaNames.DisplayIntro, ParaNames.DisplaySWVersion, ParaNames.DisplayTherapy, ParaNames.EEPROMStorage, _
-              ParaNames.DisplayParameter, ParaNames.StandByCycle, ParaNames.StandByRealTime, ParaNames.BlowerRealTime, ParaNames.SerialNumber, ParaNames.SalesVersion, ParaNames.IntroDeviceNameTimeout, ParaNames.BacteriaFilterUsage, _
-              ParaNames.ResistanceOscillation})
-
             For Index = 0 To UBound(DevicePara)
-                ' A service parameter is reset only when ServiceMode is at least 1, an EEPROM
-                ' parameter only when it is at least 2; SerialNumber is in both lists, so it
-                ' needs 2.
-                If (ServiceParameters.Contains(Index) And ServiceMode < 1) Or (EpromParameters.Contains(Index) And ServiceMode < 2) Then
+                If isFactoryValueKeptAtThisLevel(Index) Then
                     Continue For
                 End If
                 ' Only parameters flagged Factory go back to their default, and they are

@@ -299,6 +299,10 @@ Public Class WriteDeviceTests
 
     <Test, Order(9)>
     Public Sub DeleteAndFactory_AfterConfirmationTheDeviceGetsTheFactoryValues()
+        ' At user level the service values (the filter cycle) are not sent, and so not checked.
+        ClearMessages("OK")
+        frm.MnuDeleteAndFactory.PerformClick()
+        Assert.That(AllMessages(), [Does].Contain(frm.IniLng(20)).And.Not.Contain(frm.IniLng(4)), "at user level")
         ' At service level 2 (from 1 on the service values, the filter cycle, are sent as well);
         ' its login switches the therapy filter while connected, which repaints the hidden views.
         Login(frm, 2)
@@ -408,8 +412,11 @@ Public Class WriteDeviceTests
         view.CboHeating.SelectedIndex -= 1
         view.CboSPress.SelectedIndex += 1
         Assert.That(view.CboSPress.ForeColor, [Is].Not.EqualTo(Color.Black))
+        view.TxtPINCode.Text = "1234"
         view.BtnSend.PerformClick()
         Dim after As Byte() = StateFile("parameters.bin")
+        Assert.That(after(37) + 256 * (after(38) And 63), [Is].EqualTo(1234), "the device's PIN")
+        Assert.That(after(38) And 64, [Is].EqualTo((1 - CInt(Device.DevicePara(ParaNames.PinState).Value)) * 64), "the PIN state bit")
         Assert.That(after(13), [Is].EqualTo(before(13) + 1), "the device's heating level")
         Assert.That(after(14), [Is].EqualTo(before(14) - 10), "the device's brightness")
         Assert.That(New Color() {view.CboSPress.ForeColor, view.CboHeatingStep.ForeColor, view.CboHeating.ForeColor}, [Is].All.EqualTo(Color.Black))
@@ -423,6 +430,8 @@ Public Class WriteDeviceTests
             Assert.That(CStr(captionAndValue(2)).Trim(), [Is].Not.Empty, CStr(captionAndValue(1)))
         Next
         Assert.That(AllMessages(), [Is].Empty)
+        frm.MnuReadParameters.PerformClick()
+        Assert.That(prFrmSettings.TxtPINCode.Text, [Is].EqualTo("1234"), "the PIN read back")
     End Sub
 
 End Class
