@@ -335,6 +335,20 @@ Public MustInherit Class Device
     End Function
 
     ''' <summary>
+    ''' Shows the settings view's boxes and buttons (scrolled where the window is smaller) and
+    ''' designs the parameter popup, whose rows the settings rows of the same name take
+    ''' (setParameterVisible, mirrorPopupLists).
+    ''' </summary>
+    Protected Sub showSettingsBoxes(ByVal Frm As FrmSettings)
+        For Each box As Control In New Control() {Frm.PnlTherapy, Frm.PnlPressure, Frm.PnlSoftstart, Frm.PnlMaskAlarm, Frm.PnlDevice, Frm.PnlAccuracy, Frm.BtnSend, Frm.BtnReset}
+            box.Visible = True
+        Next
+        Frm.AutoScroll = True
+        DesignView(prFrmParameterPopup)
+        mirrorPopupLists(prFrmParameterPopup)
+    End Sub
+
+    ''' <summary>
     ''' Writes the parameter values into the settings view of the families that have no own
     ''' (AutoCPAP, VetT2, ...): its boxes and buttons are shown (scrolled where the window is
     ''' smaller), the parameter popup is designed and the settings rows of the same name take its
@@ -346,12 +360,7 @@ Public MustInherit Class Device
     Public Overridable Function WriteValuesOfView(ByVal Frm As FrmSettings) As Object
         Dim wasInitialized As Boolean = Frm.IsInitialized
         Try
-            For Each box As Control In New Control() {Frm.PnlTherapy, Frm.PnlPressure, Frm.PnlSoftstart, Frm.PnlMaskAlarm, Frm.PnlDevice, Frm.PnlAccuracy, Frm.BtnSend, Frm.BtnReset}
-                box.Visible = True
-            Next
-            Frm.AutoScroll = True
-            DesignView(prFrmParameterPopup)
-            mirrorPopupLists(prFrmParameterPopup)
+            showSettingsBoxes(Frm)
             Frm.IsInitialized = False
             Dim handle As Object = Me
             handle.changeAllPressureUnits()

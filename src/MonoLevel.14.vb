@@ -24,6 +24,13 @@ Partial Public Class MonoLevel
 
             Dim GraphicStr As String
 
+            ' The boxes, the popup's rows (mode, pressure) and Send/Reset are shown as for the
+            ' families without an own view; soft start pressure and PIN switch, which this family
+            ' neither fills nor sends, are hidden.
+            showSettingsBoxes(Frm)
+            Frm.PnlSPress.Visible = False
+            Frm.PnlPINActive.Visible = False
+
             ' The option lists are filled only once, before the form is initialized. The selection
             ' code below runs on every call and depends on the item order set here.
             If Not Frm.IsInitialized Then

@@ -31,7 +31,7 @@ Partial Public Class MonoLevel
             Frm.setParameterVisible(FrmParameterPopup.ParameterCtrlNames.PressureInsp, True)
             Frm.LblPress1.Text = PRFrmMain.DeviceLng(7)
             ViewUtils.initParameterControl(Frm.CboPress1, DevicePara(ParaNames.PressureInsp), False)
-            ViewUtils.colorControl(Frm.CboPress1, Deklarationen.ParaNames.PressCPAP)
+            ViewUtils.colorControl(Frm.CboPress1, Deklarationen.ParaNames.PressureInsp)
 
             Frm.alignControls()
         Catch ex As Exception

@@ -387,7 +387,8 @@ Partial Public Class MonoLevel
 
             DevicePara(ParaNames.Mode).Value = 0
 
-            DevicePara(ParaNames.PinCode).Value = Chr(ParameterData(52)) & Chr(ParameterData(53)) & Chr(ParameterData(54)) & Chr(ParameterData(55))
+            ' Zero bytes (no PIN set) are no characters, as the PIN box shows and saves them.
+            DevicePara(ParaNames.PinCode).Value = (Chr(ParameterData(52)) & Chr(ParameterData(53)) & Chr(ParameterData(54)) & Chr(ParameterData(55))).TrimEnd(vbNullChar)
 
             DevicePara(ParaNames.SerialNumber).Value = ""
 

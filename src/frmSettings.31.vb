@@ -25,16 +25,17 @@ Partial Public Class FrmSettings
     ''' the numbers are those GetDeviceBigType gives (Deklarationen.vb), matched by what each
     ''' branch of the handler sets: Iridium/iVent201ST the auto CPAP devices (0 AutoTREND, 12 the
     ''' Point2/VET auto and flex models: start pressure in APAP mode), PremiumPC the BiLevel (2:
-    ''' inspiration pressure and slopes), Concerto/span/LODEM the CPAP and Flex devices (1, 3, 5),
-    ''' the ATMO group the S/ST devices (13 S/ST20, 14 PointS20, 15 ST30 = Fund30 with its ST30
-    ''' slope rule) and the other bilevel families (6, 7, 11), VarioSoft TRENDevent (4).
+    ''' inspiration pressure and slopes), Concerto/span/LODEM the CPAP and Flex devices (3
+    ''' FlexTREND, 4 TRENDevent, 5 PointCPAP: PressCPAP or PressFlex), the ATMO group the S/ST
+    ''' devices (13 S/ST20, 14 PointS20, 15 ST30 = Fund30 with its ST30 slope rule) and the other
+    ''' bilevel families (6, 7, 11), VarioSoft the MonoLevel family (1: PressureInsp alone).
     ''' </summary>
     Enum devType
         Iridium = 0
         iVent201ST = 12
         PremiumPC = 2
-        VarioSoft = 4
-        Concerto = 1
+        VarioSoft = 1
+        Concerto = 4
         span = 3
         LODEM = 5
         ATMOSTDSV1 = 6

@@ -11,6 +11,7 @@ Public Class WriteDeviceTests
 
     Private Const PORT As String = "/dev/ttyUSB48"
     Private Const AUTOTREND_PORT As String = "/dev/ttyUSB49"
+    Private Const MONOLEVEL_PORT As String = "/dev/ttyUSB50"
     Private Shared ReadOnly workDir As String = Path.Combine(Path.GetTempPath(), "obdera-writetests")
     Private Shared frm As FrmMain
     Private Shared stateDir As String
@@ -423,6 +424,39 @@ Public Class WriteDeviceTests
             Assert.That(CStr(captionAndValue(2)).Trim(), [Is].Not.Empty, CStr(captionAndValue(1)))
         Next
         Assert.That(AllMessages(), [Is].Empty)
+    End Sub
+
+    ''' <summary>
+    ''' Issue 34 on a MONOLEVEL (the CI family MonoLevel, a third stand-in): the Device Settings view
+    ''' shows the rows the family fills, with Send and Reset; a pressure, soft start time and mask
+    ''' test time chosen there reach the device without a message.
+    ''' </summary>
+    <Test, Order(13)>
+    Public Sub Settings_OnAMonoLevel_ViewShowsItsRowsAndSendsItsChoices()
+        Dim monolevel As String = StartStandIn("monolevel", MONOLEVEL_PORT, workDir)
+        Try
+            ConnectManually(frm, MONOLEVEL_PORT)
+            Assert.That(TypeOf prDeviceHandle Is MonoLevel, [Is].True)
+            ClearMessages()
+            frm.MnuDeviceSettings.PerformClick()
+            Dim view As FrmSettings = prFrmSettings
+            For Each row As Control In New Control() {view.PnlPress1, view.PnlSTime, view.PnlMaskTest, view.PnlMASwitch, view.PnlMode, view.PnlLanguage, view.PnlThreshold, view.PnlAccuracy, view.PnlDelay, view.BtnSend, view.BtnReset}
+                Assert.That(row.Visible, [Is].True, row.Name)
+            Next
+            Assert.That(view.CboPress1.Text, [Is].EqualTo("9.0 hPa"))
+            Dim wanted As New List(Of Integer)
+            For Each row As Object() In New Object()() {New Object() {view.CboPress1, ParaNames.PressureInsp}, New Object() {view.CboSTime, ParaNames.SoftStartTime}, New Object() {view.CboMaskTest, ParaNames.MaskTestTime}}
+                row(0).SelectedIndex += 1
+                wanted.Add(Device.DevicePara(row(1)).Min + row(0).SelectedIndex * Device.DevicePara(row(1)).VStep)
+            Next
+            view.BtnSend.PerformClick()
+            Assert.That(AllMessages(), [Is].Empty)
+            Dim block As Byte() = File.ReadAllBytes(Path.Combine(monolevel, "parameters.bin"))
+            Assert.That(New Integer() {block(17), block(18), block(19)}, [Is].EqualTo(wanted.ToArray()), "the device's pressure, soft start time and mask test time")
+        Finally
+            StandInCommand("--stop", MONOLEVEL_PORT, workDir)
+            ConnectManually(frm, PORT)
+        End Try
     End Sub
 
 End Class
