@@ -203,11 +203,8 @@ Partial Public Class MonoLevel
                 If DevicePara(lIndex).Changed = 1 And
                 DevicePara(lIndex).Form = Mask Then
 
-                    ' Dieser Parameter kann nur durch den Bediener direkt bestätigt werden
-                    ' daher Test nun nicht aussagekräftig
                     ' txtOffset muss später gewandelt werden
-                    If DevicePara(lIndex).Value = bTest(lIndex) And
-                        lIndex <> ParaNames.FilterTime Or
+                    If DevicePara(lIndex).Value = bTest(lIndex) Or
                         lIndex = ParaNames.TxtOffset Then
                         ' Da nachträglich die Fenster doch angezeigt werden sollen, muss hier einfach
                         ' das Changed-Flag zurückgesetzt werden.

@@ -2,8 +2,9 @@
 ''' <summary>
 ''' The service tests (issue 11, J13) against the stand-in device (stubs/device, vett2): end
 ''' check, motor voltage calibration and drift (ADU) test of a VECTORETIAUTO, then overpressure
-''' calibration and sensor test of the same stand-in as a POINT2AUTOCPAP, last the end check of an
-''' AUTOTREND (stand-in autotrend). FrmMain is started as
+''' calibration and sensor test of the same stand-in as a POINT2AUTOCPAP, the end check of an
+''' AUTOTREND (stand-in autotrend), last times and counters of a MONOLEVEL (stand-in monolevel on a
+''' port of its own). FrmMain is started as
 ''' the program starts it (ProgramHarness), logged in at service level 2 (1 for the POINT2) and
 ''' connected through its own manual search; each test opens its form from the times and counters
 ''' view (the dialog's default options: the end check also deletes the memory and restores the
@@ -36,9 +37,9 @@ Public Class ServiceTests
     End Sub
 
     ''' <summary>The stand-in (device) started afresh with options, the program connected to it.</summary>
-    Private Shared Sub Reconnect(ByVal options As String, Optional ByVal device As String = "vett2")
-        If options IsNot Nothing Then stateDir = StartStandIn(device, PORT, workDir, options)
-        ConnectManually(frm, PORT)
+    Private Shared Sub Reconnect(ByVal options As String, Optional ByVal device As String = "vett2", Optional ByVal port As String = PORT)
+        If options IsNot Nothing Then stateDir = StartStandIn(device, port, workDir, options)
+        ConnectManually(frm, port)
         ' The memory read that follows the connection is cancelled as the user may, and has
         ' ended; the connection check has read the device's state (blower on or off).
         frm.LoadingCanceledByUser = True
@@ -316,6 +317,39 @@ Public Class ServiceTests
         Dim block As Byte() = Parameters()
         Assert.That(block(33) + 256 * block(34), [Is].EqualTo(CInt(Device.DevicePara(ParaNames.StartPress).Def)), "the device's start pressure")
         Assert.That(Text.Encoding.ASCII.GetString(block, 113, 32).Trim(), [Is].EqualTo("A12B3456"), "the device's serial number")
+    End Sub
+
+    ''' <summary>
+    ''' Times and counters on a MONOLEVEL (CI family, a stand-in on a port of its own) at service
+    ''' level 1: a changed hour, then the PC's time with the filter age and therapy time deleted,
+    ''' reach the device's clock and counters without an error message.
+    ''' </summary>
+    <Test, Order(9)>
+    Public Sub Times_OnAMonoLevelTheClockAndTheDeletedCountersReachTheDevice()
+        Login(frm, 1)
+        Reconnect("", "monolevel", "/dev/ttyUSB63")
+        Try
+            Assert.That(TypeOf prDeviceHandle Is MonoLevel, [Is].True)
+            Dim t As FrmTimesCounters = Times()
+            ClearMessages()
+            Dim hour As Integer = t.m_TimePicker.Value.AddHours(2).Hour
+            t.m_TimePicker.Focus()
+            t.m_TimePicker.Value = t.m_TimePicker.Value.AddHours(2)
+            Wait(3000, Function() Device.DevicePara(ParaNames.TimeHour).Changed = 1)
+            t.BtnSend.PerformClick()
+            Assert.That(Device.DevicePara(ParaNames.TimeHour).Value, [Is].EqualTo(hour), "the device's hour")
+
+            t.BtnSendPCTime.PerformClick()
+            t.BtnFADelete.PerformClick()
+            t.BtnTherapyDelete.PerformClick()
+            t.BtnSend.PerformClick()
+            Assert.That(Parameters().Take(8), [Is].All.EqualTo(0), "the device's filter, blower, standby and therapy hours")
+            Assert.That(Device.DevicePara(ParaNames.TimeHour).Value, [Is].EqualTo(Now.Hour), "the device's hour")
+            Assert.That(t.LblFilterAgeValue.Text, [Is].EqualTo("0.0 h"))
+            Assert.That(AllMessages(), [Is].Empty)
+        Finally
+            StandInCommand("--stop", "/dev/ttyUSB63", workDir)
+        End Try
     End Sub
 
 End Class

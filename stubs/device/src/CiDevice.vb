@@ -8,7 +8,8 @@
 '   't'  -> the memory image in 16 blocks of 128 bytes, each + checksum, each acknowledged by the
 '           program with ACK (0x06) before the next one is sent
 '   'A'  -> 0x01, then receives 80 parameter bytes + checksum, stores them from byte 16 on (the
-'           program writes bytes 16..95 of the 'a' block), answers ACK (0x06)
+'           program writes bytes 16..95 of the 'a' block), carries out the commands of byte 28
+'           (clock set, counters zeroed), answers ACK (0x06)
 '           (NAK 0x15 on a wrong checksum or a short payload)
 '   'P'  -> the same handshake for the pressure block
 '   '!'  -> switches the blower on/off (parameter byte 16, bit 4); no answer
@@ -59,6 +60,7 @@ Namespace DeviceStandIn
                     Dim received As Byte() = ReceiveWrite(m_state.SettingInt("ci_write_bytes", 80))
                     If received IsNot Nothing Then
                         Array.Copy(received, 0, m_state.Parameters, 16, Math.Min(received.Length, m_state.Parameters.Length - 16))
+                        ApplyCommands()
                         m_state.Save("parameters.bin", m_state.Parameters)
                         Program.Log("parameters written by the program ({0} bytes)", received.Length)
                     End If
@@ -90,6 +92,28 @@ Namespace DeviceStandIn
             result(data.Length) = CByte(sum And &HFF)
             Return result
         End Function
+
+        ''' <summary>
+        ''' Carries out the command bits of byte 28 of a written block (MonoLevel.WriteServiceParaSend)
+        ''' and clears them: 16 sets the device clock from bytes 31..36 (hour, minute, weekday, day,
+        ''' month, year as BCD), 64 zeroes the filter, blower, standby and therapy hours (bytes 0..7),
+        ''' 128 the standby and blower real-time hours (bytes 12..15).
+        ''' </summary>
+        Private Sub ApplyCommands()
+            Dim p As Byte() = m_state.Parameters
+            If (p(28) And 16) <> 0 Then
+                Dim v As Integer() = Enumerable.Range(31, 6).Select(Function(i) (p(i) >> 4) * 10 + (p(i) And 15)).ToArray()
+                Try
+                    Dim clock As New DateTime(2000 + v(5), v(4), v(3), v(0), v(1), 0)
+                    m_state.ClockOffset = clock - DateTime.Now
+                    Program.Log("device clock set to {0:yyyy-MM-dd HH:mm}", clock)
+                Catch ex As ArgumentException
+                End Try
+            End If
+            If (p(28) And 64) <> 0 Then Array.Clear(p, 0, 8)
+            If (p(28) And 128) <> 0 Then Array.Clear(p, 12, 4)
+            p(28) = CByte(p(28) And Not (16 Or 64 Or 128))
+        End Sub
 
         ''' <summary>
         ''' Sends the memory image in blocks of 128 bytes + checksum; before each further block the

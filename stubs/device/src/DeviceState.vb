@@ -375,9 +375,10 @@ Namespace DeviceStandIn
         Public Sub UpdateClock()
             Dim now As DateTime = DateTime.Now + ClockOffset
             If IsCI Then
-                ' CI block: hour, minute, weekday, day, month, year as BCD in bytes 31..36.
+                ' CI block: hour, minute, weekday (Monday 1 .. Sunday 7, as the program writes it),
+                ' day, month, year as BCD in bytes 31..36.
                 If Parameters.Length < 37 Then Return
-                Dim values As Integer() = {now.Hour, now.Minute, CInt(now.DayOfWeek), now.Day, now.Month, now.Year - 2000}
+                Dim values As Integer() = {now.Hour, now.Minute, If(now.DayOfWeek = DayOfWeek.Sunday, 7, CInt(now.DayOfWeek)), now.Day, now.Month, now.Year - 2000}
                 For i As Integer = 0 To 5
                     Parameters(31 + i) = CByte(((values(i) \ 10) << 4) Or (values(i) Mod 10))
                 Next
