@@ -35,6 +35,21 @@ Public Class WriteDeviceTests
         Return File.ReadAllBytes(Path.Combine(stateDir, name))
     End Function
 
+    ''' <summary>
+    ''' Starts a second stand-in (device) on otherPort, connects the program to it and runs work with
+    ''' its state folder; then stops it and connects the program to the first one again.
+    ''' </summary>
+    Private Shared Sub OnAnotherDevice(ByVal device As String, ByVal otherPort As String, ByVal work As Action(Of String))
+        Dim folder As String = StartStandIn(device, otherPort, workDir)
+        Try
+            ConnectManually(frm, otherPort)
+            work(folder)
+        Finally
+            StandInCommand("--stop", otherPort, workDir)
+            ConnectManually(frm, PORT)
+        End Try
+    End Sub
+
 
     <Test, Order(1)>
     Public Sub Parameters_ValueChosenInPopupIsSentToDeviceAndComesBackOnRead()
@@ -167,9 +182,7 @@ Public Class WriteDeviceTests
     ''' </summary>
     <Test, Order(5)>
     Public Sub RestoreFactory_OnAnAutoTrend_EndsWithoutErrorWithTheFactoryValues()
-        Dim autotrend As String = StartStandIn("autotrend", AUTOTREND_PORT, workDir)
-        Try
-            ConnectManually(frm, AUTOTREND_PORT)
+        OnAnotherDevice("autotrend", AUTOTREND_PORT, Sub(autotrend As String)
             Assert.That(TypeOf prDeviceHandle Is AutoTREND1700, [Is].True)
             Dim start As Integer = CInt(Device.DevicePara(ParaNames.StartPress).Def)
             Dim before As Byte() = File.ReadAllBytes(Path.Combine(autotrend, "parameters.bin"))
@@ -184,10 +197,7 @@ Public Class WriteDeviceTests
             ClearMessages("OK")
             frm.MnuDeleteAndFactory.PerformClick()
             Assert.That(AllMessages(), [Does].Contain(frm.IniLng(20)).And.Not.Contain(frm.IniLng(4)), "Delete Memory and Factory Settings")
-        Finally
-            StandInCommand("--stop", AUTOTREND_PORT, workDir)
-            ConnectManually(frm, PORT)
-        End Try
+        End Sub)
     End Sub
 
     ''' <summary>UTF-16 text of the device's patient record (patient.bin) at offset, 32 characters.</summary>
@@ -442,9 +452,7 @@ Public Class WriteDeviceTests
     ''' </summary>
     <Test, Order(13)>
     Public Sub Settings_OnAMonoLevel_ViewShowsItsRowsAndSendsItsChoices()
-        Dim monolevel As String = StartStandIn("monolevel", MONOLEVEL_PORT, workDir)
-        Try
-            ConnectManually(frm, MONOLEVEL_PORT)
+        OnAnotherDevice("monolevel", MONOLEVEL_PORT, Sub(monolevel As String)
             Assert.That(TypeOf prDeviceHandle Is MonoLevel, [Is].True)
             ClearMessages()
             frm.MnuDeviceSettings.PerformClick()
@@ -462,10 +470,7 @@ Public Class WriteDeviceTests
             Assert.That(AllMessages(), [Is].Empty)
             Dim block As Byte() = File.ReadAllBytes(Path.Combine(monolevel, "parameters.bin"))
             Assert.That(New Integer() {block(17), block(18), block(19)}, [Is].EqualTo(wanted.ToArray()), "the device's pressure, soft start time and mask test time")
-        Finally
-            StandInCommand("--stop", MONOLEVEL_PORT, workDir)
-            ConnectManually(frm, PORT)
-        End Try
+        End Sub)
     End Sub
 
 End Class
