@@ -281,21 +281,21 @@ Partial Public Class FrmMain
                     Case 150
                         ' Default Mainform Location and Size
                         '----------------------------------------
-                        ival = FileReader.ReadByte + FileReader.ReadByte * 256
-                        ' Each value is read low byte first, matching the little-endian Int16
-                        ' that BinaryWriter writes. The whole value is summed, so only its low
-                        ' byte affects the total mod 256: X = 300 (bytes 44, 1) adds 300, and
-                        ' 300 mod 256 = 44.
+                        ival = FileReader.ReadInt16
+                        ' Each value is read as the signed little-endian Int16 that BinaryWriter
+                        ' writes, so a corner above or left of the screen (-1) comes back as
+                        ' written. The whole value is summed, as the writer sums it: X = 300
+                        ' (bytes 44, 1) adds 300, and 300 mod 256 = 44.
                         CalculatedCheckSum += ival
                         FrmParaLocation.X = ival
-                        ival = FileReader.ReadByte + FileReader.ReadByte * 256
+                        ival = FileReader.ReadInt16
                         CalculatedCheckSum += ival
                         FrmParaLocation.Y = ival
 
-                        ival = FileReader.ReadByte + FileReader.ReadByte * 256
+                        ival = FileReader.ReadInt16
                         CalculatedCheckSum += ival
                         FrmParaSize.Width = ival
-                        ival = FileReader.ReadByte + FileReader.ReadByte * 256
+                        ival = FileReader.ReadInt16
                         CalculatedCheckSum += ival
                         FrmParaSize.Height = ival
 

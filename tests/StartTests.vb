@@ -208,18 +208,22 @@ Public Class StartTests
         Assert.That(Directory.Exists(temp), [Is].False)
 
         ' Settings changed without writing the ini are written on the way out, and the next start
-        ' reads the whole file back (block 150 comes after the APC block that was never set).
+        ' reads the whole file back (block 150 comes after the APC block that was never set), also
+        ' the popup's corner that a window frame put at -1, -1.
         EventLimit = 10
-        FrmParaLocation = New Point(12, 34)
+        FrmParaLocation = New Point(-1, -1)
+        FrmParaSize = New Size(366, 758)
         Directory.CreateDirectory(temp)
         frm.MnuExit.PerformClick()
         Assert.That(frm.IsDisposed, [Is].True)
         Assert.That(Directory.Exists(temp), [Is].False)
         EventLimit = 0
         FrmParaLocation = Point.Empty
+        FrmParaSize = Size.Empty
         frm.OpenIniFile()
         Assert.That(EventLimit, [Is].EqualTo(10))
-        Assert.That(FrmParaLocation, [Is].EqualTo(New Point(12, 34)))
+        Assert.That(FrmParaLocation, [Is].EqualTo(New Point(-1, -1)))
+        Assert.That(FrmParaSize, [Is].EqualTo(New Size(366, 758)))
     End Sub
 
 End Class
