@@ -414,7 +414,7 @@ Public MustInherit Class Device
             For Each row As Object() In New Object()() {New Object() {Frm.CboLanguage, ParaNames.Language}, New Object() {Frm.CboSTime, ParaNames.SoftStartTime}, _
                     New Object() {Frm.CboMaskTest, ParaNames.MaskTestTime}, New Object() {Frm.CboDelay, ParaNames.AutoTime}, New Object() {Frm.LblAutomaticValue, ParaNames.AutoState}, _
                     New Object() {Frm.CboMaskAlertOnOff, ParaNames.MaskAlarmState}, New Object() {Frm.CboAlarmDelay, ParaNames.MaskAlarmTime}, New Object() {Frm.CboThreshold, ParaNames.AutoPress}, _
-                    New Object() {Frm.CboAccuracy, ParaNames.AutoPress2}, New Object() {Frm.CboPressDiff, ParaNames.MaskAlarmPress}, New Object() {Frm.TxtPINCode, ParaNames.PinCode}, _
+                    New Object() {Frm.CboAccuracy, ParaNames.AutoPress2}, New Object() {Frm.CboPressDiff, ParaNames.MaskAlarmPress}, New Object() {Frm.TxtPINCode, ParaNames.PinCode}, New Object() {Frm.ChkPINActive, ParaNames.PinState}, _
                     New Object() {Frm.CboSPress, softPress}, New Object() {Frm.TxtIntro1, ParaNames.IntroText}, New Object() {Frm.TxtIntro2, ParaNames.IntroText}}
                 gui.ViewUtils.colorControl(row(0), row(1))
             Next

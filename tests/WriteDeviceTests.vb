@@ -422,7 +422,8 @@ Public Class WriteDeviceTests
         view.CboHeatingStep.SelectedIndex += 1
         view.CboHeating.SelectedIndex -= 1
         view.CboSPress.SelectedIndex += 1
-        Assert.That(view.CboSPress.ForeColor, [Is].Not.EqualTo(Color.Black))
+        view.ChkPINActive.Checked = Not view.ChkPINActive.Checked
+        Assert.That(New Color() {view.CboSPress.ForeColor, view.ChkPINActive.ForeColor}, [Is].All.Not.EqualTo(Color.Black))
         view.TxtPINCode.Text = "1234"
         view.BtnSend.PerformClick()
         Dim after As Byte() = StateFile("parameters.bin")
@@ -430,7 +431,7 @@ Public Class WriteDeviceTests
         Assert.That(after(38) And 64, [Is].EqualTo((1 - CInt(Device.DevicePara(ParaNames.PinState).Value)) * 64), "the PIN state bit")
         Assert.That(after(13), [Is].EqualTo(before(13) + 1), "the device's heating level")
         Assert.That(after(14), [Is].EqualTo(before(14) - 10), "the device's brightness")
-        Assert.That(New Color() {view.CboSPress.ForeColor, view.CboHeatingStep.ForeColor, view.CboHeating.ForeColor}, [Is].All.EqualTo(Color.Black))
+        Assert.That(New Color() {view.CboSPress.ForeColor, view.CboHeatingStep.ForeColor, view.CboHeating.ForeColor, view.ChkPINActive.ForeColor}, [Is].All.EqualTo(Color.Black))
 
         Dim session As Object = Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(Printer.Printsession))
         GetType(Printer.Printsession).GetField("m_FormMain", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(session, frm)
@@ -443,6 +444,7 @@ Public Class WriteDeviceTests
         Assert.That(AllMessages(), [Is].Empty)
         frm.MnuReadParameters.PerformClick()
         Assert.That(prFrmSettings.TxtPINCode.Text, [Is].EqualTo("1234"), "the PIN read back")
+        Assert.That(prFrmSettings.ChkPINActive.ForeColor, [Is].EqualTo(Color.Black), "PinActive read back")
     End Sub
 
     ''' <summary>
