@@ -536,11 +536,11 @@ Public Class APC_Entry
                     Else
                         Dim slopeFiveForSearchResult As Integer = 15 'in tenth
                         Dim slopeFiveStep As Integer = 5 '0.5 Minuten
-                        ' aValue only decides between "Off" and a number. The number comes
-                        ' from the currently saved AlarmLowMinuteVolume parameter: (15 + 5 *
-                        ' ((Saved * VStep + Min) / Convert)) / 10. Example: if the inner
+                        ' A zero aValue shows "Off". Any other logged aValue is shown with the
+                        ' AlarmLowMinuteVolume scaling: (15 + 5 *
+                        ' ((aValue * VStep + Min) / Convert)) / 10. Example: if the inner
                         ' quotient is 3, this gives (15 + 15) / 10 = 3.
-                        Dim SearchResult As String = Convert.ToString(((slopeFiveForSearchResult) + (slopeFiveStep * ((((prDeviceHandle.devicePara(ParaNames.AlarmLowMinuteVolume).Saved() * prDeviceHandle.devicePara(ParaNames.AlarmLowMinuteVolume).VStep) + prDeviceHandle.devicePara(ParaNames.AlarmLowMinuteVolume).Min) / prDeviceHandle.devicePara(ParaNames.AlarmLowMinuteVolume).Convert())))) / 10) + " "
+                        Dim SearchResult As String = Convert.ToString(((slopeFiveForSearchResult) + (slopeFiveStep * ((((aValue * prDeviceHandle.devicePara(ParaNames.AlarmLowMinuteVolume).VStep) + prDeviceHandle.devicePara(ParaNames.AlarmLowMinuteVolume).Min) / prDeviceHandle.devicePara(ParaNames.AlarmLowMinuteVolume).Convert())))) / 10) + " "
                         strRet = SearchResult + prDeviceHandle.devicePara(ParaNames.AlarmLowMinuteVolume).Unit
 
                     End If
@@ -550,10 +550,10 @@ Public Class APC_Entry
 
                     Else
                         Dim MinMinutes As Integer = 4
-                        ' As above, the number comes from the saved AlarmApnea parameter, not
-                        ' from aValue, with a base of 4 added. Example: an inner quotient of 2
+                        ' As above, the logged aValue is scaled with the AlarmApnea parameter,
+                        ' with a base of 4 added. Example: an inner quotient of 2
                         ' shows 6 followed by the unit.
-                        Dim SearchResult As String = Convert.ToString(MinMinutes + (((prDeviceHandle.devicePara(ParaNames.AlarmApnea).Saved() * prDeviceHandle.devicePara(ParaNames.AlarmApnea).VStep) + prDeviceHandle.devicePara(ParaNames.AlarmApnea).Min) / prDeviceHandle.devicePara(ParaNames.AlarmApnea).Convert())) + " "
+                        Dim SearchResult As String = Convert.ToString(MinMinutes + (((aValue * prDeviceHandle.devicePara(ParaNames.AlarmApnea).VStep) + prDeviceHandle.devicePara(ParaNames.AlarmApnea).Min) / prDeviceHandle.devicePara(ParaNames.AlarmApnea).Convert())) + " "
                         strRet = SearchResult + prDeviceHandle.devicePara(ParaNames.AlarmApnea).Unit
 
                     End If
