@@ -109,9 +109,10 @@ Partial Public Class AutoCPAP
                         Thread.Sleep(200)
                     End If
                     'Neue Zeit setzen
+                    IniParaSend()
                     ParaSend(15) = 0        '16
-                    ' ParaSend is not reset here, so when the timer was paused this block still
-                    ' carries index 10 as 0 alongside index 15 as 0.
+                    ' ParaSend is reset here, so this block carries index 15 as 0 without values
+                    ' left over from an earlier command.
                     ret = CInt(devicelog.DeviceModel.getInstance.PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16)))
                     Thread.Sleep(200)
                 Else : Return False
