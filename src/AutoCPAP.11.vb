@@ -365,12 +365,13 @@ Partial Public Class AutoCPAP
             End If
         Catch ex As Exception
             If Debugvar = True Then Call ErrorMessage("ReturnTherapyRunningState, " & ex.ToString, "AutoCPAP.vb")
+            ReturnTherapyRunningState = 2
         End Try
     End Function
 
     ''' <summary>
     ''' Stops the blower. A running therapy is switched off and then the auto state is restored.
-    ''' Otherwise Autotrend is turned off. Returns False only when a parameter send fails.
+    ''' Otherwise Autotrend is turned off. Returns False when a parameter send fails or an error occurs.
     ''' </summary>
     Public Function TurbineOFF() As Boolean
         'switch off Turbine via RCI
@@ -415,6 +416,7 @@ Partial Public Class AutoCPAP
 
         Catch ex As Exception
             If Debugvar = True Then Call ErrorMessage("TurbineOFF, " & ex.ToString, "AutoCPAP.vb")
+            TurbineOFF = False
         End Try
     End Function
 
@@ -439,6 +441,7 @@ Partial Public Class AutoCPAP
 
         Catch ex As Exception
             If Debugvar = True Then Call ErrorMessage("EndcheckSendParameters, " & ex.ToString, "AutoTREND.vb")
+            EndcheckSendParameters = False
         End Try
     End Function
 
