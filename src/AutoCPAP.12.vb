@@ -359,6 +359,8 @@ Partial Public Class AutoCPAP
 		Catch ex As Exception
 			' Exceptions are logged and the method returns False.
 			log.Error("error in Method DoEndcheck", ex)
+			PRFrmMain.Enabled = True
+			prFrmEndcheck.Enabled = True
 		End Try
 	End Function
 
