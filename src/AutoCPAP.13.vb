@@ -232,15 +232,16 @@ Partial Public Class AutoCPAP
     'Description: Read System Datetime and write the DateTime to the Device
     '----------------------------------------------------------------------------------------------------------------
     Public Function WriteDateTimeNow() 'Read the Systemdatetimen and write it to the DeviceDateTimeValues
-        Deklarationen.prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(VB.DateAndTime.Day(Now)))
-        Deklarationen.prDeviceHandle.SaveParaChanges(ParaNames.DateMonth, CLng(VB.DateAndTime.Month(Now)))
+        Dim dtNow As Date = Now
+        Deklarationen.prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(VB.DateAndTime.Day(dtNow)))
+        Deklarationen.prDeviceHandle.SaveParaChanges(ParaNames.DateMonth, CLng(VB.DateAndTime.Month(dtNow)))
         ' Only two digits are sent, so 2025 is written as 25.
-        Deklarationen.prDeviceHandle.SaveParaChanges(ParaNames.DateYear, CLng(VB.DateAndTime.Year(Now) Mod 100))
+        Deklarationen.prDeviceHandle.SaveParaChanges(ParaNames.DateYear, CLng(VB.DateAndTime.Year(dtNow) Mod 100))
         ' With Sunday as the first day, Sunday is 1 and Saturday is 7.
-        Deklarationen.prDeviceHandle.SaveParaChanges(ParaNames.WeekDay, CLng(VB.DateAndTime.Weekday(Now, FirstDayOfWeek.Sunday)))
-        Deklarationen.prDeviceHandle.SaveParaChanges(ParaNames.TimeSecond, CLng(VB.DateAndTime.Second(Now)))
-        Deklarationen.prDeviceHandle.SaveParaChanges(ParaNames.TimeMinute, CLng(VB.DateAndTime.Minute(Now)))
-        Deklarationen.prDeviceHandle.SaveParaChanges(ParaNames.TimeHour, CLng(VB.DateAndTime.Hour(Now)))
+        Deklarationen.prDeviceHandle.SaveParaChanges(ParaNames.WeekDay, CLng(VB.DateAndTime.Weekday(dtNow, FirstDayOfWeek.Sunday)))
+        Deklarationen.prDeviceHandle.SaveParaChanges(ParaNames.TimeSecond, CLng(VB.DateAndTime.Second(dtNow)))
+        Deklarationen.prDeviceHandle.SaveParaChanges(ParaNames.TimeMinute, CLng(VB.DateAndTime.Minute(dtNow)))
+        Deklarationen.prDeviceHandle.SaveParaChanges(ParaNames.TimeHour, CLng(VB.DateAndTime.Hour(dtNow)))
     End Function
 
 End Class
