@@ -136,14 +136,7 @@ Partial Public Class AutoCPAP
                     Weight = PatientPara(8).Value / PatientPara(8).Convert
                     Height = PatientPara(9).Value / PatientPara(9).Convert
 
-                    If (Frm.RBtnLb.Checked = True) Then
-                        Weight = Weight * 0.45359237
-                    End If
-                    If (Frm.RBtnIn.Checked = True) Then
-                        Height = Height * 0.0254
-                    Else
-                        Height = Height / 100
-                    End If
+                    Height = Height / 100
 
                     Frm.LblBMIValue.Visible = True
                     ' For example, 80 kg and 1.80 m give 80 / 3.24, which shows as "24.7". This
