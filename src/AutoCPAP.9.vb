@@ -50,6 +50,7 @@ Partial Public Class AutoCPAP
         Try
 
             ' The font created above is replaced here, so all labels use FontNormal.
+            Font.Dispose()
             Font = FontNormal
             FrmSettings = prFrmSettings 'Set Form
 
@@ -387,6 +388,9 @@ Partial Public Class AutoCPAP
                 ErrorMessage("UpdateSettingsGraphicDisplay, " & ex.ToString, "AutoCPAP.vb")
             End If
 
+        Finally
+            If GraPnlGraphic IsNot Nothing Then GraPnlGraphic.Dispose()
+            Pen.Dispose()
         End Try
 
     End Sub
@@ -415,11 +419,13 @@ Partial Public Class AutoCPAP
             End If
 
             ' Before comparing with Saved, the minute value is multiplied by 60. With TimeMinutes
-            ' 0, the label turns red unless Saved is already 0. Only the label is recolored, not
-            ' TxtFilterAge.
+            ' 0, the value turns red unless Saved is already 0. Both the label and TxtFilterAge
+            ' are recolored.
             If TimeMinutes * 60 <> prDeviceHandle.DevicePara(ParaNames.FilterTime).Saved Then
+                prFrmTimesCounters.TxtFilterAge.ForeColor = ColorTranslator.FromOle(COLOR_RED)
                 prFrmTimesCounters.LblFilterAgeValue.ForeColor = ColorTranslator.FromOle(COLOR_RED)
             Else
+                prFrmTimesCounters.TxtFilterAge.ForeColor = Color.Black
                 prFrmTimesCounters.LblFilterAgeValue.ForeColor = Color.Black
             End If
 
