@@ -1741,6 +1741,9 @@ Partial Public Class AutoCPAP
             ' Any exception is logged and swallowed here, which leaves the form laid out only up
             ' to the failing step.
             log.ErrorFormat("DesignView(FrmTimesCounters), " & ex.ToString(), ex.StackTrace)
+        Finally
+            Pen.Dispose()
+            FormatCenter.Dispose()
         End Try
         ' Runs even after a caught failure, on whatever part of the form was laid out.
         Call prDeviceHandle.WriteValuesOfView(Frm)
