@@ -73,11 +73,11 @@ Public Class AutoTREND1300
             End If
 
         Catch ex As Exception
-            ' An exception leaves the function without a Return, so the caller gets the implicit
-            ' 0, the same code as "power not connected".
+            ' An exception is reported as -1, the same code as a failed read.
             If debugvar Then
                 ErrorMessage("CheckDevicePower, " & ex.ToString, "AutoTREND.vb")
             End If
+            Return -1
         End Try
     End Function
 
@@ -406,8 +406,7 @@ Public Class AutoTREND1300
             ByteCount = ParaData(67)
             devicepara(ParaNames.BlowerCycle).Value = devicepara(ParaNames.BlowerCycle).Value + ByteCount * 65536.0
             ByteCount = ParaData(68)
-            ByteCount = ByteCount * 16777216.0
-            devicepara(ParaNames.BlowerCycle).Value = devicepara(ParaNames.BlowerCycle).Value + ByteCount
+            devicepara(ParaNames.BlowerCycle).Value = devicepara(ParaNames.BlowerCycle).Value + ByteCount * 16777216.0
             devicepara(ParaNames.FilterCycle).Value = ParaData(69)
             ByteCount = ParaData(70)
             devicepara(ParaNames.FilterCycle).Value = devicepara(ParaNames.FilterCycle).Value + ByteCount * 256
@@ -617,14 +616,14 @@ Public Class AutoTREND1300
             End If
 
             If devicepara(ParaNames.IntroText).Changed = 1 Then
-                ' The search text is the literal six characters inside the quotes, and ParaIndex +
-                ' 6 skips exactly that length, so both must change together. Only the first match
+                ' The search text is the two-character line break vbCrLf, and ParaIndex +
+                ' 2 skips exactly that length, so both must change together. Only the first match
                 ' is cut out.
-                ParaIndex = InStr(devicepara(ParaNames.IntroText).Value, "vbCrLf")
+                ParaIndex = InStr(devicepara(ParaNames.IntroText).Value, vbCrLf)
                 If ParaIndex = 0 Then
                     Errortext = devicepara(ParaNames.IntroText).Value
                 Else
-                    Errortext = Left(devicepara(ParaNames.IntroText).Value, ParaIndex - 1) & Mid(devicepara(ParaNames.IntroText).Value, ParaIndex + 6)
+                    Errortext = Left(devicepara(ParaNames.IntroText).Value, ParaIndex - 1) & Mid(devicepara(ParaNames.IntroText).Value, ParaIndex + 2)
                 End If
                 ParaIndex = 81
                 Do While ParaIndex < 113
