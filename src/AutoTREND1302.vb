@@ -414,8 +414,7 @@ Public Class AutoTREND1302
             j = data(67)
             Device.DevicePara(ParaNames.BlowerCycle).Value = Device.DevicePara(ParaNames.BlowerCycle).Value + j * 2 ^ 16
             j = data(68)
-            j = j * 2 ^ 24
-            Device.DevicePara(ParaNames.BlowerCycle).Value = Device.DevicePara(ParaNames.BlowerCycle).Value + j
+            Device.DevicePara(ParaNames.BlowerCycle).Value = Device.DevicePara(ParaNames.BlowerCycle).Value + j * 2 ^ 24
 
             Device.DevicePara(ParaNames.FilterCycle).Value = data(69)
             j = data(70)
