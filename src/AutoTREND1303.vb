@@ -423,8 +423,7 @@ Public Class AutoTREND1303
             tmp = Data(67)
             Device.DevicePara(ParaNames.BlowerCycle).Value = Device.DevicePara(ParaNames.BlowerCycle).Value + tmp * 2 ^ 16
             tmp = Data(68)
-            tmp = CInt(tmp * 2 ^ 24)
-            Device.DevicePara(ParaNames.BlowerCycle).Value = Device.DevicePara(ParaNames.BlowerCycle).Value + tmp
+            Device.DevicePara(ParaNames.BlowerCycle).Value = Device.DevicePara(ParaNames.BlowerCycle).Value + tmp * 2 ^ 24
 
             Device.DevicePara(ParaNames.FilterCycle).Value = Data(69)
             tmp = Data(70)
@@ -671,14 +670,14 @@ Public Class AutoTREND1303
             End If
 
             If Device.DevicePara(ParaNames.IntroText).Changed = 1 Then
-                ' Only the first occurrence of the six-character text searched for is cut out; i +
-                ' 6 resumes just after it.
-                i = InStr(CStr(Device.DevicePara(ParaNames.IntroText).Value), "vbCrLf")
+                ' Only the first line break (two characters) is cut out; i + 2 resumes just after
+                ' it.
+                i = InStr(CStr(Device.DevicePara(ParaNames.IntroText).Value), vbCrLf)
                 If i = 0 Then
                     Str = CStr(Device.DevicePara(ParaNames.IntroText).Value)
                 Else
                     Str = Left(Device.DevicePara(ParaNames.IntroText).Value, i - 1)
-                    Str = Str & Mid(Device.DevicePara(ParaNames.IntroText).Value, i + 6)
+                    Str = Str & Mid(Device.DevicePara(ParaNames.IntroText).Value, i + 2)
                 End If
                 ' Bytes 81 to 112 take at most 32 characters. Longer text is cut, and shorter text
                 ' is padded with 0, which ends the text when it is read back.
