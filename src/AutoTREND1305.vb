@@ -65,9 +65,11 @@ Public Class AutoTREND1305
 
         Catch ex As Exception
 
-            ' Exceptions are caught and reported only when Debugvar is set; otherwise the
-            ' caller gets no sign of them.
+            ' Exceptions are caught and reported only when Debugvar is set; the caller gets
+            ' -1 either way.
             If Debugvar Then ErrorMessage("CheckDevicePower, " & ex.ToString, "AutoTREND.vb")
+
+            Return -1
 
         End Try
 
@@ -589,9 +591,9 @@ Public Class AutoTREND1305
 
             TestByte = ParaData(68)
 
-            TestByte = TestByte * 16777216.0
+            TestByteValue = TestByte * 16777216.0
 
-            DevicePara(ParaNames.BlowerCycle).Value = DevicePara(ParaNames.BlowerCycle).Value + TestByte
+            DevicePara(ParaNames.BlowerCycle).Value = DevicePara(ParaNames.BlowerCycle).Value + TestByteValue
 
             DevicePara(ParaNames.FilterCycle).Value = ParaData(69)
 
