@@ -62,6 +62,7 @@ Public Class AutoTREND1502
                 CheckDevicePower = -1
             End If
         Catch ex As Exception
+            CheckDevicePower = -1
             If Debugvar = True Then ErrorMessage("CheckDevicePower, " & ex.ToString, "AutoTREND.vb")
         End Try
 
@@ -195,8 +196,7 @@ Public Class AutoTREND1502
             tmp = ParaData(67)
             DevicePara(ParaNames.BlowerCycle).Value = DevicePara(ParaNames.BlowerCycle).Value + tmp * 65536.0
             tmp = ParaData(68)
-            tmp = CInt(tmp * 16777216.0)
-            DevicePara(ParaNames.BlowerCycle).Value = DevicePara(ParaNames.BlowerCycle).Value + tmp
+            DevicePara(ParaNames.BlowerCycle).Value = DevicePara(ParaNames.BlowerCycle).Value + tmp * 16777216.0
 
             DevicePara(ParaNames.FilterCycle).Value = ParaData(69)
             tmp = ParaData(70)
