@@ -230,8 +230,7 @@ Public Class AutoTREND1700
             Wert = PaData(67)
             Device.DevicePara(ParaNames.BlowerCycle).Value = Device.DevicePara(ParaNames.BlowerCycle).Value + (Wert * 65536.0)
             Wert = PaData(68)
-            Wert = Wert * 16777216.0
-            Device.DevicePara(ParaNames.BlowerCycle).Value = Device.DevicePara(ParaNames.BlowerCycle).Value + Wert
+            Device.DevicePara(ParaNames.BlowerCycle).Value = Device.DevicePara(ParaNames.BlowerCycle).Value + (Wert * 16777216.0)
             Device.DevicePara(ParaNames.FilterCycle).Value = PaData(69)
             Wert = PaData(70)
             Device.DevicePara(ParaNames.FilterCycle).Value = Device.DevicePara(ParaNames.FilterCycle).Value + (Wert * 256)
@@ -1558,6 +1557,10 @@ Public Class AutoTREND1700
                         j = j + 1
                     Loop Until j > 40
                 End If
+                If Not p Then
+                    MsgBox(PRFrmMain.IniLng(4) & "1070" & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), 48, ProgName)
+                    Exit Sub
+                End If
 
                 PatientData = devicelog.DeviceModel.getInstance().PortCommunication.Data
                 WritePatientData(False, devicelog.DeviceModel.getInstance().PortCommunication.Data)
@@ -1776,7 +1779,7 @@ Public Class AutoTREND1700
                 If .TxtWeight.Text <> "" And .TxtHeight.Text <> "" Then
                     Dim gewicht As Single, groesse As Single
                     If Device.PatientPara(9).Value <> 0 Then
-                        gewicht = Device.PatientPara(8).Value
+                        gewicht = Device.PatientPara(8).Value / Device.PatientPara(8).Convert
                         groesse = Device.PatientPara(9).Value
                         If .RBtnLb.Checked = True Then
                             gewicht = (gewicht * 0.45359237)
@@ -1943,6 +1946,7 @@ Public Class AutoTREND1700
             Dim newWidth As Single
 
             With prFrmSettings
+                Font.Dispose()
                 Font = FontNormal
                 Dim GraphicIndex As Integer = .SelectedCurveIndex
 
@@ -1960,9 +1964,13 @@ Public Class AutoTREND1700
 
                 ' Without a canvas image nothing is drawn, but the title label has already been
                 ' set.
-                If .PicDrawCanvas.Image Is Nothing Then Exit Sub
+                If .PicDrawCanvas.Image Is Nothing Then
+                    pen.Dispose()
+                    Exit Sub
+                End If
 
                 d = Drawing.Graphics.FromImage(.PicDrawCanvas.Image)
+                If .GraPnlGraphic IsNot Nothing Then .GraPnlGraphic.Dispose()
                 .GraPnlGraphic = .PnlGraphic.CreateGraphics()
                 .GraPnlGraphic.Clear(ColorTranslator.FromOle(COLOR_PANEL))
 
@@ -2172,6 +2180,8 @@ Public Class AutoTREND1700
                 .PicAux4.Visible = False
                 .PicAux5.Visible = False
                 .PnlAux2.Visible = False
+                d.Dispose()
+                pen.Dispose()
                 .PicDrawCanvas.Invalidate()
             End With
         Catch ex As Exception
