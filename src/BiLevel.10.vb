@@ -376,8 +376,8 @@ Partial Public Class BiLevel
 
         Dim connectionStatus As Long
 
-        ' The result starts True and only a nonzero status from WriteData turns it False; a caught
-        ' exception leaves it True.
+        ' The result starts True; a nonzero status from WriteData or a caught exception turns it
+        ' False.
         EndcheckSendParameters = True
         '-----------------------------------------------------------------
         'Send Values for the Device
@@ -408,6 +408,7 @@ Partial Public Class BiLevel
             End If
 
         Catch ex As Exception
+            EndcheckSendParameters = False
             If Debugvar Then ErrorMessage("EndcheckSendParameters, " & ex.ToString, "BiLevel.vb")
         End Try
 
