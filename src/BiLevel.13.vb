@@ -359,8 +359,8 @@ Partial Public Class BiLevel
 
         Catch ex As Exception
             ' Any exception, including a bad SelectedIndex, is swallowed here and leaves every
-            ' later control unset. It is only reported when Debugvar is on.
-            If Debugvar Then Deklarationen.ErrorMessage("WriteValuesOfView(FrmSettings), " & ex.ToString, "BiLevel")
+            ' later control unset. It is always reported through ErrorMessage.
+            Deklarationen.ErrorMessage("WriteValuesOfView(FrmSettings), " & ex.ToString, "BiLevel")
         End Try
 
     End Function
