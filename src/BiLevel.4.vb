@@ -748,7 +748,7 @@ Partial Public Class BiLevel
                 If Not PnlPressureBack Is Nothing Then
                     If PnlPressureBack.Count > 0 Then
                         For i = PnlPressureBack.Count - 1 To 0 Step -1
-                            Frm.PnlBack.Controls.Remove(PnlPressureBack(i))
+                            Frm.PnlColor.Controls.Remove(PnlPressureBack(i))
                         Next
                     End If
                 End If
@@ -1059,6 +1059,8 @@ Partial Public Class BiLevel
             If Debugvar Then
                 ErrorMessage("DesignView(FrmPatient), " & ex.ToString(), "AutoTREND")
             End If
+        Finally
+            myPen.Dispose()
         End Try
     End Function
 
