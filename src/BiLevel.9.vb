@@ -51,8 +51,9 @@ Partial Public Class BiLevel
             Deklarationen.prDeviceHandle.SaveParaChanges(ParaNames.BlowerRealTime, counterValue)
 
         Catch ex As Exception
-            ' Errors are reported only when Debugvar is set. Otherwise they are swallowed and the
-            ' counters may be left partly reset.
+            ' Errors are always logged and are also shown when Debugvar is set. The counters may
+            ' be left partly reset.
+            log.Error("error in Method DeleteRSCounters", ex)
             If Deklarationen.Debugvar Then ErrorMessage("BtnSCDelete_Click, " & ex.ToString(), "BiLevel")
         End Try
     End Function
@@ -192,6 +193,7 @@ Partial Public Class BiLevel
 
         Try
 
+            GraphFont.Dispose()
             GraphFont = Deklarationen.FontNormal
 
             With Deklarationen.prFrmSettings
@@ -215,10 +217,11 @@ Partial Public Class BiLevel
                 ' Without a canvas image nothing is drawn. The graphic title may already have been
                 ' changed above.
                 If .PicDrawCanvas.Image Is Nothing Then Exit Sub
-                Dim grafikdatei As Graphics = Graphics.FromImage(.PicDrawCanvas.Image)
+                Using grafikdatei As Graphics = Graphics.FromImage(.PicDrawCanvas.Image)
 
                 ' Text on the panel is drawn straight onto the control, while the grid is drawn
                 ' into the canvas Image, which keeps it across repaints.
+                If .GraPnlGraphic IsNot Nothing Then .GraPnlGraphic.Dispose()
                 .GraPnlGraphic = .PnlGraphic.CreateGraphics()
                 .GraPnlGraphic.Clear(ColorTranslator.FromOle(COLOR_PANEL))
                 grafikdatei.Clear(ColorTranslator.FromOle(COLOR_DIAGRAMM))
@@ -479,6 +482,7 @@ Partial Public Class BiLevel
                         .VerBitmap1 = CType(.PicAux1.Image, Bitmap)
 
                 End Select
+                End Using
 
                 ' The auxiliary pictures are hidden and the canvas is invalidated so that it
                 ' repaints with the newly drawn grid.
@@ -495,6 +499,8 @@ Partial Public Class BiLevel
             ' Errors are reported only when Debugvar is set. Otherwise the display stays as far as
             ' it was drawn.
             If Deklarationen.Debugvar Then ErrorMessage("UpdateSettingsGraphicDisplay, " & ex.ToString(), "BiLevel.vb")
+        Finally
+            MarkPen.Dispose()
         End Try
     End Sub
 
