@@ -1317,8 +1317,8 @@ Public Class TRENDlife
                 Frm.RBtnIn.Checked = False
                 Frm.LblHeightUnit.Text = "cm"
             Else
-                Frm.RBtnCm.Checked = True
-                Frm.RBtnIn.Checked = False
+                Frm.RBtnCm.Checked = False
+                Frm.RBtnIn.Checked = True
                 Frm.LblHeightUnit.Text = "in"
             End If
             If Device.PatientPara(8).Value <> 0 Then
@@ -1730,7 +1730,7 @@ Public Class TRENDlife
                 If Not PnlPressureBack Is Nothing Then
                     If PnlPressureBack.Count > 0 Then
                         For i = PnlPressureBack.Count - 1 To 0 Step -1
-                            Frm.PnlBack.Controls.Remove(PnlPressureBack(i))
+                            Frm.PnlColor.Controls.Remove(PnlPressureBack(i))
                         Next
                     End If
                 End If
@@ -2188,6 +2188,7 @@ Public Class TRENDlife
 
         Try
             'Default Font setzen
+            Fnt.Dispose()
             Fnt = FontNormal
 
             'Aufruf der Instanz des Frontends (Calypso, Excellence,...)
@@ -2219,6 +2220,7 @@ Public Class TRENDlife
                 'erstelle einen Handle fürdas Bild
                 GraphicsImage = Graphics.FromImage(.PicDrawCanvas.Image)
                 'Handle, mit dem in das PnlGraphic gezeichnet wird
+                If .GraPnlGraphic IsNot Nothing Then .GraPnlGraphic.Dispose()
                 .GraPnlGraphic = .PnlGraphic.CreateGraphics()
                 'Lösche Hintergrund in der Graphik
                 .GraPnlGraphic.Clear(ColorTranslator.FromOle(COLOR_PANEL))
@@ -2397,6 +2399,9 @@ Public Class TRENDlife
             If Debugvar Then
                 ErrorMessage("UpdateSettingsGraphicDisplay, " & ex.ToString, "Calypso.vb")
             End If
+        Finally
+            If GraphicsImage IsNot Nothing Then GraphicsImage.Dispose()
+            dPen.Dispose()
         End Try
     End Sub
 
@@ -2794,9 +2799,9 @@ Public Class TRENDlife
             If ServiceMode >= 1 Then
                 index = ParaNames.FilterTime
                 If Device.DevicePara(index).Changed = 1 Or Device.DevicePara(ParaNames.BlowerTime).Changed = 1 Or Device.DevicePara(ParaNames.StandByTime).Changed = 1 Or Device.DevicePara(ParaNames.TherapyTime).Changed = 1 Then
-                    ' Byte 12 is device byte 28. The flag is added rather than combined with Or,
-                    ' so it lands as bit 6 only when that bit is clear in the copied byte.
-                    ParaSend(12) = ParaSend(12) + 64
+                    ' Byte 12 is device byte 28. The flag is combined with Or, so bit 6 is set
+                    ' without touching the other bits of the copied byte.
+                    ParaSend(12) = ParaSend(12) Or 64
                 End If
                 'Serviceaddresse
                 If prFrmTimesCounters.PnlSNSerivce.Visible Then
@@ -2827,7 +2832,7 @@ Public Class TRENDlife
                     If Device.DevicePara(index).Changed = 1 Then
                         ' Mode 2 also flags a standby realtime change with 128 and writes the
                         ' serial number whether or not its panel is shown.
-                        ParaSend(12) = ParaSend(12) + 128
+                        ParaSend(12) = ParaSend(12) Or 128
                     End If
                     'Serviceaddresse
                     index = ParaNames.SerialNumber
