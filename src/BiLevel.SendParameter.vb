@@ -181,12 +181,18 @@ Partial Public Class BiLevel
 
                 paraIndex = ParaNames.FilterCycle
                 If (DevicePara(paraIndex).Changed = 1) Then
+                    If (DevicePara(paraIndex).Value > 65535) Then 'redirect overflow to max value
+                        DevicePara(paraIndex).Value = 65535
+                    End If
                     ParaSend(30) = DevicePara(paraIndex).Value Mod 256
                     ignoreBits = DevicePara(paraIndex).Value \ 256
                     ParaSend(29) = ignoreBits Mod 256
                 End If
                 paraIndex = ParaNames.StandByCycle
                 If (DevicePara(paraIndex).Changed = 1) Then
+                    If (DevicePara(paraIndex).Value > 65535) Then 'redirect overflow to max value
+                        DevicePara(paraIndex).Value = 65535
+                    End If
                     ParaSend(34) = DevicePara(paraIndex).Value Mod 256
                     ignoreBits = DevicePara(paraIndex).Value \ 256
                     ParaSend(33) = ignoreBits Mod 256
