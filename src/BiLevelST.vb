@@ -440,7 +440,7 @@ Public Class BiLevelST
         End Try
     End Function
 
-    Public Overridable Overloads Function WriteValuesOfView(ByVal Frm As FrmPatient)
+    Public Overrides Function WriteValuesOfView(ByVal Frm As FrmPatient)
         ' The base class fills the patient form first. These two labels are then overwritten with
         ' the inspiratory and expiratory pressures.
         MyBase.WriteValuesOfView(Frm)
