@@ -712,7 +712,7 @@ Public Class BiLevelST20
                 If PnlPressureBack IsNot Nothing Then
                     If PnlPressureBack.Count > 0 Then
                         For Cnt = PnlPressureBack.Count - 1 To 0 Step -1
-                            Frm.PnlBack.Controls.Remove(PnlPressureBack(Cnt))
+                            Frm.PnlColor.Controls.Remove(PnlPressureBack(Cnt))
                         Next
                     End If
                 End If
@@ -1093,11 +1093,11 @@ Public Class BiLevelST20
 
     Public Overrides Sub UpdateSettingsGraphicDisplay()
         Dim Index As Integer
-        Dim Grafic As Graphics
+        Dim Grafic As Graphics = Nothing
         Dim Cnt As Single
         Dim Cnt2 As Integer
         Dim Y As Single
-        Dim Font As New Font(FontFamily.GenericSansSerif, 8, FontStyle.Regular)
+        Dim Font As Font = FontNormal
         Dim PenR As New Pen(ColorTranslator.FromOle(COLOR_BACKGROUND))
         Dim YServPos2 As Integer
         Dim YScal As Integer
@@ -1132,6 +1132,9 @@ Public Class BiLevelST20
                 Grafic = Graphics.FromImage(.PicDrawCanvas.Image)
                 ' Text drawn through CreateGraphics is not kept; a later repaint of the panel
                 ' removes it until this method runs again.
+                If .GraPnlGraphic IsNot Nothing Then
+                    .GraPnlGraphic.Dispose()
+                End If
                 .GraPnlGraphic = .PnlGraphic.CreateGraphics()
                 .GraPnlGraphic.Clear(ColorTranslator.FromOle(COLOR_PANEL))
                 Grafic.Clear(ColorTranslator.FromOle(COLOR_DIAGRAMM))
@@ -1422,6 +1425,11 @@ Public Class BiLevelST20
             If (Debugvar) Then
                 ErrorMessage("UpdateSettingsGraphicDisplay, " + ex.ToString(), "BiLevelST20.vb")
             End If
+        Finally
+            If Grafic IsNot Nothing Then
+                Grafic.Dispose()
+            End If
+            PenR.Dispose()
         End Try
     End Sub
 
