@@ -1011,6 +1011,7 @@ Public Class BiLevelST25
         Dim Font As New Font(FontFamily.GenericSansSerif, 8, FontStyle.Regular)
         Dim LineColor As New Pen(ColorTranslator.FromOle(COLOR_BACKGROUND))
         Try
+            Font.Dispose()
             Font = FontNormal
             Dim settingsFrm As FrmSettings = prFrmSettings
             'define current graphic window
@@ -1033,6 +1034,7 @@ Public Class BiLevelST25
             ' x values subtract PicLeft.
             g = Graphics.FromImage(settingsFrm.PicDrawCanvas.Image)
             'make graphic panel
+            If Not settingsFrm.GraPnlGraphic Is Nothing Then settingsFrm.GraPnlGraphic.Dispose()
             settingsFrm.GraPnlGraphic = settingsFrm.PnlGraphic.CreateGraphics
             'clear grahic panel
             settingsFrm.GraPnlGraphic.Clear(ColorTranslator.FromOle(COLOR_PANEL))
@@ -1312,6 +1314,9 @@ Public Class BiLevelST25
             settingsFrm = Nothing
         Catch ex As Exception
             If Debugvar Then ErrorMessage("UpdateSettingsGraphicDisplay, " & ex.ToString, "BiLevelST25.vb")
+        Finally
+            If Not g Is Nothing Then g.Dispose()
+            LineColor.Dispose()
         End Try
     End Sub
 
@@ -1319,7 +1324,7 @@ Public Class BiLevelST25
     ''' Base values are written first. The pressure labels are then overwritten with the same
     ''' formula that DesignView uses.
     ''' </summary>
-    Public Overridable Function WriteValuesOfView(ByVal Frm As FrmPatient)
+    Public Overrides Function WriteValuesOfView(ByVal Frm As FrmPatient)
         MyBase.WriteValuesOfView(Frm)
         Try
             Frm.LblStartPressureValue.Text = ((Device.DevicePara(ParaNames.PressureInsp).Value / Device.DevicePara(ParaNames.PressureInsp).VStep) + _
