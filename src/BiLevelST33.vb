@@ -670,8 +670,8 @@ Public Class BiLevelST33
                     End If
                 End If
                 PnlPressureBack = New PnlArray(Frm)
-                ' Indices 0 to 64 give 65 separator panels. The bar loop below runs 0 to 65,
-                ' giving 66 bars.
+                ' Indices 0 to 64 give 65 separator panels. The bar loop below runs 0 to 64,
+                ' giving 65 bars.
                 For I1 = 0 To 64
                     PnlPressureBack.AddNewPanel()
                     ' neccessary to visualize seccond onward
@@ -694,7 +694,7 @@ Public Class BiLevelST33
                 End If
                 PnlPressureBar = New PnlArray(Frm)
                 BarDistance = 0
-                For I1 = 0 To 65
+                For I1 = 0 To 64
                     PnlPressureBar.AddNewPanel()
                     Frm.PnlBack.Controls.Add(PnlPressureBar(I1))
                     PnlPressureBar(I1).Top = CInt(0.15 * PnlHeight)
@@ -1071,7 +1071,7 @@ Public Class BiLevelST33
         ' time, pressure over breath share, softstart, and mask alarm.
         Dim Bmp As Bitmap
         Dim SelectedIndex As Integer
-        Dim Grf As Graphics
+        Dim Grf As Graphics = Nothing
         Dim I As Integer
         Dim Y As Single
         Dim YR As Integer
@@ -1085,6 +1085,7 @@ Public Class BiLevelST33
         Dim StepAC As Integer
 
         Try
+            FntArial.Dispose()
             FntArial = FontNormal
 
             With prFrmSettings
@@ -1109,6 +1110,7 @@ Public Class BiLevelST33
                 Grf = Graphics.FromImage(.PicDrawCanvas.Image)
                 ' Labels go straight onto the panel surface while grid lines go into the canvas
                 ' bitmap.
+                If .GraPnlGraphic IsNot Nothing Then .GraPnlGraphic.Dispose()
                 .GraPnlGraphic = .PnlGraphic.CreateGraphics
                 .GraPnlGraphic.Clear(ColorTranslator.FromOle(COLOR_PANEL))
                 Grf.Clear(ColorTranslator.FromOle(COLOR_DIAGRAMM))
@@ -1402,6 +1404,9 @@ Public Class BiLevelST33
 
         Catch ex As Exception
             If Debugvar Then ErrorMessage("UpdateSettingsGraphicDisplay, " & ex.ToString, "BiLevelST33.vb")
+        Finally
+            If Grf IsNot Nothing Then Grf.Dispose()
+            pn.Dispose()
         End Try
     End Sub
 
@@ -1551,7 +1556,7 @@ Public Class BiLevelST33
                     .Items.Clear()
                     I = 0
                     Do While I * DevicePara(ParaNames.PressureInsp).VStep + DevicePara(ParaNames.PressureInsp).Min <= DevicePara(ParaNames.PressureInsp).Max
-                        .Items.Add(Format((I * DevicePara(ParaNames.PressureInsp).VStep + DevicePara(ParaNames.PressureInsp).Min) / DevicePara(ParaNames.PressureInsp).Convert, "0.0") & " " & DevicePara(ParaNames.PressureInsp).Unit)
+                        .Items.Add(Format((I * DevicePara(ParaNames.PressureInsp).VStep + DevicePara(ParaNames.PressureInsp).Min) / DevicePara(ParaNames.PressureInsp).Convert + DevicePara(ParaNames.PressureInsp).ConvertAdd, "0.0") & " " & DevicePara(ParaNames.PressureInsp).Unit)
                         I += 1
                     Loop
                 End With
@@ -1559,7 +1564,7 @@ Public Class BiLevelST33
                     .Items.Clear()
                     I = 0
                     Do While I * DevicePara(ParaNames.PressureExsp).VStep + DevicePara(ParaNames.PressureExsp).Min <= DevicePara(ParaNames.PressureExsp).Max
-                        .Items.Add(Format((I * DevicePara(ParaNames.PressureExsp).VStep + DevicePara(ParaNames.PressureExsp).Min) / DevicePara(ParaNames.PressureExsp).Convert, "0.0") & " " & DevicePara(ParaNames.PressureExsp).Unit)
+                        .Items.Add(Format((I * DevicePara(ParaNames.PressureExsp).VStep + DevicePara(ParaNames.PressureExsp).Min) / DevicePara(ParaNames.PressureExsp).Convert + DevicePara(ParaNames.PressureExsp).ConvertAdd, "0.0") & " " & DevicePara(ParaNames.PressureExsp).Unit)
                         I += 1
                     Loop
                 End With
