@@ -1608,6 +1608,7 @@ Public Class Calypso
 
          ' LBtn is a throwaway label, used only to measure the caption height in FontNormal.
          Dim LBtn As New Label
+         LBtn.AutoSize = True
          LBtn.Font = FontNormal
          LBtn.Text = PRFrmMain.BtnLng(5) & " / " & PRFrmMain.BtnLng(6)
 
@@ -1691,7 +1692,7 @@ Public Class Calypso
             If Not PnlPressureBack Is Nothing Then
                If PnlPressureBack.Count > 0 Then
                   For i = PnlPressureBack.Count - 1 To 0 Step -1
-                     Frm.PnlBack.Controls.Remove(PnlPressureBack(i))
+                     Frm.PnlColor.Controls.Remove(PnlPressureBack(i))
                   Next
                End If
             End If
@@ -2165,6 +2166,7 @@ Public Class Calypso
             End If
 
             Draw = Graphics.FromImage(.PicDrawCanvas.Image)
+            If Not .GraPnlGraphic Is Nothing Then .GraPnlGraphic.Dispose()
             .GraPnlGraphic = .PnlGraphic.CreateGraphics()
             .GraPnlGraphic.Clear(ColorTranslator.FromOle(COLOR_PANEL))
             Draw.Clear(ColorTranslator.FromOle(COLOR_DIAGRAMM))
@@ -2279,6 +2281,8 @@ Public Class Calypso
          End With
       Catch ex As Exception
          If Debugvar Then ErrorMessage("UpdateSettingsGraphicDisplay, " & ex.ToString(), "Calypso.vb")
+      Finally
+         If Not Draw Is Nothing Then Draw.Dispose()
       End Try
    End Sub
 
@@ -2569,7 +2573,16 @@ Public Class Calypso
             ' Bytes 48 to 79 take characters 1 to 32 of para, so the text must be at least 32
             ' characters long. A shorter one raises in Asc and is caught.
             For I = 48 To 79
-               ParaSend(I) = Asc(Mid(para, I - 47, 1))
+               Select Case Mid(para, I - 47, 1)
+                  Case Chr(228) : ParaSend(I) = 132
+                  Case Chr(196) : ParaSend(I) = 142
+                  Case Chr(252) : ParaSend(I) = 129
+                  Case Chr(220) : ParaSend(I) = 154
+                  Case Chr(246) : ParaSend(I) = 148
+                  Case Chr(214) : ParaSend(I) = 153
+                  Case Chr(223) : ParaSend(I) = 224
+                  Case Else : ParaSend(I) = Asc(Mid(para, I - 47, 1))
+               End Select
             Next
          End If
          ' Saved is copied from Value for every parameter as soon as the buffer is built,
