@@ -365,6 +365,7 @@ Public Class DeviceFileData
             m_CanceledByUser = False
             m_TemporaryPatientList.Clear()
             myFrmSDreader.ShowDialog()
+            myFrmSDreader.Dispose()
             If m_CanceledByUser Or m_TemporaryPatientList.Count = 0 Then
                 Return False
             End If
@@ -388,6 +389,7 @@ Public Class DeviceFileData
             AddHandler myFrmSDreader.CanceledByUser, AddressOf OnUserCanceled
             m_CanceledByUser = False
             myFrmSDreader.ShowDialog()
+            myFrmSDreader.Dispose()
             m_isInitFormatting = False
             Return Not m_CanceledByUser
         Catch ex As Exception
@@ -408,6 +410,7 @@ Public Class DeviceFileData
             If myFrmSDreader.ShowDialog() = DialogResult.OK Then
                 RaiseEvent SDformattingFinished()
             End If
+            myFrmSDreader.Dispose()
         Catch ex As Exception
             log.ErrorFormat("RunProzess, " & ex.ToString, "DeviceDataClass.vb")
         End Try
@@ -890,6 +893,7 @@ Public Class DeviceFileData
 
                 End Select
             End While
+            Return curFileArray
 
         Catch ex As Exception
             log.ErrorFormat("error while parsing APC-Data from file: " + currentFilePath + " catched in method getAPCdataWithoutIgnoreBlocks  " + ex.ToString, ex.StackTrace)
@@ -1051,6 +1055,7 @@ Public Class DeviceFileData
                 End Select
 
             End While
+            readDataBlock = (selectedBlock = DataBlock.FileCheckSum)
         Catch ex As Exception
             log.ErrorFormat("error while parsing csw-Data from file: " + curPath + " catched in method readDataBlock  " + ex.ToString)
             RunningInstance.writeFrameTextContent("Error while parsing csw-Data from file: " + curPath + Environment.NewLine)
@@ -1600,7 +1605,9 @@ Public Class DeviceFileData
 
             loadDatablocksInCurPatientstruct(0, True)
             Return True
-        Catch
+        Catch ex As Exception
+            log.Error("error while opening SD-Archive Information in Method: OpenSDArchiveInformation", ex)
+            If fs IsNot Nothing Then fs.Close()
             Return False
         End Try
 
@@ -2185,9 +2192,10 @@ Public Class DeviceFileData
                 Throw New IndexOutOfRangeException()
             End If
             Dim data() As Char = System.Text.Encoding.ASCII.GetChars(buffer, beginIndex, count)
+            result = New String(data)
             For i As Integer = 0 To data.Length - 1
-                result = New String(data, 0, i)
                 If Convert.ToByte(data(i)) = &H0 Or Convert.ToByte(data(i)) = &HFF Then
+                    result = New String(data, 0, i)
                     Exit For
                 End If
             Next
@@ -2420,6 +2428,7 @@ Public Class DeviceFileData
         Catch ex As Exception
             log.ErrorFormat("error while deleting File in method deleteFile()  " + ex.ToString)
             writeFrameTextContent("Error while deleting File in method deleteFile() ")
+            Return False
         End Try
         Return True
     End Function
