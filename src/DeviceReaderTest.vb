@@ -104,20 +104,21 @@ Public Class DeviceReaderTest
         ' This bypasses DeviceCommunicator and opens COM1 directly at 9600 baud, 8 data bits,
         ' no parity, one stop bit. If setUp already opened COM1, this Open fails, because a
         ' serial port allows only one owner at a time.
-        Dim thePort As New SerialPort("COM1", _
+        Using thePort As New SerialPort("COM1", _
                                       9600, _
                                       Parity.None, _
                                       8, _
                                       StopBits.One)
+        thePort.ReadTimeout = 1000
         thePort.Open()
         If thePort.IsOpen Then
-            ' ReadByte blocks until one byte arrives. With the default ReadTimeout it waits
-            ' without limit.
+            ' ReadByte blocks until one byte arrives or ReadTimeout elapses.
             thePort.Write("?")
             'check answer from device
 
             Dim b As Byte = CByte(thePort.ReadByte)
         End If
+        End Using
     End Sub
 
     ''' <summary>
@@ -268,6 +269,7 @@ Public Class DeviceReaderTest
             Assert.IsTrue(cmdResult = 0, "expected correct parameter writing, error code: " + cmdResult.ToString)
         Catch ex As Exception
             Console.WriteLine("error while write data: " + ex.Message + ", stacktrace: " + ex.StackTrace)
+            Throw
         End Try
     End Sub
 
@@ -292,6 +294,7 @@ Public Class DeviceReaderTest
             Assert.IsTrue(m_deviceReader.Data.Length = length, "expected read compliance size of " + length.ToString)
         Catch ex As Exception
             Console.WriteLine("error while read therapy data: " + ex.Message + ", stacktrace: " + ex.StackTrace)
+            Throw
         End Try
     End Sub
 
@@ -305,6 +308,7 @@ Public Class DeviceReaderTest
             Assert.IsTrue(m_deviceReader.Data.Length = 165, "expected 165 bytes of parameter read")
         Catch ex As Exception
             Console.WriteLine("error while read parameter: " + ex.Message + ", stacktrace: " + ex.StackTrace)
+            Throw
         End Try
     End Sub
 
@@ -318,6 +322,7 @@ Public Class DeviceReaderTest
             Console.WriteLine("size of compliance/therapy memory: " + m_deviceReader.Data.Length.ToString)
         Catch ex As Exception
             Console.WriteLine("error while read therapy : " + ex.Message + ", stacktrace: " + ex.StackTrace)
+            Throw
         End Try
     End Sub
 
@@ -329,6 +334,7 @@ Public Class DeviceReaderTest
             Assert.IsTrue(cmdResult = 0, "expected 0 for reading therapy data correct")
         Catch ex As Exception
             Console.WriteLine("error while read patient data: " + ex.Message + ", stacktrace: " + ex.StackTrace)
+            Throw
         End Try
     End Sub
 
@@ -381,6 +387,7 @@ Public Class DeviceReaderTest
     End Sub
 
     Private Sub getCIPressure(ByVal state As Object)
+        Try
         Dim curPressure As CI_CPAP_BIPAPMainParameters
         ' Needs a current device in the DeviceModel singleton. The flag is true only for
         ' Calypso or Trendlife.
@@ -396,6 +403,9 @@ Public Class DeviceReaderTest
             sb.Append(" " + b.ToString("x2"))
         Next
         Console.WriteLine("rci realtime data are: " + sb.ToString)
+        Catch ex As Exception
+            Console.WriteLine("error while get ci pressure: " + ex.Message + ", stacktrace: " + ex.StackTrace)
+        End Try
     End Sub
 
     <Test()> _
