@@ -106,13 +106,13 @@ Public Class DeviceSearcher
             foundDevice = getDeviceOnAPort(comInfo, DeviceModel.getInstance.PortCommunication)
             m_ParentFrm.Cursor = Cursors.Default
             ' The error is reported only if the user did not cancel the search.
-            If foundDevice.IsEmpty And Not SearchingCanceled Then
+            If (foundDevice Is Nothing OrElse foundDevice.IsEmpty) And Not SearchingCanceled Then
                 MsgBox(ResourceTools.getResourceString(PRFrmMain.IniLng, 3,  "No Connection to Therapy Device."), MsgBoxStyle.Critical)
-            ElseIf Not foundDevice.IsEmpty And Not SearchingCanceled Then
+            ElseIf foundDevice IsNot Nothing AndAlso Not foundDevice.IsEmpty And Not SearchingCanceled Then
                 SelectedDeviceIdentityByUser = foundDevice
             End If
         Catch ex As Exception
-            log.ErrorFormat("error while tried to search a Device manually", ex.StackTrace)
+            log.Error("error while tried to search a Device manually", ex)
         End Try
 
         Return foundDevice
@@ -213,7 +213,7 @@ Public Class DeviceSearcher
 			' After cancelling, the communicator stays open only when this port holds the device
 			' the user selected, so that connection can still be used. Every other port is closed.
 			If Not SelectedDeviceIdentityByUser Is Nothing Then
-				If Not (newPor.DeviceName = SelectedDeviceIdentityByUser.DeviceName And comInterface.Equals(SelectedDeviceIdentityByUser.ComInfo)) Then
+				If newPor Is Nothing OrElse Not (newPor.DeviceName = SelectedDeviceIdentityByUser.DeviceName And comInterface.Equals(SelectedDeviceIdentityByUser.ComInfo)) Then
 					curThreadspezificPortcommunicator.close()
 				End If
 			Else
@@ -439,8 +439,9 @@ Public Class DeviceSearcher
 		End Sub
 
 		''' <summary>
-		''' Closes the older workers first and then joins this one. The worker whose communicator
-		''' belongs to the user-selected device is never joined here.
+		''' Closes the older workers first. This one is joined when no device is selected, or when its
+		''' communicator belongs to the user-selected device, so that its search has ended before the
+		''' device is used. The other workers end on their own.
 		''' </summary>
 		Public Sub closePort()
 
