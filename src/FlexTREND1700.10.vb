@@ -175,6 +175,7 @@ Partial Public Class FlexTREND1700
 
         Catch e As Exception
             If Debugvar Then ErrorMessage("CheckDevicePower, " & e.ToString, "AutoTREND.vb")
+            Return -1
         End Try
 
 
@@ -306,8 +307,7 @@ Partial Public Class FlexTREND1700
             Wert2 = CInt(Wert(67))
             DevicePara(ParaNames.BlowerCycle).Value = DevicePara(ParaNames.BlowerCycle).Value + (Wert2 * 256 ^ 2)
             Wert2 = CInt(Wert(68))
-            Wert2 = Wert2 * 256 ^ 3
-            DevicePara(ParaNames.BlowerCycle).Value = DevicePara(ParaNames.BlowerCycle).Value + Wert2
+            DevicePara(ParaNames.BlowerCycle).Value = DevicePara(ParaNames.BlowerCycle).Value + (Wert2 * 256 ^ 3)
 
 
             DevicePara(ParaNames.FilterCycle).Value = Wert(69)                'Filter Cycle (Anzahl Durchläufe)
