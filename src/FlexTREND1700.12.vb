@@ -109,15 +109,15 @@ Partial Public Class FlexTREND1700
             If DevicePara(ParaNames.IntroText).Changed = 1 Then
                 Dim helpstr1 As String
                 Dim k As Long
-                ' Only the first match is removed, and the six characters of the search text are
+                ' Only the first match is removed, and the two characters of the line break are
                 ' skipped.
-                k = InStr(DevicePara(ParaNames.IntroText).Value, "vbCrLf")
+                k = InStr(DevicePara(ParaNames.IntroText).Value, vbCrLf)
                 If k = 0 Then
                     helpstr1 = DevicePara(ParaNames.IntroText).Value
 
                 Else
                     helpstr1 = Left(DevicePara(ParaNames.IntroText).Value, k - 1)
-                    helpstr1 = helpstr1 & Mid(DevicePara(ParaNames.IntroText).Value, k + 6)
+                    helpstr1 = helpstr1 & Mid(DevicePara(ParaNames.IntroText).Value, k + 2)
                 End If
 
                 ' The text field covers bytes 81 to 112, which is 32 characters. Longer text is
