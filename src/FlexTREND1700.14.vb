@@ -70,6 +70,9 @@ Partial Public Class FlexTREND1700
                             End Select
                         End If
                     Next
+                Else
+                    MsgBox(PRFrmMain.IniLng(4) & "1070" & vbNewLine & PRFrmMain.IniLng(5) & vbNewLine & PRFrmMain.IniLng(39), vbExclamation, Deklarationen.ProgName)
+                    Exit Sub
                 End If
                 Deklarationen.PatientData = devicelog.DeviceModel.getInstance().PortCommunication.Data
                 WritePatientData(False, devicelog.DeviceModel.getInstance().PortCommunication.Data)
@@ -262,7 +265,7 @@ Partial Public Class FlexTREND1700
                 If .TxtWeight.Text <> "" And .TxtHeight.Text <> "" Then
                     ' The height check keeps the BMI division from dividing by zero.
                     If PatientPara(9).Value <> 0 Then
-                        BMIGewicht = PatientPara(8).Value
+                        BMIGewicht = PatientPara(8).Value / PatientPara(8).Convert
                         BMIHoehe = PatientPara(9).Value
                         If .RBtnLb.Checked Then
                             BMIGewicht = BMIGewicht * 0.45359237
