@@ -167,6 +167,8 @@ Inherits Device
 
                     ' BMI is kg divided by metres squared. For example, 80 kg at 180 cm gives 80 /
                     ' 3.24 = 24.7. The height check guards against division by zero.
+                    .LblBMIValue.Text = ""
+                    .LblBMIValue.Visible = False
                     If .TxtWeight.Text <> "" And .TxtHeight.Text <> "" Then
                     If Device.PatientPara(9).Value <> 0 Then
                         Weight = Device.PatientPara(8).Value / Device.PatientPara(8).Convert
