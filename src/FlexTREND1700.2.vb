@@ -1784,6 +1784,8 @@ Partial Public Class FlexTREND1700
       If Deklarationen.Debugvar = True Then
         Deklarationen.ErrorMessage("DesignView(FrmTimesCounters), " & ex.ToString, "AutoTREND")
       End If
+    Finally
+      p.Dispose()
     End Try
   End Function
 
