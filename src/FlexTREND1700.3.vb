@@ -831,7 +831,7 @@ Partial Public Class FlexTREND1700
                 If Not PnlPressureBack Is Nothing Then
                     If PnlPressureBack.Count > 0 Then
                         For I = PnlPressureBack.Count - 1 To 0 Step -1
-                            Frm.PnlBack.Controls.Remove(PnlPressureBack(I))
+                            Frm.PnlColor.Controls.Remove(PnlPressureBack(I))
                         Next
                     End If
                 End If
