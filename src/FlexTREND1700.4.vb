@@ -61,6 +61,7 @@ Partial Public Class FlexTREND1700
             End If
 
         Catch ex As Exception
+            Erg = False
             If Debugvar Then
                 Call ErrorMessage("PlausibilityDevice, " & ex.ToString, "AutoTREND")
             End If
@@ -102,6 +103,7 @@ Partial Public Class FlexTREND1700
             Erg = True
 
         Catch ex As Exception
+            Erg = False
             If Debugvar Then
                 Call ErrorMessage("PlausibilityDeviceUsage, " & ex.ToString, "TREND210FDA")
             End If
