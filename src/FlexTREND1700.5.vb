@@ -365,9 +365,10 @@ Partial Public Class FlexTREND1700
 
 
         Catch ex As Exception
-            ' Exceptions are only logged, with no message to the user, and the function returns
+            ' Exceptions are logged and shown to the user, and the function returns
             ' Nothing.
             log.Error("error, while tried to delete memory and send factory settings", ex)
+            MsgBox(ex.Message & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
 
         End Try
 
