@@ -22,6 +22,7 @@ Partial Public Class FlexTREND1700
         Try
 
             'Shorthand
+            fnt1.Dispose()
             fnt1 = FontNormal
 
             ' The title label is set before the image check, so it changes even when nothing can
@@ -292,6 +293,11 @@ Partial Public Class FlexTREND1700
             ' Errors are swallowed and only reported when Debugvar is set.
             If Debugvar = True Then
                 ErrorMessage("UpdateSettingsGraphicDisplay, " & ex.ToString(), "AutoCPAP.vb")
+            End If
+        Finally
+            pnt1.Dispose()
+            If gp1 IsNot Nothing Then
+                gp1.Dispose()
             End If
         End Try
     End Sub
