@@ -68,6 +68,7 @@ Partial Public Class FlexTREND1700
 
             Dim ChangeDate As Boolean = False
             Dim rtn As Integer
+            Dim WriteOk As Boolean = True
             ' Any one of the six date or time fields with Changed = 1 is enough.
             If (DevicePara(ParaNames.TimeSecond).Changed = 1 Or DevicePara(ParaNames.TimeMinute).Changed = 1 Or DevicePara(ParaNames.TimeHour).Changed = 1 Or _
             DevicePara(ParaNames.DateDay).Changed = 1 Or DevicePara(ParaNames.DateMonth).Changed = 1 Or DevicePara(ParaNames.DateYear).Changed = 1) Then
@@ -92,11 +93,13 @@ Partial Public Class FlexTREND1700
                         ParaSend(10) = 0
                         DeviceState = True
                         rtn = DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
+                        If rtn <> ComResult.Ok Then WriteOk = False
                         Thread.Sleep(200)
                     End If
 
                     ParaSend(15) = 0
                     rtn = DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
+                    If rtn <> ComResult.Ok Then WriteOk = False
                     Thread.Sleep(200)
                 Else
                     Return False
@@ -114,6 +117,7 @@ Partial Public Class FlexTREND1700
                 IniParaSend()
                 ParaSend(15) = 1
                 rtn = DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
+                If rtn <> ComResult.Ok Then WriteOk = False
                 Thread.Sleep(200)
 
 
@@ -123,6 +127,7 @@ Partial Public Class FlexTREND1700
                     IniParaSend()
                     ParaSend(10) = 1
                     rtn = DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
+                    If rtn <> ComResult.Ok Then WriteOk = False
                     ' The device state is marked as saved and unchanged, so it does not show as a
                     ' pending change after the restart.
                     DevicePara(ParaNames.AutoState).Saved = 1
@@ -131,8 +136,8 @@ Partial Public Class FlexTREND1700
                 End If
             End If
 
-            ' rtn holds only the result of the last WriteData call in this method.
-            If rtn = ComResult.Ok Then
+            ' WriteOk is False if any WriteData call in this method failed.
+            If WriteOk Then
                 Return True
             Else
                 Return False
