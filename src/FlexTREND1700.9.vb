@@ -350,6 +350,9 @@ Partial Public Class FlexTREND1700
               wantToContinue = True
             End If
             If wantToContinue Then
+              PRFrmMain.Enabled = True
+              prFrmEndcheck.Enabled = True
+              prFrmEndcheck.Activate()
               Exit Function
             End If
 
@@ -396,6 +399,8 @@ Partial Public Class FlexTREND1700
 
     Catch ex As Exception
       log.Error("error in Method DoEndcheck", ex)
+      PRFrmMain.Enabled = True
+      If prFrmEndcheck IsNot Nothing Then prFrmEndcheck.Enabled = True
     End Try
 
   End Function
