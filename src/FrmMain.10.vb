@@ -209,8 +209,8 @@ Partial Public Class FrmMain
 
 
     ''' <summary>
-    ''' Returns False only when DeviceID is missing or no device can be resolved. An exception is
-    ''' logged and True is still returned.
+    ''' Returns False when DeviceID is missing or no device can be resolved. An exception is
+    ''' logged and False is returned.
     ''' </summary>
     Private Function GetOldCSWData() As Boolean
 
@@ -280,6 +280,7 @@ Partial Public Class FrmMain
 
         Catch ex As Exception
             log.Error("error while initializing with old CSW-Data in Method: GetOldCSWData " + ex.ToString)
+            Return (False)
         End Try
         Return (True)
 
