@@ -96,9 +96,10 @@ Partial Public Class FrmMain
             End If
         Catch e As Exception
             log.ErrorFormat("error in Method GetNewCSWData " + e.ToString, e.StackTrace)
+            Return False
         End Try
-        ' Only the explicit Return False paths report failure. An exception is logged in the Catch
-        ' and the caller still gets True.
+        ' The explicit Return False paths report failure. An exception is logged in the Catch
+        ' and the caller gets False.
         Return True
     End Function
 
@@ -349,6 +350,7 @@ Partial Public Class FrmMain
             End If
         Catch e As Exception
             log.ErrorFormat("error in Method initAfterDeviceSearch " + e.ToString(), e.StackTrace)
+            Me.Cursor = Cursors.Arrow
         End Try
     End Sub
 
