@@ -355,6 +355,7 @@ Partial Public Class FrmMain
     End Sub
 
     Public Sub readParametersFromDevice()
+        Dim portEngaged As Boolean = False
         Try
             If Not devicelog.DeviceModel.getInstance().CurrentDevice Is Nothing Then
                 Dim currDev As BreathDevice = devicelog.DeviceModel.getInstance().CurrentDevice
@@ -362,6 +363,7 @@ Partial Public Class FrmMain
                     ' The port is engaged before IsAllChangesSaved runs, and released on the early
                     ' return. The same pattern is used in the exit and patient-data handlers.
                     devicelog.DeviceModel.getInstance.PortCommunication.engageCurPort()
+                    portEngaged = True
                     If prDeviceHandle.IsAllChangesSaved() = False Then
                         devicelog.DeviceModel.getInstance.PortCommunication.disengageCurPort()
                         Exit Sub
@@ -398,6 +400,9 @@ Partial Public Class FrmMain
             End If
         Catch exc As Exception
             log.Error("error, while trying to read parameters from device in Method: readParametersFromDevice" & exc.ToString)
+            If portEngaged Then
+                devicelog.DeviceModel.getInstance.PortCommunication.disengageCurPort()
+            End If
         Finally
             RaiseEvent CloseProgressView()
         End Try
