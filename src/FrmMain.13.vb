@@ -40,16 +40,19 @@ Partial Public Class FrmMain
                         ' message.
                         If checkPower = -1 Then
                             MsgBox(IniLng(18), MsgBoxStyle.Exclamation, ProgName)
+                            DeviceModel.getInstance.PortCommunication.disengageCurPort()
                             Exit Sub
                         End If
                         If checkPower = 1 Then
                             MsgBox(PRFrmMain.IniLng(18) + Environment.NewLine + PRFrmMain.IniLng(29), _
                                    MsgBoxStyle.OkOnly, ProgName)
+                            DeviceModel.getInstance.PortCommunication.disengageCurPort()
                             Exit Sub
                         End If
                         If MsgBox(IniLng(20) & vbCrLf & IniLng(21) & vbCrLf _
                                   & IniLng(22), MsgBoxStyle.OkCancel Or MsgBoxStyle.Critical Or _
                                   MsgBoxStyle.Question, ProgName) = MsgBoxResult.Cancel Then
+                            DeviceModel.getInstance.PortCommunication.disengageCurPort()
                             Exit Sub
                         Else
                             ' Therapy data is marked absent before the device memory is deleted.
@@ -92,6 +95,8 @@ Partial Public Class FrmMain
 
         Catch ex As Exception
             log.Error("error while trying to delete memory in Device in Method: MnuDeleteMemory_Click" & ex.ToString)
+            DeviceModel.getInstance.PortCommunication.disengageCurPort()
+            MsgBox(ex.Message, MsgBoxStyle.Critical, ProgName)
         Finally
             ' This runs on every path, including the early exits and the offline branch, so
             ' CloseProgressView can be raised when no progress view was shown.
@@ -229,6 +234,7 @@ Partial Public Class FrmMain
     End Sub
 
     Private Sub MnuRestoreFactory_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MnuRestoreFactory.Click
+        Dim needToStopTherapy As Boolean = False
         Try
             log.Info("User action:  MnuRestoreFactory_Click")
             If DeviceModel.getInstance.CurrentDevice IsNot Nothing Then
@@ -240,7 +246,7 @@ Partial Public Class FrmMain
                         ' This becomes True only when the blower was running and the user agreed
                         ' to interrupt therapy. It then controls both the stop before sending and
                         ' the restart after it.
-                        Dim needToStopTherapy As Boolean = False
+                        needToStopTherapy = False
                         ' The form is disabled before the confirmation dialog. A "No" answer exits
                         ' through Finally, which enables it again.
                         PRFrmMain.Enabled = False
@@ -257,6 +263,7 @@ Partial Public Class FrmMain
                             If MsgBox(message, MsgBoxStyle.YesNo + MsgBoxStyle.Critical + MsgBoxStyle.Question, ProgName) = MsgBoxResult.Yes Then
                                 needToStopTherapy = True
                             Else
+                                DeviceModel.getInstance.PortCommunication.disengageCurPort()
                                 Exit Sub
                             End If
                         End If
@@ -309,6 +316,15 @@ Partial Public Class FrmMain
 
         Catch ex As Exception
             log.Error("error, while restoring FactorySettings on Device in Method: MnuRestoreFactory_Click" & ex.ToString)
+            If needToStopTherapy Then
+                Try
+                    prDeviceHandle.TurbineONOFF(1)
+                Catch exOn As Exception
+                    log.Error("error, while switching on the blower in Method: MnuRestoreFactory_Click" & exOn.ToString)
+                End Try
+            End If
+            DeviceModel.getInstance.PortCommunication.disengageCurPort()
+            MsgBox(ex.Message, MsgBoxStyle.Critical, ProgName)
         Finally
             RaiseEvent CloseProgressView()
             PRFrmMain.Enabled = True
@@ -350,17 +366,20 @@ Partial Public Class FrmMain
                         Dim checkPower As Integer = prDeviceHandle.CheckDevicePower
                         If checkPower = -1 Then
                             MsgBox(IniLng(18), MsgBoxStyle.Exclamation, ProgName)
+                            DeviceModel.getInstance.PortCommunication.disengageCurPort()
                             Exit Sub
                         End If
                         If checkPower = 1 Then
                             MsgBox(PRFrmMain.IniLng(18) + Environment.NewLine + PRFrmMain.IniLng(29), _
                                    MsgBoxStyle.OkOnly, ProgName)
+                            DeviceModel.getInstance.PortCommunication.disengageCurPort()
                             Exit Sub
                         End If
                         PRFrmMain.Enabled = False
                         If MsgBox(IniLng(20) & vbCrLf & IniLng(21) & vbCrLf _
                                   & IniLng(22), MsgBoxStyle.OkCancel Or MsgBoxStyle.Critical Or _
                                   MsgBoxStyle.Question, ProgName) = MsgBoxResult.Cancel Then
+                            DeviceModel.getInstance.PortCommunication.disengageCurPort()
                             Exit Sub
                         Else
                             ' DeleteFactory also clears memory, so therapy data is marked absent
@@ -498,7 +517,7 @@ Partial Public Class FrmMain
 
             If DeviceModel.getInstance.CurrentDevice IsNot Nothing Then
                 If DeviceModel.getInstance.CurrentDevice.OnlineState = OnlineState.ONLINE And DeviceModel.getInstance.CurrentDevice.DataSource Is devicedef.DeviceGroup.CPAP Then
-                    ' The times view timer is stopped before the update starts. It is not
+                    ' The times view timer is stopped before the update starts. It is
                     ' re-enabled if the update is declined.
                     If prFrmTimesCounters IsNot Nothing Then
                         prFrmTimesCounters.TimerNow.Enabled = False
@@ -527,6 +546,8 @@ Partial Public Class FrmMain
                 Me.CloseAndFreeAll()
                 prfrmUpdate = New FrmUpdate
                 prfrmUpdate.ShowDialog(Me)
+            ElseIf prFrmTimesCounters IsNot Nothing Then
+                prFrmTimesCounters.TimerNow.Enabled = True
             End If
         Catch ex As Exception
             log.Error("error while show the update formular", ex)
