@@ -583,9 +583,11 @@ Partial Public Class FrmMain
             Threading.Thread.Sleep(200)
             '******************************************************************
         Catch ex As Exception
-            ' An exception anywhere after ShowProgressView skips RaiseProgressBarToMax. This
-            ' method then never drives the dialog to its end.
+            ' An exception anywhere after ShowProgressView skips the remaining steps. The user is
+            ' told and the dialog is driven to its end here.
             log.ErrorFormat("sendParametersToPDB, " & ex.ToString, "FrmMain.vb")
+            MsgBox("error, couldn't save parameters to SD-Card", MsgBoxStyle.Exclamation)
+            RaiseEvent RaiseProgressBarToMax()
         End Try
     End Sub
 
