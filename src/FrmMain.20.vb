@@ -373,6 +373,7 @@ Partial Public Class FrmMain
         ' unsaved, or when an exception occurs. With no current device it closes everything and
         ' returns True.
         Dim bRes As Boolean = False
+        Dim portEngaged As Boolean = False
         Try
             If Not devicelog.DeviceModel.getInstance().CurrentDevice Is Nothing Then
                 If devicelog.DeviceModel.getInstance().PortCommunication.RegularRequester.IsRealtimeRunning Then
@@ -384,10 +385,12 @@ Partial Public Class FrmMain
                         ' again if the close is refused. If the close goes ahead, releasing it is
                         ' left to CloseAndFreeAll.
                         devicelog.DeviceModel.getInstance().PortCommunication.engageCurPort()
+                        portEngaged = True
                         If prDeviceHandle.IsAllChangesSaved = False Then
                             devicelog.DeviceModel.getInstance().PortCommunication.disengageCurPort()
                             Exit Function
                         End If
+                        portEngaged = False
                     End If
                 End If
             End If
@@ -398,6 +401,7 @@ Partial Public Class FrmMain
             bRes = True
         Catch ex As Exception
             log.Error("error, while closing and checking before Device Search", ex)
+            If portEngaged Then devicelog.DeviceModel.getInstance().PortCommunication.disengageCurPort()
         End Try
         Return bRes
     End Function
