@@ -49,6 +49,7 @@ Partial Public Class FrmMain
                 FontNormalBold = New Font(FontFamily.GenericSansSerif, 7, FontStyle.Bold)
                 FontIntro = New Font(FontFamily.GenericSansSerif, 9, FontStyle.Regular)
             End If
+            Grafik.Dispose()
 
             '--------------------------------------------------------------------
             '   Display Head and device name
@@ -91,8 +92,8 @@ Partial Public Class FrmMain
 
             ' Save Preset - only for TREND2 and TREND2 family
             If devicelog.DeviceModel.getInstance().CurrentDevice IsNot Nothing Then
-                ' Save Preset appears only for the device IDs listed here; with no device its
-                ' visibility is not touched.
+                ' Save Preset appears only for the device IDs listed here; with no device it is
+                ' hidden.
                 Select Case devicelog.DeviceModel.getInstance().CurrentDevice.ID
                     Case devicedef.AcceptedDevices.POINT2CPAP.ID, devicedef.AcceptedDevices.CARACPAP.ID, _
                          devicedef.AcceptedDevices.VECTORETIFLEX.ID, devicedef.AcceptedDevices.VECTORETFLEX.ID, _
@@ -120,6 +121,8 @@ Partial Public Class FrmMain
                         MnuSavePreset.Visible = False
                 End Select
 
+            Else
+                MnuSavePreset.Visible = False
             End If
             '--------------------------------------------------------------------
             '   Views
@@ -217,10 +220,12 @@ Partial Public Class FrmMain
                 If CurrentDevice.OnlineState = OnlineState.ONLINE Then
                     MnuLimits.Visible = True
                 Else
-                    ' Offline, Limits is shown only for a file version above 0; otherwise its
-                    ' visibility is left unchanged.
+                    ' Offline, Limits is shown only for a file version above 0; otherwise it is
+                    ' hidden.
                     If (FileVersion > 0) Then
                         MnuLimits.Visible = True
+                    Else
+                        MnuLimits.Visible = False
                     End If
                 End If
                 CurrentDevice = Nothing
