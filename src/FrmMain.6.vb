@@ -231,6 +231,9 @@ Partial Public Class FrmMain
             addCurrentDeviceEvents(prDeviceHandle)
         Catch ex As Exception
             log.Error("error in Method: createDevice" & ex.ToString)
+            prDeviceHandle = Nothing
+            DeviceModel.GetInstance.CurrentDevice = Nothing
+            Online = False
         End Try
     End Sub
 
