@@ -175,9 +175,8 @@ Partial Public Class FrmMain
                 'auslesekommando CI am PortCom
                 result = RCI.ErrorCodes.OK
                 If (DeviceModel.getInstance().CurrentDevice.IsCIProtocoll) Then
-                    ' The CI read does not assign result, so result stays OK. A failed CI read
-                    ' therefore never shows the error message below.
-                    DeviceModel.getInstance().PortCommunication.ReadData(CByte(116), CUInt(2048))
+                    ' The CI read assigns result, so a failed CI read shows the error message below.
+                    result = CType(DeviceModel.getInstance().PortCommunication.ReadData(CByte(116), CUInt(2048)), RCI.ErrorCodes)
                 ElseIf (DeviceModel.getInstance().CurrentDevice.CanTherapyDataRecording) Then
                     ' Bulkmode kann nicht genutzt werden!!
                     result = CType(DeviceModel.getInstance().PortCommunication.ReadData(RCIcommand.THERAPY_READ.CmdValue, RCISubCommand.EMPTY_COMMAND), RCI.ErrorCodes)
@@ -239,9 +238,10 @@ Partial Public Class FrmMain
 
         Catch ex As Exception
 
-            ' Exceptions are only logged. The caller gets no error, and the Finally block still
-            ' closes the progress view.
+            ' Exceptions are logged and shown to the user. The caller gets no error, and the
+            ' Finally block still closes the progress view.
             log.ErrorFormat("error while reading all device data, err: {0}, stack: {1}", ex.Message, ex.StackTrace)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, ProgName)
 
         Finally
             ' This runs on every exit path, including the early Exit Sub returns after a failed
