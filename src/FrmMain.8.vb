@@ -224,6 +224,7 @@ Partial Public Class FrmMain
 
             'update languages of resources
             devicelog.DeviceModel.getInstance().Updater.updateResources()
+            ReadLanguageFile = True
 
         Catch ex As Exception
             ' Read errors are logged at Info level. The function then returns with whatever arrays
