@@ -156,11 +156,14 @@ Partial Public Class FrmMain
                 'only show error message when no error message is already shown
                 If m_showErrorMessage Then
                     m_showErrorMessage = False
-                    If MsgBox(msg & ControlChars.CrLf & msgInfo, MsgBoxStyle.YesNo, ProgName) = MsgBoxResult.Yes Then
-                        readParametersFromDevice()
-                        updateCurrentDeviceData(False, True)
-                    End If
-                    m_showErrorMessage = True
+                    Try
+                        If MsgBox(msg & ControlChars.CrLf & msgInfo, MsgBoxStyle.YesNo, ProgName) = MsgBoxResult.Yes Then
+                            readParametersFromDevice()
+                            updateCurrentDeviceData(False, True)
+                        End If
+                    Finally
+                        m_showErrorMessage = True
+                    End Try
                 End If
             Else
                 Dim d = New ParameterChangedDelegate(AddressOf OnParameterChanged)
@@ -359,6 +362,7 @@ Partial Public Class FrmMain
         ' This is cleared before the Try, so it is False even when there is no current device or
         ' the read fails.
         TherapyData = False
+        Dim portEngaged As Boolean = False
 
         Try
             If deviceModel.getInstance().CurrentDevice Is Nothing Then Return
@@ -369,6 +373,7 @@ Partial Public Class FrmMain
                     ' The port is engaged for the transfer and released on both the
                     ' unsaved-changes exit and after TransferMain.
                     deviceModel.getInstance().PortCommunication.engageCurPort()
+                    portEngaged = True
                     ' Unsaved changes stop the read before anything is transferred.
                     If prDeviceHandle.IsAllChangesSaved = False Then
                         deviceModel.getInstance().PortCommunication.disengageCurPort()
@@ -377,6 +382,7 @@ Partial Public Class FrmMain
                     CheckScrollBar = False
                     TransferMain()
                     deviceModel.getInstance().PortCommunication.disengageCurPort()
+                    portEngaged = False
                     prFrmPatient.BringToFront()
                     prDeviceHandle.DesignView(prFrmPatient)
                     ChangeFrameSelectionByEnum(MainViews.Patient)
@@ -386,6 +392,7 @@ Partial Public Class FrmMain
             End With
         Catch ex As Exception
             log.Error("error while trying to read memory from device {0}" & ex.StackTrace)
+            If portEngaged Then deviceModel.getInstance().PortCommunication.disengageCurPort()
         End Try
     End Sub
 
