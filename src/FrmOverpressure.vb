@@ -310,6 +310,8 @@ Public Class FrmOverpressure
                 Dim PaintOnGraphics As Graphics = Me.PnlPictures.CreateGraphics()
                 ' Draw image from Bitmap onto Graphics
                 PaintOnGraphics.DrawImageUnscaled(_BitmapBuffer, 0, 0)
+                PaintOnGraphics.Dispose()
+                _CurGraphics.Dispose()
                 '
                 Me._CurrentPaintState = PaintStates.LeftPicEnabled
             End If
@@ -323,30 +325,38 @@ Public Class FrmOverpressure
 
         ' The loop redraws the panel with no delay or message pumping, so the whole slide runs
         ' inside the calling handler.
+        Dim statusImage As Bitmap = My.Resources.Status_1
+        Dim redFrame As Bitmap = My.Resources.rahmen_rot
+        Dim greenFrame As Bitmap = My.Resources.rahmen_grün
         While animPosition < Me._PicHalfWidth
             _CurGraphics = System.Drawing.Graphics.FromImage(_BitmapBuffer)
             ' Clear CurGraphics
             _CurGraphics.Clear(Color.White)
 
-            _CurGraphics.DrawImage(My.Resources.Status_1, 0, 0, _BitmapBuffer.Width, _BitmapBuffer.Height)
+            _CurGraphics.DrawImage(statusImage, 0, 0, _BitmapBuffer.Width, _BitmapBuffer.Height)
             Select Case Me._CurPaintAlarmState
                 Case PaintAlarmState.IsOn
                     ' draw frame
-                    _CurGraphics.DrawImage(My.Resources.rahmen_rot, animPosition - 1, 0, _PicHalfWidth + 3, _BitmapBuffer.Height)
+                    _CurGraphics.DrawImage(redFrame, animPosition - 1, 0, _PicHalfWidth + 3, _BitmapBuffer.Height)
                 Case Else
-                    _CurGraphics.DrawImage(My.Resources.rahmen_grün, animPosition - 1, 0, _PicHalfWidth + 3, _BitmapBuffer.Height)
+                    _CurGraphics.DrawImage(greenFrame, animPosition - 1, 0, _PicHalfWidth + 3, _BitmapBuffer.Height)
             End Select
 
             ' Create PaintOnGraphics for PnlPictures
             Dim PaintOnGraphics As Graphics = Me.PnlPictures.CreateGraphics()
             ' Draw image from Bitmap onto Graphics
             PaintOnGraphics.DrawImageUnscaled(_BitmapBuffer, 0, 0)
+            PaintOnGraphics.Dispose()
+            _CurGraphics.Dispose()
             ' Each step is sqrt(400 * remaining / _PicHalfWidth), so the frame slows as it nears
             ' the right half. With _PicHalfWidth = 264 the step is 20 px at 0 and 10 px at 198.
             ' While _PicHalfWidth stays under 1600, every step rounds to at least one pixel, so
             ' the loop always ends.
             animPosition = CInt(animPosition + Math.Sqrt(Math.Pow(20, 2) * (Me._PicHalfWidth - animPosition) / Me._PicHalfWidth))
         End While
+        statusImage.Dispose()
+        redFrame.Dispose()
+        greenFrame.Dispose()
         PaintRightPicAsEnabled()
     End Sub
 
@@ -372,6 +382,8 @@ Public Class FrmOverpressure
                 Dim PaintOnGraphics As Graphics = Me.PnlPictures.CreateGraphics()
                 ' Draw image from Bitmap onto Graphics
                 PaintOnGraphics.DrawImageUnscaled(_BitmapBuffer, 0, 0)
+                PaintOnGraphics.Dispose()
+                _CurGraphics.Dispose()
                 '
                 Me._CurrentPaintState = PaintStates.RightPicEnabled
             End If
