@@ -279,8 +279,8 @@ Partial Public Class FrmParameterPopup
 
 
                                         'show or hide additional pressure in relation of target volume
-                                        If changedParameter.Name = prDeviceHandle.DevicePara(ParaNames.TargetVolume) _
-                                            .Name And aComboBoxCtrl.SelectedIndex = 0 Then
+                                        If changedParameter.Name = aTargetPara _
+                                            And aComboBoxCtrl.SelectedIndex = 0 Then
                                             ' A target volume at index 0 disables the
                                             ' additional-pressure row, the same rule as in
                                             ' CboTargetVolume_SelectedIndexChanged.
@@ -854,25 +854,27 @@ Partial Public Class FrmParameterPopup
 
                         DeviceModel.getInstance.PortCommunication.engageCurPort()
 
-                        ' The command is the inverse of the current blower state: 0 turns it off
-                        ' when it is running, otherwise 1 turns it on.
-                        Dim TurbONOFF As Byte = 1
-                        If prDeviceHandle.PrBlowerState = True Then
-                            TurbONOFF = 0
-                        End If
+                        Try
+                            ' The command is the inverse of the current blower state: 0 turns it off
+                            ' when it is running, otherwise 1 turns it on.
+                            Dim TurbONOFF As Byte = 1
+                            If prDeviceHandle.PrBlowerState = True Then
+                                TurbONOFF = 0
+                            End If
 
-                        prDeviceHandle.TurbineONOFF(TurbONOFF)
+                            prDeviceHandle.TurbineONOFF(TurbONOFF)
+                        Finally
+                            ' With real-time transfer the port stays engaged for the live data stream,
+                            ' so it is only released otherwise.
+                            If Not RealTimeTransfer Then
+                                DeviceModel.getInstance.PortCommunication.disengageCurPort()
+                            End If
 
-                        ' With real-time transfer the port stays engaged for the live data stream,
-                        ' so it is only released otherwise.
-                        If Not RealTimeTransfer Then
-                            DeviceModel.getInstance.PortCommunication.disengageCurPort()
-                        End If
-
-                        ' Pending messages are processed while the button is still disabled, so
-                        ' clicks queued during the send are dropped.
-                        Application.DoEvents()
-                        Me.BtnBlower.Enabled = True
+                            ' Pending messages are processed while the button is still disabled, so
+                            ' clicks queued during the send are dropped.
+                            Application.DoEvents()
+                            Me.BtnBlower.Enabled = True
+                        End Try
 
                     Else
                         ' An offline or non-CPAP device offers a device search instead of a blower
