@@ -55,8 +55,8 @@ Partial Public Class FrmPatient
                 End If
             Else
 
-                ' RemoveAll clears the tooltips of every control, not only this one.
-                AToolTip.RemoveAll()
+                ' Only this box's tooltip is cleared; the other boxes keep theirs.
+                AToolTip.SetToolTip(TxtWeight, "")
 
                 ' The BMI uses the stored PatientPara values, not the text just checked. It is
                 ' shown only when both are nonzero, which keeps the height divisor from being
