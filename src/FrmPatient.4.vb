@@ -118,6 +118,7 @@ Partial Public Class FrmPatient
                 TxtMax.Text = ""
             End If
             ' patient data: BMI
+            LblBMIValue.Text = ""
             If ((TxtWeight.Text <> "") And (TxtHeight.Text <> "")) Then
                 If (prDeviceHandle.PatientPara(PatientNames.Height).Saved <> 0) Then
                     Weight = prDeviceHandle.PatientPara(PatientNames.Weight).Saved / prDeviceHandle.PatientPara(PatientNames.Weight).Convert
