@@ -17,7 +17,7 @@ Partial Public Class FrmPatient
 
         Try
             ' If PatientPara is Nothing, UBound throws before the result is set, and the handler
-            ' leaves the default False.
+            ' returns False.
             upperIndex = UBound(prDeviceHandle.PatientPara)
             ' The result starts as True and each failing field returns False at once, so fields
             ' after the first failure are not checked. Entries whose Name matches no branch are
@@ -173,6 +173,7 @@ Partial Public Class FrmPatient
             Next
 
         Catch ex As Exception
+            PatientPlausibility_Check = False
             ' An exception is reported only when Debugvar is set.
             If Debugvar Then ErrorMessage("PatientPlausibility_Check, " & ex.ToString, "FrmPatient")
         End Try
