@@ -304,18 +304,21 @@ Partial Public Class FrmPatient
                 ' start an overlapping exchange.
                 BtnOnoff.Enabled = False
                 devicelog.DeviceModel.getInstance().PortCommunication.engageCurPort()
-                Onoff = 1
-                ' Toggles the blower: it sends 0 when the blower is running, otherwise 1.
-                If prDeviceHandle.PrBlowerState = True Then Onoff = 0 'Wenn Gerät an, dann ausstellen
+                Try
+                    Onoff = 1
+                    ' Toggles the blower: it sends 0 when the blower is running, otherwise 1.
+                    If prDeviceHandle.PrBlowerState = True Then Onoff = 0 'Wenn Gerät an, dann ausstellen
 
-                log.InfoFormat(">> start blower: {0}", Convert.ToBoolean(IIf(Onoff = 0, False, True)))
+                    log.InfoFormat(">> start blower: {0}", Convert.ToBoolean(IIf(Onoff = 0, False, True)))
 
-                prDeviceHandle.TurbineONOFF(Onoff)
+                    prDeviceHandle.TurbineONOFF(Onoff)
 
-                ' The port is released only after TurbineONOFF returns.
-                devicelog.DeviceModel.getInstance().PortCommunication.disengageCurPort()
+                    ' The port is released once TurbineONOFF returns or throws.
+                Finally
+                    devicelog.DeviceModel.getInstance().PortCommunication.disengageCurPort()
 
-                BtnOnoff.Enabled = True
+                    BtnOnoff.Enabled = True
+                End Try
             Else
 
                 If MsgBox(PRFrmMain.IniLng(7) + vbCrLf + PRFrmMain.IniLng(25), MsgBoxStyle.YesNo + MsgBoxStyle.Question, ProgName) = MsgBoxResult.Yes Then
