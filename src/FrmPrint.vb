@@ -321,7 +321,7 @@ Public Class FrmPrint
 
             End If
 
-            If devicelog.DeviceModel.getInstance.CurrentDevice.CanTherapyDataRecording = False Then
+            If devicelog.DeviceModel.getInstance.CurrentDevice Is Nothing OrElse devicelog.DeviceModel.getInstance.CurrentDevice.CanTherapyDataRecording = False Then
                 chkPrintAllDays.Enabled = False
             Else
                 chkPrintAllDays.Enabled = True
