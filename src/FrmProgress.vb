@@ -197,11 +197,11 @@ Public Class FrmProgress
                 ' A minimized main window reports a size that would misplace the view, so the last
                 ' position is kept.
                 If (m_ParentForm.WindowState <> FormWindowState.Minimized) Then
-                    ' The position comes from the main window's size only. Example: main window
-                    ' 1000×800 and this form 532 wide give (234, 200).
+                    ' The position comes from the main window's location and size. Example: main window
+                    ' at (0, 0), 1000×800, and this form 532 wide give (234, 200).
                     Me.Location = New System.Drawing.Point( _
-                                             Convert.ToInt32((m_ParentForm.Size.Width - Me.Size.Width) / 2), _
-                                             Convert.ToInt32(m_ParentForm.Size.Height / 4))
+                                             m_ParentForm.Location.X + Convert.ToInt32((m_ParentForm.Size.Width - Me.Size.Width) / 2), _
+                                             m_ParentForm.Location.Y + Convert.ToInt32(m_ParentForm.Size.Height / 4))
                 End If
                 Me.Visible = True
                 Me.Refresh()
