@@ -390,6 +390,8 @@ Public Class FrmSensortest
 
                 gr = PnlPictures.CreateGraphics
                 gr.DrawImageUnscaled(_BitmapBuffer, 0, 0)
+                gr.Dispose()
+                _CurGraphics.Dispose()
 
                 _CurrentPaintState = PaintStates.LeftPicEnabled
             End If
@@ -421,6 +423,8 @@ Public Class FrmSensortest
 
             gr = PnlPictures.CreateGraphics
             gr.DrawImageUnscaled(_BitmapBuffer, 0, 0)
+            gr.Dispose()
+            _CurGraphics.Dispose()
             ' The step is 20 * sqrt(remaining / _PicHalfWidth), so the slide slows as it nears the
             ' middle. With _PicHalfWidth 264 the first step is 20 px, and at curPos 198 it is 20 *
             ' sqrt(66/264) = 10 px. The sum is rounded back to Integer on assignment.
@@ -452,6 +456,8 @@ Public Class FrmSensortest
 
                 gr = PnlPictures.CreateGraphics
                 gr.DrawImageUnscaled(_BitmapBuffer, 0, 0)
+                gr.Dispose()
+                _CurGraphics.Dispose()
                 _CurrentPaintState = PaintStates.RightPicEnabled
             End If
 
