@@ -112,7 +112,7 @@ Partial Public Class FrmSettings
                         ' From software 2.13 on, if the lower bound k is above the upper bound i,
                         ' CboRsp2 is moved instead of CboPress3.
                         If devicelog.DeviceModel.getInstance.CurrentDevice.SoftwareVersion >= Convert.ToSingle(2.13) Then
-                            If k > i Then
+                            If i <> -1 AndAlso k > i Then
                                 CboRsp2.SelectedIndex = k - prDeviceHandle.DevicePara(ParaNames.InspirationPerTime).Min
                             End If
                         End If
