@@ -110,7 +110,7 @@ Partial Public Class FrmSettings
                 Else
                     ' Clamps to the highest allowed step; this only changes the index, so the
                     ' handler runs again and saves the clamped value there.
-                    CboAddPressure.SelectedIndex = PinspirationMax * prDeviceHandle.DevicePara(ParaNames.AdditionalPressure).Convert - prDeviceHandle.DevicePara(ParaNames.AdditionalPressure).Min
+                    CboAddPressure.SelectedIndex = CInt(Math.Floor((PinspirationMax * prDeviceHandle.DevicePara(ParaNames.AdditionalPressure).Convert - prDeviceHandle.DevicePara(ParaNames.AdditionalPressure).Min) / prDeviceHandle.DevicePara(ParaNames.AdditionalPressure).VStep))
                 End If
             Else
                 ' The value is saved only when it is in range, so an out-of-range choice never
