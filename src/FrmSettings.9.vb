@@ -207,7 +207,7 @@ Partial Public Class FrmSettings
                         If devicelog.DeviceModel.getInstance.CurrentDevice.ID = AcceptedDevices.POINT2ST20.ID Or devicelog.DeviceModel.getInstance.CurrentDevice.ID = AcceptedDevices.ATMOVITALST20.ID Or devicelog.DeviceModel.getInstance.CurrentDevice.ID = AcceptedDevices.ATMOVITALS20.ID Or _
                             devicelog.DeviceModel.getInstance.CurrentDevice.ID = AcceptedDevices.POINT2S20.ID Or devicelog.DeviceModel.getInstance.CurrentDevice.ID = AcceptedDevices.POINT2ST25.ID Or devicelog.DeviceModel.getInstance.CurrentDevice.ID = AcceptedDevices.ATMOVITALST25.ID Then
                             Calcpoint2IslopeAndEslopeDependencys()
-                        ElseIf Deklarationen.GetDeviceBigType = devType.Fund30 Or Deklarationen.GetDeviceBigType = devType.Fund25 And devicelog.DeviceModel.getInstance.CurrentDevice.SoftwareVersion >= Convert.ToSingle(2.141) Then
+                        ElseIf (Deklarationen.GetDeviceBigType = devType.Fund30 Or Deklarationen.GetDeviceBigType = devType.Fund25) And devicelog.DeviceModel.getInstance.CurrentDevice.SoftwareVersion >= Convert.ToSingle(2.141) Then
                             ' The difference is never negative here, because the check above keeps
                             ' CboPress1 at or above CboPress2.
                             Dim exsMax As Integer = ELimitMin(CboPress1.SelectedIndex - CboPress2.SelectedIndex)
