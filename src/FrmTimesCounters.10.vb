@@ -15,6 +15,7 @@ Partial Public Class FrmTimesCounters
         Dim parentFrmMain As FrmMain = CType(Me.MdiParent, FrmMain)
 
         Dim txt_cmd As String
+        Dim timerPaused As Boolean = False
         Try
             If Not DeviceModel.getInstance().PortCommunication.RegularRequester.IsRealtimeRunning Then
                 If Not DeviceModel.getInstance().CurrentDevice Is Nothing Then
@@ -29,6 +30,7 @@ Partial Public Class FrmTimesCounters
                             ' Paused while parameters are sent and re-enabled after the send
                             ' below.
                             TimerNow.Enabled = False
+                            timerPaused = True
                             ' And binds tighter than Or, so this reads (mode 1 with the service
                             ' panel shown) Or (mode 2 with the SN panel shown). Neither operator
                             ' short-circuits, so both sides are always evaluated.
@@ -136,6 +138,7 @@ Partial Public Class FrmTimesCounters
             ' Runs on every path through this handler, including the early exit, the SD branch,
             ' the offline prompt and the real-time message.
             parentFrmMain.TryToCloseProgressView()           ' ...cancel progress view, and
+            If timerPaused Then TimerNow.Enabled = True
             DeviceModel.getInstance.PortCommunication.disengageCurPort()
             parentFrmMain.Enabled = True
             changeSendButtonFrame()
@@ -179,6 +182,7 @@ Partial Public Class FrmTimesCounters
                             Dim aduForm As New FrmADU
 
                             aduForm.ShowDialog(Me)
+                            aduForm.Dispose()
                         Else
                             Dim msg As String = getResourceString(PRFrmMain.DataLng, 23, "Please conclude the transmitting of the real time monitoring first.")
                             MsgBox(msg, CType(MsgBoxStyle.OkOnly, MsgBoxStyle), ProgName)
@@ -225,6 +229,7 @@ Partial Public Class FrmTimesCounters
                              Or DeviceModel.getInstance().CurrentDevice.ID.Equals(AcceptedDevices.POINT2ST25.ID) Then
                                 Dim overpressureForm As New FrmOverpressure()
                                 overpressureForm.ShowDialog(Me)
+                                overpressureForm.Dispose()
                             Else
                                 ' hier Hinweis ob Einrichten Durchflusswiderstand Druckmessanschluss OK?
                                 Dim msg As String = getResourceString(PRFrmMain.IniLng, 91, "Insert the flow resistor into the air outlet opening and connect the pressure measuring connection to the measuring tube. Close the air outlet and only then start the calibration.")
@@ -234,6 +239,7 @@ Partial Public Class FrmTimesCounters
 
                                 Dim calibrationForm As New FrmCalibration()
                                 calibrationForm.ShowDialog(Me)
+                                calibrationForm.Dispose()
                             End If
                         Else
                             Dim msg As String = getResourceString(PRFrmMain.DataLng, 23, "Please conclude the transmitting of the real time monitoring first.")
@@ -280,6 +286,7 @@ Partial Public Class FrmTimesCounters
 
                                 Dim sensortestForm As New FrmSensortest()
                                 sensortestForm.ShowDialog(Me)
+                                sensortestForm.Dispose()
                             End If
                         Else
                             Dim msg As String = getResourceString(PRFrmMain.DataLng, 23, "Please conclude the transmitting of the real time monitoring first.")
@@ -313,6 +320,7 @@ Partial Public Class FrmTimesCounters
                 If Not DeviceModel.getInstance().PortCommunication.RegularRequester.IsRealtimeRunning Then
                     ' A new end-check form is created on every click and replaces the one held in
                     ' prFrmEndcheck.
+                    If prFrmEndcheck IsNot Nothing Then prFrmEndcheck.Dispose()
                     prFrmEndcheck = New FrmEndcheck()
 
                     prFrmEndcheck.ShowDialog(Me)
