@@ -15,6 +15,8 @@ Partial Public Class FrmTimesCounters
 
 #Region "Member Variables"
 
+	Private m_BlowerTip As System.Windows.Forms.ToolTip
+
 #End Region
 
 #Region "Form Events"
@@ -69,7 +71,8 @@ Partial Public Class FrmTimesCounters
 #End Region
 
 	Private Sub TxtBlowerD_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TxtBlowerD.LostFocus
-		Dim myTip As System.Windows.Forms.ToolTip = New ToolTip
+		If m_BlowerTip Is Nothing Then m_BlowerTip = New ToolTip
+		Dim myTip As System.Windows.Forms.ToolTip = m_BlowerTip
 		Dim NewValue As Double
 		Try
 			myTip.ShowAlways = False
@@ -92,6 +95,13 @@ Partial Public Class FrmTimesCounters
         Catch ex As Exception
             If Debugvar Then ErrorMessage("TxtHeight_LostFocus, " & ex.ToString, "FrmPatient")
         End Try
+	End Sub
+
+	Private Sub FrmTimesCounters_BlowerTipFormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+		If m_BlowerTip IsNot Nothing Then
+			m_BlowerTip.Dispose()
+			m_BlowerTip = Nothing
+		End If
 	End Sub
 
 	Private Sub TxtBlowerD_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtBlowerD.KeyPress
@@ -161,6 +171,7 @@ Partial Public Class FrmTimesCounters
 	Private Sub BtnSNPnl_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSNPnl.Click
 		Dim i As Long
 		Dim fMain As FrmMain = CType(MdiParent, FrmMain)
+		Dim portEngaged As Boolean = False
 
 		Try
             If devicelog.DeviceModel.getInstance().CurrentDevice Is Nothing Then Exit Sub
@@ -205,6 +216,7 @@ Partial Public Class FrmTimesCounters
 			prDeviceHandle.SaveParaChanges(ParaNames.SerialNumber, tmp + reservedSerialNumberData)
 
 			DeviceModel.getInstance().PortCommunication.engageCurPort()
+			portEngaged = True
 			Dim titleInfo As String = ResourceTools.getResourceString(fMain.IniLng, 36, "Data Export")
 			Dim messageInfo As String = ResourceTools.getResourceString(fMain.IniLng, 37, "Sending Parameters")
 			Dim cancelButtonText As String = ResourceTools.getResourceString(fMain.BtnLng, 3, "Cancel")
@@ -217,6 +229,7 @@ Partial Public Class FrmTimesCounters
 			TxtSNPnl.ForeColor = Color.Black
 			fMain.catchParameterChangedStatus()
 			DeviceModel.getInstance().PortCommunication.disengageCurPort()
+			portEngaged = False
 			' The warning appears only after an edit in this form, and never when ServiceMode is
 			' 0.
 			If m_SerialnumberWasChanged Then
@@ -232,6 +245,7 @@ Partial Public Class FrmTimesCounters
 		Catch ex As Exception
 			log.Error("error in Method BtnSNPnl_Click", ex)
 		Finally
+			If portEngaged Then DeviceModel.getInstance().PortCommunication.disengageCurPort()
 			fMain.TryToCloseProgressView()
 			fMain.Enabled = True
 		End Try
