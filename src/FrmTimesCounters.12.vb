@@ -148,7 +148,7 @@ Partial Public Class FrmTimesCounters
         End With
 
         With Me.PnlMenuActive
-            .Left = 0.02 * .Width
+            .Left = 0.02 * PnlMenu.Width
             .Top = 0.04 * maxY
             .Width = row_width
             .Height = row_height
