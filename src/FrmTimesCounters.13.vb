@@ -216,7 +216,9 @@ Partial Public Class FrmTimesCounters
             Else
                 m_TextColor = Color.Black
             End If
-            e.Graphics.DrawString(Text, Me.Font, New SolidBrush(m_TextColor), 0.0F, 2.0F)
+            Using textBrush As New SolidBrush(m_TextColor)
+                e.Graphics.DrawString(Text, Me.Font, textBrush, 0.0F, 2.0F)
+            End Using
         End Sub
 
         Private Sub Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Enter
