@@ -145,7 +145,7 @@ Partial Public Class FrmTimesCounters
 
         Try
             ' TimerNow is stopped while the device clock is written and the pickers are reset. It
-            ' starts again once both pickers hold the new time.
+            ' starts again when this handler ends, also if writing the clock failed.
             Me.TimerNow.Enabled = False
             m_totalSecondCounter = 0
             m_TimeWasManuallyChanged = True
@@ -156,8 +156,9 @@ Partial Public Class FrmTimesCounters
             Me.m_DatePicker.Value = Now()
             Me.m_DatePicker.startUserPainting()
 
+        Catch ex As Exception : ErrorMessage("BtnSendPCTime_Click, " & ex.ToString, "FrmTimesCounters")
+        Finally
             Me.TimerNow.Enabled = True
-        Catch ex As Exception : If Debugvar Then ErrorMessage("BtnSendPCTime_Click, " & ex.ToString, "FrmTimesCounters")
         End Try
     End Sub
 
