@@ -9,7 +9,7 @@ Partial Public Class FrmTimesCounters
 
             valSng = CboIStandbyD.SelectedIndex * prDeviceHandle.DevicePara(ParaNames.StandByCycle).VStep + prDeviceHandle.DevicePara(ParaNames.StandByCycle).Min
 
-            If valSng <> prDeviceHandle.DevicePara(ParaNames.StandByCycle).Value Then
+            If valSng <> prDeviceHandle.DevicePara(ParaNames.StandByCycle).Saved Then
                 CboIStandbyD.ForeColor = ColorTranslator.FromOle(COLOR_RED)
             Else
                 CboIStandbyD.ForeColor = Color.Black
