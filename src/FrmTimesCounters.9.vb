@@ -37,6 +37,12 @@ Partial Public Class FrmTimesCounters
                 prDeviceHandle.SaveParaChanges(ParaNames.BlowerRealTime, l_tmp_lng)
             End If
         Catch excep As Exception
+            LblIBlowerRValue.ForeColor = ColorTranslator.FromOle(COLOR_RED)
+            TxtIBlowerR.ForeColor = ColorTranslator.FromOle(COLOR_RED)
+            If TypeOf excep Is InvalidCastException Then
+                ' Unreadable text stages the saved value again, so no earlier entry is sent.
+                prDeviceHandle.SaveParaChanges(ParaNames.BlowerRealTime, CLng(prDeviceHandle.DevicePara(ParaNames.BlowerRealTime).Saved))
+            End If
             If Debugvar Then
                 Call ErrorMessage("TxtIBlowerR_TextChanged, " & excep.ToString, "FrmTimesCounters")
             End If
@@ -46,7 +52,7 @@ Partial Public Class FrmTimesCounters
     Private Sub TxtIBlowerR_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtIBlowerR.KeyPress
         Try
             ' Only digits, comma and backspace can be typed. CSng parses with the current culture.
-            ' Text it cannot read throws, the exception is caught, and nothing is staged.
+            ' Text it cannot read throws, the exception is caught, and the saved value is staged.
             If InStr("1234567890," & Chr(8), CStr(e.KeyChar)) = 0 Then
                 Beep()
                 e.Handled = True
