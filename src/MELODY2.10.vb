@@ -156,8 +156,9 @@ Partial Public Class MELODY2
                 Return -1
             End If
         Catch ex As Exception
-            ' After an exception the function returns 0, the same as no power.
+            ' After an exception the function returns -1, the same as a failed read.
             If Debugvar Then ErrorMessage("CheckDevicePower, " & ex.ToString, "AutoTREND.vb")
+            Return -1
         End Try
     End Function
 
