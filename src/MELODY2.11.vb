@@ -140,8 +140,7 @@ Partial Public Class MELODY2
             f = d(67)
             Device.DevicePara(Deklarationen.ParaNames.BlowerCycle).Value = Device.DevicePara(Deklarationen.ParaNames.BlowerCycle).Value + f * 256 ^ 2
             f = d(68)
-            f = f * 256 ^ 3
-            Device.DevicePara(Deklarationen.ParaNames.BlowerCycle).Value = Device.DevicePara(Deklarationen.ParaNames.BlowerCycle).Value + f
+            Device.DevicePara(Deklarationen.ParaNames.BlowerCycle).Value = Device.DevicePara(Deklarationen.ParaNames.BlowerCycle).Value + f * 256 ^ 3
 
             Device.DevicePara(Deklarationen.ParaNames.FilterCycle).Value = d(69)
             f = d(70)
@@ -273,7 +272,8 @@ Partial Public Class MELODY2
             Next i
         Catch exp As Exception
             ' After an error the remaining fields are not read and Saved is not updated. The
-            ' message appears only when Debugvar is set.
+            ' error is always logged; the message appears only when Debugvar is set.
+            log.Error("Error in Method WriteDeviceParameters", exp)
             If Debugvar Then ErrorMessage("WriteDeviceParameters, " & exp.ToString(), "AutoTREND.vb")
         End Try
     End Function
