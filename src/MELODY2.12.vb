@@ -164,8 +164,9 @@ Partial Public Class MELODY2
                 Next i
             End If
         Catch ex As Exception
-            ' Errors are reported only when Debugvar is True; otherwise the method returns quietly
-            ' with a partly decoded block.
+            ' Errors are shown only when Debugvar is True; in every case they are logged, since
+            ' the block may be only partly decoded.
+            log.Error("Error in Method WritePatientData", ex)
             If Debugvar = True Then ErrorMessage("WritePatientData, " & ex.ToString, "AutoTREND.vb")
         End Try
     End Sub
