@@ -67,12 +67,12 @@ Partial Public Class MELODY2
             If DevicePara(ParaNames.IntroText).Changed = 1 Then 'Name in Puffer kopieren
                 Dim i As Long
                 Dim Buffer As String
-                i = InStr(DevicePara(ParaNames.IntroText).Value, "vbCrLf")
+                i = InStr(DevicePara(ParaNames.IntroText).Value, vbCrLf)
                 If i = 0 Then
                     Buffer = CStr(DevicePara(ParaNames.IntroText).Value)
                 Else 'Enter rausnehmen!
                     Buffer = Microsoft.VisualBasic.Left(CStr(DevicePara(ParaNames.IntroText).Value), i - 1)
-                    Buffer = Buffer & Mid(CStr(DevicePara(ParaNames.IntroText).Value), i + 6)
+                    Buffer = Buffer & Mid(CStr(DevicePara(ParaNames.IntroText).Value), i + 2)
                 End If
                 ' The welcome text fills exactly 32 bytes, 81 to 112. Longer text is cut off and
                 ' shorter text is padded with zeros.
