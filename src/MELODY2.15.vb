@@ -68,7 +68,7 @@ Partial Public Class MELODY2
 				If PatientPara(i).Changed = 1 Then
 					wert = 0
 					st1 = PatientPara(i).Value
-					For i = 0 To Len(st1) - 1
+					For i = 0 To Math.Min(Len(st1), 32) - 1
 						If i = 0 Then
 							Wert2 = AscW(Left(st1, 1))
 							' Each character is stored as two bytes, low byte first; "Ab" gives 41
@@ -111,7 +111,7 @@ Partial Public Class MELODY2
 				If PatientPara(i).Changed = 1 Then
 					wert = 0
 					st1 = PatientPara(i).Value
-					For i = 0 To Len(st1) - 1
+					For i = 0 To Math.Min(Len(st1), If(Pointer <> 7, 32, 16)) - 1
 						If i = 0 Then
 							Wert2 = AscW(Left(st1, 1))
 							ParaSend(Offset + wert) = CByte(Wert2 Mod 256)
@@ -238,7 +238,7 @@ Partial Public Class MELODY2
 			If PatientPara(i).Changed = 1 Then
 				wert = 0
 				st1 = PatientPara(i).Value
-				For i = 0 To Len(st1) - 1
+				For i = 0 To Math.Min(Len(st1), 32) - 1
 					If i = 0 Then
 						Wert2 = AscW(Left(st1, 1))
 						ParaSend(Offset + wert) = CByte(Wert2 Mod 256)
@@ -275,7 +275,7 @@ Partial Public Class MELODY2
 				If PatientPara(i).Changed = 1 Then
 					wert = 0
 					st1 = PatientPara(i).Value
-					For i = 0 To Len(st1) - 1
+					For i = 0 To Math.Min(Len(st1), 32) - 1
 						If i = 0 Then
 							Wert2 = AscW(Left(st1, 1))
 							ParaSend(Offset + wert) = CByte(Wert2 Mod 256)
@@ -324,9 +324,10 @@ Partial Public Class MELODY2
 			End If
 			
 		Catch ex As Exception
-			' Errors are reported only when Debugvar is set; otherwise the method ends silently
-			' and whatever was written so far stays in ParaSend.
+			' Errors are reported only when Debugvar is set; the exception is then passed on
+			' to the caller.
 			If Debugvar Then ErrorMessage(("WritePatientSend, " & ex.ToString), "AutoTREND.vb")
+			Throw
 		End Try
 		
 	End Function
