@@ -85,6 +85,11 @@ Partial Public Class MELODY2
                             End Select
                         End If
                     Next Blocknummer
+                Else
+                    MsgBox(PRFrmMain.IniLng(4) & "1070" & vbNewLine & _
+                            PRFrmMain.IniLng(5) & vbNewLine & _
+                             PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
+                    Exit Sub
                 End If
 
                 PatientData = DeviceModel.getInstance.PortCommunication.Data
@@ -324,7 +329,7 @@ Partial Public Class MELODY2
                 If Not .TxtWeight.Text = "" And Not .TxtHeight.Text = "" Then
                     If PatientPara(9).Value <> 0 Then 'PatientPara(9) is Height
                         'PatientHeight is not zero
-                        Weight = PatientPara(8).Value  'PatientPara(8) is Weight
+                        Weight = PatientPara(8).Value / PatientPara(8).Convert  'PatientPara(8) is Weight
                         Height = PatientPara(9).Value  'PatientPara(9) is Height
                         If .RBtnLb.Checked = True Then
                             ' The factor 0.45359237 converts pounds to kilograms.
