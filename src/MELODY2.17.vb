@@ -156,6 +156,7 @@ Partial Public Class MELODY2
                 End If
                 .TxtMax.ForeColor = Color.Black
                 ' BMI
+                .LblBMIValue.Text = ""
                 If .TxtWeight.Text <> "" And .TxtHeight.Text <> "" Then
                     If PatientPara(9).Value <> 0 Then
                         PSVWeight = PatientPara(8).Value / PatientPara(8).Convert
