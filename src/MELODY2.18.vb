@@ -45,7 +45,8 @@ Partial Public Class MELODY2
 
         Dim f As Integer
 
-        Dim drawFont As New Font(FontFamily.GenericSansSerif, 8, FontStyle.Regular)
+        Dim drawFont As Font
+        Dim Grafik As Graphics = Nothing
 
         Dim OffsetX As Single
         Dim OffsetY As Single
@@ -75,11 +76,12 @@ Partial Public Class MELODY2
                     Exit Sub
                 End If
 
-                Dim Grafik As Graphics = Graphics.FromImage(.PicDrawCanvas.Image)
+                Grafik = Graphics.FromImage(.PicDrawCanvas.Image)
 
                 ' A new panel Graphics is made on each call and kept in GraPnlGraphic.
                 ' Clearing it to COLOR_PANEL removes the labels of the previous curve before
                 ' the new ones are drawn.
+                If .GraPnlGraphic IsNot Nothing Then .GraPnlGraphic.Dispose()
                 .GraPnlGraphic = .PnlGraphic.CreateGraphics
                 .GraPnlGraphic.Clear(System.Drawing.ColorTranslator.FromOle(COLOR_PANEL))
                 Grafik.Clear(System.Drawing.ColorTranslator.FromOle(COLOR_DIAGRAMM))
@@ -378,6 +380,9 @@ Partial Public Class MELODY2
             ' when Debugvar is set.
             If Debugvar Then ErrorMessage("UpdateSettingsGraphicDisplay, " & e.ToString, "BiLevel.vb")
 
+        Finally
+            BlackPen.Dispose()
+            If Grafik IsNot Nothing Then Grafik.Dispose()
         End Try
     End Sub
 
