@@ -22,7 +22,9 @@ Partial Public Class MELODY2
             ' after this method returns.
             drawFormat.FormatFlags = StringFormatFlags.DisplayFormatControl
             Deklarationen.Fonts = Deklarationen.FontNormal
+            Dim OldBrush As Brush = Deklarationen.Brush
             Deklarationen.Brush = New SolidBrush(Color.Black)
+            If OldBrush IsNot Nothing Then OldBrush.Dispose()
 
             Dim Counter As Long
             Dim Breite, Hoehe As Long
@@ -1421,6 +1423,8 @@ Partial Public Class MELODY2
             If Deklarationen.Debugvar Then
                 Deklarationen.ErrorMessage("DesignView(FrmTimesCounters), " & EX.ToString, "AutoTREND")
             End If
+        Finally
+            Stift.Dispose()
         End Try
     End Function  'Alles-Design
 
