@@ -40,6 +40,7 @@ Partial Public Class MELODY2
             Format.FormatFlags = StringFormatFlags.DisplayFormatControl
 
             Fonts = FontNormal
+            If Brush IsNot Nothing Then Brush.Dispose()
             Brush = New SolidBrush(Color.Black)
 
             Width = Frm.Width
@@ -553,14 +554,8 @@ Partial Public Class MELODY2
                     BMI = PatientPara(8).Value / PatientPara(8).Convert
                     SizeBMI = PatientPara(9).Value / PatientPara(9).Convert
 
-                    If Frm.RBtnLb.Checked = True Then
-                        BMI = BMI * 0.45359237
-                    End If
-                    If Frm.RBtnIn.Checked = True Then
-                        SizeBMI = SizeBMI * 0.0254
-                    Else
-                        SizeBMI = SizeBMI / 100
-                    End If
+                    ' PatientPara(8) is stored in kg and PatientPara(9) in cm, whatever unit is shown.
+                    SizeBMI = SizeBMI / 100
                     Frm.LblBMIValue.Visible = True
 
                     Frm.LblBMIValue.Text = Strings.Format(BMI / (SizeBMI ^ 2), "0.0")
@@ -817,7 +812,7 @@ Partial Public Class MELODY2
 
                 If PnlPressureBack IsNot Nothing AndAlso PnlPressureBack.Count > 0 Then
                     For i = PnlPressureBack.Count - 1 To 0 Step -1
-                        Frm.PnlBack.Controls.Remove(PnlPressureBack(i))
+                        Frm.PnlColor.Controls.Remove(PnlPressureBack(i))
                     Next
                 End If
 
@@ -1125,6 +1120,8 @@ Partial Public Class MELODY2
             ' as far as they got. It is reported only when Debugvar is set. The function returns
             ' Nothing on every path.
             If Debugvar Then ErrorMessage("DesignView(FrmPatient), " & ex.ToString, "AutoTREND")
+        Finally
+            GraphPen.Dispose()
         End Try
 
     End Function
