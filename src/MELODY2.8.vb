@@ -31,6 +31,7 @@ Partial Public Class MELODY2
 				returncode = False
 			End If
 		Catch ex As System.Exception
+			returncode = False
 			If Debugvar = True Then
 				ErrorMessage("EndcheckSendParameters, " & ex.ToString, "AutoTREND.vb")
 			End If
@@ -371,6 +372,7 @@ Partial Public Class MELODY2
 				Return 2
 			End If
 		Catch ex As System.Exception
+			returncode = 2
 			If Debugvar = True Then
 				ErrorMessage("ReturnTherapyRunningState, " & ex.ToString, "AutoCPAP.vb")
 			End If
