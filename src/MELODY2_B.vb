@@ -274,9 +274,9 @@ Partial Public Class MELODY2
             End If
 
         Catch ex As Exception
-            ' An exception is reported only when Debugvar is set; otherwise it is dropped
-            ' silently. The function has no Return, so it always returns Nothing.
-            If Debugvar Then ErrorMessage("WriteValuesOfForm(FrmTimesCounters), " & ex.ToString, "AutoTREND")
+            ' An exception is always reported. The function has no Return, so it always returns
+            ' Nothing.
+            ErrorMessage("WriteValuesOfForm(FrmTimesCounters), " & ex.ToString, "AutoTREND")
         End Try
     End Function
 
