@@ -8,7 +8,7 @@ Partial Public Class MonoLevel
 
     Public Overridable Sub UpdateSettingsGraphicDisplay()
         Dim BitmapAux As Bitmap
-        Dim GR_Pic As Graphics
+        Dim GR_Pic As Graphics = Nothing
         Dim i As Integer
         Dim pointY As Single
         Dim pointX As Single
@@ -24,6 +24,7 @@ Partial Public Class MonoLevel
         Try
 
             ' Font Parameter setzen
+            FormFont.Dispose()
             FormFont = FontNormal
             ' Screen Variablen setzen
             With prFrmSettings
@@ -49,6 +50,7 @@ Partial Public Class MonoLevel
                 ' each DrawLine.
                 GR_Pic = Graphics.FromImage(.PicDrawCanvas.Image)
                 ' Picturbox löschen
+                If .GraPnlGraphic IsNot Nothing Then .GraPnlGraphic.Dispose()
                 .GraPnlGraphic = .PnlGraphic.CreateGraphics ' Echtzeitkurvenpanel
                 .GraPnlGraphic.Clear(ColorTranslator.FromOle(COLOR_PANEL))
                 ' Bitmap löschen
@@ -229,6 +231,9 @@ Partial Public Class MonoLevel
             If Debugvar Then
                 ErrorMessage("UpdateSettingsGraphicDisplay, " & ex.ToString, "MonoLevel.vb")
             End If
+        Finally
+            PenBackground.Dispose()
+            If GR_Pic IsNot Nothing Then GR_Pic.Dispose()
         End Try
 
     End Sub
@@ -623,6 +628,7 @@ Partial Public Class MonoLevel
                 TurbineOFF = EndcheckSendParameters(False)
             End If
         Catch ex As Exception
+            TurbineOFF = False
             If Debugvar Then
                 ErrorMessage("TurbineOFF, " & ex.ToString, "MonoLevel.vb")
             End If
@@ -653,6 +659,7 @@ Partial Public Class MonoLevel
                 TurbineOnOff(0)
             End If
         Catch ex As Exception
+            EndcheckSendParameters = False
             If Debugvar Then
                 ErrorMessage("EndcheckSendParameters, " & ex.ToString, "MonoLevel.vb")
             End If
