@@ -308,9 +308,8 @@ Partial Public Class MonoLevel
             Deklarationen.prFrmEndcheck.Enabled = True
             Deklarationen.prFrmEndcheck.Activate()
 
-            ' After an exception the result is also True. False comes only from the two early
-            ' exits.
-            DoEndcheck = True
+            ' After an exception the result is False, as after the two early exits.
+            DoEndcheck = False
 
         End Try
 
