@@ -226,6 +226,7 @@ Partial Public Class MonoLevel
             If Debugvar Then ErrorMessage("WriteValuesOfView(FrmTimesCounters), " & ex.ToString, "AutoTREND")
         End Try
 
+        gPen.Dispose()
         Return i
     End Function
 
