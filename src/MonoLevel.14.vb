@@ -189,7 +189,7 @@ Partial Public Class MonoLevel
 
             ' While menu type changes are blocked, the combo box keeps its previous selection and
             ' color.
-            If Not DevicePara(ParaNames.MenuTypeChangeBlocked).Value Then
+            If Not CBool(DevicePara(ParaNames.MenuTypeChangeBlocked).Value) Then
                 With Frm.CboMenuType
                     .ForeColor = Color.Black
                     ' Index 0 is advanced and index 1 is basic. So MenuType 1 selects advanced and
