@@ -1138,6 +1138,9 @@ Partial Public Class MonoLevel
             If Debugvar Then
                 ErrorMessage("DesignView(FrmTimesCounters), " & ex.ToString(), "AutoTREND")
             End If
+        Finally
+            Pen1.Dispose()
+            FormatX.Dispose()
         End Try
 
     End Function
