@@ -51,8 +51,8 @@ Partial Public Class MonoLevel
 
         Catch ex As Exception
             ' An exception stops the remaining counters: those above stay changed, those below
-            ' keep their old values. Without Debugvar nothing is shown.
-            If Debugvar Then ErrorMessage("BtnSBDelete_Click, " + ex.ToString, "FrmTimesCounters")
+            ' keep their old values. Without Debugvar nothing is shown; the error is logged.
+            If Debugvar Then ErrorMessage("BtnSBDelete_Click, " + ex.ToString, "FrmTimesCounters") Else log.Error("BtnSBDelete_Click, FrmTimesCounters", ex)
         End Try
     End Function
 
@@ -80,7 +80,7 @@ Partial Public Class MonoLevel
             prDeviceHandle.SaveParaChanges(ParaNames.TherapyTime, Time)
 
         Catch ex As Exception
-            If Debugvar Then ErrorMessage("BtnBlowerRDelete_Click, " + ex.ToString, "FrmTimesCounters")
+            If Debugvar Then ErrorMessage("BtnBlowerRDelete_Click, " + ex.ToString, "FrmTimesCounters") Else log.Error("BtnBlowerRDelete_Click, FrmTimesCounters", ex)
         End Try
     End Function
 
