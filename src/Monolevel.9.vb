@@ -64,8 +64,8 @@ Partial Public Class MonoLevel
 
         Catch ex As Exception
             ' Any exception skips the remaining counters, leaving those already handled changed,
-            ' and is reported only when Debugvar is set.
-            If Debugvar Then ErrorMessage("BtnTherapyDelete_Click, " & ex.ToString, "FrmTimesCounters")
+            ' and is always reported.
+            ErrorMessage("BtnTherapyDelete_Click, " & ex.ToString, "FrmTimesCounters")
         End Try
 
     End Function
