@@ -171,6 +171,7 @@ Partial Public Class PRISMA2
                 CheckDevicePower = -1
             End If
         Catch ex As Exception
+            CheckDevicePower = -1
             If Debugvar Then
                 Deklarationen.ErrorMessage("CheckDevicePower, " & ex.ToString, "AutoTREND.vb")
             End If
