@@ -166,8 +166,7 @@ Partial Public Class PRISMA2
             tempvar = DevP(67)
             DevicePara(ParaNames.BlowerCycle).Value = DevicePara(ParaNames.BlowerCycle).Value + tempvar * 65536.0
             tempvar = DevP(68)
-            tempvar = tempvar * 16777216.0
-            DevicePara(ParaNames.BlowerCycle).Value = DevicePara(ParaNames.BlowerCycle).Value + tempvar
+            DevicePara(ParaNames.BlowerCycle).Value = DevicePara(ParaNames.BlowerCycle).Value + tempvar * 16777216.0
 
             '-FilterCycle
             DevicePara(ParaNames.FilterCycle).Value = DevP(69)
