@@ -83,12 +83,12 @@ Partial Public Class PRISMA2 : Inherits BiLevel
                             End Select
                         End If
                     Next i
-                End If
-                Deklarationen.PatientData = Devicelog.DeviceModel.getInstance.PortCommunication.Data
-                Call WritePatientData(False, Devicelog.DeviceModel.getInstance.PortCommunication.Data)
-                If PlausibilityPatientPara() = False Then
-                    MsgBox(Deklarationen.PRFrmMain.IniLng(4) & "1060" & Chr(13) & Chr(10) & Deklarationen.PRFrmMain.IniLng( _
-                        5) & Chr(13) & Chr(10) & Deklarationen.PRFrmMain.IniLng(39), vbExclamation, Deklarationen.ProgName)
+                    Deklarationen.PatientData = Devicelog.DeviceModel.getInstance.PortCommunication.Data
+                    Call WritePatientData(False, Devicelog.DeviceModel.getInstance.PortCommunication.Data)
+                    If PlausibilityPatientPara() = False Then
+                        MsgBox(Deklarationen.PRFrmMain.IniLng(4) & "1060" & Chr(13) & Chr(10) & Deklarationen.PRFrmMain.IniLng( _
+                            5) & Chr(13) & Chr(10) & Deklarationen.PRFrmMain.IniLng(39), vbExclamation, Deklarationen.ProgName)
+                    End If
                 End If
                 Deklarationen.prDeviceHandle.WriteValuesofView(Deklarationen.prFrmPatient)
                 Exit Sub
@@ -318,7 +318,7 @@ Partial Public Class PRISMA2 : Inherits BiLevel
 
                 ' This guard keeps the height divisor from being zero.
                 If Device.PatientPara(9).Value <> 0 Then
-                    BMI = Device.PatientPara(8).Value
+                    BMI = Device.PatientPara(8).Value / Device.PatientPara(8).Convert
                     Convert = Device.PatientPara(9).Value
 
                     If Deklarationen.prFrmPatient.RBtnLb.Checked Then
