@@ -185,7 +185,7 @@ Partial Public Class PRISMA2
             End If
             ScreenStartTop = ScreenStartTop + ScreenTop + Frm.PnlMinPressure.Height
             Frm.PnlSN.Top = ScreenStartTop
-            ScreenStartTop = ScreenStartTop + ScreenTop + Frm.PnlMinPressure.Height
+            ScreenStartTop = ScreenStartTop + ScreenTop + Frm.PnlSN.Height
             Frm.PnlSVersion.Top = ScreenStartTop
             ' Only the first 16 characters are shown, although the buffer holds up to 32.
             Frm.LblSNValue.Text = Trim(Left(Device.DevicePara(Deklarationen.ParaNames.SerialNumber).Value, 16))
