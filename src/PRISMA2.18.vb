@@ -303,10 +303,13 @@ Partial Public Class PRISMA2
                 End If
             End If
         Catch ex As Exception
-            ' Any exception above ends the update where it occurred. The message is shown only
-            ' when Debugvar is set, so otherwise the screen may be left partly written without
-            ' notice.
-            If Debugvar Then ErrorMessage("WriteValuesOfForm(FrmTimesCounters), " & ex.ToString, "AutoTREND")
+            ' Any exception above ends the update where it occurred. The full exception text is
+            ' shown only when Debugvar is set; otherwise a short message is shown.
+            If Debugvar Then
+                ErrorMessage("WriteValuesOfForm(FrmTimesCounters), " & ex.ToString, "AutoTREND")
+            Else
+                ErrorMessage("WriteValuesOfForm(FrmTimesCounters), " & ex.Message, "AutoTREND")
+            End If
         End Try
 
     End Function
