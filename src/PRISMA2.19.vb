@@ -2,19 +2,20 @@ Partial Public Class PRISMA2
     Inherits BiLevel
 
     ''' <summary>
-    ''' Each field reads the clock through its own Now call. Only the last two digits of the year
+    ''' All fields come from a single reading of the clock. Only the last two digits of the year
     ''' are sent, so a year ending in 07 sends 7.
     ''' </summary>
     Public Overrides Function WriteDateTimeNow()
-        prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(DateAndTime.Day(Now)))
-        prDeviceHandle.SaveParaChanges(ParaNames.DateMonth, CLng(DateAndTime.Month(Now)))
-        prDeviceHandle.SaveParaChanges(ParaNames.DateYear, CLng(DateAndTime.Year(Now) Mod 100))
+        Dim CurrentTime As Date = Now
+        prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(DateAndTime.Day(CurrentTime)))
+        prDeviceHandle.SaveParaChanges(ParaNames.DateMonth, CLng(DateAndTime.Month(CurrentTime)))
+        prDeviceHandle.SaveParaChanges(ParaNames.DateYear, CLng(DateAndTime.Year(CurrentTime) Mod 100))
         ' Weekday uses the Visual Basic default week start, so Sunday sends 1 and Saturday sends
         ' 7.
-        prDeviceHandle.SaveParaChanges(ParaNames.WeekDay, CLng(DateAndTime.Weekday(Now)))
-        prDeviceHandle.SaveParaChanges(ParaNames.TimeSecond, CLng(DateAndTime.Second(Now)))
-        prDeviceHandle.SaveParaChanges(ParaNames.TimeMinute, CLng(DateAndTime.Minute(Now)))
-        prDeviceHandle.SaveParaChanges(ParaNames.TimeHour, CLng(DateAndTime.Hour(Now)))
+        prDeviceHandle.SaveParaChanges(ParaNames.WeekDay, CLng(DateAndTime.Weekday(CurrentTime)))
+        prDeviceHandle.SaveParaChanges(ParaNames.TimeSecond, CLng(DateAndTime.Second(CurrentTime)))
+        prDeviceHandle.SaveParaChanges(ParaNames.TimeMinute, CLng(DateAndTime.Minute(CurrentTime)))
+        prDeviceHandle.SaveParaChanges(ParaNames.TimeHour, CLng(DateAndTime.Hour(CurrentTime)))
     End Function
 
     ''' <summary>
@@ -26,7 +27,7 @@ Partial Public Class PRISMA2
     ''' </summary>
     Public Overrides Sub UpdateSettingsGraphicDisplay()
         Dim CurveIndex As Integer
-        Dim Font As New Font(FontFamily.GenericSansSerif, 8, FontStyle.Regular)
+        Dim Font As Font = FontNormal
         Dim j, i, GraphicHeight As Integer
         Dim x, y As Single
         Dim YMargin As Integer
@@ -359,6 +360,7 @@ Partial Public Class PRISMA2
                     .PicAux5.Visible = False
                     .PnlAux2.Visible = False
                     .PicDrawCanvas.Invalidate()
+                    DiagramGraphics.Dispose()
                 End If 'If Not .PicDrawCanvas.Image Is Nothing Then
             End With
 
@@ -366,6 +368,8 @@ Partial Public Class PRISMA2
             If Debugvar = True Then
                 ErrorMessage("UpdateSettingsGraphicDisplay, " & e.ToString, "BiLevel.vb")
             End If
+        Finally
+            GreyPen.Dispose()
         End Try
     End Sub
 
