@@ -1530,6 +1530,9 @@ Partial Public Class PRISMA2 : Inherits BiLevel
             If Debugvar Then
                 ErrorMessage("DesignView(FrmTimesCounters), " & ex.ToString, "AutoTREND")
             End If
+        Finally
+            pen.Dispose()
+            MyStringFormat.Dispose()
         End Try
     End Function
 #End Region
