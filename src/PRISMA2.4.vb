@@ -33,6 +33,7 @@ Partial Public Class PRISMA2
 
             MyFormat.FormatFlags = StringFormatFlags.DisplayFormatControl
             Fonts = FontNormal
+            If Brush IsNot Nothing Then Brush.Dispose()
             Brush = New SolidBrush(Color.Black)
 
             'Formgröße zuweisen
@@ -589,6 +590,8 @@ Partial Public Class PRISMA2
                     bp = ((PatientPara(9).Value / PatientPara(9).Convert) / 100)
                     Frm.LblBMIValue.Text = Format(((blaTemp) / (bp ^ 2)), "0.0")
                 End If
+            Else
+                Frm.LblBMIValue.Text = ""
             End If
 
             '-------------------------------------------------------------------------
@@ -795,6 +798,7 @@ Partial Public Class PRISMA2
             lblNPBuffer = New System.Windows.Forms.Label
             'Calculating Button
             lblNPBuffer.Font = FontNormal
+            lblNPBuffer.AutoSize = True
             lblNPBuffer.Text = PRFrmMain.BtnLng(5) & " / " & PRFrmMain.BtnLng(6)
             ' A throwaway label measures the height of the combined on/off caption in FontNormal.
             ' When 70% of the row is too short for it, the button grows to 71% and starts 7.5%
@@ -1183,6 +1187,8 @@ Partial Public Class PRISMA2
             ' and a message appears only when Debugvar is set.
             If Debugvar = True Then ErrorMessage("DesignView(FrmPatient), " & ex.ToString, "AutoTREND")
 
+        Finally
+            MyPen.Dispose()
         End Try
     End Function
 
