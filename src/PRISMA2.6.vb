@@ -267,8 +267,9 @@ Partial Public Class PRISMA2
             prDeviceHandle.WriteValuesOfView(prFrmSettings)
             prDeviceHandle.WriteValuesOfView(prFrmTimesCounters)
         Catch ex As Exception
-            ' Exceptions are only logged, and the function then falls through to the common exit.
+            ' Exceptions are logged and shown to the user, and the function then falls through to the common exit.
             log.Error("error, while tried to delete memory and send factory settings", ex)
+            MsgBox(ex.Message & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
         End Try
 ExitSub:
         ' Every path, whether success, device error or exception, returns Nothing, so callers
