@@ -352,10 +352,11 @@ Partial Public Class PRISMA2
             Else
                 MsgBox(PRFrmMain.IniLng(8), MsgBoxStyle.Exclamation, ProgName)
                 ' A failed realtime read shows a blocking message and returns 2. An exception
-                ' instead leaves the result at 0, which reads as passive.
+                ' also returns 2.
                 Return 2
             End If
         Catch ex As Exception
+            ReturnTherapyRunningState = 2
             If Debugvar Then ErrorMessage("ReturnTherapyRunningState, " & ex.ToString, "AutoCPAP.vb")
         End Try
     End Function
@@ -377,12 +378,13 @@ Partial Public Class PRISMA2
             ' The block id and GetBlockNumber use the same 16; change both together.
             Dim PRErr As Long = devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
             ' Any nonzero result is an error code that is shown to the user and turns the result
-            ' to False. An exception leaves the result at True.
+            ' to False. An exception also turns the result to False.
             If Not (PRErr = 0) Then
                 MsgBox(PRFrmMain.IniLng(4) & PRErr.ToString & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
                 EndcheckSendParameters = False
             End If
         Catch ex As Exception
+            EndcheckSendParameters = False
             If Debugvar Then ErrorMessage("EndcheckSendParameters, " & ex.ToString, "AutoTREND.vb")
         End Try
     End Function
