@@ -328,13 +328,13 @@ Partial Public Class PRISMA2
                                     End Select
                                 End If
                             Next s
-                        End If
 
-                        PatientData = DeviceModel.getInstance.PortCommunication.Data
+                            PatientData = DeviceModel.getInstance.PortCommunication.Data
 
-                        WritePatientData(False, DeviceModel.getInstance.PortCommunication.Data)
-                        If PlausibilityPatientPara() = False Then
-                            MsgBox(PRFrmMain.IniLng(4) & "1060" & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
+                            WritePatientData(False, DeviceModel.getInstance.PortCommunication.Data)
+                            If PlausibilityPatientPara() = False Then
+                                MsgBox(PRFrmMain.IniLng(4) & "1060" & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
+                            End If
                         End If
                     End If
 
@@ -352,6 +352,9 @@ Partial Public Class PRISMA2
                     End If
 
                     If error_procedure = True Then
+                        PRFrmMain.Enabled = True
+                        prFrmEndcheck.Enabled = True
+                        prFrmEndcheck.Activate()
                         Exit Function
                     End If
 
