@@ -264,7 +264,7 @@ Partial Public Class ParaNameCollection
         Device.DevicePara(Deklarationen.ParaNames.Mode).Unit = " "
         Device.DevicePara(Deklarationen.ParaNames.Mode).Mode = "All"
         Device.DevicePara(Deklarationen.ParaNames.Mode).Changed = 0
-        Device.DevicePara(Deklarationen.ParaNames.Mode).Saved = 1
+        Device.DevicePara(Deklarationen.ParaNames.Mode).Saved = 2
         Device.DevicePara(Deklarationen.ParaNames.Mode).Value = 2
         Device.DevicePara(Deklarationen.ParaNames.Mode).Form = 0
         Device.DevicePara(Deklarationen.ParaNames.Mode).Factory = True
