@@ -128,7 +128,7 @@ Partial Public Class ParaNameCollection
         DevicePara(ParaNames.PressCPAP).Unit = "hPa"
         DevicePara(ParaNames.PressCPAP).Mode = "All"
         DevicePara(ParaNames.PressCPAP).Changed = 0
-        DevicePara(ParaNames.PressCPAP).Saved = 400
+        DevicePara(ParaNames.PressCPAP).Saved = 600
         DevicePara(ParaNames.PressCPAP).Value = 600
         DevicePara(ParaNames.PressCPAP).Form = 0
         DevicePara(ParaNames.PressCPAP).Factory = True
@@ -473,7 +473,7 @@ Partial Public Class ParaNameCollection
         DevicePara(ParaNames.LCD).Unit = "%"
         DevicePara(ParaNames.LCD).Mode = "All"
         DevicePara(ParaNames.LCD).Changed = 0
-        DevicePara(ParaNames.LCD).Saved = 100
+        DevicePara(ParaNames.LCD).Saved = 50
         DevicePara(ParaNames.LCD).Value = 50
         DevicePara(ParaNames.LCD).Form = 0
         DevicePara(ParaNames.LCD).Factory = True
