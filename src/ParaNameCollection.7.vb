@@ -581,7 +581,7 @@ Partial Public Class ParaNameCollection
             .Unit = " "
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(1)
+            .Saved = CInt(0)
             .Value = CInt(0)
             .Form = 0
             .Factory = True
@@ -741,7 +741,7 @@ Partial Public Class ParaNameCollection
             .Unit = " "
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(0)
+            .Saved = CInt(242)
             .Value = CInt(242)
             .Form = 0
             .Factory = False
