@@ -815,6 +815,7 @@ Partial Public Class ParaNameCollection
 		Language = -1
 		AutoState = -1
 		AutoPress = -1
+		AutoPress2 = -1
 		AutoTime = -1
 		PinState = -1
 		PinCode = -1
