@@ -195,6 +195,7 @@ Partial Public Class PointCPAP
             End If
         Catch ex As Exception
             If Debugvar Then ErrorMessage("CheckDevicePower, " & ex.ToString, "AutoTREND.vb")
+            CheckDevicePower = -1
         End Try
     End Function
 
