@@ -146,8 +146,7 @@ Partial Public Class PointCPAP
             x = data(67)
             Device.DevicePara(ParaNames.BlowerCycle).Value = Device.DevicePara(ParaNames.BlowerCycle).Value + (x * 65536.0)
             x = data(68)
-            x = x * 16777216.0
-            Device.DevicePara(ParaNames.BlowerCycle).Value = Device.DevicePara(ParaNames.BlowerCycle).Value + x
+            Device.DevicePara(ParaNames.BlowerCycle).Value = Device.DevicePara(ParaNames.BlowerCycle).Value + (x * 16777216.0)
 
             Device.DevicePara(ParaNames.FilterCycle).Value = data(69)
             x = data(70)
