@@ -259,14 +259,14 @@ Partial Public Class PointCPAP
 				End If
 			End If
 			If DevicePara(Deklarationen.ParaNames.IntroText).Changed = 1 Then 'Intro-Text DC1 schreiben
-				pos = InStr(DevicePara(Deklarationen.ParaNames.IntroText).Value, "vbCrLf")
+				pos = InStr(DevicePara(Deklarationen.ParaNames.IntroText).Value, vbCrLf)
 				If pos = 0 Then
 					Bereich = DevicePara(Deklarationen.ParaNames.IntroText).Value
 				Else
 					Bereich = Left(DevicePara(Deklarationen.ParaNames.IntroText).Value, pos - 1)
-					' Only the first occurrence is removed; the 6 skips the length of the searched
+					' Only the first occurrence is removed; the 2 skips the length of the searched
 					' text.
-					Bereich = Bereich & Mid(DevicePara(Deklarationen.ParaNames.IntroText).Value, pos + 6)
+					Bereich = Bereich & Mid(DevicePara(Deklarationen.ParaNames.IntroText).Value, pos + 2)
 				End If
 				' The intro text fills bytes 81 to 112. Longer text is cut at 32 characters, and
 				' shorter text is padded with 0.
