@@ -353,6 +353,11 @@ Partial Public Class PointCPAP
                             End Select
                         End If
                     Next
+                Else
+                    MsgBox(PRFrmMain.IniLng(4) + "1070" + Chr(13) + Chr(10) _
+                         + PRFrmMain.IniLng(5) + Chr(13) + Chr(10) _
+                         + PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
+                    Exit Sub
                 End If
                 PatientData = DeviceModel.getInstance.PortCommunication.Data
                 WritePatientData(False, DeviceModel.getInstance.PortCommunication.Data)
