@@ -110,7 +110,7 @@ Partial Public Class PointCPAP
                     If Device.PatientPara(9).Value <> 0 Then
                         ' Indexes 8 and 9 are the weight and height slots that the counter c
                         ' reaches above.
-                        mWeight = Device.PatientPara(8).Value
+                        mWeight = Device.PatientPara(8).Value / Device.PatientPara(8).Convert
                         mSize = Device.PatientPara(9).Value
                         If .RBtnLb.Checked = True Then
                             mWeight = mWeight * 0.45359237
