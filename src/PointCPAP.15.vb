@@ -113,8 +113,8 @@ Partial Public Class PointCPAP
             '*** calculation of BMI ***
             If Not (Frm.TxtWeight.Text = "") And Not (Frm.TxtHeight.Text = "") Then
                 ' BMI is kg / m² from the stored metric values, whatever unit is displayed. For
-                ' example, 80 kg and 180 cm give 80 / 1.8² = 24.7. The label is only ever made
-                ' visible here, never hidden or cleared.
+                ' example, 80 kg and 180 cm give 80 / 1.8² = 24.7. The label is made visible
+                ' here and cleared when weight or height is missing.
                 If Device.PatientPara(PatNames.Height).Value <> 0 Then
                     Dim Weight As Single
                     Dim Height As Single
@@ -124,6 +124,8 @@ Partial Public Class PointCPAP
                     Frm.LblBMIValue.Visible = True
                     Frm.LblBMIValue.Text = Format((Weight / (Height ^ 2)), "0.0")
                 End If
+            Else
+                Frm.LblBMIValue.Text = ""
             End If
 
             Frm.TxtInsurance.Text = Device.PatientPara(PatNames.Insurance).Value
