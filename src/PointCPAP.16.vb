@@ -230,9 +230,9 @@ Partial Public Class PointCPAP
         Zeitausgabe = DateAdd(DateInterval.Year, 1999, Zeitausgabe)
             Frm.DTPAlarm.Value = Zeitausgabe
 
-            ' The enabled state follows the checkbox as it is when this runs. The checkbox is set
-            ' from AlarmClockState only further down.
-            If Frm.ChkActiveAlarm.Checked = True Then
+            ' The enabled state follows AlarmClockState. The checkbox is set from AlarmClockState
+            ' only further down.
+            If Devicepara(ParaNames.AlarmClockState).Value = 1 Then
                 Frm.DTPAlarm.Enabled = True
             Else
                 Frm.DTPAlarm.Enabled = False
@@ -244,7 +244,7 @@ Partial Public Class PointCPAP
             ' throws and stops the rest of the method.
             Frm.CboSlumber.SelectedIndex = ((Devicepara(ParaNames.AlarmClockSlumber).Value - Devicepara(ParaNames.AlarmClockSlumber).Min) / Devicepara(ParaNames.AlarmClockSlumber).VStep)
             Frm.CboSlumber.ForeColor = Color.Black
-            If Frm.ChkActiveAlarm.Checked = True Then
+            If Devicepara(ParaNames.AlarmClockState).Value = 1 Then
                 Frm.CboSlumber.Enabled = True
             Else
                 Frm.CboSlumber.Enabled = False
