@@ -1981,6 +1981,9 @@ Partial Public Class PointCPAP
       If Debugvar = True Then
         ErrorMessage("DesignView(FrmTimesCounters), " & ex.ToString, "POINT")
       End If
+    Finally
+      MyPen.Dispose()
+      TStringAlignment.Dispose()
     End Try
 
 
