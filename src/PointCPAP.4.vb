@@ -545,6 +545,7 @@ Partial Public Class PointCPAP
                 Frm.TxtMax.Text = ""
             End If
 
+            Frm.LblBMIValue.Text = ""
             If Frm.TxtWeight.Text <> "" And Frm.TxtHeight.Text <> "" Then
                 ' This repeats the zero check on the stored height so that the squared divisor
                 ' is never built from 0.
@@ -558,7 +559,7 @@ Partial Public Class PointCPAP
                     y = Device.PatientPara(9).Value / Device.PatientPara(9).Convert  'in m
 
                     ' BMI = kg / m². For example, 75 / 1.80² = 23.15 gives "23.1". If weight
-                    ' or height is missing, LblBMIValue keeps whatever text it had before.
+                    ' or height is missing, LblBMIValue stays empty.
                     Frm.LblBMIValue.Text = (Format(x / (y ^ 2), "0.0"))
 
                 End If
@@ -827,7 +828,7 @@ Partial Public Class PointCPAP
                 If Not PnlPressureBack Is Nothing Then
                     If PnlPressureBack.Count > 0 Then
                         For i = PnlPressureBack.Count - 1 To 0 Step -1
-                            Frm.PnlBack.Controls.Remove(PnlPressureBack(i))
+                            Frm.PnlColor.Controls.Remove(PnlPressureBack(i))
                         Next
                     End If
                 End If
@@ -1163,6 +1164,9 @@ Partial Public Class PointCPAP
                 ErrorMessage("DesignView(FrmPatient), " & ex.ToString, "AutoTREND")
             End If
 
+        Finally
+            PrStrokes.Dispose()
+            strFormat.Dispose()
         End Try
 
     End Function
