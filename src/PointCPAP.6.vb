@@ -286,7 +286,7 @@ Partial Public Class PointCPAP
         Dim CurveSoftstart As Bitmap
         Dim CurveMaskAlarm As Bitmap
         Dim index As Integer
-        Dim graphicCanvas As Graphics
+        Dim graphicCanvas As Graphics = Nothing
         Dim i As Integer
         Dim top As Single
         Dim left As Single
@@ -299,6 +299,7 @@ Partial Public Class PointCPAP
         Dim fontBrush As Color
 
         Try
+            GraphicsFont.Dispose()
             GraphicsFont = FontNormal
 
             With prFrmSettings
@@ -327,6 +328,7 @@ Partial Public Class PointCPAP
                 'Definitions
                 graphicCanvas = Graphics.FromImage(.PicDrawCanvas.Image)
 
+                If .GraPnlGraphic IsNot Nothing Then .GraPnlGraphic.Dispose()
                 .GraPnlGraphic = .PnlGraphic.CreateGraphics()
                 .GraPnlGraphic.Clear(ColorTranslator.FromOle(COLOR_PANEL))
 
@@ -558,6 +560,9 @@ Partial Public Class PointCPAP
             End With
         Catch ex As System.Exception
             If Deklarationen.Debugvar Then ErrorMessage("UpdateSettingsGraphicDisplay, " & ex.ToString(), "AutoCPAP.vb")
+        Finally
+            If graphicCanvas IsNot Nothing Then graphicCanvas.Dispose()
+            linePen.Dispose()
         End Try
 
     End Sub
