@@ -17,6 +17,7 @@ Partial Public Class PointCPAP : Inherits MonoLevel
         Dim ret As Integer
         Dim veryfy As Boolean
         Dim BlowerPrevOn As Boolean
+        Dim BlowerSwitchedOff As Boolean
         Dim show As Boolean
         BlowerPrevOn = False
         Try
@@ -46,6 +47,7 @@ Partial Public Class PointCPAP : Inherits MonoLevel
                     ' Slot 15 is the same slot EndcheckSendParameters clears when its TurbineOff
                     ' argument is True.
                     ParaSend(15) = 0
+                    BlowerSwitchedOff = True
 
                     ret = devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
                 Else
@@ -59,9 +61,9 @@ Partial Public Class PointCPAP : Inherits MonoLevel
             SendParameters(False, True)
             Thread.Sleep(200)
 
-            ' PrBlowerState is read again here rather than reusing the first result. Slot 15 is
-            ' set back to 1 only when the blower still reports running.
-            If show And prDeviceHandle.PrBlowerState = True Then
+            ' The first PrBlowerState result is reused here. Slot 15 is set back to 1 only when
+            ' the blower was running and was switched off above.
+            If BlowerSwitchedOff Then
                 ParaSend(15) = 1
 
                 ret = devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
@@ -554,7 +556,7 @@ Partial Public Class PointCPAP : Inherits MonoLevel
         Dim ret As Long
 
         Try
-            ' The result is set to True first, so an exception leaves it True. Such an exception
+            ' The result is set to True first; an exception sets it to False. Such an exception
             ' is only reported when Debugvar is set.
             EndcheckSendParameters = True
             IniParaSend()
@@ -569,6 +571,7 @@ Partial Public Class PointCPAP : Inherits MonoLevel
                 EndcheckSendParameters = False
             End If
         Catch ex As Exception
+            EndcheckSendParameters = False
             If Debugvar Then
                 ErrorMessage("EndcheckSendParameters, " & ex.ToString, "AutoTREND.vb")
             End If
