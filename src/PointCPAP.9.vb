@@ -328,7 +328,12 @@ Partial Public Class PointCPAP
                             blnSaveChanged = True
                         End If
                         ' A failed patient readback returns False here.
-                        If blnSaveChanged = True Then GoTo ende
+                        If blnSaveChanged = True Then
+                            PRFrmMain.Enabled = True
+                            prFrmEndcheck.Enabled = True
+                            prFrmEndcheck.Activate()
+                            GoTo ende
+                        End If
                         PatientData = DeviceModel.getInstance().PortCommunication.Data
                         WritePatientData(False, DeviceModel.getInstance().PortCommunication.Data)
                         If PlausibilityPatientPara() = False Then MsgBox(PRFrmMain.IniLng(4) & "1060" & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
@@ -362,8 +367,10 @@ Partial Public Class PointCPAP
             GoTo ende
             '************************************************************************************
         Catch e As Exception
-            ' Logged only. The method then returns False.
+            ' Logged, and both forms are enabled again. The method then returns False.
             log.Error("error in Method DoEndcheck", e)
+            PRFrmMain.Enabled = True
+            prFrmEndcheck.Enabled = True
         End Try
 ende:
         Return ret
