@@ -439,6 +439,8 @@ Partial Public Class PointS20
         Catch objException As Exception
             ' The exception is logged and the result stays False.
             log.Error("error in Method DoEndcheck", objException)
+            Deklarationen.PRFrmMain.Enabled = True
+            Deklarationen.prFrmEndcheck.Enabled = True
         End Try
 
 endcheck_end:
