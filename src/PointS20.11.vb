@@ -136,7 +136,7 @@ Partial Public Class PointS20
 
     ''' <summary>
     ''' Returns 1 when any of bits 2-5 of data byte 2 is set, 0 when none is, -1 when the read
-    ''' fails; an exception leaves the result at 0.
+    ''' fails; an exception also gives -1.
     ''' </summary>
     Public Overrides Function CheckDevicePower() As Integer
         Dim bitsArr(7) As Byte
@@ -161,6 +161,7 @@ Partial Public Class PointS20
                 CheckDevicePower = -1
             End If
         Catch ex As Exception
+            CheckDevicePower = -1
             If Debugvar Then ErrorMessage("CheckDevicePower, " & ex.ToString(), "AutoTREND.vb")
         End Try
     End Function
