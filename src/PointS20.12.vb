@@ -122,8 +122,7 @@ Partial Public Class PointS20
             tmpValue = Data(67)
             Device.DevicePara(ParaNames.BlowerCycle).Value = Device.DevicePara(ParaNames.BlowerCycle).Value + tmpValue * 256 ^ 2
             tmpValue = Data(68)
-            tmpValue *= 256 ^ 3
-            Device.DevicePara(ParaNames.BlowerCycle).Value = Device.DevicePara(ParaNames.BlowerCycle).Value + tmpValue
+            Device.DevicePara(ParaNames.BlowerCycle).Value = Device.DevicePara(ParaNames.BlowerCycle).Value + tmpValue * 256 ^ 3
             Device.DevicePara(ParaNames.FilterCycle).Value = Data(69)
             tmpValue = Data(70)
             Device.DevicePara(ParaNames.FilterCycle).Value = Device.DevicePara(ParaNames.FilterCycle).Value + tmpValue * 256
