@@ -338,6 +338,10 @@ Partial Public Class PointS20
                                 RCISequence(15) = CODE_BLOCK_EE1
                         End Select
                     Next
+                Else
+                    Dim Message As String = PRFrmMain.IniLng(4) & "1070" & ControlChars.NewLine & PRFrmMain.IniLng(5) & ControlChars.NewLine & PRFrmMain.IniLng(39)
+                    MsgBox(Message, MsgBoxStyle.Exclamation, ProgName)
+                    Return
                 End If
                 'Einlesen der Daten
                 PatientData = devicelog.DeviceModel.getInstance().PortCommunication.Data
