@@ -147,7 +147,7 @@ Partial Public Class PointS20
 					' Indices 8 and 9 are the weight and height read in the sequence above. A
 					' nonzero height keeps the BMI division from dividing by zero.
 					If (Device.PatientPara(9).Value <> 0) Then
-						gewicht = Device.PatientPara(8).Value 'Gewicht
+						gewicht = Device.PatientPara(8).Value / Device.PatientPara(8).Convert 'Gewicht
 						haut = Device.PatientPara(9).Value 'Hoehe
 
 						If (.RBtnLb.Checked = True) Then
