@@ -213,9 +213,9 @@ Partial Public Class PointS20
             ' 1 January 2000. Only the hour and minute shown by the picker carry meaning.
             Value = DateAdd(DateInterval.Year, 1999, Value)
             Frm.DTPAlarm.Value = Value
-            ' The picker and the slumber list follow ChkActiveAlarm as it stands at this point.
-            ' The checkbox itself is set from AlarmClockState further down.
-            If Frm.ChkActiveAlarm.Checked = True Then
+            ' The picker and the slumber list follow AlarmClockState, the same value that sets
+            ' the checkbox further down.
+            If Device.DevicePara(ParaNames.AlarmClockState).Value = 1 Then
                 Frm.DTPAlarm.Enabled = True
             Else
                 Frm.DTPAlarm.Enabled = False
@@ -226,7 +226,7 @@ Partial Public Class PointS20
             'In der ComboBox die eingestellten Wert anzeigen
             Frm.CboSlumber.SelectedIndex = (Device.DevicePara(ParaNames.AlarmClockSlumber).Value - Device.DevicePara(ParaNames.AlarmClockSlumber).Min) / Device.DevicePara(ParaNames.AlarmClockSlumber).VStep
             Frm.CboSlumber.ForeColor = Color.Black
-            If Frm.ChkActiveAlarm.Checked = True Then
+            If Device.DevicePara(ParaNames.AlarmClockState).Value = 1 Then
                 Frm.CboSlumber.Enabled = True
             Else
                 Frm.CboSlumber.Enabled = False
