@@ -24,6 +24,7 @@ Partial Public Class PointS20
             drawFormat.FormatFlags = StringFormatFlags.DisplayFormatControl
 
             Fonts = FontNormal
+            If Brush IsNot Nothing Then Brush.Dispose()
             Brush = New SolidBrush(Color.Black)
 
             'Main frame
@@ -1625,6 +1626,9 @@ Partial Public Class PointS20
             ' keep their earlier size, place and text. The message appears only when Debugvar is
             ' set; otherwise the failure passes silently.
             If Debugvar Then ErrorMessage("DesignView(FrmTimesCounters), " & ex.ToString, "POINT")
+        Finally
+            Pen1.Dispose()
+            drawFormat.Dispose()
         End Try
     End Function
 
