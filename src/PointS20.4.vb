@@ -404,7 +404,8 @@ Partial Public Class PointS20
             End If
             ' Both text checks fail when the stored weight or height is zero, because the boxes
             ' are then empty. The extra height check keeps the division away from zero. If the
-            ' check fails, lblBMIValue keeps whatever text it had.
+            ' check fails, lblBMIValue stays empty.
+            Frm.lblBMIValue.Text = ""
             If Frm.txtWeight.Text <> "" And Frm.txtHeight.Text <> "" Then
                 If Device.PatientPara(9).value <> 0 Then
                     ' BMI uses the stored values, not the shown text, so the kg/lb and cm/in
