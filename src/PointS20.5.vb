@@ -24,9 +24,9 @@ Partial Public Class PointS20
                 If Device.DevicePara(i).DataTyp = Device.DataTypes.Int Then
                     If Device.DevicePara(i).Value < Device.DevicePara(i).Min Then Device.DevicePara(i).Value = Device.DevicePara(i).Min : changed = True
                     If Device.DevicePara(i).Value > Device.DevicePara(i).Max Then Device.DevicePara(i).Value = Device.DevicePara(i).Max : changed = True
-                    ' The value is rounded down to a multiple of VStep counted from zero, not from
-                    ' Min. For example, 47 with VStep 5 becomes 45.
-                    If (Device.DevicePara(i).Value Mod Device.DevicePara(i).VStep) <> 0 Then diff = CLng(Device.DevicePara(i).Value \ Device.DevicePara(i).VStep) : Device.DevicePara(i).Value = CObj(Device.DevicePara(i).VStep * diff) : changed = True
+                    ' The value is rounded down to a multiple of VStep counted from Min. For
+                    ' example, 47 with Min 0 and VStep 5 becomes 45.
+                    If ((Device.DevicePara(i).Value - Device.DevicePara(i).Min) Mod Device.DevicePara(i).VStep) <> 0 Then diff = CLng((Device.DevicePara(i).Value - Device.DevicePara(i).Min) \ Device.DevicePara(i).VStep) : Device.DevicePara(i).Value = CObj(Device.DevicePara(i).Min + Device.DevicePara(i).VStep * diff) : changed = True
                     ' Stepping i back makes the Next revisit the same parameter, so a corrected
                     ' value is checked again against Min, Max and VStep before the loop moves on.
                     If changed = True Then i -= 1 : PlausibilityPara = False : changed = False
