@@ -288,9 +288,9 @@ Partial Public Class PointS20
 
 
         Catch ex As Exception
-            ' Any exception is only logged; the user gets no message and the function still
-            ' returns normally.
+            ' Any exception is logged and shown to the user; the function still returns normally.
             log.Error("error, while tried to delete memory and send factory settings", ex)
+            MsgBox(PRFrmMain.IniLng(4) + ex.Message + vbNewLine + PRFrmMain.IniLng(5) + vbNewLine + PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
         End Try
 
 
