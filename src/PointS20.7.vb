@@ -12,7 +12,7 @@ Partial Public Class PointS20
 
         Dim bmpPicture As Bitmap
         Dim idx As Integer
-        Dim graPicture As Graphics
+        Dim graPicture As Graphics = Nothing
         Dim i As Integer
         Dim yPos As Single
         Dim pen As New Pen(ColorTranslator.FromOle(COLOR_BACKGROUND))
@@ -30,6 +30,7 @@ Partial Public Class PointS20
         Dim Unit As String
 
         Try
+            fntNormal.Dispose()
             fntNormal = FontNormal
             With prFrmSettings
                 idx = .SelectedCurveIndex
@@ -53,6 +54,7 @@ Partial Public Class PointS20
                 graPicture = Graphics.FromImage(.PicDrawCanvas.Image)
                 ' Text drawn through CreateGraphics is not kept by the panel. It is cleared and
                 ' drawn again on every call.
+                If .GraPnlGraphic IsNot Nothing Then .GraPnlGraphic.Dispose()
                 .GraPnlGraphic = .PnlGraphic.CreateGraphics()
                 .GraPnlGraphic.Clear(ColorTranslator.FromOle(COLOR_PANEL))
 
@@ -309,6 +311,9 @@ Partial Public Class PointS20
         Catch excep As Exception
             ' Exceptions are swallowed and only reported when Debugvar is set.
             If Debugvar Then ErrorMessage("UpdateSettingsGraphicDisplay, " + excep.ToString(), "AutoCPAP.vb")
+        Finally
+            If graPicture IsNot Nothing Then graPicture.Dispose()
+            pen.Dispose()
         End Try
     End Sub
 
