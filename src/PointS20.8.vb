@@ -31,6 +31,7 @@ Partial Public Class PointS20
             If Deklarationen.Debugvar Then
                 Deklarationen.ErrorMessage("BtnTherapyDelete_Click, " & ex.ToString, "FrmTimesCounters")
             End If
+            log.Error("error in Method TherapyDeleteClicked", ex)
         End Try
 
     End Function
@@ -77,6 +78,7 @@ Partial Public Class PointS20
             If Deklarationen.Debugvar Then
                 Deklarationen.ErrorMessage("BtnSCDelete_Click, " & ex.ToString, "FrmTimesCounters")
             End If
+            log.Error("error in Method DeleteRSCounters", ex)
         End Try
 
     End Function
@@ -108,7 +110,7 @@ Partial Public Class PointS20
             If DateTimeValueChanged = True And prDeviceHandle.PrBlowerState = True Then
                 ' vbDefaultButton2 makes No the default, so pressing Enter keeps the blower
                 ' running and cancels the write.
-                If MsgBox(PRFrmMain.ServiceLng(38) & vbCrLf & PRFrmMain.IniLng(30), vbCritical + vbDefaultButton2 + vbYesNo + vbQuestion, ProgName) = vbYes Then
+                If MsgBox(PRFrmMain.ServiceLng(38) & vbCrLf & PRFrmMain.IniLng(30), vbCritical + vbDefaultButton2 + vbYesNo, ProgName) = vbYes Then
                     prDeviceHandle.IniParaSend()
                     ' Auto state is switched off only if it is saved as on. The flag lets it
                     ' be switched back on after the time is written.
@@ -132,16 +134,16 @@ Partial Public Class PointS20
             ' The blower is restarted (index 15 = 1) only on the path that stopped it.
             If DateTimeValueChanged = True And prDeviceHandle.PrBlowerState = True Then
                 Deklarationen.ParaSend(15) = 1
-                ErrCode = devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
+                ErrCode = ErrCode Or devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
                 Threading.Thread.Sleep(200)
                 If AutoRunValueChanged Then
                     ' ParaSend is initialised again before auto state is set back to 1.
                     prDeviceHandle.IniParaSend()
                     Deklarationen.ParaSend(10) = 1
-                    ErrCode = devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
+                    ErrCode = ErrCode Or devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
                 End If
             End If
-            ' ErrCode holds only the last WriteData result. When no write ran, it stays 0 and
+            ' ErrCode stays non-zero if any WriteData call failed. When no write ran, it stays 0 and
             ' the result is True.
             If ErrCode = 0 Then
                 Res = True
