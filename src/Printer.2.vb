@@ -23,9 +23,9 @@ Partial Public Class Printer
       ' MELODY, MONOLEVEL or a BILEVEL variant. Only then, and only with ServiceMode >= 1 outside
       ' SD_INIT, is the service-time block printed.
       Dim BlowerNotSaved As Boolean = False
-      ' Any exception ends the page where it happens. It is logged and not rethrown, and
-      ' writeDateAndSignature is skipped, so a failed page is left partly drawn without date and
-      ' signature.
+      ' Any exception ends the page where it happens. It is logged and rethrown, and
+      ' writeDateAndSignature is skipped, so the caller does not treat a partly drawn page as
+      ' complete.
       Try
 
         log.DebugFormat(">begin print TimesNCounters")
@@ -747,9 +747,10 @@ Partial Public Class Printer
 
 
       Catch ex As Exception
-        ' The exception is not rethrown, so the caller sees a normal return with the page as far
-        ' as it was drawn.
+        ' The exception is rethrown, so the caller does not see a normal return for a page that
+        ' was only partly drawn.
         log.Error("error while print TimesNCounters ", ex)
+        Throw
       End Try
 
     End Sub
