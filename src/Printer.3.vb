@@ -20,8 +20,8 @@ Partial Public Class Printer
 
         ''' <summary>
         ''' This draws page 1 of the evaluation: usage, settings, an optional efficiency table, then
-        ''' conclusion or attachment. Any exception is logged and not rethrown, so a failure leaves
-        ''' a partly drawn page.
+        ''' conclusion or attachment. Any exception is logged and rethrown, so the caller does not
+        ''' treat a partly drawn page as complete.
         ''' </summary>
         Private Sub printDocumentEvaluation1(ByVal e As System.Drawing.Printing.PrintPageEventArgs)
             Try
@@ -514,6 +514,7 @@ Partial Public Class Printer
                 log.DebugFormat("<end print Evaluation Page 1 ")
             Catch ex As Exception
                 log.Error("error while print Evaluation Page 1", ex)
+                Throw
             End Try
         End Sub
 
