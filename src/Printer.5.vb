@@ -16,7 +16,7 @@ Partial Public Class Printer
         ''' </summary>
         ''' <param name="e">drawing area object</param>
         Private Sub printAnalyseAndConclusion(ByVal e As Drawing.Printing.PrintPageEventArgs, ByVal PrintCursorY As Single)
-            ' Any exception from here on is logged in the Catch and not rethrown. Whatever was
+            ' Any exception from here on is logged in the Catch and rethrown to the caller. Whatever was
             ' already drawn stays on the page, and the attachment and signature below are
             ' skipped.
             Try
@@ -581,6 +581,7 @@ common.ResourceTools.getResourceString(PRFrmMain.StatLng, 15, "Hypopnoe"), 7))
                 ' The exception text is concatenated into the message, and the stack trace is
                 ' passed as the format argument.
                 log.ErrorFormat("Error while print Analye and Fazit in method printAnalyseAndConclusion " & ex.ToString, ex.StackTrace)
+                Throw
             End Try
         End Sub
 
