@@ -294,9 +294,9 @@ Partial Public Class Printer
                         j = j + 1
                     End If
                 Next
-                ' j grows only for rows that were actually printed, not for every list entry
-                ' passed, and the next call starts its loop at this value.
-                m_ThrapyRowCnt = j
+                ' After the loop i is the list index of the day that did not fit, or the list
+                ' count when all days were passed, and the next call starts its loop at this value.
+                m_ThrapyRowCnt = i
 
                 Dim y As Single = paintTherapyCalendar(e, maxCalendarRegion, dateColumn, therapieTimeAndPressureRangeColumn, pressureDistribution, apneaHypopnea, leackage)
                 y = y + 30
