@@ -255,10 +255,10 @@ Partial Public Class Printer
                     ' print actual overview parameter list
                     APC_OverviewParameterList = getCurAPCparameterOverviewList()
 
-                    ' Convert.ToInt32 rounds halves to even: 5 entries give 2 in the left column,
+                    ' Rounded up: 5 entries give 3 in the left column,
                     ' 7 entries give 4. The left column gets this many and the right column gets
                     ' the rest.
-                    APC_OverviewParameterListHalfCount = Convert.ToInt32(APC_OverviewParameterList.Count / 2)
+                    APC_OverviewParameterListHalfCount = (APC_OverviewParameterList.Count + 1) \ 2
 
                     ' are the last APC-Entry and the overviewlist completely reachable on the first page
                     If lastPintPageYposition < PrintCursorY + 30 + (20 * APC_OverviewParameterListHalfCount) + 10 Then
