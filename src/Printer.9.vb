@@ -291,10 +291,12 @@ Partial Public Class Printer
 
 
                 ' Printed as "min/ max unit" after the localized label.
-                Dim APCText As String = indicationAmount & " " & m_ADUForm.ADUDriftValues.minDriftValue.ToString & "/ " & m_ADUForm.ADUDriftValues.maxDriftValue.ToString _
-                 & " " & m_ADUForm.PressureUnitText
+                If m_ADUForm IsNot Nothing Then
+                    Dim APCText As String = indicationAmount & " " & m_ADUForm.ADUDriftValues.minDriftValue.ToString & "/ " & m_ADUForm.ADUDriftValues.maxDriftValue.ToString _
+                     & " " & m_ADUForm.PressureUnitText
 
-                e.Graphics.DrawString(APCText, FontLittle, Brushes.Black, m_ContentFrame.X, YPosLeftButtom)
+                    e.Graphics.DrawString(APCText, FontLittle, Brushes.Black, m_ContentFrame.X, YPosLeftButtom)
+                End If
 
                 YPosLeftButtom += 60
 
