@@ -33,6 +33,7 @@ Partial Public Class Printer
                             Else
                                 returnArray.Add(lastFit)
                                 dumy = str & splitter
+                                lastFit = dumy
                             End If
                             ' Removing the label after measuring keeps only the current candidate
                             ' in the panel for the next comparison.
@@ -248,6 +249,8 @@ Partial Public Class Printer
                         smallCommentList.Add(completLine)
                     End If
                 Next
+                g.Dispose()
+                tb.Dispose()
                 Dim u As Integer = 0
                 For Each str As String In smallCommentList
                     ' Lines are 13 units apart, starting 115 above ContentFrameMiddleY, so the
