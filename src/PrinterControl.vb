@@ -23,16 +23,18 @@ Partial Public Class Printer
             Dim DiagramLabels As New Hashtable
 
             Dim curInnerDiagramPen As New Pen(Color.Gray, CSng(0.5))
+            Dim FlowpanelLabels As FlowLayoutPanel = Nothing
+            Dim FlowpanelTimeLabels As FlowLayoutPanel = Nothing
             Try
                 ' The panel is never drawn; its Width after filling sets the label column and so
                 ' the left edge of every diagram.
-                Dim FlowpanelLabels As New FlowLayoutPanel
+                FlowpanelLabels = New FlowLayoutPanel
                 FlowpanelLabels = initializeFlowLayoutPanel(FlowpanelLabels)
 
 
                 ' Also never drawn; its Height sets the time axis band, and each label's Width is
                 ' used to centre the printed time on its grid line.
-                Dim FlowpanelTimeLabels As New FlowLayoutPanel
+                FlowpanelTimeLabels = New FlowLayoutPanel
                 FlowpanelTimeLabels = initializeFlowLayoutPanel(FlowpanelTimeLabels)
                 FlowpanelTimeLabels.FlowDirection = FlowDirection.LeftToRight
                 ' Must run before borderLeft is computed, because it adds the row labels whose
@@ -179,6 +181,10 @@ Partial Public Class Printer
                 Next
             Catch ex As Exception
                 log.Error("error while print DataNEvents in Method: getDataAndPaintPSG ", ex)
+            Finally
+                If Not FlowpanelLabels Is Nothing Then FlowpanelLabels.Dispose()
+                If Not FlowpanelTimeLabels Is Nothing Then FlowpanelTimeLabels.Dispose()
+                curInnerDiagramPen.Dispose()
             End Try
         End Sub
 
