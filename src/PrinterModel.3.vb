@@ -350,11 +350,14 @@ Partial Public Class Printer
                     ' The version shown is the software version, replaced by SalesVersion / 1000
                     ' (1234 gives "1.234") unless ParaNames.SalesVersion is -1. For an SD-INIT
                     ' data source, the SD-INIT text replaces both.
-                    Dim runtime As String = changeToAmericanDecimalSeparator(Format(devicelog.DeviceModel.getInstance.CurrentDevice.SoftwareVersion, "###0.000"))
+                    Dim runtime As String = ""
+                    If devicelog.DeviceModel.getInstance.CurrentDevice IsNot Nothing Then
+                        runtime = changeToAmericanDecimalSeparator(Format(devicelog.DeviceModel.getInstance.CurrentDevice.SoftwareVersion, "###0.000"))
+                    End If
                     If Not ParaNames.SalesVersion = -1 Then
                         runtime = changeToAmericanDecimalSeparator(Format(prDeviceHandle.Devicepara(ParaNames.SalesVersion).saved / 1000, "###0.000"))
                     End If
-                    If devicelog.DeviceModel.getInstance.CurrentDevice.DataSource.ID = DeviceGroupId.SD_INIT Then
+                    If devicelog.DeviceModel.getInstance.CurrentDevice IsNot Nothing AndAlso devicelog.DeviceModel.getInstance.CurrentDevice.DataSource.ID = DeviceGroupId.SD_INIT Then
                         runtime = getResourceString(PRFrmMain.MnuLng, 43, "SD-INIT")  'SD-INIT
                     End If
                     tempFlLayP.Controls.Add(createIndicationLabel(runtime, 8))
@@ -440,7 +443,7 @@ Partial Public Class Printer
                     Dim fileName As String
 
                     ' The data file path is printed only for offline data with a known path.
-                    If devicelog.DeviceModel.getInstance.CurrentDevice.OnlineState = OnlineState.OFFLINE And DeviceFileData.RunningInstance.CurrentOfflinePath IsNot Nothing Then
+                    If devicelog.DeviceModel.getInstance.CurrentDevice IsNot Nothing AndAlso devicelog.DeviceModel.getInstance.CurrentDevice.OnlineState = OnlineState.OFFLINE And DeviceFileData.RunningInstance.CurrentOfflinePath IsNot Nothing Then
                         fileName = DeviceFileData.RunningInstance.CurrentOfflinePath
                         tempFlLayP.Controls.Add(createIndicationLabel(fileName, 6))
                         ' The path is split at backslashes into lines that each fit within
@@ -475,6 +478,11 @@ Partial Public Class Printer
                     'Größe des Bodys bestimmen
                     m_ContentFrame.Height = PageMargin_TopBottom - 30 - m_ContentFrame.Y
                     m_ContentFrame.Width = PageMargin_TopRight - m_ContentFrame.X
+
+                    BlackPen.Dispose()
+                    tempFont.Dispose()
+                    tempFontMicro.Dispose()
+                    nightLineBrush.Dispose()
 
                     result = True
 
