@@ -216,8 +216,7 @@ Public Class TRENDevent
             tempValue2 = DeviceParameterData(67)
             DevicePara(ParaNames.BlowerCycle).Value = DevicePara(ParaNames.BlowerCycle).Value + CDbl(tempValue2 * 2 ^ 16)
             tempValue2 = DeviceParameterData(68)
-            tempValue2 = tempValue2 * 2 ^ 24
-            DevicePara(ParaNames.BlowerCycle).Value = DevicePara(ParaNames.BlowerCycle).Value + tempValue2
+            DevicePara(ParaNames.BlowerCycle).Value = DevicePara(ParaNames.BlowerCycle).Value + CDbl(tempValue2 * 2 ^ 24)
 
             DevicePara(ParaNames.FilterCycle).Value = DeviceParameterData(69)
             tempValue2 = DeviceParameterData(70)
@@ -1511,6 +1510,10 @@ Public Class TRENDevent
                         End If
 
                     Next KeyIndex
+                Else
+                    Messagestr = prFrmMain.IniLng(4) & "1070" & vbCrLf & prFrmMain.IniLng(5) & vbCrLf & prFrmMain.IniLng(39)
+                    MsgBox(Messagestr, MsgBoxStyle.Exclamation, ProgName)
+                    Exit Sub
                 End If
                 PatientData = DeviceModel.getInstance.PortCommunication.Data
                 WritePatientData(False, DeviceModel.getInstance.PortCommunication.Data)
