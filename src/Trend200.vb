@@ -22,7 +22,7 @@ Public Class Trend200
     '*****************************************************************************
     Public Overrides Sub UpdateSettingsGraphicDisplay()
         Dim CurveIndex As Integer
-        Dim DrawCanvas As Graphics
+        Dim DrawCanvas As Graphics = Nothing
         Dim Index As Integer
         Dim PicX As Single
         Dim GraphPen As Pen
@@ -32,6 +32,7 @@ Public Class Trend200
         Dim VerStep As Integer
         Dim PicY As Single
         Try
+            TextFont.Dispose()
             TextFont = FontNormal
             With prFrmSettings
                 'Bildschirmdarstellung anpassen
@@ -231,6 +232,9 @@ Public Class Trend200
         Catch ex As Exception
             ' Drawing errors are swallowed. They are reported only while Debugvar is set.
             If Debugvar Then ErrorMessage("UpdateSettingsGraphicDisplay, " & ex.ToString, "Trend200.vb")
+        Finally
+            If DrawCanvas IsNot Nothing Then DrawCanvas.Dispose()
+            GraphPen.Dispose()
         End Try
     End Sub
 
