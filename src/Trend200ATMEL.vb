@@ -297,6 +297,7 @@ Public Class Trend200ATMEL
 
                     ' Invalidate makes the canvas repaint from its changed image.
                     .PicDrawCanvas.Invalidate()
+                    graDiag.Dispose()
                 Else
                     GoTo NoImage
                 End If
@@ -307,6 +308,8 @@ NoImage:
             ' The exception is reported only when Debugvar is set; otherwise the chart is left
             ' partly drawn.
             If Debugvar Then ErrorMessage("UpdateSettingsGraphicDisplay, " & ex.ToString, "Trend200.vb")
+        Finally
+            pdut.Dispose()
         End Try
     End Sub
 
