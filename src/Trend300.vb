@@ -41,6 +41,7 @@ Public Class Trend300
         Linefont = New Drawing.Font(FontFamily.GenericSansSerif, 8, FontStyle.Regular)
         Pen = New Pen(ColorTranslator.FromOle(COLOR_BACKGROUND))
         Try
+            Linefont.Dispose()
             Linefont = FontNormal
             With prFrmSettings
 
@@ -344,6 +345,9 @@ Public Class Trend300
             ' Errors are swallowed and only reported when Debugvar is set, so a failed redraw can
             ' leave a half-drawn diagram.
             If Debugvar Then Call ErrorMessage("UpdateSettingsGraphicDisplay, " & ex.ToString, "Trend300.vb")
+        Finally
+            Pen.Dispose()
+            If Not GraPnlGraphic Is Nothing Then GraPnlGraphic.Dispose()
         End Try
     End Sub
 
