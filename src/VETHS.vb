@@ -269,7 +269,7 @@ Public Class VETHS
         Dim Hold_Y As Single
         Dim Hold_X As Single
         Dim Pen_Canvas As System.Drawing.Pen
-        Dim Draw_Canvas As Graphics
+        Dim Draw_Canvas As Graphics = Nothing
         Dim MaxPressure As Integer
         Dim StepPressure As Integer
         Dim Unit As String
@@ -279,6 +279,7 @@ Public Class VETHS
 
         Try
             ' The font created above is replaced, so labels use FontNormal.
+            Font_Small.Dispose()
             Font_Small = FontNormal
             With prFrmSettings 'settingsform
                 Select Case prFrmSettings.SelectedCurveIndex
@@ -300,6 +301,7 @@ Public Class VETHS
                 If .PicDrawCanvas.Image Is Nothing Then Exit Sub
                 Draw_Canvas = Graphics.FromImage(.PicDrawCanvas.Image)
                 'Initiate Graphic
+                If .GraPnlGraphic IsNot Nothing Then .GraPnlGraphic.Dispose()
                 .GraPnlGraphic = .PnlGraphic.CreateGraphics()
                 .GraPnlGraphic.Clear(ColorTranslator.FromOle(COLOR_PANEL))
                 Draw_Canvas.Clear(ColorTranslator.FromOle(COLOR_DIAGRAMM))
@@ -527,6 +529,9 @@ Public Class VETHS
             If Debugvar = True Then
                 ErrorMessage("UpdateSettingsGraphicDisplay" & ", " & ex.ToString, "AutoCPAP.vb")
             End If
+        Finally
+            If Draw_Canvas IsNot Nothing Then Draw_Canvas.Dispose()
+            Pen_Canvas.Dispose()
         End Try
     End Sub
 
