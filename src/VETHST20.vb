@@ -419,6 +419,7 @@ Public Class VETHST20
         Dim FlowTicks As Integer
 
         Try
+            Font.Dispose()
             Font = FontNormal
 
             With prFrmSettings
@@ -448,6 +449,7 @@ Public Class VETHST20
                     Exit Sub
                 End If
                 G = Graphics.FromImage(.PicDrawCanvas.Image)
+                If .GraPnlGraphic IsNot Nothing Then .GraPnlGraphic.Dispose()
                 .GraPnlGraphic = .PnlGraphic.CreateGraphics
                 ' Text drawn through CreateGraphics is not kept when the panel repaints, so the
                 ' panel is cleared and fully relabelled on every call.
@@ -885,6 +887,9 @@ Public Class VETHST20
         Catch ex As Exception
             ' Errors are reported only when Debugvar is set; otherwise they are dropped.
             If Debugvar Then Deklarationen.ErrorMessage("UpdateSettingsGraphicDisplay, " & ex.ToString, "AutoCPAP.vb")
+        Finally
+            If G IsNot Nothing Then G.Dispose()
+            AxisPen.Dispose()
         End Try
     End Sub
 
