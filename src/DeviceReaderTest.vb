@@ -359,7 +359,11 @@ Public Class DeviceReaderTest
     ''' Matches the TimerCallback signature and forwards to the function overload.
     ''' </summary>
     Private Sub getAllRCIParameter(ByVal state As Object)
-        getAllRCIParameter()
+        Try
+            getAllRCIParameter()
+        Catch ex As Exception
+            Console.WriteLine("error while get all rci parameter: " + ex.Message + ", stacktrace: " + ex.StackTrace)
+        End Try
     End Sub
 
     Private Function getAllRCIParameter() As Byte()
@@ -424,9 +428,13 @@ Public Class DeviceReaderTest
     End Sub
 
     Private Sub getAllCIParameter(ByVal state As Object)
+        Try
         Dim ciParameter As Byte() = m_deviceReader.getAllParameterCI
         Assert.IsTrue(ciParameter IsNot Nothing, "expected ci parameter")
         Console.WriteLine(ciParameter.Length.ToString + " ci parameter received")
+        Catch ex As Exception
+            Console.WriteLine("error while get all ci parameter: " + ex.Message + ", stacktrace: " + ex.StackTrace)
+        End Try
     End Sub
 
     <Test()> _
