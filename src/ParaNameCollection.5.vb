@@ -117,7 +117,7 @@ Partial Public Class ParaNameCollection
 			' entry name matches a field name.
 			Device.DevicePara(ParaNames.Mode).Mode = "All"
 			Device.DevicePara(ParaNames.Mode).Changed = 0
-			Device.DevicePara(ParaNames.Mode).Saved = 1
+			Device.DevicePara(ParaNames.Mode).Saved = 0
 			Device.DevicePara(ParaNames.Mode).Value = 0
 			Device.DevicePara(ParaNames.Mode).Form = 0
 			Device.DevicePara(ParaNames.Mode).Factory = True
@@ -589,7 +589,7 @@ Partial Public Class ParaNameCollection
 			Device.DevicePara(ParaNames.DisplayAccuracy).Unit = " "
 			Device.DevicePara(ParaNames.DisplayAccuracy).Mode = "All"
 			Device.DevicePara(ParaNames.DisplayAccuracy).Changed = 0
-			Device.DevicePara(ParaNames.DisplayAccuracy).Saved = 1
+			Device.DevicePara(ParaNames.DisplayAccuracy).Saved = 0
 			Device.DevicePara(ParaNames.DisplayAccuracy).Value = 0
 			Device.DevicePara(ParaNames.DisplayAccuracy).Form = 0
 			Device.DevicePara(ParaNames.DisplayAccuracy).Factory = True
@@ -744,7 +744,7 @@ Partial Public Class ParaNameCollection
 			Device.DevicePara(ParaNames.TxtOffset).Unit = " "
 			Device.DevicePara(ParaNames.TxtOffset).Mode = "All"
 			Device.DevicePara(ParaNames.TxtOffset).Changed = 0
-			Device.DevicePara(ParaNames.TxtOffset).Saved = 0
+			Device.DevicePara(ParaNames.TxtOffset).Saved = 242
 			Device.DevicePara(ParaNames.TxtOffset).Value = 242
 			Device.DevicePara(ParaNames.TxtOffset).Form = 0
 			Device.DevicePara(ParaNames.TxtOffset).Factory = True
