@@ -57,8 +57,8 @@ Partial Public Class Printer
         ''' <param name="e">Bausteine die für den Ausdruck notwendig sind.</param>
         ''' <remarks></remarks>
         Private Sub printDocumentPatientData(ByVal e As PrintPageEventArgs)
-            ' Any error is logged and stops the page at that point, so writeDateAndSignature is
-            ' skipped too.
+            ' Any error is logged and rethrown, so writeDateAndSignature is skipped and the caller
+            ' does not treat a partly drawn page as complete.
             Try
                 log.DebugFormat(">begin print patient data")
 
@@ -262,6 +262,7 @@ Partial Public Class Printer
                 log.DebugFormat("<end print patient data")
             Catch ex As Exception
                 log.Error("error while print patient data ", ex)
+                Throw
             End Try
         End Sub
 
