@@ -513,6 +513,7 @@ Partial Public Class Printer
                 log.DebugFormat("<end print device settings")
             Catch ex As Exception
                 log.Error("error while print device settings ", ex)
+                Throw
             End Try
         End Sub
 
