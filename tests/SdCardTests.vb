@@ -294,6 +294,37 @@ Public Class SdCardTests
         Assert.That(IO.File.Exists(DEVDATA & "/DAT00001.csw"), Iz.True)
     End Sub
 
+    ''' <summary>
+    ''' J10: an APC file without the APC-ignore block (the rest and the checksum intact) is read as
+    ''' valid: it is not set aside as *.cs~ and its events reach the alerts view.
+    ''' </summary>
+    <Test>
+    Public Sub J10_ApcFileWithoutIgnoreBlock_IsReadAndNotSetAside()
+        MakeCard("--patient ""vett2,software=2.140,param_blocks=61 52 64 23,first=Anna"" --apc")
+        Dim apc As String = DEVDATA & "/APC00001.csw"
+        Dim bytes As Byte() = IO.File.ReadAllBytes(apc)
+        Dim pos As Integer = 0
+        While BitConverter.ToInt16(bytes, pos) <> &H1F4
+            pos += 6 + BitConverter.ToInt32(bytes, pos + 2)
+        End While
+        Dim rest As List(Of Byte) = bytes.ToList()
+        rest.RemoveRange(pos, 6 + BitConverter.ToInt32(bytes, pos + 2))
+        ' The last four bytes hold the sum of all bytes before them.
+        Dim sum As Integer = rest.Take(rest.Count - 4).Sum(Function(b) CInt(b))
+        rest.RemoveRange(rest.Count - 4, 4)
+        rest.AddRange(BitConverter.GetBytes(sum))
+        IO.File.WriteAllBytes(apc, rest.ToArray())
+
+        RunAction(Sub() m_main.MnuSDsearch.PerformClick(), ChoosePatient("Anna", New List(Of String)))
+        Assert.That(WaitForCalendar(), Iz.True)
+        Assert.That(IO.File.Exists(apc), Iz.True, "APC00001.csw is not set aside")
+        RunAction(Sub() m_main.MnuAlertsNEvents.PerformClick(), Nothing)
+        For Each box As CheckBox In New CheckBox() {m_main.m_APCView.ChkAlert, m_main.m_APCView.ChkDelete, m_main.m_APCView.ChkParameter, m_main.m_APCView.ChkTime}
+            box.Checked = True
+        Next
+        Assert.That(ListedEvents(m_main.m_APCView).Count, Iz.EqualTo(5), "stubs/device/devices/vett2/apc.txt")
+    End Sub
+
     ''' <summary>The rows the alerts view lists (shown, oldest first): time and text.</summary>
     Private Shared Function ListedEvents(ByVal view As FrmAPC) As List(Of String)
         Return view.PnlAPCListLeft.Controls.Cast(Of Control)().Reverse().Where(Function(row) row.Visible).Select(Function(row) String.Join(" | ", row.Controls("APCinfoPanel").Controls.OfType(Of Label)().Select(Function(l) l.Text))).ToList()
