@@ -248,6 +248,16 @@ Public Class ReadDeviceTests
     End Sub
 
     ''' <summary>
+    ''' The CI device's parameter layout, loaded after the AUTOTREND's: AutoPress2, which it lacks,
+    ''' is -1 and names no parameter of its table.
+    ''' </summary>
+    <Test, Order(10)>
+    Public Sub J2_CiDeviceLayoutHasNoSecondAutoPressure()
+        Assume.That(CurrentDevice(), [Is].Not.Null.And.Property("ID").EqualTo("MONOLEVEL"))
+        Assert.That(Deklarationen.ParaNames.AutoPress2, [Is].EqualTo(-1))
+    End Sub
+
+    ''' <summary>
     ''' Realtime on the MONOLEVEL with its blower on: the day box shows the device's date (its
     ''' clock is the stand-in's, the PC's) and the pressure points lie in the diagram's window.
     ''' </summary>
