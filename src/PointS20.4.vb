@@ -618,12 +618,12 @@ Partial Public Class PointS20
                 Frm.PnlColor.Left = 0
                 Frm.PnlColor.Parent = Frm.PnlBack
 
-                ' Panels of an earlier array are removed from PnlBack before the array is
+                ' Panels of an earlier array are removed from PnlColor before the array is
                 ' replaced. Removal runs from the highest index down to 0.
                 If Not (PnlPressureBack Is Nothing) Then
                     If PnlPressureBack.Count > 0 Then
                         For LoopCount = PnlPressureBack.Count - 1 To 0 Step -1
-                            Frm.PnlBack.Controls.Remove(PnlPressureBack(LoopCount))
+                            Frm.PnlColor.Controls.Remove(PnlPressureBack(LoopCount))
                         Next
                     End If
                 End If
