@@ -972,7 +972,7 @@ Partial Public Class VetT2
                             If PnlPressureBack.Count > 0 Then
                                 For i = (PnlPressureBack.Count - 1) To 0 Step -1
 
-                                    Frm.PnlBack.Controls.Remove(PnlPressureBack(i))
+                                    Frm.PnlColor.Controls.Remove(PnlPressureBack(i))
 
                                 Next i
                             End If
@@ -1072,7 +1072,7 @@ Partial Public Class VetT2
                         If (Not (PnlPressureBack Is Nothing)) Then
                             If PnlPressureBack.Count > 0 Then
                                 For i = (PnlPressureBack.Count - 1) To 0 Step -1
-                                    Frm.PnlBack.Controls.Remove(PnlPressureBack(i))
+                                    Frm.PnlColor.Controls.Remove(PnlPressureBack(i))
                                 Next i
                             End If
                         End If
@@ -1174,7 +1174,7 @@ Partial Public Class VetT2
                         If (Not (PnlPressureBack Is Nothing)) Then
                             If PnlPressureBack.Count > 0 Then
                                 For i = (PnlPressureBack.Count - 1) To 0 Step -1
-                                    Frm.PnlBack.Controls.Remove(PnlPressureBack(i))
+                                    Frm.PnlColor.Controls.Remove(PnlPressureBack(i))
                                 Next i
                             End If
                         End If
