@@ -661,7 +661,7 @@ Partial Public Class AutoCPAP
                 If Not PnlPressureBack Is Nothing Then
                     If PnlPressureBack.Count > 0 Then
                         For Counter = PnlPressureBack.Count - 1 To 0 Step -1
-                            Frm.PnlBack.Controls.Remove(PnlPressureBack(Counter))
+                            Frm.PnlColor.Controls.Remove(PnlPressureBack(Counter))
                         Next
                     End If
                 End If
