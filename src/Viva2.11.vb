@@ -150,10 +150,7 @@ Partial Public Class Viva2
                 itemp = .GetValue(67)
                 Device.DevicePara(Deklarationen.ParaNames.BlowerCycle).Value = Device.DevicePara(Deklarationen.ParaNames.BlowerCycle).Value + (itemp * 256 ^ 2)
                 itemp = .GetValue(68)
-                ' Here the top byte is scaled into itemp first and then added, unlike the other
-                ' counters, which add the product directly.
-                itemp = itemp * 256 ^ 3
-                Device.DevicePara(Deklarationen.ParaNames.BlowerCycle).Value = Device.DevicePara(Deklarationen.ParaNames.BlowerCycle).Value + itemp
+                Device.DevicePara(Deklarationen.ParaNames.BlowerCycle).Value = Device.DevicePara(Deklarationen.ParaNames.BlowerCycle).Value + (itemp * 256 ^ 3)
                 Device.DevicePara(Deklarationen.ParaNames.FilterCycle).Value = .GetValue(69)
                 itemp = .GetValue(70)
                 Device.DevicePara(Deklarationen.ParaNames.FilterCycle).Value = Device.DevicePara(Deklarationen.ParaNames.FilterCycle).Value + (itemp * 256)
