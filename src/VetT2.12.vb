@@ -169,10 +169,7 @@ Partial Public Class VetT2
             k = Data(67)
             DevicePara(ParaNames.BlowerCycle).Value = DevicePara(ParaNames.BlowerCycle).Value + k * 256 ^ 2
             k = Data(68)
-            ' Unlike the other counters, the scaled top byte is stored back into the Integer k
-            ' before it is added.
-            k = k * 256 ^ 3
-            DevicePara(ParaNames.BlowerCycle).Value = DevicePara(ParaNames.BlowerCycle).Value + k
+            DevicePara(ParaNames.BlowerCycle).Value = DevicePara(ParaNames.BlowerCycle).Value + k * 256 ^ 3
 
 
             DevicePara(ParaNames.FilterCycle).Value = Data(69)
