@@ -121,7 +121,7 @@ Partial Public Class PointCPAP
     ''' <summary>
     ''' The sequence is: erase memory, delete patient data, reset factory parameters, send the
     ''' clock, read back and verify. A send, read or verify error shows a message and returns before
-    ''' the realtime read and view refresh. Exceptions are logged and not passed on.
+    ''' the realtime read and view refresh. Exceptions are logged and shown, not passed on.
     ''' </summary>
     Public Overrides Function DeleteFactory()
 
@@ -263,6 +263,7 @@ Partial Public Class PointCPAP
 
         Catch ex As Exception
             log.Error("error, while tried to delete memory and send factory settings", ex)
+            MsgBox(Deklarationen.PRFrmMain.IniLng(4) + ex.Message + vbNewLine + Deklarationen.PRFrmMain.IniLng(5) + vbNewLine + Deklarationen.PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
         End Try
 
 
