@@ -140,6 +140,7 @@ Partial Public Class MonoLevel
 
         Catch ex As Exception
             log.Error("error, while tried to delete memory and send factory settings", ex)
+            MsgBox(PRFrmMain.IniLng(4) + ex.Message + vbNewLine + PRFrmMain.IniLng(5) + vbNewLine + PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
         End Try
     End Function
 
