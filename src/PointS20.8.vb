@@ -93,6 +93,7 @@ Partial Public Class PointS20
         Dim Res As Boolean
         Dim AutoRunValueChanged As Boolean = False
         Dim DateTimeValueChanged As Boolean = False
+        Dim BlowerSwitchedOff As Boolean = False
 
         Try
 
@@ -121,6 +122,7 @@ Partial Public Class PointS20
                     ' Index 15 set to 0 is written in block 16 to stop the blower before the
                     ' parameters are sent.
                     Deklarationen.ParaSend(15) = 0
+                    BlowerSwitchedOff = True
                     ErrCode = devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
                 Else
                     ' Declining returns False before anything is sent to the device.
@@ -132,7 +134,7 @@ Partial Public Class PointS20
             SendParameters(False, True)
             Threading.Thread.Sleep(200)
             ' The blower is restarted (index 15 = 1) only on the path that stopped it.
-            If DateTimeValueChanged = True And prDeviceHandle.PrBlowerState = True Then
+            If BlowerSwitchedOff Then
                 Deklarationen.ParaSend(15) = 1
                 ErrCode = ErrCode Or devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
                 Threading.Thread.Sleep(200)
