@@ -33,7 +33,7 @@ Partial Public Class PointCPAP : Inherits MonoLevel
             If show And prDeviceHandle.PrBlowerState = True Then
                 ' DefaultButton2 makes No the default answer, so pressing Enter does not confirm
                 ' the write.
-                If MsgBox(prFrmMain.ServiceLng(38) & vbNewLine & prFrmMain.IniLng(30), MsgBoxStyle.YesNo Or MsgBoxStyle.DefaultButton2 Or MsgBoxStyle.Critical Or MsgBoxStyle.Question, ProgName) = MsgBoxResult.Yes Then
+                If MsgBox(prFrmMain.ServiceLng(38) & vbNewLine & prFrmMain.IniLng(30), MsgBoxStyle.YesNo Or MsgBoxStyle.DefaultButton2 Or MsgBoxStyle.Critical, ProgName) = MsgBoxResult.Yes Then
 
                     prDeviceHandle.IniParaSend()
 
