@@ -83,14 +83,14 @@ Inherits MonoLevel
                 '------------------------------------------------------
                 ' cut 1st vbCrLf 
                 '------------------------------------------------------
-                Lenght = InStr(DevicePara(ParaNames.IntroText).Value, "vbCrLf")
-                ' The search is for the six-character text vbCrLf, and Mid from Lenght + 6 resumes
-                ' just after it; only the first occurrence is removed.
+                Lenght = InStr(DevicePara(ParaNames.IntroText).Value, vbCrLf)
+                ' The search is for the line break vbCrLf, and Mid from Lenght + 2 resumes just
+                ' after it; only the first occurrence is removed.
                 If Lenght = 0 Then
                     Stringvar = DevicePara(ParaNames.IntroText).Value
                 Else
                     Stringvar = Left(DevicePara(ParaNames.IntroText).Value, Lenght - 1)
-                    Stringvar = Stringvar & Mid(DevicePara(ParaNames.IntroText).Value, Lenght + 6)
+                    Stringvar = Stringvar & Mid(DevicePara(ParaNames.IntroText).Value, Lenght + 2)
                 End If
                 '-------------------------------
                 For Lenght = 81 To 112
