@@ -144,15 +144,15 @@ Partial Public Class VetT2
 
                 Parameterr = CStr(DevicePara(ParaNames.IntroText).Value)
 
-                ' InStr looks for the six literal characters "vbCrLf", and Mid from Pos + 6 drops
-                ' exactly those six. Only the first occurrence is removed.
-                Pos = InStr(Parameterr, "vbCrLf")
+                ' InStr looks for the line break vbCrLf, and Mid from Pos + 2 drops exactly those
+                ' two characters. Only the first occurrence is removed.
+                Pos = InStr(Parameterr, vbCrLf)
 
                 If Pos = 0 Then
                     Para = CStr(DevicePara(ParaNames.IntroText).Value)
                 Else
                     Para = Left(CStr(DevicePara(ParaNames.IntroText).Value), Pos - 1)
-                    Para = Para & Mid(CStr(DevicePara(ParaNames.IntroText).Value), Pos + 6)
+                    Para = Para & Mid(CStr(DevicePara(ParaNames.IntroText).Value), Pos + 2)
                 End If
 
                 Dim k As Long
