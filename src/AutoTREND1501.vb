@@ -751,13 +751,13 @@ Public Class AutoTREND1501
 
             'Intro Text
             If Device.DevicePara(ParaNames.IntroText).Changed = 1 Then
-                adress = InStr(Device.DevicePara(ParaNames.IntroText).Value, "vbCrLf")
+                adress = InStr(Device.DevicePara(ParaNames.IntroText).Value, vbCrLf)
 
                 If adress = 0 Then
                     Text = Device.DevicePara(ParaNames.IntroText).Value
                 Else
                     Text = Left(Device.DevicePara(ParaNames.IntroText).Value, adress - 1)
-                    Text = Text & Mid(Device.DevicePara(ParaNames.IntroText).Value, adress + 6)
+                    Text = Text & Mid(Device.DevicePara(ParaNames.IntroText).Value, adress + 2)
                 End If
 
                 adress = 81
