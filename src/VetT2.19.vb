@@ -350,7 +350,8 @@ Partial Public Class VetT2
             End If
 
         Catch ex As Exception
-            ' An exception leaves the result at 0, which looks the same as no power bit set.
+            ' An exception gives -1 (unknown).
+            CheckDevicePower = -1
             If Debugvar Then ErrorMessage("CheckDevicePower, " & ex.ToString, "AutoTREND.vb")
         End Try
     End Function
