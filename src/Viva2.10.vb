@@ -150,7 +150,8 @@ Partial Class Viva2
             End If
 
         Catch ex As Exception
-            ' An exception before result is set returns 0, the same as no flag set.
+            ' An exception returns -1 (unknown).
+            result = -1
             If Debugvar Then ErrorMessage("CheckDevicePower, " & ex.ToString, "AutoTREND.vb")
         End Try
         Return result
