@@ -174,6 +174,7 @@ Partial Public Class BiLevel
             End If
 
         Catch ex As Exception
+            parameterstate = -1
             If Debugvar Then ErrorMessage("CheckDevicePower, " + ex.ToString(), "AutoTREND.vb")
         End Try
 
