@@ -52,6 +52,7 @@ Public Class AutoTREND1501
                 Return -1
             End If
         Catch ex As Exception
+            CheckDevicePower = -1
             If Deklarationen.Debugvar = True Then ErrorMessage("CheckDevicePower, " & ex.ToString, "AutoTREND.vb")
         End Try
     End Function
