@@ -226,6 +226,7 @@ Partial Public Class MonoLevel
             End If
             Exit Function
         Catch ex As Exception
+            CheckDevicePower = -1
             If Debugvar = True Then Call ErrorMessage("CheckDevicePower, " & ex.ToString, "AutoTREND.vb")
         End Try
     End Function
