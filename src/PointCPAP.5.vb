@@ -303,16 +303,16 @@ Partial Public Class PointCPAP
                         changed = True
                     End If
 
-                    ' Values are rounded down to a multiple of VStep counted from zero, not
-                    ' from Min; for example 57 with VStep 5 becomes 55.
-                    If ((DevicePara(i).Value Mod DevicePara(i).VStep) <> 0) Then 'Checken ob Wert nicht mehr im StepZ liegt
-                        ModWithMinMax = DevicePara(i).Value \ DevicePara(i).VStep
-                        DevicePara(i).Value = DevicePara(i).VStep * ModWithMinMax
+                    ' Values are rounded down to a multiple of VStep counted from Min; for
+                    ' example 57 with Min 0 and VStep 5 becomes 55.
+                    If (((DevicePara(i).Value - DevicePara(i).Min) Mod DevicePara(i).VStep) <> 0) Then 'Checken ob Wert nicht mehr im StepZ liegt
+                        ModWithMinMax = (DevicePara(i).Value - DevicePara(i).Min) \ DevicePara(i).VStep
+                        DevicePara(i).Value = DevicePara(i).Min + DevicePara(i).VStep * ModWithMinMax
                         changed = True
                     End If
 
-                    ' After any correction the same index is checked again, so a value pushed
-                    ' below Min by the step rounding goes through all three rules once more.
+                    ' After any correction the same index is checked again, so the corrected
+                    ' value goes through all three rules once more.
                     ' The result turns False, and the corrected value stays in DevicePara.
                     If changed Then
                         i = i - 1
