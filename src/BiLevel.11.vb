@@ -235,6 +235,8 @@ Partial Public Class BiLevel
 
         Catch ex As Exception
             log.Error("error in Method DoEndcheck", ex)
+            PRFrmMain.Enabled = True
+            prFrmEndcheck.Enabled = True
         End Try
         Return ff
     End Function
