@@ -425,6 +425,7 @@ Partial Public Class Viva2
 
         Catch ex As Exception
             log.Error("error in Method DoEndcheck", ex)
+            prFrmEndcheck.Enabled = True
         End Try
         Return functionReturnValue
     End Function
