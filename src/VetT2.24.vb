@@ -192,6 +192,8 @@ Partial Public Class VetT2
             DoEndcheck = True
         Catch ex As Exception
             log.Error("error in Method DoEndcheck", ex)
+            PRFrmMain.Enabled = True
+            prFrmEndcheck.Enabled = True
         End Try
     End Function
 
