@@ -414,6 +414,8 @@ Partial Public Class MELODY2
             ' On any exception the error is logged and the function returns the False set at the
             ' start.
             log.Error("error in Method DoEndcheck", ex)
+            PRFrmMain.Enabled = True
+            PRFrmEndcheck.Enabled = True
         End Try
 
     End Function
