@@ -470,6 +470,7 @@ Partial Public Class PointS20
             End If
 
         Catch ex As Exception
+            EndcheckSendParameters = False
             If Deklarationen.Debugvar Then
                 Deklarationen.ErrorMessage("EndcheckSendParameters, " & ex.ToString, "AutoTREND.vb")
             End If
