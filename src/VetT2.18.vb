@@ -460,8 +460,7 @@ Partial Public Class VetT2
     Public Function EndcheckSendParameters(ByVal TurbineOff As Boolean) As Boolean
 
         Try
-            ' Stays True when an exception is thrown; only a nonzero write result makes the
-            ' function return False.
+            ' A nonzero write result or an exception makes the function return False.
             EndcheckSendParameters = True
 
             Dim Result As Long
@@ -491,6 +490,7 @@ Partial Public Class VetT2
 
 
         Catch exp As Exception
+            EndcheckSendParameters = False
             log.Error("error in Method EndcheckSendParameters", exp)
 
         End Try
