@@ -400,8 +400,7 @@ Partial Public Class Viva2
     Public Overrides Function EndcheckSendParameters(ByVal TurbineOff As Boolean) As Boolean
         Dim err As Int64
         Try
-            ' True unless WriteData reports an error. An exception is only logged and leaves the
-            ' result True.
+            ' True unless WriteData reports an error or an exception is thrown.
             EndcheckSendParameters = True
             ' Collects the changed parameters into ParaSend before element 15 is overridden.
             IniParaSend(Bound)                                      'Veränderte Parameter holen
@@ -422,6 +421,7 @@ Partial Public Class Viva2
             End If
 
         Catch ex As Exception
+            EndcheckSendParameters = False
             If Debugvar = True Then Call ErrorMessage("EndcheckSendParameters, " & ex.ToString, "AutoTREND.vb")
         End Try
     End Function
