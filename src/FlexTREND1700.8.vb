@@ -397,6 +397,7 @@ Partial Public Class FlexTREND1700
                 Exit Function
             End If
         Catch ex As Exception
+            EndcheckSendParameters = False
             If Debugvar Then ErrorMessage("EndcheckSendParameters, " & ex.ToString, "AutoTREND.vb")
         End Try
     End Function
