@@ -226,6 +226,7 @@ Partial Public Class VetT2
                 If DeviceModel.getInstance.PortCommunication.ReadData(112, RCISubCommand.EMPTY_COMMAND) Then
                     showErrorMessage(PRFrmMain.IniLng(4) & "1070" & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39))
                     ErrFound = True
+                    Exit Sub
                 End If
 
                 'try to update application parameters withpatient data
