@@ -340,7 +340,7 @@ Partial Public Class Viva2
                 ' is cleared.
                 If .TxtWeight.Text <> "" And .TxtHeight.Text <> "" Then
                     If Device.PatientPara(9).Value <> 0 Then
-                        pc = Device.PatientPara(8).Value       'Weight (kg)
+                        pc = Device.PatientPara(8).Value / Device.PatientPara(8).Convert       'Weight (kg)
                         height = Device.PatientPara(9).Value   'Height (cm)
                         'Convert to metrisch
                         If (.RBtnLb.Checked = True) Then
