@@ -66,19 +66,19 @@ Partial Public Class PointCPAP : Inherits MonoLevel
             If BlowerSwitchedOff Then
                 ParaSend(15) = 1
 
-                ret = devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
+                ret = ret Or devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
                 Threading.Thread.Sleep(200)
                 If BlowerPrevOn Then
                     ' The buffer is rebuilt before slot 10 is set back to 1, so this write carries
                     ' the initialised block with slot 10 at 1.
                     prDeviceHandle.IniParaSend()
                     ParaSend(10) = 1
-                    ret = devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
+                    ret = ret Or devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
                 End If
             End If
 
-            ' ret is only assigned by the block-16 writes. If none ran, it stays 0 and the
-            ' function returns True.
+            ' ret is only assigned by the block-16 writes and stays non-zero if any failed. If
+            ' none ran, it stays 0 and the function returns True.
             If ret = 0 Then
                 veryfy = True
                 Return veryfy
