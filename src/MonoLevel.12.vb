@@ -206,7 +206,8 @@ Partial Public Class MonoLevel
     Overridable Function WriteDateAndTime() As Boolean
 
         Dim AutoStateWasOn As Boolean = False,
-            DateTimeChanged As Boolean = False
+            DateTimeChanged As Boolean = False,
+            BlowerStopped As Boolean = False
 
         Try
 
@@ -244,6 +245,7 @@ Partial Public Class MonoLevel
                     ' The same "!" command is written again after the parameters are sent, so both
                     ' writes belong together.
                     devicelog.DeviceModel.getInstance.PortCommunication.write("!")
+                    BlowerStopped = True
 
                     ' These sleeps block the calling thread. With automatic on/off active, the
                     ' waits add up to 1 + 7 + 1 + 1 + 1 = 11 seconds.
@@ -263,7 +265,7 @@ Partial Public Class MonoLevel
 
             Thread.Sleep(1000)
 
-            If DateTimeChanged And PrBlowerState Then
+            If BlowerStopped Then
 
                 If AutoStateWasOn Then
 
