@@ -91,6 +91,7 @@ Partial Public Class PRISMA2
         Dim STMRES As Integer
         Dim BlowerOnBefore As Boolean = False
         Dim AutoReset As Boolean = False
+        Dim BlowerStopped As Boolean = False
         Try
             ' Any pending clock field (Changed = 1) makes the parameter send run between a stop
             ' and a restart.
@@ -112,6 +113,7 @@ Partial Public Class PRISMA2
                         BlowerOnBefore = True
                     End If
                     ParaSend(15) = 0
+                    BlowerStopped = True
                     STMRES = devicelog.DeviceModel.getInstance.PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
                 Else
                     Return False
@@ -121,9 +123,8 @@ Partial Public Class PRISMA2
             Thread.Sleep(200)
             SendParameters(False, True)
             Thread.Sleep(200)
-            ' PrBlowerState is read again here, so the restart is skipped if the blower state
-            ' changed during the send.
-            If AutoReset And prDeviceHandle.PrBlowerState = True Then
+            ' The restart runs only when the blower was stopped above.
+            If BlowerStopped Then
                 ParaSend(15) = 1
                 STMRES = devicelog.DeviceModel.getInstance.PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
                 Thread.Sleep(200)
