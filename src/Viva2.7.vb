@@ -151,6 +151,7 @@ Partial Public Class Viva2
 
             Dim length As Integer
             Dim BlowerState As Boolean = False
+            Dim BlowerStopped As Boolean = False
             ' Despite its name, this flag means only that a date or time field has a pending
             ' change. The blower is paused only in that case.
             If (Device.DevicePara(ParaNames.TimeSecond).Changed = 1) Or (Device.DevicePara(ParaNames.TimeMinute).Changed = 1) _
@@ -168,6 +169,7 @@ Partial Public Class Viva2
                         Autosetting = True
                     End If
                     ParaSend(15) = 0
+                    BlowerStopped = True
                     length = devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
 
                 Else
@@ -178,7 +180,7 @@ Partial Public Class Viva2
             System.Threading.Thread.Sleep(200)
             SendParameters(False, True)
             System.Threading.Thread.Sleep(200)
-            If BlowerState And prDeviceHandle.PrBlowerState = True Then
+            If BlowerStopped Then
                 ' ParaSend is not reinitialised here. This restart write still carries the
                 ' auto flag as it was for the pause.
                 ParaSend(15) = 1
