@@ -159,7 +159,7 @@ Partial Public Class MELODY2
     ' Änderungen: 04.07.07
     '---------------------------------------------------------------------------------------------------
     Public Overrides Function WriteDateAndTime() As Boolean
-        Dim Bs As Boolean = False, IntS As Boolean = False
+        Dim Bs As Boolean = False, IntS As Boolean = False, BlowerStopped As Boolean = False
         Dim ResultS As Integer
 
         Try
@@ -187,8 +187,8 @@ Partial Public Class MELODY2
                         Bs = True
                     End If
                     ' Entry 15 is cleared here and set back to 1 after the parameters are sent.
-                    ' Both writes are guarded by the blower state check.
                     ParaSend(15) = 0
+                    BlowerStopped = True
                     ResultS = devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
                 Else
                     WriteDateAndTime = False
@@ -200,9 +200,8 @@ Partial Public Class MELODY2
             SendParameters(False, True)
             Thread.Sleep(200)
 
-            ' The restore repeats the same condition as the pause, so entry 15 only goes back to 1
-            ' when it was cleared above.
-            If IntS = True And prDeviceHandle.PrBlowerState = True Then                      'Para Nr. = 0 
+            ' Entry 15 only goes back to 1 when it was cleared above.
+            If BlowerStopped Then
                 ParaSend(15) = 1
                 ResultS = devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
                 Thread.Sleep(200)
