@@ -104,7 +104,7 @@ Partial Public Class PRISMA2
             ' The blower is stopped only when a date or time field is pending and the blower is
             ' running. Answering No sends nothing and returns False.
             If AutoReset And prDeviceHandle.PrBlowerState = True Then
-                If MsgBox(PRFrmMain.ServiceLng(38) & vbNewLine & PRFrmMain.IniLng(30), MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.Critical + MsgBoxStyle.DefaultButton2, ProgName) = MsgBoxResult.Yes Then
+                If MsgBox(PRFrmMain.ServiceLng(38) & vbNewLine & PRFrmMain.IniLng(30), MsgBoxStyle.YesNo + MsgBoxStyle.Critical + MsgBoxStyle.DefaultButton2, ProgName) = MsgBoxResult.Yes Then
                     prDeviceHandle.IniParaSend()
                     ' Index 10 is cleared only when AutoState is saved as 1. BlowerOnBefore
                     ' records that it must be set back to 1 afterwards.
