@@ -90,15 +90,15 @@ Partial Public Class PointS20
                 End If
             End If
             If DevicePara(ParaNames.IntroText).Changed = 1 Then
-                ' InStr looks for the six-character text "vbCrLf", not for a line break. Only
-                ' its first occurrence is cut out, and start + 6 resumes right after it.
-                Dim start As Int64 = InStr(DevicePara(ParaNames.IntroText).Value, "vbCrLf")
+                ' InStr looks for the line break vbCrLf. Only its first occurrence is cut out,
+                ' and start + 2 resumes right after it.
+                Dim start As Int64 = InStr(DevicePara(ParaNames.IntroText).Value, vbCrLf)
                 Dim strTable As String
                 If start = 0 Then
                     strTable = DevicePara(ParaNames.IntroText).Value
                 Else
                     strTable = Left(DevicePara(ParaNames.IntroText).Value, start - 1)
-                    strTable = strTable & Mid(DevicePara(ParaNames.IntroText).Value, start + 6)
+                    strTable = strTable & Mid(DevicePara(ParaNames.IntroText).Value, start + 2)
                 End If
 
                 ' The intro text fills exactly 32 bytes, offsets 81 to 112. Longer text is cut
