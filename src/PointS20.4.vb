@@ -32,6 +32,7 @@ Partial Public Class PointS20
 
             StrFmt.FormatFlags = StringFormatFlags.DisplayFormatControl
             Fonts = FontNormal
+            If Brush IsNot Nothing Then Brush.Dispose()
             Brush = New SolidBrush(Color.Black)
             PatientPanelWidth = Frm.Width
             PatientPanelHeigth = Frm.Height
@@ -857,6 +858,9 @@ Partial Public Class PointS20
             ' Any exception stops the layout where it occurred and leaves the form partly
             ' arranged. A message appears only when Debugvar is set.
             If Debugvar Then ErrorMessage("DesignView(FrmPatient), " & ex.ToString, "AutoTREND")
+        Finally
+            Pen.Dispose()
+            StrFmt.Dispose()
         End Try
 
     End Function
