@@ -33,6 +33,7 @@ Partial Public Class PointCPAP
       TStringAlignment.FormatFlags = StringFormatFlags.DisplayFormatControl
       Fonts = FontNormal
 
+      If Brush IsNot Nothing Then Brush.Dispose()
       Brush = New SolidBrush(Color.Black)
 
 
