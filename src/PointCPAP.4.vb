@@ -49,6 +49,7 @@ Partial Public Class PointCPAP
             strFormat.FormatFlags = StringFormatFlags.DisplayFormatControl
 
             Fonts = FontNormal
+            If Brush IsNot Nothing Then Brush.Dispose()
             Brush = New SolidBrush(Color.Black)
 
             FrmWidth = Frm.Width
