@@ -98,6 +98,7 @@ Partial Public Class PointCPAP
             prDeviceHandle.SaveParaChanges(ParaNames.TherapyTime, f_long)
         Catch Exp As Exception
             If Debugvar Then ErrorMessage("BtnTherapyDelete_Click, " & Exp.ToString, "FrmTimesCounters")
+            log.Error("error in Method TherapyDeleteClicked", Exp)
         End Try
     End Function
 
@@ -140,6 +141,7 @@ Partial Public Class PointCPAP
             prDeviceHandle.SaveParaChanges(ParaNames.BlowerServiceTime, f_long)
         Catch Exp As Exception
             If Debugvar Then ErrorMessage("BtnSCDelete_Click, " & Exp.ToString, "FrmTimesCounters")
+            log.Error("error in Method DeleteRSCounters", Exp)
         End Try
     End Function
 End Class
