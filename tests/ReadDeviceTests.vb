@@ -203,6 +203,31 @@ Public Class ReadDeviceTests
         StringAssert.Contains(" - " & nights(0).ToString("dd.MM.yyyy"), period)
     End Sub
 
+    ''' <summary>
+    ''' J3: a VetT2 device whose blower cycle counter reads as an erased field (FF FF FF FF): the
+    ''' parameters that follow it in the block are read as the device holds them.
+    ''' </summary>
+    <Test, Order(12)>
+    Public Sub J3_VetT2ErasedBlowerCycleCounterLeavesTheFollowingParametersRead()
+        Dim state As String = Path.Combine(workDir, "vett2-erased")
+        If Directory.Exists(state) Then Directory.Delete(state, True)
+        Directory.CreateDirectory(state)
+        For Each f As String In Directory.GetFiles(Path.Combine(RepoRoot(), "stubs", "device", "devices", "vett2"))
+            File.Copy(f, Path.Combine(state, Path.GetFileName(f)))
+        Next
+        Dim parameters As String = Path.Combine(state, "parameters.txt")
+        File.WriteAllText(parameters, File.ReadAllText(parameters).Replace("turbineServiceCycle=300000", "turbineServiceCycle=4294967295").Replace("filterCycle=30000", "filterCycle=33000"))
+        StartStandIn(state, VETT2_PORT, workDir, "--set serial=VAT0000777")
+        EndSearch(frm)
+        ClearMessages("No")
+        ConnectManually(frm, VETT2_PORT)
+        Wait(60000, Function() CurrentDevice() IsNot Nothing AndAlso CurrentDevice().SerialNumber.ToString = "VAT0000777" AndAlso CurrentDevice().DeviceLogs.THStherapyDaysList.Count > 0)
+        Assert.That(CurrentDevice().SerialNumber.ToString, [Is].EqualTo("VAT0000777"), AllMessages())
+        frm.MnuReadParameters.PerformClick()
+        Wait(30000, Function() CLng(Device.DevicePara(ParaNames.FilterCycle).Value) = 33000)
+        Assert.That(CLng(Device.DevicePara(ParaNames.FilterCycle).Value), [Is].EqualTo(33000), "read after the blower cycle counter")
+    End Sub
+
     <Test, Order(7)>
     Public Sub J2_DeviceThatStopsAnsweringEndsInTheProgramsMessage()
         Assume.That(CurrentDevice(), [Is].Not.Null)
