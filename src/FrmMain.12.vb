@@ -409,12 +409,14 @@ Partial Public Class FrmMain
     End Sub
 
     Private Sub MnuReadPatientData_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MnuReadPatientData.Click
+        Dim portEngaged As Boolean = False
         Try
             log.Info("User action:  MnuReadPatientData_Click")
             If Not devicelog.DeviceModel.getInstance().CurrentDevice Is Nothing Then
                 Dim currDev As BreathDevice = devicelog.DeviceModel.getInstance().CurrentDevice
                 If (currDev.OnlineState = OnlineState.ONLINE And currDev.DataSource Is DeviceGroup.CPAP) Then
                     devicelog.DeviceModel.getInstance.PortCommunication.engageCurPort()
+                    portEngaged = True
                     If prDeviceHandle.IsAllChangesSaved() = False Then
                         devicelog.DeviceModel.getInstance.PortCommunication.disengageCurPort()
                         Exit Sub
@@ -444,6 +446,9 @@ Partial Public Class FrmMain
             End If
         Catch exc As Exception
             log.Error("error, while trying to read patient data in Method: MnuReadPatientData_Click" & exc.ToString)
+            If portEngaged Then
+                devicelog.DeviceModel.getInstance.PortCommunication.disengageCurPort()
+            End If
         Finally
             RaiseEvent CloseProgressView()
         End Try
