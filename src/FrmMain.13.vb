@@ -227,6 +227,8 @@ Partial Public Class FrmMain
 
         Catch ex As Exception
             log.Error("error, while deleting Patientdata on Device in Method: MnuDeletePatientData_Click" & ex.ToString)
+            DeviceModel.getInstance.PortCommunication.disengageCurPort()
+            MsgBox(ex.Message, MsgBoxStyle.Critical, ProgName)
         Finally
             RaiseEvent CloseProgressView()
 
@@ -416,6 +418,8 @@ Partial Public Class FrmMain
 
         Catch ex As Exception
             log.Error("error, while tried to delete memory and send factory data", ex)
+            DeviceModel.getInstance.PortCommunication.disengageCurPort()
+            MsgBox(ex.Message, MsgBoxStyle.Critical, ProgName)
         Finally
             RaiseEvent CloseProgressView()
             PRFrmMain.Enabled = True
