@@ -482,6 +482,8 @@ Public Class FilesTests
         Assert.That(block(33) + 256 * block(34), [Is].EqualTo(press), "the device's parameter block")
         Assert.That(block.Skip(8), [Is].EqualTo(presetBlock.Skip(8)), "every preset value (the clock left out)")
         Assert.That(Device.DevicePara(ParaNames.StartPress).Changed, [Is].EqualTo(0), "confirmed by the read-back")
+        CloseAll()
+        Assert.That(frm.MnuSavePreset.Visible, [Is].False, "no Save preset without a device")
     End Sub
 
 End Class
