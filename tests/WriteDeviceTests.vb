@@ -147,6 +147,7 @@ Public Class WriteDeviceTests
         frm.MnuDeleteMemory.PerformClick()
         Assert.That(AllMessages(), [Does].Contain(frm.IniLng(20)))
         Assert.That(StateFile("memory.bin"), [Is].EqualTo(before))
+        Assert.That(devicelog.DeviceModel.getInstance().PortCommunication.RegularRequester.IsConnectionCheckRunning, [Is].True, "the port is released")
 
         ClearMessages("OK")
         frm.MnuDeleteMemory.PerformClick()
