@@ -1887,6 +1887,7 @@ Inherits Device
                     intBtnDim = intMaxWidth
                 End If
             Next
+            CntGrp.Dispose()
             ' All buttons get the width of the widest measured text. If together they would take
             ' less than 80 % of the panel, they are widened to share that 80 % equally.
             If lstBtn.Count * intBtnDim < x.PnlButtons.Width * 0.8F Then
