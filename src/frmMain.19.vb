@@ -26,6 +26,7 @@ Partial Public Class FrmMain
         Dim FrmSDinit As FrmSDinit
         Dim CurBreathDevice As BreathDevice
         Dim ErrorStr As String
+        Dim portEngaged As Boolean = False
 
         Try
 
@@ -37,6 +38,7 @@ Partial Public Class FrmMain
             If DeviceModel.getInstance.CurrentDevice IsNot Nothing Then
                 If DeviceModel.getInstance.CurrentDevice.OnlineState = OnlineState.ONLINE And DeviceModel.getInstance.CurrentDevice.DataSource Is DeviceGroup.CPAP Then
                     DeviceModel.getInstance.PortCommunication.engageCurPort()
+                    portEngaged = True
                     ' The port is engaged only for this check and released on both branches.
                     ' Unsaved changes end the initialization without a message.
                     If prDeviceHandle.IsAllChangesSaved = False Then
@@ -45,6 +47,7 @@ Partial Public Class FrmMain
                         Exit Sub
                     Else
                         DeviceModel.getInstance.PortCommunication.disengageCurPort()
+                        portEngaged = False
                     End If
                 End If
             End If
@@ -128,6 +131,7 @@ Partial Public Class FrmMain
 
         Catch ex As Exception
             log.ErrorFormat("Error in Method InitializeSDCard " + ex.ToString, ex.StackTrace)
+            If portEngaged Then DeviceModel.getInstance.PortCommunication.disengageCurPort()
         End Try
 
     End Sub
@@ -443,6 +447,7 @@ Partial Public Class FrmMain
     ''' An online CPAP device with unsaved changes blocks the open.
     ''' </summary>
     Private Sub OpenFile()
+        Dim portEngaged As Boolean = False
 
         Try
 
@@ -455,12 +460,14 @@ Partial Public Class FrmMain
             If Not DeviceModel.getInstance.CurrentDevice Is Nothing Then
                 If DeviceModel.getInstance.CurrentDevice.OnlineState = OnlineState.ONLINE And DeviceModel.getInstance.CurrentDevice.DataSource Is DeviceGroup.CPAP Then
                     DeviceModel.getInstance.PortCommunication.engageCurPort()
+                    portEngaged = True
                     If prDeviceHandle.IsAllChangesSaved = False Then
                         'Online device had unsaved changes. A device can only be opened, if all data have been read from or sent to the device
                         DeviceModel.getInstance.PortCommunication.disengageCurPort()
                         Exit Sub
                     Else
                         DeviceModel.getInstance.PortCommunication.disengageCurPort()
+                        portEngaged = False
                     End If
                 End If
             End If
@@ -535,6 +542,7 @@ Partial Public Class FrmMain
             SetStatusLabel()
         Catch ex As Exception
             log.Error("error, while tried to open a file in method: MnuOpen_Click" + ex.ToString)
+            If portEngaged Then DeviceModel.getInstance.PortCommunication.disengageCurPort()
         Finally
             ' Finally also runs after the early Exit Sub and after a cancelled dialog, so
             ' CloseProgressView is raised even when the progress view was never shown.
