@@ -301,6 +301,7 @@ Partial Public Class FrmMain
     ''' method also skips the status label and caption update at the end.
     ''' </summary>
     Private Sub readSDCard()
+        Dim portEngaged As Boolean = False
         Try
             ' vorher noch online???
             If DeviceModel.getInstance.PortCommunication.RegularRequester.IsRealtimeRunning Then
@@ -313,11 +314,13 @@ Partial Public Class FrmMain
                     ' are checked. It is released on both the abort path and the continue path.
                     If DeviceModel.getInstance.CurrentDevice.OnlineState = OnlineState.ONLINE And DeviceModel.getInstance.CurrentDevice.DataSource Is DeviceGroup.CPAP Then
                         DeviceModel.getInstance.PortCommunication.engageCurPort()
+                        portEngaged = True
                         If prDeviceHandle.IsAllChangesSaved = False Then
                             DeviceModel.getInstance.PortCommunication.disengageCurPort()
                             Exit Sub
                         End If
                         DeviceModel.getInstance.PortCommunication.disengageCurPort()
+                        portEngaged = False
 
                     End If
                 End If
@@ -442,6 +445,7 @@ Partial Public Class FrmMain
 
         Catch ex As Exception
             log.ErrorFormat("Error in Method readSDCard " & ex.ToString, ex.StackTrace)
+            If portEngaged Then DeviceModel.getInstance.PortCommunication.disengageCurPort()
         End Try
     End Sub
 
