@@ -99,7 +99,7 @@ Partial Public Class MonoLevel
             prDeviceHandle.SaveParaChanges(ParaNames.StandByRealTime, DeleteValue)
             prDeviceHandle.SaveParaChanges(ParaNames.BlowerRealTime, DeleteValue)
         Catch ex As Exception
-            If Debugvar Then ErrorMessage("BtnSCDelete_Click, " & ex.ToString, "MonoLevel")
+            ErrorMessage("BtnSCDelete_Click, " & ex.ToString, "MonoLevel")
         End Try
     End Function
 
