@@ -56,6 +56,7 @@ Partial Public Class PRISMA2
                     Dim DiagramGraphics As Graphics
                     DiagramGraphics = Graphics.FromImage(.PicDrawCanvas.Image)
 
+                    If .GraPnlGraphic IsNot Nothing Then .GraPnlGraphic.Dispose()
                     .GraPnlGraphic = .PnlGraphic.CreateGraphics
                     .GraPnlGraphic.Clear(ColorTranslator.FromOle(COLOR_PANEL))
                     DiagramGraphics.Clear(ColorTranslator.FromOle(COLOR_DIAGRAMM))
