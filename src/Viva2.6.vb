@@ -367,8 +367,9 @@ Partial Public Class Viva2
    prDeviceHandle.WriteValuesOfView(prFrmTimesCounters)
 
   Catch t0
-   ' Exceptions are only logged. No dialog is shown.
+   ' Exceptions are logged and shown to the user.
    log.Error("error, while tried to delete memory and send factory settings", t0)
+   MsgBox(t0.Message & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
   End Try
 Ext0:
  End Function
