@@ -361,14 +361,14 @@ Partial Public Class Viva2
                                 End Select
                             End If
                         Next j
-                    End If
 
-                    ' On confirmation the reply is parsed and plausibility-checked at once. The
-                    ' separate read below still follows.
-                    PatientData = devicelog.DeviceModel.getInstance().PortCommunication.Data
-                    WritePatientData(False, devicelog.DeviceModel.getInstance().PortCommunication.Data)
-                    If PlausibilityPatientPara() = False Then
-                        MsgBox(PRFrmMain.IniLng(4) & "1060" & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
+                        ' On confirmation the reply is parsed and plausibility-checked at once. The
+                        ' separate read below still follows.
+                        PatientData = devicelog.DeviceModel.getInstance().PortCommunication.Data
+                        WritePatientData(False, devicelog.DeviceModel.getInstance().PortCommunication.Data)
+                        If PlausibilityPatientPara() = False Then
+                            MsgBox(PRFrmMain.IniLng(4) & "1060" & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
+                        End If
                     End If
 
                 End If
