@@ -90,17 +90,17 @@ Partial Public Class Viva2
                             End Select
                         End If
                     Next PI
-                End If
 
-                'Patientendaten-Werte lesen *************************************************
-                PatientData = devicelog.DeviceModel.getInstance.PortCommunication.Data
+                    'Patientendaten-Werte lesen *************************************************
+                    PatientData = devicelog.DeviceModel.getInstance.PortCommunication.Data
 
-                'Patientendaten-Byte-Werten auf Patientendaten-Parameter-Werten übertragen
-                WritePatientData(False, devicelog.DeviceModel.getInstance.PortCommunication.Data)
+                    'Patientendaten-Byte-Werten auf Patientendaten-Parameter-Werten übertragen
+                    WritePatientData(False, devicelog.DeviceModel.getInstance.PortCommunication.Data)
 
-                'Plausibilität der Werte überprüfen
-                If PlausibilityPatientPara() = False Then
-                    MsgBox(Deklarationen.PRFrmMain.IniLng(4) & "1060" & vbCrLf & Deklarationen.PRFrmMain.IniLng(5) & vbCrLf & Deklarationen.PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, Deklarationen.ProgName)
+                    'Plausibilität der Werte überprüfen
+                    If PlausibilityPatientPara() = False Then
+                        MsgBox(Deklarationen.PRFrmMain.IniLng(4) & "1060" & vbCrLf & Deklarationen.PRFrmMain.IniLng(5) & vbCrLf & Deklarationen.PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, Deklarationen.ProgName)
+                    End If
                 End If
 
                 'Patienten-Parameter aktualisieren
