@@ -326,14 +326,14 @@ Partial Public Class FlexTREND1700
 
                   End If
                 Next index_i
-              End If
 
 
-              PatientData = DeviceModel.getInstance().PortCommunication.Data
-              WritePatientData(False, DeviceModel.getInstance().PortCommunication.Data)
-              If Not PlausibilityPatientPara() Then
-                Errormessage = PRFrmMain.IniLng(4) + "1060" + vbCrLf + PRFrmMain.IniLng(5) + vbCrLf + PRFrmMain.IniLng(39)
-                MsgBox(Errormessage, vbExclamation, ProgName)
+                PatientData = DeviceModel.getInstance().PortCommunication.Data
+                WritePatientData(False, DeviceModel.getInstance().PortCommunication.Data)
+                If Not PlausibilityPatientPara() Then
+                  Errormessage = PRFrmMain.IniLng(4) + "1060" + vbCrLf + PRFrmMain.IniLng(5) + vbCrLf + PRFrmMain.IniLng(39)
+                  MsgBox(Errormessage, vbExclamation, ProgName)
+                End If
               End If
             End If
             Thread.Sleep(50)
