@@ -820,15 +820,14 @@ Public Class TRENDevent
             If DevicePara(ParaNames.IntroText).Changed = 1 Then
                 Dim temp As Long
                 Dim Converted As String
-                ' InStr looks for the six-character text "vbCrLf", not the line-break constant.
-                ' Only its first occurrence is cut out, and temp + 6 is the first character after
+                ' Only the first line break is cut out, and temp + 2 is the first character after
                 ' it.
-                temp = InStr(DevicePara(ParaNames.IntroText).Value, "vbCrLf", CompareMethod.Binary)
+                temp = InStr(DevicePara(ParaNames.IntroText).Value, vbCrLf, CompareMethod.Binary)
                 If temp = 0 Then
                     Converted = DevicePara(ParaNames.IntroText).Value
                 Else
                     Converted = Left(DevicePara(ParaNames.IntroText).Value, temp - 1)
-                    Converted = Converted & Mid(DevicePara(ParaNames.IntroText).Value, temp + 6)
+                    Converted = Converted & Mid(DevicePara(ParaNames.IntroText).Value, temp + 2)
                 End If
                 Dim index As Long
                 index = 81
