@@ -442,8 +442,7 @@ Public Class AutoTREND1501
             Value = Data(67)
             Device.DevicePara(ParaNames.BlowerCycle).Value = Device.DevicePara(ParaNames.BlowerCycle).Value + (Value * 2 ^ 16)
             Value = Data(68)
-            Value = Value * 2 ^ 24
-            Device.DevicePara(ParaNames.BlowerCycle).Value = Device.DevicePara(ParaNames.BlowerCycle).Value + Value
+            Device.DevicePara(ParaNames.BlowerCycle).Value = Device.DevicePara(ParaNames.BlowerCycle).Value + (Value * 2 ^ 24)
 
             Device.DevicePara(ParaNames.FilterCycle).Value = Data(69)
             Value = Data(70)
