@@ -101,6 +101,30 @@ Public Class ServiceTests
                 End Sub))
     End Function
 
+    ''' <summary>
+    ''' The standby cycle of the times and counters view, changed and set back to the device's
+    ''' value, shows as unchanged again.
+    ''' </summary>
+    <Test, Order(0)>
+    Public Sub Times_StandbyCycleSetBackShowsUnchanged()
+        Dim t As FrmTimesCounters = Times()
+        Dim stored As Integer = t.CboIStandbyD.SelectedIndex
+        t.CboIStandbyD.SelectedIndex = If(stored = 0, 1, 0)
+        t.CboIStandbyD.SelectedIndex = stored
+        Assert.That(t.CboIStandbyD.ForeColor, [Is].EqualTo(Color.Black))
+    End Sub
+
+    ''' <summary>
+    ''' A blower time replaced by text that is no number (a lone comma) leaves nothing to send.
+    ''' </summary>
+    <Test, Order(0)>
+    Public Sub Times_BlowerTimeThatIsNoNumberLeavesNothingToSend()
+        Dim t As FrmTimesCounters = Times()
+        t.TxtIBlowerR.Text = "5"
+        t.TxtIBlowerR.Text = ","
+        Assert.That(Device.DevicePara(ParaNames.BlowerRealTime).Changed, [Is].EqualTo(0))
+    End Sub
+
     <Test, Order(1)>
     Public Sub EndCheck_WritesSerialNumberAndZeroesCountersInTheDevice()
         Dim memory As Byte() = File.ReadAllBytes(Path.Combine(stateDir, "memory.bin"))
