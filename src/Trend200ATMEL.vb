@@ -57,6 +57,7 @@ Public Class Trend200ATMEL
 
         Try
 
+            Font.Dispose()
             Font = FontNormal
 
             With prFrmSettings
