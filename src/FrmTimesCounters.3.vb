@@ -94,7 +94,8 @@ Partial Public Class FrmTimesCounters
 
             ' The conversion follows the current culture. The key filter lets through only digits,
             ' comma and backspace, so a fraction parses only where comma is the decimal separator.
-            ' Text that fails to convert throws, and colours and saved changes stay as they were.
+            ' Text that fails to convert throws, turns the field red and stages the saved value
+            ' again.
             FilterAgeTimeHigh = CType(TxtFilterAge.Text, Single)
 
             ' The typed value is in hours and the saved value in minutes. This builds a tolerance
@@ -121,6 +122,11 @@ Partial Public Class FrmTimesCounters
                 prDeviceHandle.SaveParaChanges(ParaNames.FilterTime, ResultOfFilterAgeChangedInMin)
             End If
         Catch exp As System.Exception
+            LblFilterAgeValue.ForeColor = System.Drawing.ColorTranslator.FromOle(Deklarationen.COLOR_RED)
+            TxtFilterAge.ForeColor = System.Drawing.ColorTranslator.FromOle(Deklarationen.COLOR_RED)
+            If TypeOf exp Is InvalidCastException Then
+                prDeviceHandle.SaveParaChanges(ParaNames.FilterTime, CLng(prDeviceHandle.DevicePara(ParaNames.FilterTime).Saved))
+            End If
             If Deklarationen.Debugvar Then
                 Call Deklarationen.ErrorMessage("TxtFilterAge_TextChanged, " & exp.ToString, "FrmTimesCounters")
             End If
@@ -189,6 +195,11 @@ Partial Public Class FrmTimesCounters
                 prDeviceHandle.SaveParaChanges(ParaNames.StandByTime, ResultOfStandbyTimeChangedInMin)
             End If
         Catch exp As System.Exception
+            LblStandbyValue.ForeColor = System.Drawing.ColorTranslator.FromOle(Deklarationen.COLOR_RED)
+            TxtStandby.ForeColor = System.Drawing.ColorTranslator.FromOle(Deklarationen.COLOR_RED)
+            If TypeOf exp Is InvalidCastException Then
+                prDeviceHandle.SaveParaChanges(ParaNames.StandByTime, CLng(prDeviceHandle.DevicePara(ParaNames.StandByTime).Saved))
+            End If
             If Deklarationen.Debugvar Then
                 Call Deklarationen.ErrorMessage("TxtStandby_TextChanged, " & exp.ToString, "FrmTimesCounters")
             End If
