@@ -27,8 +27,8 @@ Partial Public Class FrmTimesCounters
             ' again, so 0 is checked then.
             If Len(TxtBlowerR.Text) = 0 Then Exit Sub
 
-            ' If CSng cannot parse the text, such as a lone comma, the Catch ends the handler. No
-            ' color changes and nothing is staged.
+            ' If CSng cannot parse the text, such as a lone comma, the Catch turns the field red
+            ' and stages the saved value again.
             fValue = CSng(TxtBlowerR.Text)
             ' The band runs from (value - 0.049) * Convert - 1 up to (value + 0.05) * Convert + 1.
             ' With Convert 60 and text "10", that is 596.06 to 604. A saved value of 600 falls
@@ -56,7 +56,13 @@ Partial Public Class FrmTimesCounters
                 prDeviceHandle.SaveParaChanges(ParaNames.BlowerTime, dwVal)
             End If
 
-        Catch ex As Exception : If Debugvar Then ErrorMessage("TxtBlowerR_TextChanged, " & ex.ToString, "FrmTimesCounters")
+        Catch ex As Exception
+            LblBlowerRValue.ForeColor = ColorTranslator.FromOle(COLOR_RED)
+            TxtBlowerR.ForeColor = ColorTranslator.FromOle(COLOR_RED)
+            If TypeOf ex Is InvalidCastException Then
+                prDeviceHandle.SaveParaChanges(ParaNames.BlowerTime, CLng(prDeviceHandle.DevicePara(ParaNames.BlowerTime).Saved))
+            End If
+            If Debugvar Then ErrorMessage("TxtBlowerR_TextChanged, " & ex.ToString, "FrmTimesCounters")
         End Try
     End Sub
 
@@ -114,7 +120,13 @@ Partial Public Class FrmTimesCounters
                 prDeviceHandle.SaveParaChanges(ParaNames.TherapyTime, dwVal)
             End If
 
-        Catch ex As Exception : If Debugvar Then ErrorMessage("TxtTherapy_TextChanged, " & ex.ToString, "FrmTimesCounters")
+        Catch ex As Exception
+            LblTherapyValue.ForeColor = ColorTranslator.FromOle(COLOR_RED)
+            TxtTherapy.ForeColor = ColorTranslator.FromOle(COLOR_RED)
+            If TypeOf ex Is InvalidCastException Then
+                prDeviceHandle.SaveParaChanges(ParaNames.TherapyTime, CLng(prDeviceHandle.DevicePara(ParaNames.TherapyTime).Saved))
+            End If
+            If Debugvar Then ErrorMessage("TxtTherapy_TextChanged, " & ex.ToString, "FrmTimesCounters")
         End Try
     End Sub
 
