@@ -44,8 +44,8 @@ Partial Public Class FrmTimesCounters
             Dim lSTotalValue As Single
 
             If Len(TxtSStandby.Text) = 0 Then Exit Sub
-            ' Text that CSng cannot parse throws into the Catch, which leaves the colours and the
-            ' queued value as they were.
+            ' Text that CSng cannot parse throws into the Catch, which turns the field red and
+            ' queues the saved value again.
             lSValue = CSng(TxtSStandby.Text)
             ' Tolerance band around the typed value, scaled by Convert. For example, with Convert
             ' 60 and text "2", the upper bound is 2.05*60+1 = 124 and the lower bound is
@@ -69,6 +69,11 @@ Partial Public Class FrmTimesCounters
                 prDeviceHandle.SaveParaChanges(ParaNames.StandByServiceTime, lSValueL)
             End If
         Catch ex As Exception
+            LblSStandbyValue.ForeColor = ColorTranslator.FromOle(COLOR_RED)
+            TxtSStandby.ForeColor = ColorTranslator.FromOle(COLOR_RED)
+            If TypeOf ex Is InvalidCastException Then
+                prDeviceHandle.SaveParaChanges(ParaNames.StandByServiceTime, CLng(prDeviceHandle.DevicePara(ParaNames.StandByServiceTime).Saved))
+            End If
             If Debugvar = True Then
                 ErrorMessage("TxtSStandby_TextChanged, " & ex.ToString, "FrmTimesCounters")
             End If
@@ -124,6 +129,11 @@ Partial Public Class FrmTimesCounters
                 prDeviceHandle.SaveParaChanges(ParaNames.BlowerServiceTime, lSValueL)
             End If
         Catch ex As Exception
+            LblSBlowerRValue.ForeColor = ColorTranslator.FromOle(COLOR_RED)
+            TxtSBlowerR.ForeColor = ColorTranslator.FromOle(COLOR_RED)
+            If TypeOf ex Is InvalidCastException Then
+                prDeviceHandle.SaveParaChanges(ParaNames.BlowerServiceTime, CLng(prDeviceHandle.DevicePara(ParaNames.BlowerServiceTime).Saved))
+            End If
             If Debugvar = True Then
                 ErrorMessage("TxtSBlowerR_TextChanged, " & ex.ToString, "FrmTimesCounters")
             End If
