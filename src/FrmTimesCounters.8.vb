@@ -90,6 +90,11 @@ Partial Public Class FrmTimesCounters
             End If
 
         Catch ex As Exception
+            LblIStandbyValue.ForeColor = ColorTranslator.FromOle(COLOR_RED)
+            TxtIStandby.ForeColor = ColorTranslator.FromOle(COLOR_RED)
+            If TypeOf ex Is InvalidCastException Then
+                prDeviceHandle.SaveParaChanges(ParaNames.StandByRealTime, CLng(prDeviceHandle.DevicePara(ParaNames.StandByRealTime).Saved))
+            End If
             If Debugvar = True Then ErrorMessage("TxtIStandby_TextChanged, " & ex.ToString, "FrmTimesCounters")
         End Try
 
