@@ -269,8 +269,9 @@ Partial Public Class MELODY2
             End If
 
         Catch exc As Exception
-            ' Exceptions are only logged. The caller gets no result that shows the reset failed.
+            ' Exceptions are logged and shown to the user.
             log.Error("error, while tried to delete memory and send factory settings", exc)
+            MsgBox(exc.Message & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
         End Try
     End Function
 
