@@ -164,6 +164,7 @@ Partial Public Class VetT2
 			prDeviceHandle.WriteValuesOfView(prFrmTimesCounters)
 		Catch ex As Exception
 			log.Error("error, while tried to delete memory and send factory settings", ex)
+			MsgBox(ex.Message & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
 		End Try
 	End Function
 
