@@ -385,7 +385,12 @@ Partial Public Class Viva2
                     End If
                     DataSendOk = True
                 End If
-                If DataSendOk = True Then Exit Function
+                If DataSendOk = True Then
+                    PRFrmMain.Enabled = True
+                    prFrmEndcheck.Enabled = True
+                    prFrmEndcheck.Activate()
+                    Exit Function
+                End If
 
                 'zum Abgleich der Plausibilität und Korrekturen
                 PatientData = devicelog.DeviceModel.getInstance().PortCommunication.Data
