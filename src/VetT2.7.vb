@@ -131,6 +131,7 @@ Partial Public Class VetT2
             End If
             Frm.TxtMax.ForeColor = Color.Black
             '' Pat. BMI
+            Frm.LblBMIValue.Text = ""
             If Frm.TxtWeight.Text <> "" And Frm.TxtHeight.Text <> "" Then
                 If PatientPara(9).Value <> 0 Then
                     Dim lPWeight As Single
