@@ -178,6 +178,7 @@ Partial Public Class BiLevel
         Frm.TxtMax.Text = ""
       End If
       Frm.TxtMax.ForeColor = System.Drawing.Color.Black
+      Frm.LblBMIValue.Text = ""
       If (Frm.TxtWeight.Text <> "") And (Frm.TxtHeight.Text <> "") Then
         ' A zero height would make the BMI division by zero, so BMI is only shown when a height is
         ' stored.
