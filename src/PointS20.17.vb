@@ -112,6 +112,7 @@ Partial Public Class PointS20
                 ' BMI always uses the metric device values, whatever units are displayed. For
                 ' example, 80 kg and 180 cm give 80 / 1.8^2 = 24.7. It is computed only when
                 ' both fields are filled.
+                .LblBMIValue.Text = ""
                 If .TxtWeight.Text <> "" And .TxtHeight.Text <> "" Then
                     ' Guards the division by the squared height.
                     If Device.PatientPara(9).Value <> 0 Then
