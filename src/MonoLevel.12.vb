@@ -578,6 +578,7 @@ Partial Public Class MonoLevel
 
             Frm.TxtMax.ForeColor = System.Drawing.Color.Black
 
+            Frm.LblBMIValue.Text = ""
             If Not (Frm.TxtWeight.Text = "") And Not (Frm.TxtHeight.Text = "") Then
 
                 If Not PatientPara(9).Value = 0 Then
@@ -602,8 +603,6 @@ Partial Public Class MonoLevel
 
                     End If
 
-                    ' When weight or height is empty or zero, the BMI label keeps its previous
-                    ' text and visibility.
                     Frm.LblBMIValue.Visible = True
 
                     ' BMI is Help1 / Help2 squared. For example, 75 and 1.80 give 23.1.
