@@ -161,6 +161,7 @@ Partial Public Class MELODY2
     Public Overrides Function WriteDateAndTime() As Boolean
         Dim Bs As Boolean = False, IntS As Boolean = False, BlowerStopped As Boolean = False
         Dim ResultS As Integer
+        Dim WriteOk As Boolean = True
 
         Try
             ' A pending change to any one of the six date and time parts is enough to need the
@@ -190,6 +191,7 @@ Partial Public Class MELODY2
                     ParaSend(15) = 0
                     BlowerStopped = True
                     ResultS = devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
+                    If ResultS <> 0 Then WriteOk = False
                 Else
                     WriteDateAndTime = False
                     Exit Function
@@ -204,6 +206,7 @@ Partial Public Class MELODY2
             If BlowerStopped Then
                 ParaSend(15) = 1
                 ResultS = devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
+                If ResultS <> 0 Then WriteOk = False
                 Thread.Sleep(200)
                 If Bs = True Then
                     ' ParaSend is prepared again so this write carries entry 10 = 1 and not the
@@ -211,6 +214,7 @@ Partial Public Class MELODY2
                     prDeviceHandle.IniParaSend()
                     ParaSend(10) = 1
                     ResultS = devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
+                    If ResultS <> 0 Then WriteOk = False
                     ' The local copy is marked as saved and unchanged, so restoring auto mode is
                     ' not recorded as a pending change.
                     Device.DevicePara(ParaNames.AutoState).Saved = 1
@@ -219,9 +223,8 @@ Partial Public Class MELODY2
                 End If
             End If
 
-            ' ResultS holds only the status of the last block-16 write. When no blower pause was
-            ' needed it stays 0, so the function returns True whatever SendParameters did.
-            If ResultS = 0 Then
+            ' WriteOk is False if any block-16 write failed. SendParameters reports its own errors.
+            If WriteOk Then
                 WriteDateAndTime = True
             Else
                 WriteDateAndTime = False
