@@ -150,6 +150,7 @@ Partial Public Class Viva2
         Try
 
             Dim length As Integer
+            Dim WriteOk As Boolean = True
             Dim BlowerState As Boolean = False
             Dim BlowerStopped As Boolean = False
             ' Despite its name, this flag means only that a date or time field has a pending
@@ -171,6 +172,7 @@ Partial Public Class Viva2
                     ParaSend(15) = 0
                     BlowerStopped = True
                     length = devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
+                    If length <> 0 Then WriteOk = False
 
                 Else
                     Return (False)
@@ -185,11 +187,13 @@ Partial Public Class Viva2
                 ' auto flag as it was for the pause.
                 ParaSend(15) = 1
                 length = devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
+                If length <> 0 Then WriteOk = False
                 System.Threading.Thread.Sleep(200)
                 If Autosetting = True Then
                     prDeviceHandle.IniParaSend()
                     ParaSend(10) = 1
                     length = devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
+                    If length <> 0 Then WriteOk = False
                     ' Automatic mode was restored directly, so it is recorded as saved and
                     ' unchanged. This keeps it from showing as a pending edit.
                     Device.DevicePara(ParaNames.AutoState).Saved = 1
@@ -197,8 +201,8 @@ Partial Public Class Viva2
                     Device.DevicePara(ParaNames.AutoState).Changed = 0
                 End If
             End If
-            ' If no block write ran, length is still 0, so this returns True.
-            If length = 0 Then Return (True) Else Return (False)
+            ' WriteOk is False if any block write failed.
+            If WriteOk Then Return (True) Else Return (False)
         Catch ex As Exception
             log.Error("error in Method WriteDateAndTime", ex)
         End Try
