@@ -89,6 +89,7 @@ Partial Public Class PRISMA2
 
     Public Overrides Function WriteDateAndTime() As Boolean
         Dim STMRES As Integer
+        Dim WriteOk As Boolean = True
         Dim BlowerOnBefore As Boolean = False
         Dim AutoReset As Boolean = False
         Dim BlowerStopped As Boolean = False
@@ -115,6 +116,7 @@ Partial Public Class PRISMA2
                     ParaSend(15) = 0
                     BlowerStopped = True
                     STMRES = devicelog.DeviceModel.getInstance.PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
+                    If STMRES <> 0 Then WriteOk = False
                 Else
                     Return False
                 End If
@@ -127,11 +129,13 @@ Partial Public Class PRISMA2
             If BlowerStopped Then
                 ParaSend(15) = 1
                 STMRES = devicelog.DeviceModel.getInstance.PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
+                If STMRES <> 0 Then WriteOk = False
                 Thread.Sleep(200)
                 If BlowerOnBefore Then
                     prDeviceHandle.IniParaSend()
                     ParaSend(10) = 1
                     STMRES = devicelog.DeviceModel.getInstance.PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
+                    If STMRES <> 0 Then WriteOk = False
                     ' AutoState is marked as saved with no pending change, so it is not treated as
                     ' an edit later.
                     Device.DevicePara(ParaNames.AutoState).Saved = 1
@@ -139,10 +143,9 @@ Partial Public Class PRISMA2
                     Device.DevicePara(ParaNames.AutoState).Changed = 0
                 End If
             End If
-            ' Only the last write's result decides the return value. If no block-16 write was
-            ' made, STMRES stays 0 and True is returned. An exception is logged and the function
-            ' returns False.
-            If STMRES = 0 Then
+            ' Any failed block-16 write makes the return value False. An exception is logged and
+            ' the function returns False.
+            If WriteOk Then
                 Return True
             End If
             Return False
