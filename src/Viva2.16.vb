@@ -101,6 +101,8 @@ Partial Public Class Viva2
                     If PlausibilityPatientPara() = False Then
                         MsgBox(Deklarationen.PRFrmMain.IniLng(4) & "1060" & vbCrLf & Deklarationen.PRFrmMain.IniLng(5) & vbCrLf & Deklarationen.PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, Deklarationen.ProgName)
                     End If
+                Else
+                    MsgBox(Deklarationen.PRFrmMain.IniLng(4) & "1070" & vbCrLf & Deklarationen.PRFrmMain.IniLng(5) & vbCrLf & Deklarationen.PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, Deklarationen.ProgName)
                 End If
 
                 'Patienten-Parameter aktualisieren
