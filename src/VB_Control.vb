@@ -47,6 +47,7 @@ Partial Public Class Viva2
 
     Try
 
+      ImgFont.Dispose()
       ImgFont = FontNormal
 
       With prFrmSettings
@@ -264,6 +265,9 @@ Partial Public Class Viva2
     Catch ex As Exception
       ' Exceptions are reported only when Debugvar is set. Otherwise they are swallowed.
       If Debugvar Then ErrorMessage("UpdateSettingsGraphicDisplay, " & ex.ToString, "AutoCPAP.vb")
+    Finally
+      penBack.Dispose()
+      If Galileo IsNot Nothing Then Galileo.Dispose()
     End Try
 
   End Sub
