@@ -394,6 +394,7 @@ Partial Public Class VETHST30
         Dim Pen1 As Pen = New Pen(ColorTranslator.FromOle(Deklarationen.COLOR_BACKGROUND))
 
         Try
+            FontNormal.Dispose()
             FontNormal = Deklarationen.FontNormal
             With prFrmSettings
                 ' SelectedCurveIndex 1 to 4 chooses the chart. Any other value clears the areas
@@ -677,9 +678,12 @@ Partial Public Class VETHST30
                 .PicAux5.Visible = False   ' Picture test for Double Buffering
                 .PnlAux2.Visible = False
                 .PicDrawCanvas.Invalidate()
+                Draw.Dispose()
             End With
         Catch e As Exception
             log.ErrorFormat("Error in method UpdateSettingsGraphicDisplay " & e.ToString, e.StackTrace)
+        Finally
+            Pen1.Dispose()
         End Try
     End Sub
 
