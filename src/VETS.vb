@@ -251,6 +251,7 @@ Public Class VETS
 
         Try
             ' Replaces the font built in the declaration, so all text uses FontNormal.
+            SFont.Dispose()
             SFont = Deklarationen.FontNormal
 
             With Deklarationen.prFrmSettings
@@ -550,6 +551,9 @@ Public Class VETS
         Catch e As Exception
             ' Outside debug mode the error is dropped with nothing shown or logged.
             If Deklarationen.Debugvar = True Then Deklarationen.ErrorMessage("UpdateSettingsGraphicDisplay, " & e.ToString, "AutoCPAP.vb")
+        Finally
+            GraPen.Dispose()
+            If CanvasGra IsNot Nothing Then CanvasGra.Dispose()
         End Try
     End Sub
 
