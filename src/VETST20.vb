@@ -409,6 +409,7 @@ Or (Device.DevicePara(Deklarationen.ParaNames.Mode).Value = DeviceMode.BIPAPT.Va
         Pen = New Pen(ColorTranslator.FromOle(COLOR_BACKGROUND))
 
         Try
+            TmpFont.Dispose()
             TmpFont = Deklarationen.FontNormal
             With Deklarationen.prFrmSettings
                 ACurve = .SelectedCurveIndex
@@ -810,6 +811,9 @@ Or (Device.DevicePara(Deklarationen.ParaNames.Mode).Value = DeviceMode.BIPAPT.Va
             If debugvar Then
                 Deklarationen.ErrorMessage("UpdateSettingsGraphicDisplay, " + ex.ToString(), "AutoCPAP.vb")
             End If
+        Finally
+            Pen.Dispose()
+            If GraphicDisplay IsNot Nothing Then GraphicDisplay.Dispose()
         End Try
     End Sub
 
