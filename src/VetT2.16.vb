@@ -45,6 +45,7 @@ Partial Public Class VetT2
 
 
         Try
+            CurrFont.Dispose()
             CurrFont = FontNormal
             With prFrmSettings
                 SelectedCurve = .SelectedCurveIndex
@@ -368,6 +369,9 @@ Partial Public Class VetT2
 
             ' Errors are only logged, and a failure can leave a partly drawn chart.
             log.ErrorFormat("Error while updating the GraphicsPanel or the picDrawCanvas in method: UpdateSettingsGraphicDisplay" + ex.ToString, ex.StackTrace)
+        Finally
+            CurrPen.Dispose()
+            If GraphicPanel IsNot Nothing Then GraphicPanel.Dispose()
         End Try
     End Sub
 
