@@ -66,6 +66,7 @@ Public Class VivaATMEL
         Dim pntBackground As New Drawing.Pen(Drawing.ColorTranslator.FromOle(COLOR_BACKGROUND))
 
         Try
+            FontNorm.Dispose()
             FontNorm = FontNormal
             With prFrmSettings
                 Dim pw As Integer
@@ -249,6 +250,9 @@ Public Class VivaATMEL
             If Debugvar = True Then
                 ErrorMessage("UpdateSettingsGraphicDisplay, " & ex.ToString, "Trend200.vb")
             End If
+        Finally
+            pntBackground.Dispose()
+            If GraphicOut IsNot Nothing Then GraphicOut.Dispose()
         End Try
     End Sub
 
