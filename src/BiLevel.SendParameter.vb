@@ -152,7 +152,7 @@ Partial Public Class BiLevel
                 ignoreBits = ignoreBits Mod 100
                 ParaSend(20) = CByte(Val("&H" & ignoreBits))
                 ' Byte 12 holds flag bits. 16 marks the new time and date, and 64 and 128 are
-                ' added below for counters and standby time.
+                ' set below for counters and standby time.
                 ParaSend(12) = 16
             End If
 
@@ -162,7 +162,7 @@ Partial Public Class BiLevel
             If (ServiceMode >= 1) Then
 
                 If (DevicePara(ParaNames.FilterTime).Changed = 1 Or DevicePara(ParaNames.BlowerTime).Changed = 1 Or DevicePara(ParaNames.StandByTime).Changed = 1 Or DevicePara(ParaNames.TherapyTime).Changed = 1) Then
-                    ParaSend(12) = ParaSend(12) + 64
+                    ParaSend(12) = ParaSend(12) Or 64
                 End If
 
                 Dim paraIndex As Integer
@@ -219,7 +219,7 @@ Partial Public Class BiLevel
                 If (ServiceMode = 2) Then
                     paraIndex = ParaNames.StandByRealTime
                     If (DevicePara(paraIndex).Changed = 1) Then
-                        ParaSend(12) = ParaSend(12) + 128
+                        ParaSend(12) = ParaSend(12) Or 128
                     End If
 
                     paraIndex = ParaNames.SerialNumber
