@@ -2613,13 +2613,13 @@ Public Class Calypso
             index = ParaNames.FilterTime
             ' The counters live in raw bytes 0-7, in front of the ParaSend window, so their
             ' values cannot be written here. A change to any of the four is signalled by bit 6
-            ' (64) of ParaSend(12), which is raw byte 28. The bit is added, not ORed, so it
-            ' must be clear in the copied byte.
+            ' (64) of ParaSend(12), which is raw byte 28. The bit is combined with Or, so the
+            ' other bits of the copied byte stay as they are.
             If Device.DevicePara(index).Changed = 1 Or
                Device.DevicePara(ParaNames.BlowerTime).Changed = 1 Or
                Device.DevicePara(ParaNames.StandByTime).Changed = 1 Or
                Device.DevicePara(ParaNames.TherapyTime).Changed = 1 Then
-               ParaSend(12) = ParaSend(12) + 64
+               ParaSend(12) = ParaSend(12) Or 64
             End If
 
             ' The serial is written here only while the serial panel is shown. DesignView shows
@@ -2646,12 +2646,12 @@ Public Class Calypso
             End If
 
             ' Service mode 2 can also signal a StandByRealTime change through bit 7 (128) of
-            ' ParaSend(12), again by addition. It writes a changed serial number whether or not
+            ' ParaSend(12), again with Or. It writes a changed serial number whether or not
             ' the panel is shown.
             If ServiceMode = 2 Then
                index = ParaNames.StandByRealTime
                If Device.DevicePara(index).Changed = 1 Then
-                  ParaSend(12) = ParaSend(12) + 128
+                  ParaSend(12) = ParaSend(12) Or 128
                End If
                index = ParaNames.SerialNumber
                If Device.DevicePara(index).Changed = 1 Then
