@@ -665,7 +665,7 @@ Public Class BiLevelST33
                 If Not (PnlPressureBack Is Nothing) Then
                     If PnlPressureBack.Count > 0 Then
                         For I1 = PnlPressureBack.Count - 1 To 0 Step -1
-                            Frm.PnlBack.Controls.Remove(PnlPressureBack(I1))
+                            Frm.PnlColor.Controls.Remove(PnlPressureBack(I1))
                         Next I1
                     End If
                 End If
