@@ -1419,7 +1419,7 @@ Public Class BiLevelST33
     ''' <param name="Frm"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Overridable Overloads Function WriteValuesOfView(ByVal Frm As FrmPatient) As Object
+    Public Overrides Function WriteValuesOfView(ByVal Frm As FrmPatient) As Object
         ' The base call runs first so these two pressure labels end up with this model's text.
         MyBase.WriteValuesOfView(Frm)
         Dim val2 As Single
