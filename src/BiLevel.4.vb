@@ -669,6 +669,7 @@ Partial Public Class BiLevel
 
 
             Dim myTextbox As New Label
+            myTextbox.AutoSize = True
             myTextbox.Font = FontNormal
             myTextbox.Text = PRFrmMain.BtnLng(5) & " / " & PRFrmMain.BtnLng(6)
             ' A temporary label measures the On / Off caption in FontNormal. When 70% of the row
