@@ -1643,6 +1643,7 @@ Public Class TRENDlife
             End With
 
             Dim UnusedDummy As New Windows.Forms.Label
+            UnusedDummy.AutoSize = True
             UnusedDummy.Font = FontNormal
             UnusedDummy.Text = prFrmMain.BtnLng(5) + " / " + prFrmMain.BtnLng(6)
             ' When 70 % of the row is less than the height of a new Label given the Start/Stop
