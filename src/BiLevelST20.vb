@@ -640,6 +640,7 @@ Public Class BiLevelST20
 
             'Onoff Button
             Dim LblOnoff As New Label()
+            LblOnoff.AutoSize = True
             LblOnoff.Font = Deklarationen.FontNormal
             LblOnoff.Text = PRFrmMain.BtnLng(5) + " / " + PRFrmMain.BtnLng(6)
 
