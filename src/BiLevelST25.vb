@@ -588,6 +588,7 @@ Public Class BiLevelST25
 
             'make on/off button
             Dim uLbl As New System.Windows.Forms.Label
+            uLbl.AutoSize = True
             uLbl.Font = FontNormal
             uLbl.Text = PRFrmMain.BtnLng(5) & " / " & PRFrmMain.BtnLng(6)
             ' If 70% of the row is less than that height, the button gets 71% of the row and a
