@@ -595,6 +595,7 @@ Public Class BiLevelST33
             Frm.LblBlower.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
             Frm.LblBlower.Text = PRFrmMain.PatLng(30)
             Dim TestLabel As New Label
+            TestLabel.AutoSize = True
             TestLabel.Font = FontNormal
             TestLabel.Text = PRFrmMain.BtnLng(5) & " / " & PRFrmMain.BtnLng(6)
             ' If the on/off caption is taller than 70 % of a row, the button is made slightly
