@@ -890,6 +890,7 @@ Partial Public Class VetT2
             Frm.LblBlower.Visible = False
 
             Dim fontBtnLabel As New Label()
+            fontBtnLabel.AutoSize = True
             fontBtnLabel.Font = FontNormal
             fontBtnLabel.Text = PRFrmMain.BtnLng(5) & " / " & PRFrmMain.BtnLng(6)
 
