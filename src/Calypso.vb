@@ -2141,6 +2141,7 @@ Public Class Calypso
 
 
       Try
+         StrFont.Dispose()
          StrFont = FontNormal
 
          With PRFrmSettings
@@ -2283,6 +2284,7 @@ Public Class Calypso
          If Debugvar Then ErrorMessage("UpdateSettingsGraphicDisplay, " & ex.ToString(), "Calypso.vb")
       Finally
          If Not Draw Is Nothing Then Draw.Dispose()
+         PenD.Dispose()
       End Try
    End Sub
 
