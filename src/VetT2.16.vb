@@ -79,6 +79,7 @@ Partial Public Class VetT2
                 ' PicTop or PicLeft. GraPnlGraphic draws straight onto the panel for the axis
                 ' text outside the picture, and what it draws is lost when the panel repaints.
                 GraphicPanel = Drawing.Graphics.FromImage(.PicDrawCanvas.Image)
+                If .GraPnlGraphic IsNot Nothing Then .GraPnlGraphic.Dispose()
                 .GraPnlGraphic = .PnlGraphic.CreateGraphics
                 .GraPnlGraphic.Clear(ColorTranslator.FromOle(COLOR_PANEL))
                 GraphicPanel.Clear(ColorTranslator.FromOle(COLOR_DIAGRAMM))
