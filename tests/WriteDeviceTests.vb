@@ -469,10 +469,14 @@ Public Class WriteDeviceTests
                 row(0).SelectedIndex += 1
                 wanted.Add(Device.DevicePara(row(1)).Min + row(0).SelectedIndex * Device.DevicePara(row(1)).VStep)
             Next
+            ' An intro text with umlauts and sharp s goes out in the device's codes, the ones reading maps back.
+            Device.DevicePara(ParaNames.IntroText).Value = "Schlaf gut, s" & Chr(252) & Chr(223) & " Gr" & Chr(252) & Chr(223) & "e aus K" & Chr(246) & "ln! "
+            Device.DevicePara(ParaNames.IntroText).Changed = 1
             view.BtnSend.PerformClick()
             Assert.That(AllMessages(), [Is].Empty)
             Dim block As Byte() = File.ReadAllBytes(Path.Combine(monolevel, "parameters.bin"))
             Assert.That(New Integer() {block(17), block(18), block(19)}, [Is].EqualTo(wanted.ToArray()), "the device's pressure, soft start time and mask test time")
+            Assert.That(New Integer() {block(77), block(78), block(82), block(83), block(91)}, [Is].EqualTo(New Integer() {129, 224, 129, 224, 148}), "the device's intro text")
         End Sub)
     End Sub
 
