@@ -110,7 +110,7 @@ Partial Public Class FrmPatient
                     AToolTip.SetToolTip(TxtHeight, prDeviceHandle.PatientPara(Deklarationen.PatientNames.Height).Min / prDeviceHandle.PatientPara(Deklarationen.PatientNames.Height).Convert & "-" & prDeviceHandle.PatientPara(Deklarationen.PatientNames.Height).Max / prDeviceHandle.PatientPara(Deklarationen.PatientNames.Height).Convert & " cm")
                 End If
             Else
-                AToolTip.RemoveAll()
+                AToolTip.SetToolTip(TxtHeight, "")
 
                 If prDeviceHandle.PatientPara(Deklarationen.PatientNames.Weight).Value <> 0 And prDeviceHandle.PatientPara(Deklarationen.PatientNames.Height).Value <> 0 Then
                     temp1 = prDeviceHandle.PatientPara(Deklarationen.PatientNames.Weight).Value / prDeviceHandle.PatientPara(Deklarationen.PatientNames.Weight).Convert
@@ -153,7 +153,7 @@ Partial Public Class FrmPatient
                 AToolTip.SetToolTip(TxtMin, prDeviceHandle.PatientPara(Deklarationen.PatientNames.BPdias).Min & "-999 mmHg")
             Else
 
-                AToolTip.RemoveAll()
+                AToolTip.SetToolTip(TxtMin, "")
 
             End If
 
@@ -184,7 +184,7 @@ Partial Public Class FrmPatient
                 AToolTip.SetToolTip(TxtMax, prDeviceHandle.PatientPara(Deklarationen.PatientNames.BPsys).Min & "-999 mmHg")
             Else
 
-                AToolTip.RemoveAll()
+                AToolTip.SetToolTip(TxtMax, "")
 
             End If
 
