@@ -277,7 +277,7 @@ Partial Public Class FrmPatient
                 ' selected and focus returned so the entry can be retyped.
                 AToolTip.SetToolTip(TxtBirthday, CStr(DateSerial(100, 1, 1)) & " - " & CStr(DateSerial(9999, 12, 31)))
             Else
-                AToolTip.RemoveAll()
+                AToolTip.SetToolTip(TxtBirthday, "")
 
                 If Len(TxtBirthday.Text) Then
                     dtValue = Convert.ToDateTime(TxtBirthday.Text)
