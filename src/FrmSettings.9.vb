@@ -237,9 +237,9 @@ Partial Public Class FrmSettings
                                 If addPressMax < 1 Then
                                     CboAddPressure.SelectedIndex = 0
                                 Else
-                                    ' Example: ipap 25.5 gives addPressMax 4.5. With Convert 10
-                                    ' and Min 10, the index is 4.5*10-10 = 35.
-                                    CboAddPressure.SelectedIndex = addPressMax * Deklarationen.prDeviceHandle.DevicePara(ParaNames.AdditionalPressure).Convert - Deklarationen.prDeviceHandle.DevicePara(ParaNames.AdditionalPressure).Min
+                                    ' Example: ipap 25.5 gives addPressMax 4.5. With Convert 10,
+                                    ' Min 10 and VStep 1, the index is (4.5*10-10)/1 = 35.
+                                    CboAddPressure.SelectedIndex = CInt(Math.Floor((addPressMax * Deklarationen.prDeviceHandle.DevicePara(ParaNames.AdditionalPressure).Convert - Deklarationen.prDeviceHandle.DevicePara(ParaNames.AdditionalPressure).Min) / Deklarationen.prDeviceHandle.DevicePara(ParaNames.AdditionalPressure).VStep))
                                 End If
                             End If
                         End If
