@@ -587,21 +587,8 @@ Partial Public Class MonoLevel
 
                     Help2 = PatientPara(9).Value / PatientPara(9).Convert
 
-                    If Frm.RBtnLb.Checked = True Then
-
-                        Help1 *= 0.45359237
-
-                    End If
-
-                    If Frm.RBtnIn.Checked = True Then
-
-                        Help2 *= 0.0254
-
-                    Else
-
-                        Help2 /= 100.0!
-
-                    End If
+                    ' PatientPara(8) is stored in kg and PatientPara(9) in cm, whatever unit is shown.
+                    Help2 /= 100.0!
 
                     Frm.LblBMIValue.Visible = True
 
