@@ -291,15 +291,9 @@ Partial Public Class Viva2
                 If Not PatientPara(9).Value = 0 Then
                     BMISquare = PatientPara(8).Value / PatientPara(8).Convert
                     BMIMan = PatientPara(9).Value / PatientPara(9).Convert
-                    If Frm.RBtnLb.Checked = True Then
-                        BMISquare = BMISquare * 0.45359237
-                    End If
-                    If Frm.RBtnIn.Checked = True Then
-                        BMIMan = BMIMan * 0.0254
-                    Else
-                        ' BMI is kg / m², e.g. 80.5 kg and 180 cm give 80.5 / 1.8² = 24.8.
-                        BMIMan = BMIMan / 100
-                    End If
+                    ' PatientPara(8) is stored in kg and PatientPara(9) in cm, whatever unit is shown.
+                    ' BMI is kg / m², e.g. 80.5 kg and 180 cm give 80.5 / 1.8² = 24.8.
+                    BMIMan = BMIMan / 100
                     Frm.LblBMIValue.Visible = True
                     Frm.LblBMIValue.Text = Format(BMISquare / (BMIMan ^ 2), "0.0")
                 End If
