@@ -265,6 +265,11 @@ Public Class WriteDeviceTests
         Assert.That(AllMessages(), [Is].Empty, "no transmission error")
         Assert.That(StateFile("patient.bin"), [Is].EqualTo(before), "nothing reached the device")
         p.TxtWeight.Text = "85.5"
+        ' A height that is no whole number (pasted in) fails the check as well.
+        p.TxtHeight.Text = "175.5"
+        p.BtnAccept.PerformClick()
+        Assert.That(StateFile("patient.bin"), [Is].EqualTo(before), "a height of 175.5 reached the device")
+        p.BtnReset.PerformClick()
     End Sub
 
     <Test, Order(7)>
