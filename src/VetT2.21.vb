@@ -463,19 +463,12 @@ Partial Public Class VetT2
           ' zero. The height check keeps the division from using zero.
           If PatientPara(9).Value <> 0 Then
 
-            Weight = PatientPara(8).Value
+            ' PatientPara(8) is stored in kg and PatientPara(9) in cm, whatever unit is shown.
+            Weight = PatientPara(8).Value / PatientPara(8).Convert
             Heigth = PatientPara(9).Value
 
-            If .RBtnLb.Checked Then
-              Weight = Weight * 0.45359237     'LBToKg
-            End If
-
-            If .RBtnIn.Checked Then
-              Heigth = Heigth * 0.0254      'InToM
-            Else
-              ' 180 cm becomes 1.8 m, so BMI = weight / 3.24.
-              Heigth = Heigth / 100               'Cm to m
-            End If
+            ' 180 cm becomes 1.8 m, so BMI = weight / 3.24.
+            Heigth = Heigth / 100               'Cm to m
 
             ' 72 kg and 1.80 m give 72 / 3.24 = 22.2.
             .LblBMIValue.Text = Format(Weight / Heigth ^ 2, "0.0")
