@@ -150,18 +150,19 @@ Partial Public Class AutoCPAP
 				' day, month and a two-digit year. Year Mod 100 keeps the year within a byte.
 				ParaSend(0) = 0
 
-				i = Second(Now())
+				Dim dtNow As Date = Now
+				i = Second(dtNow)
 				ParaSend(1) = CByte(i)
-				i = Minute(Now())
+				i = Minute(dtNow)
 				ParaSend(2) = CByte(i)
-				i = Hour(Now())
+				i = Hour(dtNow)
 				ParaSend(3) = CByte(i)
 				ParaSend(4) = 255
-				i = DateAndTime.Day(Now())
+				i = DateAndTime.Day(dtNow)
 				ParaSend(5) = CByte(i)
-				i = Month(Now())
+				i = Month(dtNow)
 				ParaSend(6) = CByte(i)
-				i = Year(Now())
+				i = Year(dtNow)
 				i = i Mod 100
 				ParaSend(7) = CByte(i)
 
