@@ -710,18 +710,19 @@ Public Class AutoTREND1300
             ' The clock is written after the builders, so the PC's current time overrides any
             ' TimeX values copied there.
             ParaSend(0) = 0
-            ParaHex = Second(Now())
+            Dim dtNow As Date = Now
+            ParaHex = Second(dtNow)
             ParaSend(1) = ParaHex
-            ParaHex = Minute(Now())
+            ParaHex = Minute(dtNow)
             ParaSend(2) = ParaHex
-            ParaHex = Hour(Now())
+            ParaHex = Hour(dtNow)
             ParaSend(3) = ParaHex
             ParaSend(4) = &HFFS
-            ParaHex = DateAndTime.Day(Now())
+            ParaHex = DateAndTime.Day(dtNow)
             ParaSend(5) = ParaHex
-            ParaHex = Month(Now())
+            ParaHex = Month(dtNow)
             ParaSend(6) = ParaHex
-            ParaHex = Year(Now())
+            ParaHex = Year(dtNow)
             ParaHex = ParaHex Mod 100
             ParaSend(7) = ParaHex
 
