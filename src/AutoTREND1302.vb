@@ -743,22 +743,23 @@ Public Class AutoTREND1302
             WriteParaSend()
             WriteServiceParaSend()
             'Zeit einsetzen
-            er = Second(Now)
+            Dim dtNow As Date = Now
+            er = Second(dtNow)
             ' Bytes 0 to 7 are overwritten from the PC clock after the pack calls, so the device
             ' gets the current time even if no time field was marked Changed. The year keeps only
             ' its last two digits.
             ParaSend(0) = &H0
             ParaSend(1) = er
-            er = Minute(Now)
+            er = Minute(dtNow)
             ParaSend(2) = er
-            er = Hour(Now)
+            er = Hour(dtNow)
             ParaSend(3) = er
             ParaSend(4) = &HFF
-            er = Microsoft.VisualBasic.DateAndTime.Day(Now)
+            er = Microsoft.VisualBasic.DateAndTime.Day(dtNow)
             ParaSend(5) = er
-            er = Microsoft.VisualBasic.DateAndTime.Month(Now)
+            er = Microsoft.VisualBasic.DateAndTime.Month(dtNow)
             ParaSend(6) = er
-            er = Microsoft.VisualBasic.DateAndTime.Year(Now)
+            er = Microsoft.VisualBasic.DateAndTime.Year(dtNow)
             er = er Mod 100
             ParaSend(7) = er
 
