@@ -758,18 +758,19 @@ Public Class AutoTREND1303
             ' The time bytes are overwritten with the PC clock whether or not the time parameters
             ' are factory ones.
             ParaSend(0) = 0
-            X = Second(Now)
+            Dim dtNow As Date = Now
+            X = Second(dtNow)
             ParaSend(1) = CInt(X)
-            X = Minute(Now)
+            X = Minute(dtNow)
             ParaSend(2) = CInt(X)
-            X = Hour(Now)
+            X = Hour(dtNow)
             ParaSend(3) = CInt(X)
             ParaSend(4) = 255
-            X = DateAndTime.Day(Now)
+            X = DateAndTime.Day(dtNow)
             ParaSend(5) = CInt(X)
-            X = Month(Now)
+            X = Month(dtNow)
             ParaSend(6) = CInt(X)
-            X = Year(Now)
+            X = Year(dtNow)
             X = X Mod 100
             ParaSend(7) = CInt(X)
 
