@@ -1150,18 +1150,19 @@ Public Class AutoTREND1305
             ' WriteServiceParaSend, so a factory load always sets the device clock, whatever
             ' the clock parameters held. The year goes out as Year Mod 100.
             ParaSend(0) = 0
-            DayBuffer = DateAndTime.Second(Now)
+            Dim dtNow As Date = Now
+            DayBuffer = DateAndTime.Second(dtNow)
             ParaSend(1) = DayBuffer
-            DayBuffer = DateAndTime.Minute(Now)
+            DayBuffer = DateAndTime.Minute(dtNow)
             ParaSend(2) = DayBuffer
-            DayBuffer = DateAndTime.Hour(Now)
+            DayBuffer = DateAndTime.Hour(dtNow)
             ParaSend(3) = DayBuffer
             ParaSend(4) = &HFF
-            DayBuffer = DateAndTime.Day(Now)
+            DayBuffer = DateAndTime.Day(dtNow)
             ParaSend(5) = DayBuffer
-            DayBuffer = DateAndTime.Month(Now)
+            DayBuffer = DateAndTime.Month(dtNow)
             ParaSend(6) = DayBuffer
-            DayBuffer = DateAndTime.Year(Now)
+            DayBuffer = DateAndTime.Year(dtNow)
             DayBuffer = DayBuffer Mod 100
             ParaSend(7) = DayBuffer
 
