@@ -1757,24 +1757,25 @@ Public Class AutoTREND1502
             ' whatever that method wrote there.
             ParaSend(0) = 0
 
-            Pos = Second(Now)
+            Dim dtNow As Date = Now
+            Pos = Second(dtNow)
             ParaSend(1) = Pos
 
-            Pos = Minute(Now)
+            Pos = Minute(dtNow)
             ParaSend(2) = Pos
 
-            Pos = Hour(Now)
+            Pos = Hour(dtNow)
             ParaSend(3) = Pos
 
             ParaSend(4) = &HFFS
 
-            Pos = DateAndTime.Day(Now)
+            Pos = DateAndTime.Day(dtNow)
             ParaSend(5) = Pos
 
-            Pos = Month(Now)
+            Pos = Month(dtNow)
             ParaSend(6) = Pos
 
-            Pos = Year(Now)
+            Pos = Year(dtNow)
             Pos = Pos Mod 100
             ParaSend(7) = Pos
 
