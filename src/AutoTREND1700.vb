@@ -1844,18 +1844,19 @@ Public Class AutoTREND1700
             ' The PC clock overwrites whatever WriteServiceParaSend put in bytes 0..7, and the
             ' year keeps two digits.
             ParaSend(0) = 0
-            i = Second(Now)
+            Dim dtNow As Date = Now
+            i = Second(dtNow)
             ParaSend(1) = i
-            i = Minute(Now)
+            i = Minute(dtNow)
             ParaSend(2) = i
-            i = Hour(Now)
+            i = Hour(dtNow)
             ParaSend(3) = i
             ParaSend(4) = 255
-            i = DateAndTime.Day(Now)
+            i = DateAndTime.Day(dtNow)
             ParaSend(5) = i
-            i = Month(Now)
+            i = Month(dtNow)
             ParaSend(6) = i
-            i = Year(Now)
+            i = Year(dtNow)
             i = i Mod 100
             ParaSend(7) = i
 
