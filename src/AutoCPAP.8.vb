@@ -247,18 +247,19 @@ Partial Public Class AutoCPAP
             Call WriteServiceParaSend()
             '--- Senden der realen Zeit
             ParaSend(0) = 0
-            i = Second(Now)
+            Dim dtNow As Date = Now
+            i = Second(dtNow)
             ParaSend(1) = i
-            i = Minute(Now)
+            i = Minute(dtNow)
             ParaSend(2) = i
-            i = Hour(Now)
+            i = Hour(dtNow)
             ParaSend(3) = i
             ParaSend(4) = 255
-            i = DateAndTime.Day(Now)
+            i = DateAndTime.Day(dtNow)
             ParaSend(5) = i
-            i = Month(Now)
+            i = Month(dtNow)
             ParaSend(6) = i
-            i = Year(Now)
+            i = Year(dtNow)
             i = i Mod 100
             ParaSend(7) = i
             status = devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
