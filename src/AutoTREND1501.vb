@@ -881,18 +881,19 @@ Public Class AutoTREND1501
 
             'Send Time-Date
             Deklarationen.ParaSend(0) = 0
-            Value = DateAndTime.Second(Now)
+            Dim dtNow As Date = Now
+            Value = DateAndTime.Second(dtNow)
             ParaSend(1) = Value
-            Value = DateAndTime.Minute(Now)
+            Value = DateAndTime.Minute(dtNow)
             ParaSend(2) = Value
-            Value = DateAndTime.Hour(Now)
+            Value = DateAndTime.Hour(dtNow)
             ParaSend(3) = Value
             ParaSend(4) = &HFF
-            Value = DateAndTime.Day(Now)
+            Value = DateAndTime.Day(dtNow)
             ParaSend(5) = Value
-            Value = DateAndTime.Month(Now)
+            Value = DateAndTime.Month(dtNow)
             ParaSend(6) = Value
-            Value = DateAndTime.Year(Now)
+            Value = DateAndTime.Year(dtNow)
             Value = Value Mod 100
             ParaSend(7) = Value
 
