@@ -23,7 +23,7 @@ Public Class AutoTREND1302
 
     ''' <summary>
     ''' Returns 1 when any of bits 2 to 5 of the status byte is set, 0 when none is, and -1 when
-    ''' ReadData fails. An exception leaves the unassigned result at 0.
+    ''' ReadData fails or an exception is caught.
     ''' </summary>
     Public Function CheckDevicePower() As Integer
         Dim Blgnr(7) As Byte 'Power[Supply,Battery,OK,nok,Warning,Lo,Diag]
@@ -53,6 +53,7 @@ Public Class AutoTREND1302
                 CheckDevicePower = -1
             End If
         Catch ex As Exception
+            CheckDevicePower = -1
             If Debugvar Then ErrorMessage("CheckDevicePower, " & ex.ToString, "AutoTREND.vb")
         End Try
     End Function
