@@ -32,7 +32,7 @@ Public Class AutoTREND1303
 
     ''' <summary>
     ''' Returns 1 if any of bits 2 to 5 of Data(2) from command &amp;H40 is set, 0 if none is, and
-    ''' -1 if the read fails. An exception leaves the result at 0.
+    ''' -1 if the read fails or an exception is caught.
     ''' </summary>
     Function CheckDevicePower() As Integer
 
@@ -64,6 +64,7 @@ Public Class AutoTREND1303
             End If
 
         Catch ex As Exception
+            CheckDevicePower = -1
             If Debugvar = True Then ErrorMessage("CheckDevicePower, " & ex.ToString(), "AutoTREND.vb")
         End Try
     End Function
