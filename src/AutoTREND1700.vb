@@ -51,7 +51,7 @@ Public Class AutoTREND1700
 
     ''' <summary>
     ''' Returns 1 if any of bits 2..5 of byte 2 in the realtime reply is set, 0 if none is, and -1
-    ''' when the read fails. An exception leaves the default 0. Example: byte 2 = &amp;H14 has bits
+    ''' when the read fails or an exception is caught. Example: byte 2 = &amp;H14 has bits
     ''' 2 and 4 set and returns 1.
     ''' </summary>
     Function CheckDevicePower() As Integer
@@ -88,6 +88,7 @@ Public Class AutoTREND1700
             End If
 
         Catch ex As Exception
+            CheckDevicePower = -1
             If Debugvar Then ErrorMessage("CheckDevicePower, " & ex.ToString, "AutoTREND.vb")
         End Try
 
