@@ -25,7 +25,7 @@ Public Class AutoTREND1501
     ''' <summary>
     ''' Returns 1 if any of bits 2 to 5 of status byte 2 is set, 0 if none is, and -1 if the read
     ''' failed. Byte 20 (bits 2 and 4) gives 1; 0xC3 (bits 0, 1, 6, 7) gives 0. If an exception is
-    ''' caught, the function returns 0, the same result as none set.
+    ''' caught, the function returns -1, the same result as a failed read.
     ''' </summary>
     Public Function CheckDevicePower() As Integer
         Dim RunMode(7) As Byte
