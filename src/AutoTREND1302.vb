@@ -680,12 +680,12 @@ Public Class AutoTREND1302
 
             'Anzeigetext
             If Device.DevicePara(ParaNames.IntroText).Changed = 1 Then
-                i = InStr(Device.DevicePara(ParaNames.IntroText).Value, "vbCrLf")
+                i = InStr(Device.DevicePara(ParaNames.IntroText).Value, vbCrLf)
                 If i = 0 Then
                     Str1 = Device.DevicePara(ParaNames.IntroText).Value
                 Else
                     Str1 = Left(Device.DevicePara(ParaNames.IntroText).Value, i - 1)
-                    Str1 = Str1 & Mid(Device.DevicePara(ParaNames.IntroText).Value, i + 6)
+                    Str1 = Str1 & Mid(Device.DevicePara(ParaNames.IntroText).Value, i + 2)
                 End If
 
                 ' The intro text fills 32 bytes from &H51 to &H70, padded with 0, and characters
