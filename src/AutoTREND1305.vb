@@ -1016,7 +1016,7 @@ Public Class AutoTREND1305
 
             If DevicePara(ParaNames.IntroText).Changed = 1 Then
 
-                Buffer64 = InStr(DevicePara(ParaNames.IntroText).Value, "vbCrLf")
+                Buffer64 = InStr(DevicePara(ParaNames.IntroText).Value, vbCrLf)
 
 
                 If Buffer64 = 0 Then
@@ -1026,7 +1026,7 @@ Public Class AutoTREND1305
                 Else
 
                     TestStr = Left(DevicePara(ParaNames.IntroText).Value, Buffer64 - 1)
-                    TestStr = TestStr + Mid(DevicePara(ParaNames.IntroText).Value, Buffer64 + 6)
+                    TestStr = TestStr + Mid(DevicePara(ParaNames.IntroText).Value, Buffer64 + 2)
 
                 End If
 
