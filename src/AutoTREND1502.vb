@@ -776,12 +776,12 @@ Public Class AutoTREND1502
             End If
 
             If DevicePara(ParaNames.IntroText).Changed = 1 Then
-                Pos1 = InStr(DevicePara(ParaNames.IntroText).Value, "vbCrLf")
+                Pos1 = InStr(DevicePara(ParaNames.IntroText).Value, vbCrLf)
                 If Pos1 = 0 Then
                     TmpString = DevicePara(ParaNames.IntroText).Value
                 Else
                     TmpString = Left(DevicePara(ParaNames.IntroText).Value, Pos1 - 1)
-                    TmpString = TmpString & Mid(DevicePara(ParaNames.IntroText).Value, Pos1 + 6)
+                    TmpString = TmpString & Mid(DevicePara(ParaNames.IntroText).Value, Pos1 + 2)
                 End If
 
                 ' The intro text fills bytes 81-112. Text beyond 32 characters is dropped and
