@@ -853,12 +853,12 @@ Public Class AutoTREND1700
             If Device.DevicePara(ParaNames.IntroText).Changed = 1 Then
                 Dim s As String
 
-                i = InStr(Device.DevicePara(ParaNames.IntroText).Value, "vbCrLf")
+                i = InStr(Device.DevicePara(ParaNames.IntroText).Value, vbCrLf)
                 If i = 0 Then
                     s = Device.DevicePara(ParaNames.IntroText).Value
                 Else
                     s = Left(Device.DevicePara(ParaNames.IntroText).Value, i - 1)
-                    s = s & Mid(Device.DevicePara(ParaNames.IntroText).Value, i + 6)
+                    s = s & Mid(Device.DevicePara(ParaNames.IntroText).Value, i + 2)
                 End If
 
                 Dim j As Byte
