@@ -1688,7 +1688,7 @@ Public Class AutoTREND1502
                 If .TxtWeight.Text <> "" And .TxtHeight.Text <> "" Then
                     If PatientPara(9).Value <> 0 Then
 
-                        BMIValueW = PatientPara(8).Value
+                        BMIValueW = PatientPara(8).Value / PatientPara(8).Convert
                         BMIValueH = PatientPara(9).Value
 
                         If .RBtnLb.Checked = True Then
