@@ -88,6 +88,7 @@ Partial Public Class AutoCPAP
             GraPnlGraphic = Graphics.FromImage(FrmSettings.PicDrawCanvas.Image)
             ' Labels go straight onto the panel through CreateGraphics, so only the grid lines,
             ' drawn into the canvas image, survive a repaint of the panel.
+            If FrmSettings.GraPnlGraphic IsNot Nothing Then FrmSettings.GraPnlGraphic.Dispose()
             FrmSettings.GraPnlGraphic = FrmSettings.PnlGraphic.CreateGraphics
 
             ' Clear Areas
