@@ -949,6 +949,8 @@ Partial Public Class AutoCPAP
             ' Any exception skips all remaining layout, including making the panels visible and
             ' setting IsInitialized. It is reported only when Debugvar is set.
             If Debugvar Then ErrorMessage("DesignView(FrmPatient), " & ex.ToString, "AutoTREND")
+        Finally
+            HandlePen.Dispose()
         End Try
 
     End Function
