@@ -454,6 +454,7 @@ Partial Public Class VetT2
 
         Catch exp As Exception
             If (Debugvar) Then Call ErrorMessage("TurbineOFF, " & exp.ToString, "AutoCPAP.vb")
+            TurbineOFF = False
         End Try
     End Function
 
