@@ -320,6 +320,7 @@ Partial Public Class FlexTREND1700
             End If
         Catch ex As Exception
             If Debugvar Then ErrorMessage("ReturnTherapyRunningState, " & ex.ToString, "AutoCPAP.vb")
+            ReturnTherapyRunningState = 2
         End Try
     End Function
 
@@ -365,6 +366,7 @@ Partial Public Class FlexTREND1700
             End If
         Catch ex As Exception
             If Debugvar Then ErrorMessage("TurbineOFF, " & ex.ToString, "AutoCPAP.vb")
+            TurbineOFF = False
         End Try
     End Function
 
@@ -399,6 +401,7 @@ Partial Public Class FlexTREND1700
         Catch ex As Exception
             EndcheckSendParameters = False
             If Debugvar Then ErrorMessage("EndcheckSendParameters, " & ex.ToString, "AutoTREND.vb")
+            EndcheckSendParameters = False
         End Try
     End Function
     #End Region
