@@ -310,7 +310,7 @@ Partial Public Class Viva2
         Dim bits(7) As Byte
         Try
             ' Result codes: 1 means running, 0 means not running, 2 means the realtime data could
-            ' not be read. An exception leaves the result at 0.
+            ' not be read or an exception is caught.
             ReturnTherapyRunningState = 0
             If GetRealtimeDataRCI = False Then
                 MsgBox(PRFrmMain.IniLng(8), MsgBoxStyle.Exclamation, ProgName)
@@ -352,6 +352,7 @@ Partial Public Class Viva2
 
         Catch ex As Exception
             If Debugvar = True Then Call ErrorMessage("ReturnTherapyRunningState, " & ex.ToString, "AutoCPAP.vb")
+            ReturnTherapyRunningState = 2
         End Try
     End Function
 
@@ -388,6 +389,7 @@ Partial Public Class Viva2
 
         Catch ex As Exception
             If Debugvar = True Then Call ErrorMessage("TurbineOFF, " & ex.ToString, "AutoCPAP.vb")
+            TurbineOFF = False
         End Try
     End Function
 
