@@ -340,7 +340,7 @@ Partial Public Class PointS20
 
     ''' <summary>
     ''' Returns 1 when any of bits 2 to 5 of the status value is set, 0 when none is set, and 2
-    ''' after a failed realtime read. If an exception is caught, the 0 set at the start is returned.
+    ''' after a failed realtime read or a caught exception.
     ''' </summary>
     Public Overrides Function ReturnTherapyRunningState() As Integer
 
@@ -398,6 +398,7 @@ Partial Public Class PointS20
             If Deklarationen.Debugvar Then
                 Deklarationen.ErrorMessage("ReturnTherapyRunningState, " & ex.ToString, "AutoCPAP.vb")
             End If
+            ReturnTherapyRunningState = 2
         End Try
 
     End Function
@@ -442,6 +443,7 @@ Partial Public Class PointS20
             If Deklarationen.Debugvar Then
                 Deklarationen.ErrorMessage("TurbineOFF, " & ex.ToString, "AutoCPAP.vb")
             End If
+            TurbineOFF = False
         End Try
 
     End Function
@@ -474,6 +476,7 @@ Partial Public Class PointS20
             If Deklarationen.Debugvar Then
                 Deklarationen.ErrorMessage("EndcheckSendParameters, " & ex.ToString, "AutoTREND.vb")
             End If
+            EndcheckSendParameters = False
         End Try
 
     End Function
