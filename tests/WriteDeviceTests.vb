@@ -201,6 +201,27 @@ Public Class WriteDeviceTests
         End Sub)
     End Sub
 
+    ''' <summary>
+    ''' An AUTOTREND whose blower cycle counter reads as erased (all four bytes 255) has its whole
+    ''' parameter block read: the filter cycle behind the counter and the serial number.
+    ''' </summary>
+    <Test, Order(5)>
+    Public Sub Parameters_OnAnAutoTrendWithAnErasedBlowerCycleAreReadWhole()
+        Dim state As String = Path.Combine(workDir, "autotrend-erased")
+        If Directory.Exists(state) Then Directory.Delete(state, True)
+        Directory.CreateDirectory(state)
+        For Each f As String In Directory.GetFiles(Path.Combine(RepoRoot(), "stubs", "device", "devices", "autotrend"))
+            File.Copy(f, Path.Combine(state, Path.GetFileName(f)))
+        Next
+        Dim parameters As String = Path.Combine(state, "parameters.txt")
+        File.WriteAllText(parameters, File.ReadAllText(parameters).Replace("turbineServiceCycle=300000", "turbineServiceCycle=4294967295").Replace("filterCycle=30000", "filterCycle=33000"))
+        OnAnotherDevice(state, AUTOTREND_PORT, Sub(autotrend As String)
+            frm.MnuReadParameters.PerformClick()
+            Assert.That(CDbl(Device.DevicePara(ParaNames.FilterCycle).Value), [Is].EqualTo(33000), "the device's filter cycle")
+            Assert.That(CStr(Device.DevicePara(ParaNames.SerialNumber).Saved).Trim(), [Is].EqualTo("AT1750-00042"), "the device's serial number")
+        End Sub)
+    End Sub
+
     ''' <summary>UTF-16 text of the device's patient record (patient.bin) at offset, 32 characters.</summary>
     Private Shared Function PatientText(ByVal offset As Integer) As String
         Return System.Text.Encoding.Unicode.GetString(StateFile("patient.bin"), offset, 64).TrimEnd(ChrW(0))
