@@ -120,16 +120,17 @@ Partial Public Class BiLevel
                 System.Threading.Thread.Sleep(3000)
                 ' Each clock field is sent with its decimal digits read as hex, so each byte holds
                 ' two digits as nibbles; minute 45 becomes &H45 = 69.
-                ParaSend(16) = Math.Round(Val("&H" & CStr(Minute(Now))))
-                ParaSend(15) = Math.Round(Val("&H" & CStr(Hour(Now))))
+                Dim dtNow As Date = Now
+                ParaSend(16) = Math.Round(Val("&H" & CStr(Minute(dtNow))))
+                ParaSend(15) = Math.Round(Val("&H" & CStr(Hour(dtNow))))
                 ' DayOfWeek gives Sunday as 0; it is moved to 7 so the week runs Monday 1 to
                 ' Sunday 7 before the same digit packing.
-                ParaSend(17) = Now.DayOfWeek
+                ParaSend(17) = dtNow.DayOfWeek
                 If ParaSend(17) = 0 Then ParaSend(17) = 7
                 ParaSend(17) = Math.Round(Val("&H" & CStr(ParaSend(17))))
-                ParaSend(18) = Math.Round(Val("&H" & CStr(DateAndTime.Day(Now))))
-                ParaSend(19) = Math.Round(Val("&H" & CStr(Month(Now))))
-                Dim prYear As Integer = Year(Now)
+                ParaSend(18) = Math.Round(Val("&H" & CStr(DateAndTime.Day(dtNow))))
+                ParaSend(19) = Math.Round(Val("&H" & CStr(Month(dtNow))))
+                Dim prYear As Integer = Year(dtNow)
                 ' Only the last two digits of the year are sent, packed the same way.
                 prYear = prYear Mod 100
                 ParaSend(20) = Math.Round(Val("&H" & CStr(prYear)))
