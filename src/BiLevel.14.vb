@@ -190,14 +190,15 @@ Partial Public Class BiLevel
 	''' </summary>
 	Public Overridable Function WriteDateTimeNow()
 
-		prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(DateAndTime.Day(Now)))
-		prDeviceHandle.SaveParaChanges(ParaNames.DateMonth, CLng(Month(Now)))
+		Dim dtNow As Date = Now
+		prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(DateAndTime.Day(dtNow)))
+		prDeviceHandle.SaveParaChanges(ParaNames.DateMonth, CLng(Month(dtNow)))
 		' Only two year digits are sent, so 2031 becomes 31.
-		prDeviceHandle.SaveParaChanges(ParaNames.DateYear, CLng(Year(Now) Mod 100))
+		prDeviceHandle.SaveParaChanges(ParaNames.DateYear, CLng(Year(dtNow) Mod 100))
 		' Weekday counts Sunday as 1, so subtracting 1 sends 0 to 6 with Sunday as 0.
-		prDeviceHandle.SaveParaChanges(ParaNames.WeekDay, CLng(Weekday(Now) - 1))
-		prDeviceHandle.SaveParaChanges(ParaNames.TimeMinute, CLng(Minute(Now)))
-		prDeviceHandle.SaveParaChanges(ParaNames.TimeHour, CLng(Hour(Now)))
+		prDeviceHandle.SaveParaChanges(ParaNames.WeekDay, CLng(Weekday(dtNow) - 1))
+		prDeviceHandle.SaveParaChanges(ParaNames.TimeMinute, CLng(Minute(dtNow)))
+		prDeviceHandle.SaveParaChanges(ParaNames.TimeHour, CLng(Hour(dtNow)))
 
 	End Function
 
