@@ -8,15 +8,16 @@ Partial Public Class FlexTREND1700
     Inherits Device
 
     Public Function WriteDateTimeNow()
-        prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(DateAndTime.Day(Now)))
-        prDeviceHandle.SaveParaChanges(ParaNames.DateMonth, CLng(Month(Now)))
+        Dim dtNow As Date = Now
+        prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(DateAndTime.Day(dtNow)))
+        prDeviceHandle.SaveParaChanges(ParaNames.DateMonth, CLng(Month(dtNow)))
         ' The device takes a two-digit year, e.g. 2024 becomes 24.
-        prDeviceHandle.SaveParaChanges(ParaNames.DateYear, CLng(Year(Now) Mod 100))
+        prDeviceHandle.SaveParaChanges(ParaNames.DateYear, CLng(Year(dtNow) Mod 100))
         ' Weekday with its default first day gives Sunday = 1 through Saturday = 7.
-        prDeviceHandle.SaveParaChanges(ParaNames.WeekDay, CLng(Weekday(Now)))
-        prDeviceHandle.SaveParaChanges(ParaNames.TimeSecond, CLng(Second(Now)))
-        prDeviceHandle.SaveParaChanges(ParaNames.TimeMinute, CLng(Minute(Now)))
-        prDeviceHandle.SaveParaChanges(ParaNames.TimeHour, CLng(Hour(Now)))
+        prDeviceHandle.SaveParaChanges(ParaNames.WeekDay, CLng(Weekday(dtNow)))
+        prDeviceHandle.SaveParaChanges(ParaNames.TimeSecond, CLng(Second(dtNow)))
+        prDeviceHandle.SaveParaChanges(ParaNames.TimeMinute, CLng(Minute(dtNow)))
+        prDeviceHandle.SaveParaChanges(ParaNames.TimeHour, CLng(Hour(dtNow)))
     End Function
 
     Public Overrides Sub DesignView(ByVal Frm As FrmParameterPopup)
