@@ -11,17 +11,18 @@ Partial Public Class FrmMain
             If CurDeviceParametersFromSD.Length >= 220 Then
                 CurDeviceParametersFromSD(0) = 0 'RealTimeDateCentury
 
-                CurDeviceParametersFromSD(1) = Convert.ToByte(Second(Now()))
-                CurDeviceParametersFromSD(2) = Convert.ToByte(Minute(Now()))
-                CurDeviceParametersFromSD(3) = Convert.ToByte(Hour(Now()))
+                Dim dtNow As Date = Now
+                CurDeviceParametersFromSD(1) = Convert.ToByte(Second(dtNow))
+                CurDeviceParametersFromSD(2) = Convert.ToByte(Minute(dtNow))
+                CurDeviceParametersFromSD(3) = Convert.ToByte(Hour(dtNow))
 
                 CurDeviceParametersFromSD(4) = &HFF 'DayOfWeek
-                CurDeviceParametersFromSD(5) = Convert.ToByte(DateAndTime.Day(Now()))
+                CurDeviceParametersFromSD(5) = Convert.ToByte(DateAndTime.Day(dtNow))
 
-                CurDeviceParametersFromSD(6) = Convert.ToByte(Month(Now()))
+                CurDeviceParametersFromSD(6) = Convert.ToByte(Month(dtNow))
                 ' Only the last two digits of the year are stored, so 2024 becomes 24. Byte 0 is
                 ' fixed to 0.
-                CurDeviceParametersFromSD(7) = Convert.ToByte(Year(Now()) Mod 100)
+                CurDeviceParametersFromSD(7) = Convert.ToByte(Year(dtNow) Mod 100)
 
                 CurDeviceParametersFromSD(15) = Device.DevicePara(ParaNames.BlowerState).Def
                 Dim manufacturer As String = devicelog.DeviceModel.getInstance().CurrentDevice.ID
