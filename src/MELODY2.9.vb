@@ -176,18 +176,19 @@ Partial Public Class MELODY2
                 ' Bytes 0 to 7 of the clock block are: 0 reserved, seconds, minutes, hours, 255
                 ' reserved, day, month, and a two-digit year. For example, year 2024 is sent as
                 ' 24.
-                Result = Second(Now)
+                Dim dtNow As Date = Now
+                Result = Second(dtNow)
                 ParaSend(1) = CByte(Result)
-                Result = Minute(Now)
+                Result = Minute(dtNow)
                 ParaSend(2) = CByte(Result)
-                Result = Hour(Now)
+                Result = Hour(dtNow)
                 ParaSend(3) = CByte(Result)
                 ParaSend(4) = 255       'Reservation
-                Result = DateAndTime.Day(Now)
+                Result = DateAndTime.Day(dtNow)
                 ParaSend(5) = CByte(Result)
-                Result = Month(Now)
+                Result = Month(dtNow)
                 ParaSend(6) = CByte(Result)
-                Result = Year(Now)
+                Result = Year(dtNow)
                 Result = Result Mod 100
                 ParaSend(7) = CByte(Result)
 
