@@ -186,19 +186,20 @@ Partial Public Class MELODY2
             WriteParaSend()
             WriteServiceParaSend()
             ParaSend(0) = 0
-            i = DateAndTime.Second(Now)
+            Dim dtNow As Date = Now
+            i = DateAndTime.Second(dtNow)
             ParaSend(1) = CByte(i)
-            i = DateAndTime.Minute(Now)
+            i = DateAndTime.Minute(dtNow)
             ParaSend(2) = CByte(i)
-            i = DateAndTime.Hour(Now)
+            i = DateAndTime.Hour(dtNow)
             ParaSend(3) = CByte(i)
             ' Byte 4 is always &HFF. It sits between the hour and the day.
             ParaSend(4) = &HFFS
-            i = DateAndTime.Day(Now)
+            i = DateAndTime.Day(dtNow)
             ParaSend(5) = CByte(i)
-            i = DateAndTime.Month(Now)
+            i = DateAndTime.Month(dtNow)
             ParaSend(6) = CByte(i)
-            i = DateAndTime.Year(Now)
+            i = DateAndTime.Year(dtNow)
             ' Only the last two digits of the year are sent. For example, 2024 Mod 100 = 24.
             i = i Mod 100
             ParaSend(7) = CByte(i)
