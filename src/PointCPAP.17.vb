@@ -17,27 +17,28 @@ Partial Public Class PointCPAP
         Try
             'hier den Tag einsetzen DateDay
             'den tag
-            prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(DateAndTime.Day(Now)))
+            Dim dtNow As Date = Now
+            prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(DateAndTime.Day(dtNow)))
 
             ' The month is 1 to 12. The year below is reduced to two digits, for example 2024 Mod
             ' 100 = 24.
-            prDeviceHandle.SaveParaChanges(ParaNames.DateMonth, CLng(Month(Now)))
+            prDeviceHandle.SaveParaChanges(ParaNames.DateMonth, CLng(Month(dtNow)))
 
             'das jahr
-            prDeviceHandle.SaveParaChanges(ParaNames.DateYear, CLng(Year(Now) Mod 100))
+            prDeviceHandle.SaveParaChanges(ParaNames.DateYear, CLng(Year(dtNow) Mod 100))
 
             'wochentag
-            prDeviceHandle.SaveParaChanges(ParaNames.WeekDay, CLng(Weekday(Now)))
+            prDeviceHandle.SaveParaChanges(ParaNames.WeekDay, CLng(Weekday(dtNow)))
 
             'sekunden
-            prDeviceHandle.SaveParaChanges(ParaNames.TimeSecond, CLng(Second(Now)))
+            prDeviceHandle.SaveParaChanges(ParaNames.TimeSecond, CLng(Second(dtNow)))
 
             'minuten
-            prDeviceHandle.SaveParaChanges(ParaNames.TimeMinute, CLng(Minute(Now)))
+            prDeviceHandle.SaveParaChanges(ParaNames.TimeMinute, CLng(Minute(dtNow)))
 
 
             'stunden
-            prDeviceHandle.SaveParaChanges(ParaNames.TimeHour, CLng(Hour(Now)))
+            prDeviceHandle.SaveParaChanges(ParaNames.TimeHour, CLng(Hour(dtNow)))
 
         Catch ex As Exception
             ' An exception here stops the remaining fields from being queued. It is only reported
