@@ -7,16 +7,17 @@ Partial Public Class PointS20
         ' An exception stops the remaining writes. It is reported only when Debugvar is set, and
         ' the caller gets no error.
         Try
-            prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(DateAndTime.Day(Now)))
-            prDeviceHandle.SaveParaChanges(ParaNames.DateMonth, CLng(Month(Now)))
+            Dim dtNow As Date = Now
+            prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(DateAndTime.Day(dtNow)))
+            prDeviceHandle.SaveParaChanges(ParaNames.DateMonth, CLng(Month(dtNow)))
             ' The device stores the year as two digits, so only the last two digits of the year
             ' are kept.
-            prDeviceHandle.SaveParaChanges(ParaNames.DateYear, CLng(Year(Now) Mod 100))
+            prDeviceHandle.SaveParaChanges(ParaNames.DateYear, CLng(Year(dtNow) Mod 100))
             ' Weekday counts from Sunday by default, so 1 is Sunday and 7 is Saturday.
-            prDeviceHandle.SaveParaChanges(ParaNames.WeekDay, CLng(Weekday(Now)))
-            prDeviceHandle.SaveParaChanges(ParaNames.TimeSecond, CLng(Second(Now)))
-            prDeviceHandle.SaveParaChanges(ParaNames.TimeMinute, CLng(Minute(Now)))
-            prDeviceHandle.SaveParaChanges(ParaNames.TimeHour, CLng(Hour(Now)))
+            prDeviceHandle.SaveParaChanges(ParaNames.WeekDay, CLng(Weekday(dtNow)))
+            prDeviceHandle.SaveParaChanges(ParaNames.TimeSecond, CLng(Second(dtNow)))
+            prDeviceHandle.SaveParaChanges(ParaNames.TimeMinute, CLng(Minute(dtNow)))
+            prDeviceHandle.SaveParaChanges(ParaNames.TimeHour, CLng(Hour(dtNow)))
         Catch ex As Exception
             If Debugvar Then ErrorMessage("WriteDateTimeNow, " & ex.ToString(), "POINT")
         End Try
