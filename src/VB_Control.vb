@@ -15,20 +15,21 @@ Partial Public Class Viva2
   Inherits ObdeRa.MonoLevel
 
   ''' <summary>
-  ''' Each field reads Now again, and the date fields go out before the time fields, which go from
+  ''' Now is read once for all fields, and the date fields go out before the time fields, which go from
   ''' seconds up to hours.
   ''' </summary>
   Public Overrides Function WriteDateTimeNow() As Object
-    prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(DateAndTime.Day(Now)))
-    prDeviceHandle.SaveParaChanges(ParaNames.DateMonth, CLng(Month(Now)))
+    Dim dtNow As Date = Now
+    prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(DateAndTime.Day(dtNow)))
+    prDeviceHandle.SaveParaChanges(ParaNames.DateMonth, CLng(Month(dtNow)))
     ' The device gets a two-digit year, so 2031 is sent as 31.
-    prDeviceHandle.SaveParaChanges(ParaNames.DateYear, CLng(Year(Now) Mod 100))
+    prDeviceHandle.SaveParaChanges(ParaNames.DateYear, CLng(Year(dtNow) Mod 100))
     ' Weekday uses the default first day, so Sunday is 1 and Saturday is 7.
-    prDeviceHandle.SaveParaChanges(ParaNames.WeekDay, CLng(Weekday(Now)))
+    prDeviceHandle.SaveParaChanges(ParaNames.WeekDay, CLng(Weekday(dtNow)))
 
-    prDeviceHandle.SaveParaChanges(ParaNames.TimeSecond, CLng(Second(Now)))
-    prDeviceHandle.SaveParaChanges(ParaNames.TimeMinute, CLng(Minute(Now)))
-    prDeviceHandle.SaveParaChanges(ParaNames.TimeHour, CLng(Hour(Now)))
+    prDeviceHandle.SaveParaChanges(ParaNames.TimeSecond, CLng(Second(dtNow)))
+    prDeviceHandle.SaveParaChanges(ParaNames.TimeMinute, CLng(Minute(dtNow)))
+    prDeviceHandle.SaveParaChanges(ParaNames.TimeHour, CLng(Hour(dtNow)))
   End Function
 
   ''' <summary>
