@@ -67,24 +67,25 @@ Partial Public Class VetT2
 			' Block 16 layout: seconds, minutes, hours, 255, day, month, two-digit year.
 			ParaSend(0) = 0
 
-			I = DateAndTime.Second(Now)
+			Dim dtNow As Date = Now
+			I = DateAndTime.Second(dtNow)
 			ParaSend(1) = I
 
-			I = DateAndTime.Minute(Now)
+			I = DateAndTime.Minute(dtNow)
 			ParaSend(2) = I
 
-			I = DateAndTime.Hour(Now)
+			I = DateAndTime.Hour(dtNow)
 			ParaSend(3) = I
 
 			ParaSend(4) = 255
 
-			I = DateAndTime.Day(Now)
+			I = DateAndTime.Day(dtNow)
 			ParaSend(5) = I
 
-			I = DateAndTime.Month(Now)
+			I = DateAndTime.Month(dtNow)
 			ParaSend(6) = I
 
-			I = DateAndTime.Year(Now)
+			I = DateAndTime.Year(dtNow)
 			' Only the last two digits of the year are sent, always in the range 0 to 99.
 			I = I Mod 100
 			ParaSend(7) = I
