@@ -171,16 +171,17 @@ Partial Public Class VetT2
     ' ****************************************************************************************************************
     Public Function WriteDateTimeNow()
 
-        prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(Microsoft.VisualBasic.DateAndTime.Day(Now)))
-        prDeviceHandle.SaveParaChanges(ParaNames.DateMonth, CLng(Microsoft.VisualBasic.DateAndTime.Month(Now)))
+        Dim dtNow As Date = Now
+        prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(Microsoft.VisualBasic.DateAndTime.Day(dtNow)))
+        prDeviceHandle.SaveParaChanges(ParaNames.DateMonth, CLng(Microsoft.VisualBasic.DateAndTime.Month(dtNow)))
         ' The device keeps a two-digit year, e.g. 2024 Mod 100 = 24.
-        prDeviceHandle.SaveParaChanges(ParaNames.DateYear, CLng(Microsoft.VisualBasic.DateAndTime.Year(Now) Mod 100))
+        prDeviceHandle.SaveParaChanges(ParaNames.DateYear, CLng(Microsoft.VisualBasic.DateAndTime.Year(dtNow) Mod 100))
 
         'primaere Werte bestimmen und Uhrzeit bei VetT2 eintragen 
-        prDeviceHandle.SaveParaChanges(ParaNames.WeekDay, CLng(Microsoft.VisualBasic.DateAndTime.Weekday(Now, FirstDayOfWeek.Sunday)))
-        prDeviceHandle.SaveParaChanges(ParaNames.TimeSecond, CLng(Microsoft.VisualBasic.DateAndTime.Second(Now)))
-        prDeviceHandle.SaveParaChanges(ParaNames.TimeMinute, CLng(Microsoft.VisualBasic.DateAndTime.Minute(Now)))
-        prDeviceHandle.SaveParaChanges(ParaNames.TimeHour, CLng(Microsoft.VisualBasic.DateAndTime.Hour(Now)))
+        prDeviceHandle.SaveParaChanges(ParaNames.WeekDay, CLng(Microsoft.VisualBasic.DateAndTime.Weekday(dtNow, FirstDayOfWeek.Sunday)))
+        prDeviceHandle.SaveParaChanges(ParaNames.TimeSecond, CLng(Microsoft.VisualBasic.DateAndTime.Second(dtNow)))
+        prDeviceHandle.SaveParaChanges(ParaNames.TimeMinute, CLng(Microsoft.VisualBasic.DateAndTime.Minute(dtNow)))
+        prDeviceHandle.SaveParaChanges(ParaNames.TimeHour, CLng(Microsoft.VisualBasic.DateAndTime.Hour(dtNow)))
 
     End Function
 
