@@ -83,13 +83,14 @@ Partial Public Class VetT2
                 WriteServiceParaSend()
                 ' Bytes 1 to 7: seconds, minutes, hours, 255, day, month, two-digit year of the PC clock.
                 ParaSend(0) = 0
-                ParaSend(1) = CByte(Second(Now()))
-                ParaSend(2) = CByte(Minute(Now()))
-                ParaSend(3) = CByte(Hour(Now()))
+                Dim dtNow As Date = Now
+                ParaSend(1) = CByte(Second(dtNow))
+                ParaSend(2) = CByte(Minute(dtNow))
+                ParaSend(3) = CByte(Hour(dtNow))
                 ParaSend(4) = 255
-                ParaSend(5) = CByte(DateAndTime.Day(Now()))
-                ParaSend(6) = CByte(Month(Now()))
-                ParaSend(7) = CByte(Year(Now()) Mod 100)
+                ParaSend(5) = CByte(DateAndTime.Day(dtNow))
+                ParaSend(6) = CByte(Month(dtNow))
+                ParaSend(7) = CByte(Year(dtNow) Mod 100)
 
                 ReDim EndcheckValues(UBound(DevicePara))
                 For Index = 0 To UBound(DevicePara)
