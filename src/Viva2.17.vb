@@ -48,19 +48,20 @@ Partial Public Class Viva2
             'Send Date and Time
             ParaSend(0) = 0
             ' The clock block is laid out as 0, seconds, minutes, hours, 255, day, month,
-            ' two-digit year. Now is read once per field.
-            i = Second(Now)
+            ' two-digit year. Now is read once for all fields.
+            Dim dtNow As Date = Now
+            i = Second(dtNow)
             ParaSend(1) = i
-            i = Microsoft.VisualBasic.Minute(Now)
+            i = Microsoft.VisualBasic.Minute(dtNow)
             ParaSend(2) = i
-            i = Microsoft.VisualBasic.Hour(Now)
+            i = Microsoft.VisualBasic.Hour(dtNow)
             ParaSend(3) = i
             ParaSend(4) = 255
-            i = Microsoft.VisualBasic.Day(Now)
+            i = Microsoft.VisualBasic.Day(dtNow)
             ParaSend(5) = i
-            i = Microsoft.VisualBasic.Month(Now)
+            i = Microsoft.VisualBasic.Month(dtNow)
             ParaSend(6) = i
-            i = Microsoft.VisualBasic.Year(Now)
+            i = Microsoft.VisualBasic.Year(dtNow)
             ' Only the last two digits of the year are sent, e.g. 2024 gives 24.
             i = i Mod 100
             ParaSend(7) = i
