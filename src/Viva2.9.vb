@@ -169,24 +169,25 @@ Partial Public Class Viva2
                 ' Header bytes 0 to 7 are: 0, second, minute, hour, 255, day, month, and the last
                 ' two digits of the year.
                 ParaSend(0) = 0
-                dateValue = Second(Now)
+                Dim dtNow As Date = Now
+                dateValue = Second(dtNow)
                 ParaSend(1) = dateValue         'Sekunde (1 Byte)
 
-                dateValue = Minute(Now)
+                dateValue = Minute(dtNow)
                 ParaSend(2) = dateValue         'Minute (1 Byte)
 
-                dateValue = Hour(Now)
+                dateValue = Hour(dtNow)
                 ParaSend(3) = dateValue         'Stunde (1 Byte)
 
                 ParaSend(4) = 255           '(1 Byte) U.a. für Testdaten-Kennzeichnung und Mauspad-Einstellungen
 
-                dateValue = DateAndTime.Day(Now)
+                dateValue = DateAndTime.Day(dtNow)
                 ParaSend(5) = dateValue         'Tag (1 Byte)
 
-                dateValue = Month(Now)
+                dateValue = Month(dtNow)
                 ParaSend(6) = dateValue          'Monat (1 Byte)
 
-                dateValue = Year(Now)
+                dateValue = Year(dtNow)
                 ' The year keeps only its last two digits, so a year ending in 25 is sent as 25.
                 dateValue = CByte(dateValue Mod 100)
                 ParaSend(7) = dateValue         'Jahr (1 Byte) Aus Kompatibilitätsgründen abzüglich 2000
