@@ -333,13 +333,14 @@ Partial Public Class FrmMain
 
             'Converting the IniParaSEND into the IniM1/M2ByteArray for the initialization M1M2-file on the SD-Card
             '(right geometrical place but different information than in the ParaSend)
-            ParaSend(1) = Convert.ToByte(DateAndTime.Second(Now))
-            ParaSend(2) = Convert.ToByte(Minute(Now))
-            ParaSend(3) = Convert.ToByte(Hour(Now))
+            Dim dtNow As Date = Now
+            ParaSend(1) = Convert.ToByte(DateAndTime.Second(dtNow))
+            ParaSend(2) = Convert.ToByte(Minute(dtNow))
+            ParaSend(3) = Convert.ToByte(Hour(dtNow))
             ParaSend(4) = 255
-            ParaSend(5) = Convert.ToByte(DateAndTime.Day(Now))
-            ParaSend(6) = Convert.ToByte(Month(Now))
-            ParaSend(7) = Convert.ToByte(Year(Now) Mod 100)
+            ParaSend(5) = Convert.ToByte(DateAndTime.Day(dtNow))
+            ParaSend(6) = Convert.ToByte(Month(dtNow))
+            ParaSend(7) = Convert.ToByte(Year(dtNow) Mod 100)
 
             Dim SerienNr(31) As Byte
             For i = 0 To SerienNr.Length - 1
