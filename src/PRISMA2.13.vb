@@ -106,12 +106,12 @@ Partial Public Class PRISMA2
             End If
 
             If Device.DevicePara(Deklarationen.ParaNames.IntroText).Changed = 1 Then
-                char_number = InStr(Device.DevicePara(Deklarationen.ParaNames.IntroText).Value, "vbCrLf")
+                char_number = InStr(Device.DevicePara(Deklarationen.ParaNames.IntroText).Value, vbCrLf)
                 If char_number = 0 Then
                     para_text = Device.DevicePara(Deklarationen.ParaNames.IntroText).Value
                 Else
                     para_text = Left(Device.DevicePara(Deklarationen.ParaNames.IntroText).Value, char_number - 1)
-                    para_text = para_text & Mid(Device.DevicePara(Deklarationen.ParaNames.IntroText).Value, char_number + 6)
+                    para_text = para_text & Mid(Device.DevicePara(Deklarationen.ParaNames.IntroText).Value, char_number + 2)
                 End If
 
 
