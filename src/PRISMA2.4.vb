@@ -863,7 +863,7 @@ Partial Public Class PRISMA2
                 If Not PnlPressureBack Is Nothing Then
                     If PnlPressureBack.Count > 0 Then
                         For i = (PnlPressureBack.Count - 1) To 0 Step -1
-                            Frm.PnlBack.Controls.Remove(PnlPressureBack(i))
+                            Frm.PnlColor.Controls.Remove(PnlPressureBack(i))
                         Next
                     End If
                 End If
