@@ -403,6 +403,8 @@ Partial Public Class PRISMA2
 
         Catch ex As Exception
             log.Error("error in Method DoEndcheck", ex)
+            PRFrmMain.Enabled = True
+            prFrmEndcheck.Enabled = True
         End Try
 
     End Function
