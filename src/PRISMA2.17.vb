@@ -135,6 +135,7 @@ Partial Public Class PRISMA2
 
             ' BMI is computed only when both weight and height are present. The height check also
             ' prevents division by zero.
+            Frm.LblBMIValue.Text = ""
             If (Frm.TxtWeight.Text <> "") And (Frm.TxtHeight.Text <> "") Then
                 If Device.PatientPara(9).Value <> 0 Then
                     Dim BMIWeight, BMIHeight As Single
