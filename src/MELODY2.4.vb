@@ -543,9 +543,9 @@ Partial Public Class MELODY2
             End If
 
             ' BMI is mass in kg over height in metres squared, for example 75 / 1.80^2 = 23.1. The
-            ' zero check on the height keeps the division defined. The value label is only made
-            ' visible here, so when either field is empty it keeps whatever visibility and text it
-            ' already had.
+            ' zero check on the height keeps the division defined. The value label is cleared
+            ' first, so when either field is empty or the height is zero no BMI is shown.
+            Frm.LblBMIValue.Text = ""
             If Frm.TxtWeight.Text <> "" And Frm.TxtHeight.Text <> "" Then
                 Dim BMI As Single
                 Dim SizeBMI As Single
