@@ -552,8 +552,7 @@ Partial Public Class MonoLevel
 
     ''' <summary>
     ''' Returns 1 when therapy is running and 0 when it is not. It returns 2 when the realtime read
-    ''' fails, after showing a message box. It also returns 0 after an exception, so a caller cannot
-    ''' tell an exception apart from "not running".
+    ''' fails, after showing a message box, and also after an exception.
     ''' </summary>
     Public Overridable Function ReturnTherapyRunningState() As Integer
         Dim tmpDataList(7) As Byte
@@ -590,6 +589,7 @@ Partial Public Class MonoLevel
             If Debugvar Then
                 ErrorMessage("ReturnTherapyRunningState, " & ex.ToString, "MonoLevel.vb")
             End If
+            ReturnTherapyRunningState = 2
         End Try
     End Function
 
