@@ -155,18 +155,19 @@ Partial Public Class PRISMA2
                 ' what goes out in block 16. The layout is seconds, minutes, hours, 255, day,
                 ' month and a two-digit year.
                 ParaSend(0) = 0
-                Prozess = Second(Now)
+                Dim dtNow As Date = Now
+                Prozess = Second(dtNow)
                 ParaSend(1) = CByte(Prozess)
-                Prozess = Minute(Now)
+                Prozess = Minute(dtNow)
                 ParaSend(2) = CByte(Prozess)
-                Prozess = Hour(Now)
+                Prozess = Hour(dtNow)
                 ParaSend(3) = CByte(Prozess)
                 ParaSend(4) = 255
-                Prozess = DateAndTime.Day(Now)
+                Prozess = DateAndTime.Day(dtNow)
                 ParaSend(5) = CByte(Prozess)
-                Prozess = Month(Now)
+                Prozess = Month(dtNow)
                 ParaSend(6) = CByte(Prozess)
-                Prozess = Year(Now)
+                Prozess = Year(dtNow)
                 ' Only the last two digits are sent. For example, a year ending in 07 is sent as
                 ' 7.
                 Prozess = Prozess Mod 100
