@@ -389,18 +389,19 @@ Partial Public Class MELODY2
 
             '####################################################
             ParaSend(0) = 0
-            x = Second(Now)
+            Dim dtNow As Date = Now
+            x = Second(dtNow)
             ParaSend(1) = x
-            x = Minute(Now)
+            x = Minute(dtNow)
             ParaSend(2) = x
-            x = Hour(Now)
+            x = Hour(dtNow)
             ParaSend(3) = x
             ParaSend(4) = &HFF
-            x = DateAndTime.Day(Now)
+            x = DateAndTime.Day(dtNow)
             ParaSend(5) = x
-            x = Month(Now)
+            x = Month(dtNow)
             ParaSend(6) = x
-            x = Year(Now)
+            x = Year(dtNow)
             ' Only the last two digits of the year fit in the byte.
             x = x Mod 100
             ParaSend(7) = x
