@@ -15,13 +15,14 @@ Partial Public Class MELODY2
     ''' where Sunday is 1 and Saturday is 7.
     ''' </summary>
     Public Overrides Function WriteDateTimeNow()
-        prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(DateAndTime.Day(Now)))
-        prDeviceHandle.SaveParaChanges(ParaNames.DateMonth, CLng(Month(Now)))
-        prDeviceHandle.SaveParaChanges(ParaNames.DateYear, CLng(Year(Now) Mod 100))
-        prDeviceHandle.SaveParaChanges(ParaNames.WeekDay, CLng(Weekday(Now)))
-        prDeviceHandle.SaveParaChanges(ParaNames.TimeSecond, CLng(Second(Now)))
-        prDeviceHandle.SaveParaChanges(ParaNames.TimeMinute, CLng(Minute(Now)))
-        prDeviceHandle.SaveParaChanges(ParaNames.TimeHour, CLng(Hour(Now)))
+        Dim dtNow As Date = Now
+        prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(DateAndTime.Day(dtNow)))
+        prDeviceHandle.SaveParaChanges(ParaNames.DateMonth, CLng(Month(dtNow)))
+        prDeviceHandle.SaveParaChanges(ParaNames.DateYear, CLng(Year(dtNow) Mod 100))
+        prDeviceHandle.SaveParaChanges(ParaNames.WeekDay, CLng(Weekday(dtNow)))
+        prDeviceHandle.SaveParaChanges(ParaNames.TimeSecond, CLng(Second(dtNow)))
+        prDeviceHandle.SaveParaChanges(ParaNames.TimeMinute, CLng(Minute(dtNow)))
+        prDeviceHandle.SaveParaChanges(ParaNames.TimeHour, CLng(Hour(dtNow)))
     End Function 'WriteDateTimeNow
 
 
