@@ -147,12 +147,13 @@ Partial Public Class MonoLevel
 
                 'Service-Parameter einstellen:
                 WriteServiceParaSend()
+                Dim dtNow As Date = Now
                 '08. Minuten
-                Deklarationen.ParaSend(16) = Val("&H" & Minute(Now))
+                Deklarationen.ParaSend(16) = Val("&H" & Minute(dtNow))
                 '07. Stunden
-                Deklarationen.ParaSend(15) = Val("&H" & Hour(Now))
+                Deklarationen.ParaSend(15) = Val("&H" & Hour(dtNow))
                 '09. Wochentag
-                Deklarationen.ParaSend(17) = Now.DayOfWeek
+                Deklarationen.ParaSend(17) = dtNow.DayOfWeek
                 ' DayOfWeek gives Sunday as 0. The device week runs Monday = 1 to Sunday = 7, and
                 ' for 1 to 7 the BCD step leaves the value unchanged.
                 If Deklarationen.ParaSend(17) = 0 Then
@@ -160,11 +161,11 @@ Partial Public Class MonoLevel
                 End If
                 Deklarationen.ParaSend(17) = Val("&H" & Deklarationen.ParaSend(17))
                 '10. Tag
-                Deklarationen.ParaSend(18) = Val("&H" & DateAndTime.Day(Now))
+                Deklarationen.ParaSend(18) = Val("&H" & DateAndTime.Day(dtNow))
                 '11. Monat
-                Deklarationen.ParaSend(19) = Val("&H" & Month(Now))
+                Deklarationen.ParaSend(19) = Val("&H" & Month(dtNow))
                 '12. Jahr
-                intYear = Year(Now)
+                intYear = Year(dtNow)
                 ' Only two year digits are sent, e.g. 2024 Mod 100 = 24, sent as &H24.
                 intYear = intYear Mod 100
                 Deklarationen.ParaSend(20) = Val("&H" & intYear)
