@@ -330,20 +330,21 @@ Partial Public Class MonoLevel
     ''' </summary>
     Public Overridable Function WriteDateTimeNow()
         ' Date einschreiben
-        prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(DateAndTime.Day(Now)))
-        prDeviceHandle.SaveParaChanges(ParaNames.DateMonth, CLng(Month(Now)))
+        Dim dtNow As Date = Now
+        prDeviceHandle.SaveParaChanges(ParaNames.DateDay, CLng(DateAndTime.Day(dtNow)))
+        prDeviceHandle.SaveParaChanges(ParaNames.DateMonth, CLng(Month(dtNow)))
         ' Only the last two digits of the year are written.
-        prDeviceHandle.SaveParaChanges(ParaNames.DateYear, CLng(Year(Now) Mod 100))
+        prDeviceHandle.SaveParaChanges(ParaNames.DateYear, CLng(Year(dtNow) Mod 100))
 
         ' Wochentag einschreiben
         ' Return value of function Weekday is between 1 and 7 depending on  
         ' the value of vfdfWeekStarts, 1 being the first day of the week.  
         ' Vb: the week starts with Sunday if vfdfWeekStarts is omitted.
-        prDeviceHandle.SaveParaChanges(ParaNames.WeekDay, CLng(Weekday(Now) - 1))
+        prDeviceHandle.SaveParaChanges(ParaNames.WeekDay, CLng(Weekday(dtNow) - 1))
 
         ' Zeit einschreiben
-        prDeviceHandle.SaveParaChanges(ParaNames.TimeMinute, CLng(Minute(Now)))
-        prDeviceHandle.SaveParaChanges(ParaNames.TimeHour, CLng(Hour(Now)))
+        prDeviceHandle.SaveParaChanges(ParaNames.TimeMinute, CLng(Minute(dtNow)))
+        prDeviceHandle.SaveParaChanges(ParaNames.TimeHour, CLng(Hour(dtNow)))
     End Function
 
     ''' <summary>
