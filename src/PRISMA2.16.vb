@@ -409,30 +409,31 @@ Partial Public Class PRISMA2 : Inherits BiLevel
             ' month, 7 year.
             Deklarationen.ParaSend(0) = 0
 
+            Dim dtNow As Date = Now
             Dim Sekunden As Integer
-            Sekunden = Second(Now)
+            Sekunden = Second(dtNow)
             Deklarationen.ParaSend(1) = CByte(Sekunden)
 
             Dim Minuten As Integer
-            Minuten = Minute(Now)
+            Minuten = Minute(dtNow)
             Deklarationen.ParaSend(2) = CByte(Minuten)
 
             Dim Stunden As Integer
-            Stunden = Hour(Now)
+            Stunden = Hour(dtNow)
             Deklarationen.ParaSend(3) = CByte(Stunden)
 
             Deklarationen.ParaSend(4) = &HFF
 
             Dim Tag As Integer
-            Tag = DateAndTime.Day(Now)
+            Tag = DateAndTime.Day(dtNow)
             Deklarationen.ParaSend(5) = CByte(Tag)
 
             Dim Monat As Integer
-            Monat = Month(Now)
+            Monat = Month(dtNow)
             Deklarationen.ParaSend(6) = CByte(Monat)
 
             Dim Jahr As Integer
-            Jahr = Year(Now)
+            Jahr = Year(dtNow)
             ' Only the last two digits of the year are sent, which keeps the value in 0..99 so
             ' CByte cannot overflow.
             Jahr = Jahr Mod 100
