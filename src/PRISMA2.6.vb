@@ -174,18 +174,19 @@ Partial Public Class PRISMA2
             ' Bytes 1 to 7 stamp the transfer with the current PC time. The year is sent as two
             ' digits, so 2024 becomes 24.
             ParaSend(0) = 0                             ' transfer all parameters
-            TimePart = DateAndTime.Second(Now)
+            Dim dtNow As Date = Now
+            TimePart = DateAndTime.Second(dtNow)
             ParaSend(1) = CByte(TimePart)               ' second
-            TimePart = DateAndTime.Minute(Now)
+            TimePart = DateAndTime.Minute(dtNow)
             ParaSend(2) = CByte(TimePart)               ' minute
-            TimePart = DateAndTime.Hour(Now)
+            TimePart = DateAndTime.Hour(dtNow)
             ParaSend(3) = CByte(TimePart)               ' hour
             ParaSend(4) = 255                           ' all parameters are transferred
-            TimePart = DateAndTime.Day(Now)
+            TimePart = DateAndTime.Day(dtNow)
             ParaSend(5) = CByte(TimePart)               ' day
-            TimePart = DateAndTime.Month(Now)
+            TimePart = DateAndTime.Month(dtNow)
             ParaSend(6) = CByte(TimePart)               ' month
-            TimePart = DateAndTime.Year(Now)
+            TimePart = DateAndTime.Year(dtNow)
             TimePart = TimePart Mod 100
             ParaSend(7) = CByte(TimePart)               ' year
             ' Block 16 carries the full parameter set described by the header bytes above.
