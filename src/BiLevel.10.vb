@@ -333,8 +333,6 @@ Partial Public Class BiLevel
 
         Try
 
-            ' The result starts at 0, so an exception before a later assignment makes the function
-            ' report "not running" rather than 2.
             ReturnTherapyRunningState = 0
             If GetRealtimeDataCI() Then 'Current Values holen
 
@@ -361,14 +359,15 @@ Partial Public Class BiLevel
             Else
                 MsgBox(PRFrmMain.IniLng(8), MsgBoxStyle.Exclamation, ProgName)
 
-                ' 2 is returned only when the realtime read fails; the user has already been
-                ' warned by the message box.
+                ' 2 is returned when the realtime read fails (the user has already been warned by
+                ' the message box) or an exception is caught.
                 ReturnTherapyRunningState = 2
                 Exit Function
             End If
 
         Catch ex As Exception
             If Debugvar Then ErrorMessage("ReturnTherapyRunningState, " & ex.ToString, "BiLevel.vb")
+            ReturnTherapyRunningState = 2
         End Try
 
     End Function
