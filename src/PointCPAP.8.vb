@@ -460,7 +460,7 @@ Partial Public Class PointCPAP : Inherits MonoLevel
 
     ''' <summary>
     ''' Returns 1 when any of bits 2 to 5 of the status byte is set, 0 when none is, and 2 when
-    ''' realtime data cannot be read (after a message box).
+    ''' realtime data cannot be read (after a message box) or an exception is caught.
     ''' </summary>
     Public Overrides Function ReturnTherapyRunningState() As Integer
         Dim iBit() As Byte
@@ -501,13 +501,14 @@ Partial Public Class PointCPAP : Inherits MonoLevel
             If Debugvar Then
                 ErrorMessage("ReturnTherapyRunningState, " & ex.ToString, "AutoCPAP.vb")
             End If
+            ReturnTherapyRunningState = 2
         End Try
 
     End Function
     ''' <summary>
     ''' With AutoState saved as 1, AutoState is sent as 0 with slot 15 cleared. After a 1 s pause,
     ''' AutoState 1 is sent again without clearing slot 15. Otherwise TurbineOnOff(0) is used, and
-    ''' the result stays True.
+    ''' the result stays True. A caught exception returns False.
     ''' </summary>
     Public Overrides Function TurbineOFF() As Boolean
         Dim bResult As Boolean
@@ -545,6 +546,7 @@ Partial Public Class PointCPAP : Inherits MonoLevel
             If Debugvar Then
                 ErrorMessage("TurbineOFF, " & ex.ToString, "AutoCPAP.vb")
             End If
+            bResult = False
         End Try
         Return bResult
     End Function
