@@ -158,19 +158,20 @@ Partial Public Class PointCPAP
             WriteServiceParaSend()
             ParaSend(0) = 0
             ' Bytes 1 to 7 carry second, minute, hour, 255, day, month and a two-digit year.
-            i = Second(Now)
+            Dim dtNow As Date = Now
+            i = Second(dtNow)
             ParaSend(1) = i
-            i = Minute(Now)
+            i = Minute(dtNow)
             ParaSend(2) = i
-            i = Hour(Now)
+            i = Hour(dtNow)
             ParaSend(3) = i
             ParaSend(4) = 255
 
-            i = Day(Now)
+            i = Day(dtNow)
             ParaSend(5) = i
-            i = Month(Now)
+            i = Month(dtNow)
             ParaSend(6) = i
-            i = Year(Now)
+            i = Year(dtNow)
             i = i Mod 100
             ParaSend(7) = i
             Flag = False
