@@ -165,19 +165,20 @@ Partial Public Class PointCPAP
             ' bytes 5 to 7 = day, month, year.
             Deklarationen.ParaSend(0) = 0
 
-            Temp = Second(Now)
+            Dim dtNow As Date = Now
+            Temp = Second(dtNow)
             Deklarationen.ParaSend(1) = CByte(Temp)
-            Temp = Minute(Now)
+            Temp = Minute(dtNow)
             Deklarationen.ParaSend(2) = CByte(Temp)
-            Temp = Hour(Now)
+            Temp = Hour(dtNow)
             Deklarationen.ParaSend(3) = CByte(Temp)
             Deklarationen.ParaSend(4) = &HFF
 
-            Temp = DateAndTime.Day(Now)
+            Temp = DateAndTime.Day(dtNow)
             Deklarationen.ParaSend(5) = CByte(Temp)
-            Temp = Month(Now)
+            Temp = Month(dtNow)
             Deklarationen.ParaSend(6) = CByte(Temp)
-            Temp = Year(Now)
+            Temp = Year(dtNow)
             ' Only the last two digits of the year are sent so the value fits a byte; a year
             ' ending in 31 is sent as 31.
             Temp = Temp Mod 100
