@@ -170,21 +170,22 @@ Partial Public Class PointS20
                 ParaSend(0) = 0
 
                 '* Time = aktuell
-                Value = Second(Now) : ParaSend(1) = CByte(Value)
+                Dim dtNow As Date = Now
+                Value = Second(dtNow) : ParaSend(1) = CByte(Value)
                 ' Bytes 0 to 7 are filled after WriteParaSend and WriteServiceParaSend, so these
                 ' header values are the ones sent, whatever those calls left there.
-                Value = Minute(Now) : ParaSend(2) = CByte(Value)
-                Value = Hour(Now) : ParaSend(3) = CByte(Value)
+                Value = Minute(dtNow) : ParaSend(2) = CByte(Value)
+                Value = Hour(dtNow) : ParaSend(3) = CByte(Value)
 
                 '* Weekday
                 ParaSend(4) = 255
 
                 '* Date = aktuell
-                Value = DateAndTime.Day(Now) : ParaSend(5) = CByte(Value)
-                Value = Month(Now) : ParaSend(6) = CByte(Value)
+                Value = DateAndTime.Day(dtNow) : ParaSend(5) = CByte(Value)
+                Value = Month(dtNow) : ParaSend(6) = CByte(Value)
                 ' Only the last two digits of the year are sent. The full year would overflow
                 ' CByte.
-                Value = Year(Now) : Value = Value Mod 100 : ParaSend(7) = CByte(Value)
+                Value = Year(dtNow) : Value = Value Mod 100 : ParaSend(7) = CByte(Value)
 
                 ' Snapshot of the values meant for the device. The readback below overwrites
                 ' Device.DevicePara, so the verify loop compares against this list and not the
