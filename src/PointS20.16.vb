@@ -214,15 +214,16 @@ Partial Public Class PointS20
 
 			'Zeit nach device senden
 			ParaSend(0) = 0
-			ParaSend(1) = Second(Now)
-			ParaSend(2) = Minute(Now)
-			ParaSend(3) = Hour(Now)
+			Dim dtNow As Date = Now
+			ParaSend(1) = Second(dtNow)
+			ParaSend(2) = Minute(dtNow)
+			ParaSend(3) = Hour(dtNow)
 			'Centisekunden
 			ParaSend(4) = 255
 			'Datum
-			ParaSend(5) = DateAndTime.Day(Now)
-			ParaSend(6) = Month(Now)
-			intI = Year(Now)
+			ParaSend(5) = DateAndTime.Day(dtNow)
+			ParaSend(6) = Month(dtNow)
+			intI = Year(dtNow)
 			'Modulo 100 weil s20 nur zwei ziffern waren 97-11-15 statt 1997
 			intI = intI Mod 100
 			ParaSend(7) = intI
