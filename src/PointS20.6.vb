@@ -202,18 +202,19 @@ Partial Public Class PointS20
             ' Builds the clock block: seconds, minutes and hours in bytes 1 to 3, 255 in byte 4,
             ' then day, month and the year modulo 100 (2024 gives 24).
             ParaSend(0) = 0
-            j = Second(Now)
+            Dim dtNow As Date = Now
+            j = Second(dtNow)
             ParaSend(1) = j
-            j = Minute(Now)
+            j = Minute(dtNow)
             ParaSend(2) = j
-            j = Hour(Now)
+            j = Hour(dtNow)
             ParaSend(3) = j
             ParaSend(4) = 255
-            j = DateAndTime.Day(Now)
+            j = DateAndTime.Day(dtNow)
             ParaSend(5) = j
-            j = Month(Now)
+            j = Month(dtNow)
             ParaSend(6) = j
-            j = Year(Now)
+            j = Year(dtNow)
             j = j Mod 100
             ParaSend(7) = j
 
