@@ -81,7 +81,7 @@ Partial Public Class BiLevel
 
                 ' DefaultButton2 makes "No" the default answer. "No" returns False before any
                 ' parameter is sent.
-                If MsgBox(Deklarationen.PRFrmMain.ServiceLng(38) & vbCrLf & Deklarationen.PRFrmMain.IniLng(30), CInt(MsgBoxStyle.DefaultButton2) + MsgBoxStyle.Question + MsgBoxStyle.Critical + MsgBoxStyle.YesNo, Deklarationen.ProgName) = MsgBoxResult.Yes Then
+                If MsgBox(Deklarationen.PRFrmMain.ServiceLng(38) & vbCrLf & Deklarationen.PRFrmMain.IniLng(30), CInt(MsgBoxStyle.DefaultButton2) + MsgBoxStyle.Critical + MsgBoxStyle.YesNo, Deklarationen.ProgName) = MsgBoxResult.Yes Then
                     'beff. autom. Test im Gerät auf volumeneigene Bedingung:
                     If Device.DevicePara(ParaNames.AutoState).Saved = 1 Then
                         restartAutomatic = True
