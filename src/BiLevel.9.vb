@@ -67,6 +67,7 @@ Partial Public Class BiLevel
         Dim mustrestartDeviceSoft As Boolean = False
         Dim restartAutomatic As Boolean = False
         Dim timeDateChanged As Boolean = False
+        Dim blowerWasRunning As Boolean = False
 
         Try
             If Device.DevicePara(ParaNames.TimeMinute).Changed = 1 Or
@@ -78,6 +79,7 @@ Partial Public Class BiLevel
             End If
 
             If timeDateChanged And PrBlowerState Then
+                blowerWasRunning = True
 
                 ' DefaultButton2 makes "No" the default answer. "No" returns False before any
                 ' parameter is sent.
@@ -102,9 +104,9 @@ Partial Public Class BiLevel
             SendParameters(False, True)
             Thread.Sleep(1000)
 
-            ' This repeats the same condition as the block before SendParameters, so both blocks
-            ' run together or neither runs.
-            If timeDateChanged And PrBlowerState Then
+            ' The first PrBlowerState result is reused here, so both blocks run together or
+            ' neither runs.
+            If blowerWasRunning Then
                 If restartAutomatic Then
                     If Not sendAutomaticONOFF(False) Then Return False
                     Thread.Sleep(1000)
