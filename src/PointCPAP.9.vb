@@ -310,10 +310,10 @@ Partial Public Class PointCPAP
                                         End Select
                                     End If
                                 Next Index
+                                PatientData = DeviceModel.getInstance().PortCommunication.Data
+                                WritePatientData(False, DeviceModel.getInstance().PortCommunication.Data)
+                                If PlausibilityPatientPara() = False Then MsgBox(PRFrmMain.IniLng(4) & "1060" & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
                             End If
-                            PatientData = DeviceModel.getInstance().PortCommunication.Data
-                            WritePatientData(False, DeviceModel.getInstance().PortCommunication.Data)
-                            If PlausibilityPatientPara() = False Then MsgBox(PRFrmMain.IniLng(4) & "1060" & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
                         End If
                         '************************************************************************************
                         'Wait for updating display texts
