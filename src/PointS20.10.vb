@@ -358,13 +358,13 @@ Partial Public Class PointS20
                                 End If
                                 Sequenz = Sequenz + 1
                             Loop Until Sequenz > 40
-                        End If
 
-                        PatientData = devicelog.DeviceModel.getInstance().PortCommunication.Data
-                        WritePatientData(False, devicelog.DeviceModel.getInstance().PortCommunication.Data)
+                            PatientData = devicelog.DeviceModel.getInstance().PortCommunication.Data
+                            WritePatientData(False, devicelog.DeviceModel.getInstance().PortCommunication.Data)
 
-                        If Not PlausibilityPatientPara() Then
-                            MsgBox(Deklarationen.PRFrmMain.IniLng(4) + "1060" + vbNewLine + Deklarationen.PRFrmMain.IniLng(5) + vbNewLine + Deklarationen.PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
+                            If Not PlausibilityPatientPara() Then
+                                MsgBox(Deklarationen.PRFrmMain.IniLng(4) + "1060" + vbNewLine + Deklarationen.PRFrmMain.IniLng(5) + vbNewLine + Deklarationen.PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
+                            End If
                         End If
 
                     End If
