@@ -323,18 +323,19 @@ Partial Public Class FlexTREND1700
             ' The clock bytes overwrite the first eight ParaSend entries. They must come after
             ' the three calls above, which fill ParaSend.
             Deklarationen.ParaSend(0) = 0
-            j = Second(Now)
+            Dim dtNow As Date = Now
+            j = Second(dtNow)
             Deklarationen.ParaSend(1) = j
-            j = Minute(Now)
+            j = Minute(dtNow)
             Deklarationen.ParaSend(2) = j
-            j = Hour(Now)
+            j = Hour(dtNow)
             Deklarationen.ParaSend(3) = j
             Deklarationen.ParaSend(4) = &HFF
-            j = DateAndTime.Day(Now)
+            j = DateAndTime.Day(dtNow)
             Deklarationen.ParaSend(5) = j
-            j = Month(Now)
+            j = Month(dtNow)
             Deklarationen.ParaSend(6) = j
-            j = Year(Now)
+            j = Year(dtNow)
             ' Only the last two digits of the year are sent; the century is dropped.
             j = j Mod 100
             Deklarationen.ParaSend(7) = j
