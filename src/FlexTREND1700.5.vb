@@ -276,16 +276,17 @@ Partial Public Class FlexTREND1700
             ' Clock block: second, minute and hour, a fixed 255 in slot 4, then day, month and
             ' year.
             ParaSend(0) = 0
-            i = Second(Now) : ParaSend(1) = i
-            i = Minute(Now) : ParaSend(2) = i
-            i = Hour(Now) : ParaSend(3) = i
+            Dim dtNow As Date = Now
+            i = Second(dtNow) : ParaSend(1) = i
+            i = Minute(dtNow) : ParaSend(2) = i
+            i = Hour(dtNow) : ParaSend(3) = i
 
             ParaSend(4) = 255
 
-            i = DateAndTime.Day(Now) : ParaSend(5) = i
-            i = Month(Now) : ParaSend(6) = i
+            i = DateAndTime.Day(dtNow) : ParaSend(5) = i
+            i = Month(dtNow) : ParaSend(6) = i
             ' Only the last two digits of the year are sent, so the value stays in 0 to 99.
-            i = Year(Now) : i = i Mod 100 : ParaSend(7) = i
+            i = Year(dtNow) : i = i Mod 100 : ParaSend(7) = i
 
             DevSendcError = devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
 
