@@ -148,18 +148,19 @@ Partial Public Class FlexTREND1700
           ' These fields are filled after the parameter buffer is built, so block 16 carries the
           ' current clock: 0, second, minute, hour, 255, day, month, year.
           ParaSend(0) = 0
-          dateTimePart = Second(Now)
+          Dim dtNow As Date = Now
+          dateTimePart = Second(dtNow)
           ParaSend(1) = dateTimePart
-          dateTimePart = Minute(Now)
+          dateTimePart = Minute(dtNow)
           ParaSend(2) = dateTimePart
-          dateTimePart = Hour(Now)
+          dateTimePart = Hour(dtNow)
           ParaSend(3) = dateTimePart
           ParaSend(4) = 255
-          dateTimePart = DateAndTime.Day(Now)
+          dateTimePart = DateAndTime.Day(dtNow)
           ParaSend(5) = dateTimePart
-          dateTimePart = Month(Now)
+          dateTimePart = Month(dtNow)
           ParaSend(6) = dateTimePart
-          dateTimePart = Year(Now)
+          dateTimePart = Year(dtNow)
           ' Only two year digits are sent, so a year ending in 07 is sent as 7.
           dateTimePart = dateTimePart Mod 100
           ParaSend(7) = dateTimePart
