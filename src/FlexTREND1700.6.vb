@@ -54,6 +54,7 @@ Partial Public Class FlexTREND1700
                 gp1 = Drawing.Graphics.FromImage(.PicDrawCanvas.Image)
 
                 'Create the graphic object to paint on the background panel
+                If .GraPnlGraphic IsNot Nothing Then .GraPnlGraphic.Dispose()
                 .GraPnlGraphic = .PnlGraphic.CreateGraphics
 
                 'Clear the background
