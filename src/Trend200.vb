@@ -58,6 +58,7 @@ Public Class Trend200
                 ' straight onto the panel around it, so panel positions need PicLeft or PicTop
                 ' removed before drawing in the bitmap.
                 DrawCanvas = Graphics.FromImage(.PicDrawCanvas.Image)
+                If .GraPnlGraphic IsNot Nothing Then .GraPnlGraphic.Dispose()
                 .GraPnlGraphic = .PnlGraphic.CreateGraphics
                 'leere Fläche zeichnen
                 .GraPnlGraphic.Clear(ColorTranslator.FromOle(COLOR_PANEL))
