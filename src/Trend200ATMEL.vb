@@ -83,6 +83,7 @@ Public Class Trend200ATMEL
 
                     '-----------------------------------------------------------------------
                     '--- Get the maximum value of the pressure
+                    If Not .GraPnlGraphic Is Nothing Then .GraPnlGraphic.Dispose()
                     .GraPnlGraphic = .PnlGraphic.CreateGraphics()
                     ' Both surfaces are cleared so marks from the previously selected curve do not
                     ' remain.
