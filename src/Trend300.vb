@@ -68,6 +68,7 @@ Public Class Trend300
                 ' Text goes onto the panel around the canvas, using PicLeft/PicTop offsets. Lines
                 ' go into the canvas bitmap, whose origin is the canvas corner, which is why the
                 ' line calls subtract PicLeft/PicTop.
+                If Not .GraPnlGraphic Is Nothing Then .GraPnlGraphic.Dispose()
                 .GraPnlGraphic = .PnlGraphic.CreateGraphics
                 '-------------------------------------- clear if wanted
                 .GraPnlGraphic.Clear(ColorTranslator.FromOle(COLOR_PANEL))
