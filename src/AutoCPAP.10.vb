@@ -97,7 +97,7 @@ Partial Public Class AutoCPAP
 
             'Wenn das Gerät sowieso an ist -> abfrage entfällt
             If redoubleFlag = True And prDeviceHandle.PrBlowerState = True Then
-                If MsgBox(PRFrmMain.ServiceLng(38) & vbCrLf & PRFrmMain.IniLng(30), vbCritical + vbQuestion + vbYesNo + vbDefaultButton2, ProgName) = vbYes Then
+                If MsgBox(PRFrmMain.ServiceLng(38) & vbCrLf & PRFrmMain.IniLng(30), vbCritical + vbYesNo + vbDefaultButton2, ProgName) = vbYes Then
                     'Standby-Timer resetten
                     If prDeviceHandle.DevicePara(ParaNames.AutoState).Saved = 1 Then
                         ' The standby timer is paused only when AutoState is saved as 1; RSflag
