@@ -162,7 +162,7 @@ Partial Public Class FrmMain
                 Else
                     If rciResult = 1 Then
                         Dim frageZweiteMessage As String = PRFrmMain.IniLng(28) & vbNewLine & PRFrmMain.IniLng(30)
-                        If MsgBox(frageZweiteMessage, MsgBoxStyle.Question + MsgBoxStyle.Critical + MsgBoxStyle.YesNo, ProgName) = MsgBoxResult.No Then
+                        If MsgBox(frageZweiteMessage, MsgBoxStyle.Critical + MsgBoxStyle.YesNo, ProgName) = MsgBoxResult.No Then
                             Exit Sub
                         End If
                     End If
