@@ -50,8 +50,8 @@ Partial Public Class FrmMain
                             Exit Sub
                         End If
                         If MsgBox(IniLng(20) & vbCrLf & IniLng(21) & vbCrLf _
-                                  & IniLng(22), MsgBoxStyle.OkCancel Or MsgBoxStyle.Critical Or _
-                                  MsgBoxStyle.Question, ProgName) = MsgBoxResult.Cancel Then
+                                  & IniLng(22), MsgBoxStyle.OkCancel Or MsgBoxStyle.Critical, _
+                                  ProgName) = MsgBoxResult.Cancel Then
                             DeviceModel.getInstance.PortCommunication.disengageCurPort()
                             Exit Sub
                         Else
@@ -254,7 +254,7 @@ Partial Public Class FrmMain
                         PRFrmMain.Enabled = False
                         Dim message As String = ResourceTools.getResourceString(ServiceLng, 30, "All parameters will be set to standard values.") & Environment.NewLine _
                                               & ResourceTools.getResourceString(ServiceLng, 31, "Send factory parameters?")
-                        If MsgBox(message, MsgBoxStyle.YesNo + MsgBoxStyle.Critical + MsgBoxStyle.Question, ProgName) = MsgBoxResult.No Then Exit Sub
+                        If MsgBox(message, MsgBoxStyle.YesNo + MsgBoxStyle.Critical, ProgName) = MsgBoxResult.No Then Exit Sub
 
                         DeviceModel.getInstance.PortCommunication.engageCurPort()
                         ' Factory settings are sent only while no therapy is running. If the user
@@ -262,7 +262,7 @@ Partial Public Class FrmMain
                         If .IsBlowerRunning Then
                             message = ResourceTools.getResourceString(IniLng, 49, "The original factory settings can only be sent, if there is no therapy.") & Environment.NewLine _
                                       & ResourceTools.getResourceString(IniLng, 30, "Do you want to interrupt the therapy?")
-                            If MsgBox(message, MsgBoxStyle.YesNo + MsgBoxStyle.Critical + MsgBoxStyle.Question, ProgName) = MsgBoxResult.Yes Then
+                            If MsgBox(message, MsgBoxStyle.YesNo + MsgBoxStyle.Critical, ProgName) = MsgBoxResult.Yes Then
                                 needToStopTherapy = True
                             Else
                                 DeviceModel.getInstance.PortCommunication.disengageCurPort()
@@ -379,8 +379,8 @@ Partial Public Class FrmMain
                         End If
                         PRFrmMain.Enabled = False
                         If MsgBox(IniLng(20) & vbCrLf & IniLng(21) & vbCrLf _
-                                  & IniLng(22), MsgBoxStyle.OkCancel Or MsgBoxStyle.Critical Or _
-                                  MsgBoxStyle.Question, ProgName) = MsgBoxResult.Cancel Then
+                                  & IniLng(22), MsgBoxStyle.OkCancel Or MsgBoxStyle.Critical, _
+                                  ProgName) = MsgBoxResult.Cancel Then
                             DeviceModel.getInstance.PortCommunication.disengageCurPort()
                             Exit Sub
                         Else
