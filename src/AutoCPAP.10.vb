@@ -82,6 +82,7 @@ Partial Public Class AutoCPAP
         Dim ret As Integer
 
         Dim RSflag As Boolean = False
+        Dim BlowerSwitchedOff As Boolean = False
         Dim redoubleFlag As Boolean = False  'is to ensure that even if the RS Flag is not set, or no change, that it is overwritten
 
         Try
@@ -111,6 +112,7 @@ Partial Public Class AutoCPAP
                     'Neue Zeit setzen
                     IniParaSend()
                     ParaSend(15) = 0        '16
+                    BlowerSwitchedOff = True
                     ' ParaSend is reset here, so this block carries index 15 as 0 without values
                     ' left over from an earlier command.
                     ret = CInt(devicelog.DeviceModel.getInstance.PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16)))
@@ -125,7 +127,7 @@ Partial Public Class AutoCPAP
             Thread.Sleep(200)
 
             'gerät wird später wieder angeschaltet -> (z.B. wenn sowohl Zeitstempel (AutoStan, alle 15 sec.) als auch Zeit gesendet wird)
-            If redoubleFlag = True And prDeviceHandle.PrBlowerState = True Then
+            If BlowerSwitchedOff Then
                 'Neue Zeit setzen
                 IniParaSend()
                 ' This reverses the index 15 pause from before the send, starting again from a
