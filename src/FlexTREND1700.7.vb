@@ -65,6 +65,7 @@ Partial Public Class FlexTREND1700
     Public Function WriteDateAndTime() As Boolean
         Try
             Dim DeviceState As Boolean = False
+            Dim BlowerSwitchedOff As Boolean = False
 
             Dim ChangeDate As Boolean = False
             Dim rtn As Integer
@@ -98,6 +99,7 @@ Partial Public Class FlexTREND1700
                     End If
 
                     ParaSend(15) = 0
+                    BlowerSwitchedOff = True
                     rtn = DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
                     If rtn <> ComResult.Ok Then WriteOk = False
                     Thread.Sleep(200)
@@ -111,9 +113,9 @@ Partial Public Class FlexTREND1700
 
             Thread.Sleep(200)
 
-            ' The blower state is read again here, so the restart runs only if the device still
-            ' reports blowing after the parameters were sent.
-            If ChangeDate And (prDeviceHandle.PrBlowerState = True) Then
+            ' The first blower state is reused here, so the restart runs only if the blower was
+            ' switched off above.
+            If BlowerSwitchedOff Then
                 IniParaSend()
                 ParaSend(15) = 1
                 rtn = DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
