@@ -42,7 +42,7 @@ Public Class TRENDevent
 
     ''' <summary>
     ''' Returns 1 if any of bits 2-5 of status byte 2 is set, 0 if none is, and -1 if the read
-    ''' fails. An exception falls through to Integer's default, 0.
+    ''' fails or an exception is caught.
     ''' </summary>
     Function CheckDevicePower() As Integer
         Dim Message As Byte()
@@ -70,6 +70,7 @@ Public Class TRENDevent
             End If
         Catch ex As Exception
             If Debugvar Then ErrorMessage("CheckDevicePower, " & ex.ToString, "AutoTREND.vb")
+            Return -1
         End Try
     End Function
 
