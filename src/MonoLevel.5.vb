@@ -47,16 +47,16 @@ Partial Public Class MonoLevel
                         DevicePara(lIndex).Value = DevicePara(lIndex).Max
                         changed = True
                     End If
-                    If (DevicePara(lIndex).Value Mod DevicePara(lIndex).VStep) <> 0 Then
-                        lTemp = DevicePara(lIndex).Value \ DevicePara(lIndex).VStep
-                        DevicePara(lIndex).Value = DevicePara(lIndex).VStep * lTemp
+                    If ((DevicePara(lIndex).Value - DevicePara(lIndex).Min) Mod DevicePara(lIndex).VStep) <> 0 Then
+                        lTemp = (DevicePara(lIndex).Value - DevicePara(lIndex).Min) \ DevicePara(lIndex).VStep
+                        DevicePara(lIndex).Value = DevicePara(lIndex).Min + DevicePara(lIndex).VStep * lTemp
                         changed = True
                     End If
                     If changed = True Then
                         ' Stepping back one index re-checks the same parameter after a correction,
                         ' so clamping and rounding repeat until the value no longer changes.
-                        ' Example: Min 4, Max 20, VStep 2, Value 25 becomes 20; Value 7 becomes 7
-                        ' \ 2 * 2 = 6.
+                        ' Example: Min 4, Max 20, VStep 2, Value 25 becomes 20; Value 7 becomes 4 +
+                        ' (7 - 4) \ 2 * 2 = 6.
                         lIndex = lIndex - 1
                         ok = False
                         changed = False
