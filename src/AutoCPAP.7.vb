@@ -20,7 +20,8 @@ Partial Public Class AutoCPAP
             MapiLastError = True
             MiMitte = False
             ' Each integer parameter is limited to Min..Max and rounded down to a multiple of
-            ' VStep. Example: Value 47 with VStep 5 gives Teiler 9, so Value becomes 45.
+            ' VStep counted from Min. Example: Value 47 with Min 0 and VStep 5 gives Teiler 9,
+            ' so Value becomes 45.
             For MuParaLop = 0 To UBound(DevicePara)
                 If DevicePara(MuParaLop).DataTyp = DataTypes.Int Then
                     If DevicePara(MuParaLop).Value < DevicePara(MuParaLop).Min Then
@@ -31,15 +32,15 @@ Partial Public Class AutoCPAP
                         DevicePara(MuParaLop).Value = DevicePara(MuParaLop).Max
                         MiMitte = True
                     End If
-                    If DevicePara(MuParaLop).Value Mod DevicePara(MuParaLop).VStep <> 0 Then
+                    If (DevicePara(MuParaLop).Value - DevicePara(MuParaLop).Min) Mod DevicePara(MuParaLop).VStep <> 0 Then
                         Dim Teiler As Long
-                        Teiler = DevicePara(MuParaLop).Value \ DevicePara(MuParaLop).VStep
-                        DevicePara(MuParaLop).Value = DevicePara(MuParaLop).VStep * Teiler
+                        Teiler = (DevicePara(MuParaLop).Value - DevicePara(MuParaLop).Min) \ DevicePara(MuParaLop).VStep
+                        DevicePara(MuParaLop).Value = DevicePara(MuParaLop).Min + DevicePara(MuParaLop).VStep * Teiler
                         MiMitte = True
                     End If
 
-                    ' Stepping the counter back re-checks the same parameter, because rounding
-                    ' down can push a value below Min again.
+                    ' Stepping the counter back re-checks the same parameter, so a corrected
+                    ' value passes Min, Max and VStep once more.
                     If MiMitte = True Then
                         MuParaLop = MuParaLop - 1
                         MapiLastError = False
