@@ -31,12 +31,12 @@ Partial Public Class MELODY2
                         AktParaChange = True
                     End If
 
-                    If (DevicePara(BoundIndex).Value Mod DevicePara(BoundIndex).VStep) <> 0 Then
+                    If ((DevicePara(BoundIndex).Value - DevicePara(BoundIndex).Min) Mod DevicePara(BoundIndex).VStep) <> 0 Then
                         Dim Multiplicator As Long
-                        ' Integer division rounds down to a whole step, e.g. Value 1234 with VStep
-                        ' 50 gives 24, so the value becomes 1200.
-                        Multiplicator = DevicePara(BoundIndex).Value \ DevicePara(BoundIndex).VStep
-                        DevicePara(BoundIndex).Value = DevicePara(BoundIndex).VStep * Multiplicator
+                        ' Integer division rounds down to a whole step counted from Min, e.g. Value
+                        ' 1234 with Min 0 and VStep 50 gives 24, so the value becomes 1200.
+                        Multiplicator = (DevicePara(BoundIndex).Value - DevicePara(BoundIndex).Min) \ DevicePara(BoundIndex).VStep
+                        DevicePara(BoundIndex).Value = DevicePara(BoundIndex).Min + DevicePara(BoundIndex).VStep * Multiplicator
                         AktParaChange = True
                     End If
 
