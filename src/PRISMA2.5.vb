@@ -26,17 +26,17 @@ Partial Public Class PRISMA2
                         Corrected = True
                     End If
 
-                    ' Rounds down to a multiple of VStep: Value 1030 with VStep 50 gives 1030 \ 50
-                    ' = 20, so the value becomes 1000.
-                    If DevicePara(c).Value Mod DevicePara(c).VStep <> 0 Then
-                        j = DevicePara(c).Value \ DevicePara(c).VStep
-                        DevicePara(c).Value = DevicePara(c).VStep * j
+                    ' Rounds down to a multiple of VStep counted from Min: Value 1030 with Min 0 and
+                    ' VStep 50 gives 1030 \ 50 = 20, so the value becomes 1000.
+                    If (DevicePara(c).Value - DevicePara(c).Min) Mod DevicePara(c).VStep <> 0 Then
+                        j = (DevicePara(c).Value - DevicePara(c).Min) \ DevicePara(c).VStep
+                        DevicePara(c).Value = DevicePara(c).Min + DevicePara(c).VStep * j
                         Corrected = True
                     End If
 
                     If Corrected Then
                         ' Stepping back one index runs the same parameter through the checks again
-                        ' after a correction, so a value rounded down below Min is raised again.
+                        ' after a correction, so the corrected value meets Min, Max and VStep.
                         c = c - 1
                         CorrectionInProcess = False
                         Corrected = False
