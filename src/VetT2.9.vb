@@ -122,11 +122,12 @@ Partial Public Class VetT2
                             DevicePara(i).Value = DevicePara(i).Max
                             change = True
                         End If
-                        ' Integer division rounds toward zero onto the step grid. For example,
-                        ' Value 47 with VStep 5 gives 47 \ 5 = 9, so Value becomes 45.
-                        If (DevicePara(i).Value Mod DevicePara(i).VStep) <> 0 Then
-                            Temp = DevicePara(i).Value \ DevicePara(i).VStep
-                            DevicePara(i).Value = DevicePara(i).VStep * Temp
+                        ' Integer division rounds toward zero onto the step grid counted from Min.
+                        ' For example, Value 47 with Min 0 and VStep 5 gives 47 \ 5 = 9, so Value
+                        ' becomes 45.
+                        If ((DevicePara(i).Value - DevicePara(i).Min) Mod DevicePara(i).VStep) <> 0 Then
+                            Temp = (DevicePara(i).Value - DevicePara(i).Min) \ DevicePara(i).VStep
+                            DevicePara(i).Value = DevicePara(i).Min + DevicePara(i).VStep * Temp
                             change = True
                         End If
                         If change Then
