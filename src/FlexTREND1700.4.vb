@@ -136,12 +136,13 @@ Partial Public Class FlexTREND1700
                         DevicePara(Index).Value = DevicePara(Index).Max
                         Changed = True
                     End If
-                    If DevicePara(Index).Value Mod DevicePara(Index).VStep <> 0 Then
+                    If (DevicePara(Index).Value - DevicePara(Index).Min) Mod DevicePara(Index).VStep <> 0 Then
                         ' Integer division truncates, so the value rounds toward zero onto the
-                        ' step grid. Example: Value 7, VStep 2 gives Count 3 and Value 6.
-                        Count = DevicePara(Index).Value \ DevicePara(Index).VStep
+                        ' step grid counted from Min. Example: Value 7, Min 0, VStep 2 gives Count
+                        ' 3 and Value 6.
+                        Count = (DevicePara(Index).Value - DevicePara(Index).Min) \ DevicePara(Index).VStep
                         ' Änderungen wir Übernommen
-                        DevicePara(Index).Value = DevicePara(Index).VStep * Count
+                        DevicePara(Index).Value = DevicePara(Index).Min + DevicePara(Index).VStep * Count
                         Changed = True
                     End If
                     If Changed Then
