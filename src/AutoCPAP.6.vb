@@ -279,9 +279,8 @@ Partial Public Class AutoCPAP
                 Frm.ChkMenuActive.ForeColor = Color.Black
             End If
         Catch ex As Exception
-            ' The message is shown only when Debugvar is set; otherwise the error is swallowed and
-            ' the form stays partly filled.
-            If Debugvar Then ErrorMessage("WriteValuesOfForm(FrmTimesCounters), " & ex.ToString, "AutoTREND")
+            ' The message is always shown, so a partly filled form is not taken for a complete one.
+            ErrorMessage("WriteValuesOfForm(FrmTimesCounters), " & ex.ToString, "AutoTREND")
         End Try
     End Function
 #End Region
