@@ -244,16 +244,7 @@ Partial Public Class BiLevel
                                 Chr(32) & Chr(32) & Chr(32) & Chr(32)
                     End If
                     For i = 48 To 79
-                        Select Case Mid(subpara, i - 47, 1)
-                            Case Chr(228) : ParaSend(i) = 132
-                            Case Chr(196) : ParaSend(i) = 142
-                            Case Chr(252) : ParaSend(i) = 129
-                            Case Chr(220) : ParaSend(i) = 154
-                            Case Chr(246) : ParaSend(i) = 148
-                            Case Chr(214) : ParaSend(i) = 153
-                            Case Chr(223) : ParaSend(i) = 224
-                            Case Else : ParaSend(i) = Asc(Mid(subpara, i - 47, 1))
-                        End Select
+                        ParaSend(i) = DeviceTextCode(Mid(subpara, i - 47, 1))
                     Next
                 End If
 

@@ -2575,16 +2575,7 @@ Public Class Calypso
             ' Bytes 48 to 79 take characters 1 to 32 of para, so the text must be at least 32
             ' characters long. A shorter one raises in Asc and is caught.
             For I = 48 To 79
-               Select Case Mid(para, I - 47, 1)
-                  Case Chr(228) : ParaSend(I) = 132
-                  Case Chr(196) : ParaSend(I) = 142
-                  Case Chr(252) : ParaSend(I) = 129
-                  Case Chr(220) : ParaSend(I) = 154
-                  Case Chr(246) : ParaSend(I) = 148
-                  Case Chr(214) : ParaSend(I) = 153
-                  Case Chr(223) : ParaSend(I) = 224
-                  Case Else : ParaSend(I) = Asc(Mid(para, I - 47, 1))
-               End Select
+               ParaSend(I) = DeviceTextCode(Mid(para, I - 47, 1))
             Next
          End If
          ' Saved is copied from Value for every parameter as soon as the buffer is built,

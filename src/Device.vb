@@ -216,6 +216,24 @@ Public MustInherit Class Device
         RaiseEvent ParameterChanged(parameter)
     End Sub
 
+    ''' <summary>
+    ''' The device's code for one character of a text sent to it: umlauts and sharp s go out in the
+    ''' codes that reading maps back to them (132, 142, 129, 154, 148, 153, 224), any other character
+    ''' as it is. An empty string throws in Asc, as a text shorter than its field does.
+    ''' </summary>
+    Protected Shared Function DeviceTextCode(ByVal character As String) As Integer
+        Select Case character
+            Case Chr(228) : Return 132
+            Case Chr(196) : Return 142
+            Case Chr(252) : Return 129
+            Case Chr(220) : Return 154
+            Case Chr(246) : Return 148
+            Case Chr(214) : Return 153
+            Case Chr(223) : Return 224
+            Case Else : Return Asc(character)
+        End Select
+    End Function
+
 #End Region
 
 #Region "Overridable members"

@@ -170,16 +170,7 @@ Partial Public Class MonoLevel
                              vbNullChar & "               "
                 End If
                 For Bu = 48 To 79
-                    Select Case Mid(SValue, Bu - 47, 1)
-                        Case Chr(228) : ParaSend(Bu) = 132
-                        Case Chr(196) : ParaSend(Bu) = 142
-                        Case Chr(252) : ParaSend(Bu) = 129
-                        Case Chr(220) : ParaSend(Bu) = 154
-                        Case Chr(246) : ParaSend(Bu) = 148
-                        Case Chr(214) : ParaSend(Bu) = 153
-                        Case Chr(223) : ParaSend(Bu) = 224
-                        Case Else : ParaSend(Bu) = Asc(Mid(SValue, Bu - 47, 1))
-                    End Select
+                    ParaSend(Bu) = DeviceTextCode(Mid(SValue, Bu - 47, 1))
                 Next
             End If
 
