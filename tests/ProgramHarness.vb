@@ -56,6 +56,16 @@ Friend Module ProgramHarness
         Return Path.Combine(workDir, Path.GetFileName(port), "state-" & device)
     End Function
 
+    ''' <summary>A fresh copy of the stand-in device stubs/device/devices/NAME in folder, for StartStandIn to use in place; returns folder.</summary>
+    Public Function CopyOfDevice(ByVal device As String, ByVal folder As String) As String
+        If Directory.Exists(folder) Then Directory.Delete(folder, True)
+        Directory.CreateDirectory(folder)
+        For Each f As String In Directory.GetFiles(Path.Combine(RepoRoot(), "stubs", "device", "devices", device))
+            File.Copy(f, Path.Combine(folder, Path.GetFileName(f)))
+        Next
+        Return folder
+    End Function
+
     ''' <summary>Runs run-device.sh with options (--stop, --unplug, --replug) for the stand-in on port.</summary>
     Public Sub StandInCommand(ByVal options As String, ByVal port As String, ByVal workDir As String)
         RunShell(StandIn(workDir) & options & " --port " & port)

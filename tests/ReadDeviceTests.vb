@@ -22,12 +22,7 @@ Public Class ReadDeviceTests
     Public Sub StartDevicesAndProgram()
         ' The AUTOTREND with NIGHTS nights of therapy (a copy of devices/autotrend, used in place),
         ' and the MONOLEVEL as shipped.
-        Dim state As String = Path.Combine(workDir, "autotrend-nights")
-        If Directory.Exists(state) Then Directory.Delete(state, True)
-        Directory.CreateDirectory(state)
-        For Each f As String In Directory.GetFiles(Path.Combine(RepoRoot(), "stubs", "device", "devices", "autotrend"))
-            File.Copy(f, Path.Combine(state, Path.GetFileName(f)))
-        Next
+        Dim state As String = CopyOfDevice("autotrend", Path.Combine(workDir, "autotrend-nights"))
         Dim therapy As New System.Text.StringBuilder
         For night As Integer = NIGHTS + 1 To 2 Step -1
             therapy.AppendLine(String.Format("-{0} 22:{1:00} {2} 8.{3} 3 4 1 0", night, night Mod 60, 380 + night * 3, night Mod 10))
@@ -209,12 +204,7 @@ Public Class ReadDeviceTests
     ''' </summary>
     <Test, Order(12)>
     Public Sub J3_VetT2ErasedBlowerCycleCounterLeavesTheFollowingParametersRead()
-        Dim state As String = Path.Combine(workDir, "vett2-erased")
-        If Directory.Exists(state) Then Directory.Delete(state, True)
-        Directory.CreateDirectory(state)
-        For Each f As String In Directory.GetFiles(Path.Combine(RepoRoot(), "stubs", "device", "devices", "vett2"))
-            File.Copy(f, Path.Combine(state, Path.GetFileName(f)))
-        Next
+        Dim state As String = CopyOfDevice("vett2", Path.Combine(workDir, "vett2-erased"))
         Dim parameters As String = Path.Combine(state, "parameters.txt")
         File.WriteAllText(parameters, File.ReadAllText(parameters).Replace("turbineServiceCycle=300000", "turbineServiceCycle=4294967295").Replace("filterCycle=30000", "filterCycle=33000"))
         StartStandIn(state, VETT2_PORT, workDir, "--set serial=VAT0000777")

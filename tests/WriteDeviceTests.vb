@@ -207,12 +207,7 @@ Public Class WriteDeviceTests
     ''' </summary>
     <Test, Order(5)>
     Public Sub Parameters_OnAnAutoTrendWithAnErasedBlowerCycleAreReadWhole()
-        Dim state As String = Path.Combine(workDir, "autotrend-erased")
-        If Directory.Exists(state) Then Directory.Delete(state, True)
-        Directory.CreateDirectory(state)
-        For Each f As String In Directory.GetFiles(Path.Combine(RepoRoot(), "stubs", "device", "devices", "autotrend"))
-            File.Copy(f, Path.Combine(state, Path.GetFileName(f)))
-        Next
+        Dim state As String = CopyOfDevice("autotrend", Path.Combine(workDir, "autotrend-erased"))
         Dim parameters As String = Path.Combine(state, "parameters.txt")
         File.WriteAllText(parameters, File.ReadAllText(parameters).Replace("turbineServiceCycle=300000", "turbineServiceCycle=4294967295").Replace("filterCycle=30000", "filterCycle=33000"))
         OnAnotherDevice(state, AUTOTREND_PORT, Sub(autotrend As String)
