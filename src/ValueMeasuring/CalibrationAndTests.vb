@@ -57,7 +57,7 @@ Namespace ValueMeasuring
                 ' Range(0, 0) is returned when no model exists, for device IDs not listed, and for
                 ' the AUTOTREND entry at software 1.304 or lower.
                 ADCPressureRange = New Common.Range(0, 0)
-                If Not DeviceModel.getInstance Is Nothing Then
+                If Not DeviceModel.getInstance Is Nothing AndAlso Not DeviceModel.getInstance.CurrentDevice Is Nothing Then
                     With DeviceModel.getInstance.CurrentDevice
                         Select Case .ID
                             Case AcceptedDevices.AUTOTREND.ID
