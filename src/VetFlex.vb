@@ -210,17 +210,25 @@ Public Class VETFLEX
 
                     ii = 0
 
-                    ' The list is always built from the PressCPAP range.
-                    Do While ((ii * Device.DevicePara(Deklarationen.ParaNames.PressCPAP).VStep) + Device.DevicePara(Deklarationen.ParaNames.PressCPAP).Min) <= Device.DevicePara(Deklarationen.ParaNames.PressCPAP).Max
-
-                        .Items.Add(Format(((ii * Device.DevicePara(Deklarationen.ParaNames.PressCPAP).VStep) + Device.DevicePara(Deklarationen.ParaNames.PressCPAP).Min) / Device.DevicePara(Deklarationen.ParaNames.PressCPAP).Convert, "0.0") & " " & unittext)
-                        ii += 1
-
-                    Loop
-
+                    ' Mode 0 builds the list from the PressCPAP range, any other mode from the
+                    ' PressFlex range.
                     If Device.DevicePara(Deklarationen.ParaNames.Mode).Value = 0 Then
+                        Do While ((ii * Device.DevicePara(Deklarationen.ParaNames.PressCPAP).VStep) + Device.DevicePara(Deklarationen.ParaNames.PressCPAP).Min) <= Device.DevicePara(Deklarationen.ParaNames.PressCPAP).Max
+
+                            .Items.Add(Format(((ii * Device.DevicePara(Deklarationen.ParaNames.PressCPAP).VStep) + Device.DevicePara(Deklarationen.ParaNames.PressCPAP).Min) / Device.DevicePara(Deklarationen.ParaNames.PressCPAP).Convert, "0.0") & " " & unittext)
+                            ii += 1
+
+                        Loop
+
                         .SelectedIndex = ((Device.DevicePara(Deklarationen.ParaNames.PressCPAP).Value - Device.DevicePara(Deklarationen.ParaNames.PressCPAP).Min) / Device.DevicePara(Deklarationen.ParaNames.PressCPAP).VStep)
                     Else
+                        Do While ((ii * Device.DevicePara(Deklarationen.ParaNames.PressFlex).VStep) + Device.DevicePara(Deklarationen.ParaNames.PressFlex).Min) <= Device.DevicePara(Deklarationen.ParaNames.PressFlex).Max
+
+                            .Items.Add(Format(((ii * Device.DevicePara(Deklarationen.ParaNames.PressFlex).VStep) + Device.DevicePara(Deklarationen.ParaNames.PressFlex).Min) / Device.DevicePara(Deklarationen.ParaNames.PressFlex).Convert, "0.0") & " " & unittext)
+                            ii += 1
+
+                        Loop
+
                         .SelectedIndex = ((Device.DevicePara(Deklarationen.ParaNames.PressFlex).Value - Device.DevicePara(Deklarationen.ParaNames.PressFlex).Min) / Device.DevicePara(Deklarationen.ParaNames.PressFlex).VStep)
 
                     End If
