@@ -173,7 +173,7 @@ Partial Public Class VetT2
 
 			End If
 			'** Version 1 >= 2.14 ************************************************************
-			If devicelog.DeviceModel.getInstance.CurrentDevice.SoftwareVersion >= Convert.ToSingle(2.14) And UBound(RawData) >= 199 Then
+			If devicelog.DeviceModel.getInstance.CurrentDevice.SoftwareVersion >= Convert.ToSingle(2.14) And UBound(RawData) >= 198 Then
 				DevicePara(ParaNames.EDS).Value = RawData(198)
 			End If
 			'** Version 1 >= 3.0 *************************************************************
