@@ -242,7 +242,7 @@ Partial Public Class VetT2
         Dim curPara As Parameter
         Try
             If curParaIndex >= 256 Then
-                curPara = Device.DevicePara(curParaIndex - 256)
+                curPara = Device.PatientPara(curParaIndex - 256)
                 prFrmPatient.changeSendButtonFrame(curPara)
             ElseIf curParaIndex >= 0 Then
                 curPara = Device.DevicePara(curParaIndex)
