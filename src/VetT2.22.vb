@@ -63,20 +63,21 @@ Partial Public Class VetT2
             WriteParaSend()
             WriteServiceParaSend()
             ParaSend(0) = 0
-            TimeValue = Now.Second
+            Dim SendTime As Date = Now
+            TimeValue = SendTime.Second
             ParaSend(1) = TimeValue
-            TimeValue = Now.Minute
+            TimeValue = SendTime.Minute
             ParaSend(2) = TimeValue
-            TimeValue = Now.Hour
+            TimeValue = SendTime.Hour
             ParaSend(3) = TimeValue
             ' Entry 4 sits between hour and day and always carries &HFF; convertParaIndex has
             ' no entry for data index 4.
             ParaSend(4) = &HFF
-            TimeValue = Now.Day
+            TimeValue = SendTime.Day
             ParaSend(5) = TimeValue
-            TimeValue = Now.Month
+            TimeValue = SendTime.Month
             ParaSend(6) = TimeValue
-            TimeValue = Now.Year
+            TimeValue = SendTime.Year
             ' Only two year digits are sent, e.g. 2024 becomes 24.
             TimeValue = TimeValue Mod 100
             ParaSend(7) = TimeValue
@@ -307,6 +308,7 @@ EndSub:
 
         ' Hashtable compares boxed keys by type and value, so only an Integer argument matches
         ' these Integer keys.
+        If Not map.ContainsKey(RCIParaIndex) Then Return -1
         Return CInt(map(RCIParaIndex))
     End Function
 
