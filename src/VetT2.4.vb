@@ -1564,10 +1564,9 @@ Partial Public Class VetT2
         ' Panel PCancel
         LeftBorder = prFrmTimesCounters.PnlInternal.Width - LeftBorder - PnlWidth
         ' The right column starts at the mirrored left border, e.g. 930 - 9 - 432 = 489 for a
-        ' 1000-pixel-wide form. Its first row, PCancel, sits one row plus one gap above the first
-        ' left row. This lines up IStandbyD with DIntro, IStandby with DSVersion, IBlowerR with
-        ' DTherapy and SN with MC.
-        Top = 0.054 * FormHeight - lOffset - PnlHeigth
+        ' 1000-pixel-wide form. Its first row, PCancel, lines up with the first left row, DIntro,
+        ' and its last row, SN, sits one row plus one gap below MC.
+        Top = 0.054 * FormHeight
         With prFrmTimesCounters.PnlPCancel
           .Left = LeftBorder
           .Top = Top
@@ -1807,7 +1806,7 @@ Partial Public Class VetT2
         End With
 
         'Set panel PnlInternal on the right hight
-        prFrmTimesCounters.PnlInternal.Height = prFrmTimesCounters.PnlMC.Height + prFrmTimesCounters.PnlMC.Top + (2 * lOffset)
+        prFrmTimesCounters.PnlInternal.Height = prFrmTimesCounters.PnlSN.Height + prFrmTimesCounters.PnlSN.Top + (2 * lOffset)
 
         prFrmTimesCounters.BtnSend.Visible = True
         prFrmTimesCounters.BtnReset.Visible = True
@@ -1819,8 +1818,8 @@ Partial Public Class VetT2
           .BorderStyle = BorderStyle.Fixed3D
           .Width = FormWidth * 0.93
           .Height = FormHeight * 0.1
-          ' For a 1000 x 1000 form in mode 2: PnlInternal starts at 577 and is 288 high, so this
-          ' is 20 + 577 + 288 = 885, and the 100-pixel panel ends at 985.
+          ' For a 1000 x 1000 form in mode 2: PnlInternal starts at 577 and is 345 high, so this
+          ' is 20 + 577 + 345 = 942, and the 100-pixel panel ends at 1042.
           .Top = Col + prFrmTimesCounters.PnlInternal.Top + prFrmTimesCounters.PnlInternal.Height
           .Left = FormWidth * 0.04
           .Parent = prFrmTimesCounters
