@@ -9,8 +9,8 @@ Partial Public Class VetT2
     Function PlausibilityDevice() As Boolean
 
         Dim i As Long = 0
-        ' The result is True before the checks run, so an exception caught below still returns
-        ' True unless a check had already set False.
+        ' The result is True before the checks run, and an exception caught below returns
+        ' False.
         Try
             PlausibilityDevice = True
 
@@ -56,6 +56,7 @@ Partial Public Class VetT2
 
 
         Catch ex As Exception
+            PlausibilityDevice = False
             If Debugvar Then ErrorMessage("PlausibilityDevice, " & ex.ToString, "AutoTREND")
         End Try
 
