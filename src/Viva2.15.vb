@@ -47,7 +47,7 @@ Partial Public Class Viva2
                 ' their positions.
                 If Device.PatientPara(PC).Changed = 1 Then
                     FacilityLen = 0
-                    SplitHelp = Device.PatientPara(PC).Value
+                    SplitHelp = Left(Device.PatientPara(PC).Value, 32)
                     ' Mid is 1-based, hence FacilityPos + 1. The Case 0 branch using Left
                     ' gives the same result as Case Else.
                     For FacilityPos = 0 To Len(SplitHelp) - 1
@@ -85,7 +85,7 @@ Partial Public Class Viva2
                 End Select
                 If Device.PatientPara(PC).Changed = 1 Then
                     FacilityLen = 0
-                    SplitHelp = Device.PatientPara(PC).Value
+                    SplitHelp = Left(Device.PatientPara(PC).Value, If(Facility <> 7, 32, 16))
                     For FacilityPos = 0 To Len(SplitHelp) - 1
                         Select Case FacilityPos
                             Case 0
@@ -224,7 +224,7 @@ Partial Public Class Viva2
             PC = 12
             If Device.PatientPara(PC).Changed = 1 Then
                 FacilityLen = 0
-                SplitHelp = Device.PatientPara(PC).Value
+                SplitHelp = Left(Device.PatientPara(PC).Value, 32)
                 For FacilityPos = 0 To Len(SplitHelp) - 1
                     Select Case FacilityPos
                         Case 0
@@ -256,7 +256,7 @@ Partial Public Class Viva2
                 End Select
                 If Device.PatientPara(PC).Changed = 1 Then
                     FacilityLen = 0
-                    SplitHelp = Device.PatientPara(PC).Value
+                    SplitHelp = Left(Device.PatientPara(PC).Value, 32)
                     For FacilityPos = 0 To Len(SplitHelp) - 1
                         Select Case FacilityPos
                             Case 0
@@ -308,7 +308,8 @@ Partial Public Class Viva2
 
         Catch ex As Exception
             ' Any exception stops packing midway, so ParaSend can be partly updated. The error
-            ' is shown only when Debugvar is set.
+            ' is always logged, and shown only when Debugvar is set.
+            log.Error("error in Method WritePatientSend", ex)
             If Debugvar = True Then ErrorMessage("WritePatientSend, " & ex.ToString, "AutoTREND.vb")
         End Try
 
