@@ -361,9 +361,8 @@ Partial Public Class Viva2
             End If
 
         Catch ex As Exception
-            ' Any failure stops the filling at the step that threw. A message appears only
-            ' when Debugvar is set; otherwise the error is silently dropped.
-            If Debugvar Then ErrorMessage("WriteValuesOfForm(FrmTimesCounters), " & ex.ToString, "AutoTREND")
+            ' Any failure stops the filling at the step that threw, and a message is shown.
+            ErrorMessage("WriteValuesOfForm(FrmTimesCounters), " & ex.ToString, "AutoTREND")
         End Try
     End Function
 #End Region
