@@ -35,6 +35,7 @@ Partial Public Class Viva2
             Fonts = FontNormal
 
 
+            If Brush IsNot Nothing Then Brush.Dispose()
             Brush = New SolidBrush(Color.Black)
             Width = Frm.Width
             Height = Frm.Height
@@ -1479,6 +1480,9 @@ Partial Public Class Viva2
             ' The exception is shown only when Debugvar is set. Otherwise it is dropped, and
             ' the form stays partly laid out.
             If Debugvar Then ErrorMessage("DesignView(FrmTimesCounters), " + ex.ToString, "AutoTREND")
+        Finally
+            BorderPen.Dispose()
+            Sform.Dispose()
         End Try
     End Function
 
