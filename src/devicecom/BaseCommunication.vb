@@ -118,8 +118,6 @@ Public MustInherit Class BaseCommunication
                 ' This compares the serials through CommDeviceInfo.Equals.
                 result = DirectCast(Port, CommDeviceInfo).Equals(other.Port)
             End If
-        ElseIf Port Is Nothing Then
-            result = True
         End If
         Return result
     End Function
