@@ -71,8 +71,9 @@ End Property
 Public ReadOnly Property CmdComment() As String
 Get
     Dim comment As String = ""
-    ' Only the value is compared, not the protocol. Any command whose value matches one listed
-    ' here gets that text, whatever its protocol.
+    ' This first chain applies only to RCI commands, so a command of another protocol with the
+    ' same value gets no text from it.
+    If m_protocoll = DeviceProtocoll.RCI Then
     If ( m_cmdValue = RCIcommand.PARAMETER_READ_CPAP.CmdValue) Then
         comment = ResourceTools.getResourceString(Deklarationen.PRFrmMain.IniLng,2, "Reading Parameters")
     Else
@@ -91,6 +92,7 @@ Get
                 End If
             End If
         End If
+    End If
     End If
 
     ' This second chain runs after the first. It overrides the first text when a value matches in
@@ -374,6 +376,9 @@ Public Class DeviceCommands
 
         m_commands.Add(RCIcommand.PROCESSOR_IDENTIFY.CmdValue + DeviceProtocoll.RCI, RCIcommand.PROCESSOR_IDENTIFY)
         m_commands.Add(RCIcommand.PROCESSOR_RESTART_IN_APPLICATION.CmdValue + DeviceProtocoll.RCI, RCIcommand.PROCESSOR_RESTART_IN_APPLICATION)
+
+        m_commands.Add(RCIcommand.DEVICELIST_TYPE_READ.CmdValue + DeviceProtocoll.RCI, RCIcommand.DEVICELIST_TYPE_READ)
+        m_commands.Add(RCIcommand.DEVICETYPE_WRITE.CmdValue + DeviceProtocoll.RCI, RCIcommand.DEVICETYPE_WRITE)
 
         m_commands.Add(RCIcommand.ACCEPT_SUBCOMMANDS.CmdValue + DeviceProtocoll.RCI, RCIcommand.ACCEPT_SUBCOMMANDS)
 
