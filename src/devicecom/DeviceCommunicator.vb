@@ -1094,7 +1094,7 @@ Namespace devicecom
                                 ' This sleeps the remainder of 5500 ms since lowGateTimer.
                                 ' Example: if the 2 s wait and the 9600 probe took 3200 ms
                                 ' together, it waits another 2300 ms.
-                                Threading.Thread.Sleep(5500 - intervalMeasure.TotalMilliseconds)
+                                Threading.Thread.Sleep(CInt(Math.Max(0, 5500 - intervalMeasure.TotalMilliseconds)))
 
                                 bufferdDevice = getRciDevice(0)
                                 If bufferdDevice IsNot Nothing Then
