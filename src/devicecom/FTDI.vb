@@ -357,6 +357,7 @@ Namespace devicecom
                 End If
 
                 If openPort Then
+                    If IsOpen Then Me.close()
                     Dim _state As Integer
                     If port.Length > 0 Then
                         _state = FT_OpenEx(port, FT_OPEN_BY_SERIAL_NUMBER, m_handle)
@@ -441,7 +442,7 @@ Namespace devicecom
                     ' example, Even gives 2.
                     If IsOpen Then
                         ' m_dataBits, Stopbits, Parity
-                        Dim iState As Integer = FT_SetDataCharacteristics(m_handle, CByte(DataBits), Convert.ToByte(CInt(Stopbits)), Convert.ToByte(CInt(value)))
+                        Dim iState As Integer = FT_SetDataCharacteristics(m_handle, CByte(DataBits), ToFtdiStopBits(Stopbits), Convert.ToByte(CInt(value)))
                         LastError = New FtdiError(iState)
                         If LastError.ID = FtdiState.FT_OK Then
                             m_parity = value
@@ -574,9 +575,20 @@ Namespace devicecom
             Return success
         End Function
 
+        Private Shared Function ToFtdiStopBits(ByVal value As System.IO.Ports.StopBits) As Byte
+            Select Case value
+                Case System.IO.Ports.StopBits.OnePointFive
+                    Return CByte(1)
+                Case System.IO.Ports.StopBits.Two
+                    Return CByte(2)
+                Case Else
+                    Return CByte(0)
+            End Select
+        End Function
+
         ''' <summary>
         ''' Until stop bits are applied on an open device this stays None. The Parity and DataBits
-        ''' setters then send CInt(None), which is 0, as the stop-bit byte.
+        ''' setters then send 0 as the stop-bit byte.
         ''' </summary>
         Private m_stopbits As System.IO.Ports.StopBits = System.IO.Ports.StopBits.None
         Public Overrides Property Stopbits() As System.IO.Ports.StopBits
@@ -587,7 +599,7 @@ Namespace devicecom
                 Try
                     If IsOpen Then
                         ' m_dataBits, Stopbits, Parity
-                        Dim iState As Integer = FT_SetDataCharacteristics(m_handle, CByte(DataBits), Convert.ToByte(CInt(value)), Convert.ToByte(CInt(Parity)))
+                        Dim iState As Integer = FT_SetDataCharacteristics(m_handle, CByte(DataBits), ToFtdiStopBits(value), Convert.ToByte(CInt(Parity)))
                         LastError = New FtdiError(iState)
                         If LastError.ID = FtdiState.FT_OK Then
                             m_stopbits = value
@@ -615,7 +627,7 @@ Namespace devicecom
                     If [Enum].IsDefined(GetType(CommBits), value) Then
                         If IsOpen Then
                             ' m_dataBits, Stopbits, Parity
-                            Dim iState As Integer = FT_SetDataCharacteristics(m_handle, CByte(value), Convert.ToByte(CInt(Stopbits)), Convert.ToByte(CInt(Parity)))
+                            Dim iState As Integer = FT_SetDataCharacteristics(m_handle, CByte(value), ToFtdiStopBits(Stopbits), Convert.ToByte(CInt(Parity)))
                             LastError = New FtdiError(iState)
                             If LastError.ID = FtdiState.FT_OK Then
                                 m_dataBits = value
