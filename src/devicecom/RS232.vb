@@ -32,6 +32,7 @@ Public Class RS232
 
     Public Overrides Function close() As Boolean
         m_serial.Close()
+        Return Not m_serial.IsOpen
     End Function
 
     Public Overrides Property Port() As CommDevice
@@ -87,6 +88,7 @@ Public Class RS232
             End If
 
             If result Then
+                If m_serial.IsOpen Then m_serial.Close()
                 m_serial.PortName = port
                 ' ReadBufferSize cannot be changed while the port is open, so it is set before
                 ' Open.
@@ -220,8 +222,13 @@ Public Class RS232
             If Me.IsOpen Then
                 ' An upper bound of size - 1 gives exactly size bytes.
                 ReceivedBuffer = New Byte(size - 1) {}
-                Dim bytes As Integer = m_serial.Read(ReceivedBuffer, 0, size)
-                ' Only a complete read in one call counts, and only then is TimeOfLastAcknowledge
+                Dim bytes As Integer = 0
+                Dim chunk As Integer = -1
+                While bytes < size And chunk <> 0
+                    chunk = m_serial.Read(ReceivedBuffer, bytes, size - bytes)
+                    bytes += chunk
+                End While
+                ' Only a complete read counts, and only then is TimeOfLastAcknowledge
                 ' updated.
                 If bytes = size Then
                     Me.TimeOfLastAcknowledge = System.DateTime.Now
