@@ -337,7 +337,7 @@ Public Class RegularyDataRequester
         Catch ex As Exception
             log.ErrorFormat("error while get real time data, error: {0}, stacktrace: {1}", ex.Message, ex.StackTrace)
         Finally
-            If Me.m_timer IsNot Nothing Then
+            If Me.m_timer IsNot Nothing AndAlso Me.CurrentRequestKind <> RequestType.NONE Then
                 Me.m_timer.Enabled = True
             End If
         End Try
