@@ -447,6 +447,7 @@ Public Class Updater
             End If
             If CurrentDevice Is Nothing Then
                 UpdateRunningW = False
+                RaiseEvent UpdateFinished()
                 Return
             End If
 
@@ -908,7 +909,7 @@ Public Class Updater
                     counter = 0
                 End If
                 RaiseEvent UpdateInfo(".", True)
-                If cancelUpdate() Then Exit While
+                If Me.Canceled Then Exit While
             End While
             If rciError = RCI.ErrorCodes.OK Then
                 Return True
@@ -966,7 +967,7 @@ Public Class Updater
                         counter = 0
                     End If
                     RaiseEvent UpdateInfo(".", True)
-                    If cancelUpdate() Then Exit While
+                    If Me.Canceled Then Exit While
                 End While
             End If
             If rciError = RCI.ErrorCodes.OK Then
@@ -1098,7 +1099,7 @@ Public Class Updater
                 Else
                     DeviceModel.getInstance().PortCommunication.ReadAndSetRCIprotocolVersion(Me.m_currentDevice)
                     RaiseEvent UpdateInfo(m_resource6 & vbNewLine, True)
-                    If cancelUpdate() = True Then Return
+                    If cancelRestore() = True Then Return
                     If Not (Me.ProcessorInUpdateMode) Then
                         RaiseEvent UpdateInfo(m_resource33, True)
                         If Me.isSDwritingFinishedForWritingPurpose Then
@@ -1132,7 +1133,7 @@ Public Class Updater
                     Else
                         System.Threading.Thread.Sleep(1000)
                     End If
-                    If cancelUpdate() Then Return
+                    If cancelRestore() Then Return
                     If Me.CurrentDevice.DeviceGroup.ID = DeviceGroupId.REMOTE Then
                         IsUpdateInProgress = True
                         If Not (startDeviceInUpdateMode()) Then
@@ -1179,6 +1180,7 @@ Public Class Updater
             Else
                 'Restore Fail
                 RaiseEvent UpdateInfo(Me.m_resource30 & vbNewLine, True)
+                RestoreRunningW = False
                 log.InfoFormat("<end restore software, success: {0}", Me.m_restoreSucceed)
                 RaiseEvent RestoreFinished()
             End If
