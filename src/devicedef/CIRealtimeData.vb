@@ -126,8 +126,8 @@ Namespace devicedef
 
         Public Overridable ReadOnly Property IsLeckageIncreased() As Boolean
             Get
-                ' True when the device is running but the displayed pressure is below 2.
-                Return Not Me.IsStandby And Me.DisplayPressureInPascal < 2
+                ' True when the device is running but the displayed pressure is below 2 hPa.
+                Return Not Me.IsStandby And Me.DisplayPressureInPascal < 2 * 100
             End Get
         End Property
 
