@@ -231,9 +231,9 @@ Namespace devicedef
                 Return Nothing
             End If
             ' The Hashtable indexer returns Nothing for an absent key. Option Strict Off allows
-            ' the implicit narrowing from Object to BreathDevice here. ToUpper() follows the
-            ' current culture, while the stored keys are plain ASCII capitals.
-            Return m_devices(deviceId.ToUpper())
+            ' the implicit narrowing from Object to BreathDevice here. ToUpperInvariant() does not
+            ' depend on the current culture, and the stored keys are plain ASCII capitals.
+            Return m_devices(deviceId.ToUpperInvariant())
         End Function
 
     End Class
