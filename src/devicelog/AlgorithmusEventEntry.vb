@@ -168,6 +168,9 @@ Public Class AlgorithmusEventEntry
         If IsPrevention Then
             sb.Append(", prevention algorithmus")
         End If
+        If IsFlattening Then
+            sb.Append(", flattening")
+        End If
         If IsCommonArtefact Then
             sb.Append(", common artefact")
         End If
