@@ -179,7 +179,7 @@ Public Class Compliance
                         ' Entries that only touch the boundary have a zero-length intersection and
                         ' are skipped.
                         If (intersectRange.Span.Ticks > 0) Then
-                            If (Not dataEntryTimeRange.isEnclosing(boundary)) Then
+                            If (Not boundary.isEnclosing(dataEntryTimeRange)) Then
                                 ' Incoming entries are trimmed in place, so the caller's objects
                                 ' are changed. UnSplittedTimeRange keeps the full span, e.g.
                                 ' 09:50–10:20 in a session starting at 10:00 becomes 10:00–10:20
@@ -215,8 +215,8 @@ Public Class Compliance
                             ' balken and put this copy to the new list. Copy the balkens of this old list after
                             ' the modified list to the beginning of the new list
                             Dim oldFirst As Boolean = True
-                            ' Walks the stored list in order. Entries before the first overlap go
-                            ' before the new run, and entries after it go after. Stored entries
+                            ' Walks the stored list in order. Entries ending before the new run
+                            ' starts go before it, and the others go after. Stored entries
                             ' fully covered by the new run are dropped. This relies on the stored
                             ' list being time-ordered.
                             For Each EzmEventOld As TherapyEventEntry In existingList
@@ -264,7 +264,7 @@ Public Class Compliance
                                     ' non-overlapping stored entry is placed after the new run.
                                     oldFirst = False
                                 Else
-                                    If (oldFirst) Then
+                                    If (oldFirst And EzmEventOld.EndTime <= balkenChangedTime.TimeFrom) Then
                                         newEventBeforeList.Add(EzmEventOld)
                                     Else
                                         newEventAfterList.Add(EzmEventOld)
@@ -538,6 +538,7 @@ Public Class Compliance
                         therapyData = daten
                     End If
                 Else
+                    therapyData = Nothing
                     ' Stops scanning at the first non-overlapping entry for which searchTime <=
                     ' therapyTime holds, relying on the source being time-ordered.
                     If (searchTime <= therapyTime) Then
@@ -581,6 +582,7 @@ Public Class Compliance
                         therapyData = daten
                     End If
                 Else
+                    therapyData = Nothing
                     If (searchTime <= therapyTime) Then
                         Exit For
                     End If
@@ -695,7 +697,7 @@ Public Class Compliance
         Dim other As Compliance = CType(obj, Compliance)
         If (other Is Nothing) Then : Return False : End If
         Dim diff As TimeSpan = other.EndTime.Subtract(Me.EndTime)
-        If (IsOverlapping(other) And System.Math.Abs(diff.Minutes) <= Compliance.END_TIME_DRIFT) Then : Return True : End If
+        If (IsOverlapping(other) And System.Math.Abs(diff.TotalMinutes) <= Compliance.END_TIME_DRIFT) Then : Return True : End If
         Return False
     End Function
 
@@ -720,7 +722,7 @@ Public Class Compliance
         ' it is assumed, that especially the start-timestamp is only lower one time but
         ' not more times. The same for end timestamps. Because the compliance start and
         ' end-timestamps comes from device.
-        If (startDiff.Ticks > 0 And endDiff.Ticks > 0) Then : Return True : End If
+        If (startDiff.Ticks >= 0 And endDiff.Ticks > 0) Then : Return True : End If
         Return False
     End Function
 
