@@ -724,9 +724,10 @@ Public Class DeviceLogs
                             Case DeviceMode.BIPAPS.Value, DeviceMode.BIPAPST.Value, DeviceMode.BIPAPT.Value
                                 setAPCoverviewParameterValidity(APC_Entry_ID.TargetVolume, True)
                                 setAPCoverviewParameterValidity(APC_Entry_ID.AdditionalPressure, True)
-                            Case DeviceMode.BIPAPS.Value, DeviceMode.BIPAPST.Value
-                                setAPCoverviewParameterValidity(APC_Entry_ID.MinInspiTime, True)
-                                setAPCoverviewParameterValidity(APC_Entry_ID.MaxInspiTime, True)
+                                If curMode = DeviceMode.BIPAPS.Value Or curMode = DeviceMode.BIPAPST.Value Then
+                                    setAPCoverviewParameterValidity(APC_Entry_ID.MinInspiTime, True)
+                                    setAPCoverviewParameterValidity(APC_Entry_ID.MaxInspiTime, True)
+                                End If
 
                         End Select
                     End If
@@ -2547,11 +2548,10 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
                 ' Period sum = newest day + stored period sum.
                 weekDurationSum = lastDayEntry.DurationSum + ByteTools.decodeByte(rawDataArray, posX_Week1_Start + 5, 4, True)
                 'calculate the number of days of the corresponding EDS range, on which the used hours are related for the average in [h] 
-                If myCount < 7 Then
+                If myCount > 0 And myCount < 7 Then
                     ' The divisor is the recorded day count, capped at the period length. Example:
-                    ' count 4, stored 1500 plus day 300 gives 1800 / 4 = 450. A count of 0 makes
-                    ' the quotient infinite or NaN; the Integer conversion then throws and the
-                    ' rest of the table is not refreshed.
+                    ' count 4, stored 1500 plus day 300 gives 1800 / 4 = 450. A count of 0 falls
+                    ' back to the period length.
                     weekAverage = CType(weekDurationSum / myCount, Integer)
                 Else
                     weekAverage = CType(weekDurationSum / 7, Integer)
@@ -2575,7 +2575,7 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
             If rawDataArray(posX_Month2_Start) = 0 Then
                 monthDurationSum = lastDayEntry.DurationSum + ByteTools.decodeByte(rawDataArray, posX_Month2_Start + 5, 4, True)
                 ' The month divisor is capped at 30 days.
-                If myCount < 30 Then
+                If myCount > 0 And myCount < 30 Then
                     monthAverage = CType(monthDurationSum / myCount, Integer)
                 Else
                     monthAverage = CType(monthDurationSum / 30, Integer)
@@ -2598,7 +2598,7 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
             If rawDataArray(posX_Month3_Start) = 0 Then
                 halfYearDurationSum = lastDayEntry.DurationSum + ByteTools.decodeByte(rawDataArray, posX_Month3_Start + 5, 4, True)
                 ' The half-year divisor is capped at 180 days.
-                If myCount < 180 Then
+                If myCount > 0 And myCount < 180 Then
                     halfYearAverage = CType(halfYearDurationSum / myCount, Integer)
                 Else
                     halfYearAverage = CType(halfYearDurationSum / 180, Integer)
@@ -2621,7 +2621,7 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
             If rawDataArray(posX_Month4_Start) = 0 Then
                 yearDurationSum = lastDayEntry.DurationSum + ByteTools.decodeByte(rawDataArray, posX_Month4_Start + 5, 4, True)
                 ' The year divisor is capped at 360 days.
-                If myCount < 360 Then
+                If myCount > 0 And myCount < 360 Then
                     yearAverage = CType(yearDurationSum / myCount, Integer)
                 Else
                     yearAverage = CType(yearDurationSum / 360, Integer)
@@ -2900,7 +2900,7 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
             ' If either list is empty, the compliance list is returned unchanged.
             If therapyList.Count = 0 Then Return unknownCompliances
             If unknownCompliances.Count = 0 Then Return unknownCompliances
-            If Canceled Then Return therapyList 'Abort loading files immediately
+            If Canceled Then Return unknownCompliances 'Abort loading files immediately
 
             tmpTherapyList = New ArrayList
             'extract last therapy list entries which are longer than MINIMAL_COMPLIANCE_MINUTES and do not find the two oldest entries
@@ -2916,6 +2916,7 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
             Next
 
             complianceStartIndex = -1
+            If tmpTherapyList.Count = 0 Then Return unknownCompliances 'no therapy long enough to cover a compliance record
             ' lastTherapieElement is the second of those therapies, or the only one.
             lastTherapieElement = CType(tmpTherapyList(tmpTherapyList.Count - 1), Therapy)
             If tmpTherapyList.Count > 0 Then
