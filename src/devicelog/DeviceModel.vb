@@ -136,13 +136,17 @@ namespace devicelog
 				End If
 				' The device can be cleared while this worker waits; in that case nothing is
 				' interpreted, but the worker still signals below.
-				If Not DeviceModel.getInstance().CurrentDevice Is Nothing Then
-					DeviceModel.getInstance().CurrentDevice.DeviceLogs.interpretDeviceLogs(m_firstEntry, m_curDataFilePath, m_rawDeviceLogsData)
-				End If
-				' This must run on every path. A worker that never signals would block every later
-				' worker in the chain forever.
-				Me.m_resetEvent.Set()
-				Me.m_running = False
+				Dim curDevice As BreathDevice = DeviceModel.getInstance().CurrentDevice
+				Try
+					If Not curDevice Is Nothing Then
+						curDevice.DeviceLogs.interpretDeviceLogs(m_firstEntry, m_curDataFilePath, m_rawDeviceLogsData)
+					End If
+				Finally
+					' This must run on every path. A worker that never signals would block every later
+					' worker in the chain forever.
+					Me.m_resetEvent.Set()
+					Me.m_running = False
+				End Try
 			End Sub
 
 			''' <summary>
