@@ -630,10 +630,16 @@ Namespace devicelog
                         End If
                     Else
                         ' For a resistance without overlap for which TimeRange's <= holds, the
-                        ' scan stops here and the next apnoe starts at this resistance. With
-                        ' start-ordered resistances, later entries lie even further away.
+                        ' scan stops here. The next apnoe starts at the first resistance that
+                        ' overlapped this apnoe, as it may reach into the next one, or else at
+                        ' this resistance. With start-ordered resistances, later entries lie
+                        ' even further away.
                         If apnoeRange <= therapyRange Then
-                            runningIndex = ii
+                            If overlapResistances.Count > 0 Then
+                                runningIndex = m_resistanceList.IndexOf(overlapResistances(0))
+                            Else
+                                runningIndex = ii
+                            End If
                             Exit For
                         End If
                     End If
