@@ -101,7 +101,7 @@ Public Class TherapyEventEntry
         If obj Is Nothing Then Return False
         ' CType throws if obj is not a TherapyEventEntry.
         Dim sref As TherapyEventEntry = CType(obj, TherapyEventEntry)
-        Return GetHashCode = sref.GetHashCode
+        Return StartTime = sref.StartTime
     End Function
 
     Public Overrides Function toString() As String
