@@ -741,6 +741,8 @@ Namespace devicelog
 							Dim pressureMin As Integer = range.Min * 100
 							Dim pressureMax As Integer = range.Max * 100
 							Dim pressureTarget As Double
+							eMin = eMin * 100 ' start values in hundredths as well
+							eMax = eMax * 100
 							Dim datum As TherapyDataEntry
 							For Each datum In eventList
 								If datum.Data < pressureMin Then
