@@ -116,8 +116,8 @@ Public Class Axis
         End Get
         Set(ByVal value As Single)
             If (Not Me.m_stepSize = value) Then
-                ' Only negative values are rejected here.
-                If value < 0 Then
+                ' Zero and negative values are rejected here.
+                If value <= 0 Then
                     Throw New ArgumentException("step size value has to be bigger than 0", "value")
                 End If
                 Me.m_stepSize = value
