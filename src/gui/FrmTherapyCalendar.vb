@@ -823,6 +823,10 @@ Public Class FrmTherapyCalendar
         ' Visible rows are the smaller of what fits and what exists, and 0 for an empty list.
         m_lineCount = IIf(dataObjectCount > 0, IIf(predictedViewCount <= dataObjectCount, _
                                                    predictedViewCount, dataObjectCount), 0)
+        If m_upperDataIndex + m_lineCount > dataObjectCount Then
+            m_upperDataIndex = dataObjectCount - m_lineCount
+            vscrollTherapy.Value = m_upperDataIndex
+        End If
         If predictedViewCount < dataObjectCount Then
 
             vscrollTherapy.Minimum = 0
@@ -1590,6 +1594,7 @@ Public Class FrmTherapyCalendar
 
                 If Not calendarGraphics Is Nothing Then calendarGraphics.Dispose()
                 If Not gridPen Is Nothing Then gridPen.Dispose()
+                If Not backBrush Is Nothing Then backBrush.Dispose()
 
             End Try
 
@@ -2014,6 +2019,7 @@ Public Class FrmTherapyCalendar
 
             If Not calendarGraphics Is Nothing Then calendarGraphics.Dispose()
             If Not backBrush Is Nothing Then backBrush.Dispose()
+            If Not usageBrush Is Nothing Then usageBrush.Dispose()
 
         End Try
 
@@ -2415,9 +2421,8 @@ Public Class FrmTherapyCalendar
         If Not m_imageBuffer Is Nothing Then
             m_imageBuffer.Dispose()
             m_imageBuffer = Nothing
-
-            m_protocolView.Dispose()
         End If
+        m_protocolView.Dispose()
     End Sub
 
     Private Sub pnlTherapy_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles pnlTherapy.SizeChanged
