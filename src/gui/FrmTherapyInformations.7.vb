@@ -426,8 +426,9 @@ Partial Public Class FrmTherapyInformations
     Private Sub BtnEventThreshold_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BtnEventThreshold.Click
         log.Info("User action:  MnuLimits_Click in view Data & Events")
         ' The threshold settings open modally, owned by this form, and block it until closed.
-        Dim frm As New FrmEventsLimit
-        frm.ShowDialog(Me)
+        Using frm As New FrmEventsLimit
+            frm.ShowDialog(Me)
+        End Using
     End Sub
 
 
