@@ -138,7 +138,7 @@ Partial Public Class FrmTherapyProtocol
                     If ts.Days > 0 Then
                         sb.Append(Math.Ceiling(ts.TotalDays))
                         sb.Append(" ")
-                        sb.Append(IIf(ts.Days = 1, m_dayString, m_daysLabel))
+                        sb.Append(IIf(Math.Ceiling(ts.TotalDays) = 1, m_dayString, m_daysLabel))
                     Else
                         sb.Append("1 ")
                         sb.Append(m_dayString)
@@ -330,10 +330,12 @@ Partial Public Class FrmTherapyProtocol
                 prepareDataList()
                 prepareViewLogistics()
 
-                ' The index is reset directly because setting Value to 0 raises ValueChanged only
-                ' when it was not 0 already. When it does change, that handler also repaints.
+                ' The index is reset directly and the table and statistics are repainted here,
+                ' because setting Value to 0 raises ValueChanged only when it was not 0 already.
                 m_upperDataIndex = 0
                 vscrollProt.Value = 0
+                paintTherapyView()
+                paintStatistics()
 
             Else
                 Dim render As New devicelog.ComplianceTherapyDeleteDelegate(AddressOf OnComplianceTherapyDeleted)
@@ -479,6 +481,11 @@ Partial Public Class FrmTherapyProtocol
             vscrollProt.Visible = False
         End If
 
+        If m_upperDataIndex > lineSize - m_lineCount Then
+            m_upperDataIndex = lineSize - m_lineCount
+            vscrollProt.Value = m_upperDataIndex
+        End If
+
         ' Four columns share the width minus three 2-pixel separators. Example: 557 gives (557 -
         ' 6) / 4 = 137.75, which CInt rounds to 138.
         m_ColumnWidth = CInt((pnlProtocol.Width - 6) / 4)
@@ -533,6 +540,7 @@ Partial Public Class FrmTherapyProtocol
         End If
 
         Dim gfx As System.Drawing.Graphics = Nothing
+        Dim gfxBuffer As Graphics = Nothing
         Dim CaptionFont As New Font(PnlEDS.Font, FontStyle.Bold)
         Dim NrmFont As Font = PnlEDS.Font
         Dim GridPen As New Pen(PnlEDS.BackColor, 2)
@@ -575,7 +583,7 @@ Partial Public Class FrmTherapyProtocol
             Dim AHIStringwidth As Size = ViewUtils.getTextSize(AHIString, CaptionFont)
             Dim UsageStringwidth As Size = ViewUtils.getTextSize(m_UsageString, CaptionFont)
 
-            Dim gfxBuffer As Graphics = Graphics.FromImage(gfxBackBuffer)
+            gfxBuffer = Graphics.FromImage(gfxBackBuffer)
 
             ' Deklarationen.Brush is shared, so its colour is set before each use here.
             Deklarationen.Brush.Color = Color.White
@@ -699,12 +707,16 @@ Partial Public Class FrmTherapyProtocol
             gfx.DrawImageUnscaled(gfxBackBuffer, 0, 0)
             ' The finished image is kept so that the hint and MouseLeave can restore the table
             ' without redrawing it.
+            If Not m_EDSimageBuffer Is Nothing Then m_EDSimageBuffer.Dispose()
             m_EDSimageBuffer = gfxBackBuffer
 
         Catch ex As Exception
             Log.ErrorFormat("error while paint EDS table in method paintEDSTable , error: {0}, stackTrace: {1}", ex.Message, ex.StackTrace)
         Finally
             If Not gfx Is Nothing Then gfx.Dispose()
+            If Not gfxBuffer Is Nothing Then gfxBuffer.Dispose()
+            If Not GridPen Is Nothing Then GridPen.Dispose()
+            If Not CaptionFont Is Nothing Then CaptionFont.Dispose()
         End Try
 
     End Sub
@@ -932,6 +944,7 @@ Partial Public Class FrmTherapyProtocol
         Try
 
             If Not Me.Visible Then
+                brush.Dispose()
                 Return
             End If
 
@@ -971,7 +984,7 @@ Partial Public Class FrmTherapyProtocol
                 gfx.FillRectangle(brush, New RectangleF(0, 0, cellWidth, cellHeight))
                 brush.Color = Color.Black
                 gfx.DrawString(m_therapyDaysLabel, pnlProtocol.Font, brush, 2, deltaYtoCenter)
-                gfx.DrawString(UsedTherapyDays, pnlProtocol.Font, brush, pnlUsageRange.Width - (range.Width + 2), deltaYtoCenter)
+                gfx.DrawString(UsedTherapyDays, pnlProtocol.Font, brush, pnlUsageRange.Width - (ViewUtils.getLabelSize(pnlTherapyDays, UsedTherapyDays).Width + 2), deltaYtoCenter)
             Catch ex As Exception
                 Log.ErrorFormat("error while paint statistics, error: {0}, stackTrace: {1}", ex.Message, ex.StackTrace)
             Finally
@@ -988,7 +1001,7 @@ Partial Public Class FrmTherapyProtocol
                 gfx.FillRectangle(brush, New RectangleF(0, 0, cellWidth, cellHeight))
                 brush.Color = Color.Black
                 gfx.DrawString(m_allUsageLabel, pnlProtocol.Font, brush, 2, deltaYtoCenter)
-                gfx.DrawString(DurationOfUsage, pnlProtocol.Font, brush, pnlUsageRange.Width - (range.Width + 2), deltaYtoCenter)
+                gfx.DrawString(DurationOfUsage, pnlProtocol.Font, brush, pnlUsageRange.Width - (ViewUtils.getLabelSize(pnlAllUsage, DurationOfUsage).Width + 2), deltaYtoCenter)
             Catch ex As Exception
                 Log.ErrorFormat("error while paint statistics, error: {0}, stackTrace: {1}", ex.Message, ex.StackTrace)
             Finally
@@ -1005,7 +1018,7 @@ Partial Public Class FrmTherapyProtocol
                 gfx.FillRectangle(brush, New RectangleF(0, 0, cellWidth, cellHeight))
                 brush.Color = Color.Black
                 gfx.DrawString(m_averageUsageLabel, pnlProtocol.Font, brush, 2, deltaYtoCenter)
-                gfx.DrawString(AverageDayUsage, pnlProtocol.Font, brush, pnlUsageRange.Width - (range.Width + 2), deltaYtoCenter)
+                gfx.DrawString(AverageDayUsage, pnlProtocol.Font, brush, pnlUsageRange.Width - (ViewUtils.getLabelSize(pnlAverageUsage, AverageDayUsage).Width + 2), deltaYtoCenter)
             Catch ex As Exception
                 Log.ErrorFormat("error while paint statistics, error: {0}, stackTrace: {1}", ex.Message, ex.StackTrace)
             Finally
@@ -1017,6 +1030,7 @@ Partial Public Class FrmTherapyProtocol
                 If Not brush Is Nothing Then brush.Dispose()
             End Try
         Catch ex As Exception
+            Log.ErrorFormat("error while paint statistics, error: {0}, stackTrace: {1}", ex.Message, ex.StackTrace)
         End Try
     End Sub
 #End Region
@@ -1220,6 +1234,7 @@ Partial Public Class FrmTherapyProtocol
             End If
             gfx = PnlEDS.CreateGraphics
             gfx.DrawImageUnscaled(m_EDSimageBuffer, 0, 0)
+            gfx.Dispose()
         End If
     End Sub
 
@@ -1278,6 +1293,7 @@ Partial Public Class FrmTherapyProtocol
         Finally
             If Not gfx Is Nothing Then gfx.Dispose()
             If Not Pen Is Nothing Then Pen.Dispose()
+            If Not brush Is Nothing Then brush.Dispose()
         End Try
     End Sub
 
