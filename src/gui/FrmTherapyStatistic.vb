@@ -561,8 +561,8 @@ Public Class FrmTherapyStatistic
 				Dim sizeTooltip As Size = New Size(CInt(sizeBuffer.Width + 4), CInt(sizeBuffer.Height + 4))
 
 				Dim toolTipPlace As Integer = e.X
-				Dim maxXofContainer As Single = chartsPanel.Left + chartsPanel.Width
-				' If the box would pass Left + Width, it is moved left so its right edge lands one
+				Dim maxXofContainer As Single = chartsPanel.Width
+				' If the box would pass the panel width, it is moved left so its right edge lands one
 				' pixel before that limit.
 				If maxXofContainer < (e.X + sizeTooltip.Width) Then
 					toolTipPlace = CInt(maxXofContainer - sizeTooltip.Width - 1)
@@ -719,6 +719,7 @@ Public Class FrmTherapyStatistic
 		' Opens the statistic protocol as a modal dialog, with the MDI parent passed in.
 		Dim view As New FrmStatisticProtocol(Me.MdiParent)
 		view.ShowDialog()
+		view.Dispose()
 	End Sub
 
 #End Region
@@ -1207,6 +1208,8 @@ Public Class FrmTherapyStatistic
 			End If
             
 			If Not devicelog.DeviceModel.getInstance().CurrentDevice Is Nothing Then
+				Dim oldControls(SplitContainer1.Panel1.Controls.Count - 1) As Control
+				SplitContainer1.Panel1.Controls.CopyTo(oldControls, 0)
 
 				Select Case devicelog.DeviceModel.getInstance().CurrentDevice.ID
 
@@ -1229,6 +1232,7 @@ Public Class FrmTherapyStatistic
 						' Adding SplitContainer6 here takes it out of SplitContainer4.Panel2,
 						' since a control has only one parent. Case Else adds it back there.
 						VSplit_Left.Panel1.Controls.Add(SplitContainer6)
+						disposeOldSplitContainers(oldControls)
 						HSplit_Left.Panel1.Controls.Add(VSplit_Left)
 						VSplit_Left.SplitterDistance = System.Convert.ToInt32(SplitContainer2.Height / 2)
 
@@ -1241,6 +1245,7 @@ Public Class FrmTherapyStatistic
 						SplitContainer1.Panel1.Controls.Clear()
 						SplitContainer1.Panel1.Controls.Add(Me.SplitContainer2)
 						SplitContainer4.Panel2.Controls.Add(SplitContainer6)
+						disposeOldSplitContainers(oldControls)
 				End Select
 
 				' Radio visibility per device group. Flex devices lose artefact, mouth expiration,
@@ -1253,6 +1258,7 @@ Public Class FrmTherapyStatistic
 						RdBtnMouthExpiration.Visible = False
 						RdBtnAdjustment.Visible = False
 						radioResistance.Visible = True
+						radioHypopnoe.Visible = True
 						radioObstructiveHypopnoe.Visible = False
 					Case Else
 						Select Case devicelog.DeviceModel.getInstance().CurrentDevice.ID
@@ -1266,6 +1272,7 @@ Public Class FrmTherapyStatistic
 							Case Else
 								RdBtnCommonArtefact.Visible = True
 								RdBtnMouthExpiration.Visible = True
+								radioHypopnoe.Visible = True
 								RdBtnAdjustment.Visible = True
 								radioResistance.Visible = True
 								radioObstructiveHypopnoe.Visible = False
@@ -1315,6 +1322,15 @@ Public Class FrmTherapyStatistic
 		' Only reached when building the container threw an exception.
 		Return Nothing
 	End Function
+
+	''' <summary>
+	''' Disposes split containers removed from SplitContainer1.Panel1, keeping SplitContainer2.
+	''' </summary>
+	Private Sub disposeOldSplitContainers(ByVal oldControls As Control())
+		For Each oldControl As Control In oldControls
+			If Not oldControl Is SplitContainer2 Then oldControl.Dispose()
+		Next
+	End Sub
 
 	''' <summary>
 	''' Writes the number of days in the statistic and their share of all therapy days. For example,
