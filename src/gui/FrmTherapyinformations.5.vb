@@ -614,6 +614,7 @@ Partial Public Class FrmTherapyInformations
             Finally
                 If g IsNot Nothing Then g.Dispose()
                 If myPen IsNot Nothing Then myPen.Dispose()
+                If myBrush IsNot Nothing Then myBrush.Dispose()
             End Try
         End If
     End Sub
