@@ -530,11 +530,13 @@ Public Class SimpleChart
             ' The printing image repeats the drawing on white, whatever Background and ChartColor
             ' are.
             Me.m_printingImage = New Bitmap(Convert.ToInt32(chartWidth), Convert.ToInt32(chartHeight))
+            graph.Dispose()
             graph = Graphics.FromImage(Me.m_printingImage)
 
             'clear everything
             graph.Clear(Color.White)
 
+            fillBrush.Dispose()
             fillBrush = New SolidBrush(Color.White)
 
             'fill with a color
@@ -955,7 +957,7 @@ Public Class SimpleChart
 
                 'if the chartdata minY is smalller as 0 and maxY is greater as 0
                 If (minY < 0) And (maxY > 0) Then
-                    maxY = Math.Abs(minY)
+                    maxY = Math.Max(maxY, Math.Abs(minY))
                 End If
             End If
 
