@@ -237,7 +237,7 @@ Namespace gui
             ' DisplayRectangle.
             Dim curImage As New System.Drawing.Bitmap(curControl.Width, curControl.Height)
             curControl.DrawToBitmap(curImage, curControl.DisplayRectangle) 'call the DrawToBitmap method to draw the control to our image
-            Return System.Drawing.Image.FromHbitmap(curImage.GetHbitmap())
+            Return curImage
         End Function
 
         ''' <summary>
@@ -285,7 +285,7 @@ Namespace gui
 
             If Char.IsNumber(keyArguments.KeyChar) Then
                 val = getValidationText(textCtrl, keyArguments.KeyChar)
-                If prDeviceHandle.isValueBelowMax(val, ParaNames.BlowerCycle) Then
+                If prDeviceHandle.isValueBelowMax(val, parameterIndex) Then
                     keyArguments.Handled = False
                 Else
                     keyArguments.Handled = True
@@ -331,7 +331,7 @@ Namespace gui
                 Return StepSize
             End If
 
-            While True
+            While count > 0
                 ' IEEERemainder rounds the quotient to the nearest integer, so the remainder can
                 ' be negative. For 100 and 7 it is 100 - 7 * 14 = 2. It is 0 only when the
                 ' division is exact.
