@@ -80,8 +80,6 @@ Public Class CommDeviceInfo
             If Serial IsNot Nothing Then
                 result = Serial.Equals(other.Serial)
             End If
-        ElseIf Serial Is Nothing Then
-            result = True
         End If
         Return result
     End Function
