@@ -1448,7 +1448,7 @@ Public Class Updater
                                 parsedSoftwareVersion = Regex.Matches(updateFile.Name, "\d+\.\d+")(0).Value
                                 parsedDevice = Regex.Replace(filenameWithoutExt, parsedSoftwareVersion, "")
                                 parsedDevice = Regex.Replace(parsedDevice, "(\s+|_+|)", "").Trim
-                                corrBool = UpdateDevice.ID.ToUpper.Equals(parsedDevice.ToUpper)
+                                corrBool = UpdateDevice.ID.ToUpperInvariant.Equals(parsedDevice.ToUpperInvariant)
                             End If
                         Else
                             Dim exception_DeviceName = "TREND210"
@@ -1456,11 +1456,11 @@ Public Class Updater
 
 
                                 If UpdateDevice IsNot Nothing Then
-                                    If allowedDevice.ToUpper.Equals(exception_DeviceName) Then
+                                    If allowedDevice.ToUpperInvariant.Equals(exception_DeviceName) Then
                                         ''testing exception case: Flextrend name differs from internal devicename
                                         corrBool = AcceptedDevices.FLEXTREND.DeviceName.ToUpper.Equals(UpdateDevice.DeviceName.ToUpper)
                                     Else
-                                        corrBool = allowedDevice.ToUpper.Equals(UpdateDevice.ID.ToUpper)
+                                        corrBool = allowedDevice.ToUpperInvariant.Equals(UpdateDevice.ID.ToUpperInvariant)
                                     End If
                                     If corrBool Then Exit For
                                 End If
