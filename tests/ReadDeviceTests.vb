@@ -295,4 +295,48 @@ Public Class ReadDeviceTests
         Assert.That(last.TimeStamp, [Is].InRange(view.getCurrentLeftTimeEdge(), view.getCurrentLeftTimeEdge() + view.CurrentROItimeSize))
     End Sub
 
+    ''' <summary>
+    ''' J2: the serial port reads a frame that reaches it in two pieces, as serial data does, and a
+    ''' read ends (False) when the other end goes away before the frame is complete.
+    ''' </summary>
+    <Test, Order(13)>
+    Public Sub J2_SerialReadTakesAFrameInPiecesAndEndsWhenTheLineIsGone()
+        ' socat waits until each end is opened (wait-slave), as it ends when an end is closed.
+        Dim link As String = Path.Combine(workDir, "line")
+        File.Delete(link & "-a")
+        File.Delete(link & "-b")
+        Dim socat As Process = Process.Start("socat", "pty,raw,echo=0,wait-slave,link=" & link & "-a pty,raw,echo=0,wait-slave,link=" & link & "-b")
+        Try
+            Wait(5000, Function() File.Exists(link & "-a"))
+            Dim port As New devicecom.RS232()
+            Assert.That(port.open(link & "-a", 9600, devicecom.CommBits.BITS_8, IO.Ports.Parity.None, IO.Ports.StopBits.One, 1), [Is].True)
+            Wait(5000, Function() File.Exists(link & "-b"))
+            Dim other As New IO.Ports.SerialPort(link & "-b", 9600)
+            other.Open()
+            ' A first byte passes once socat has seen both ends opened.
+            other.Write(New Byte() {0}, 0, 1)
+            Wait(5000, Function() port.read(1))
+            Dim result As Boolean
+            Dim reader As New Threading.Thread(Sub() result = port.read(6)) With {.IsBackground = True}
+            reader.Start()
+            other.Write(New Byte() {1, 2, 3}, 0, 3)
+            Threading.Thread.Sleep(200)
+            other.Write(New Byte() {4, 5, 6}, 0, 3)
+            Assert.That(reader.Join(3000) AndAlso result, [Is].True, "the frame in two pieces")
+            Assert.That(port.ReceivedBuffer, [Is].EqualTo(New Byte() {1, 2, 3, 4, 5, 6}))
+            reader = New Threading.Thread(Sub() result = port.read(6)) With {.IsBackground = True}
+            reader.Start()
+            other.Write(New Byte() {1, 2, 3}, 0, 3)
+            Threading.Thread.Sleep(200)
+            socat.Kill()
+            socat.WaitForExit()
+            Assert.That(reader.Join(3000), [Is].True, "the read ends when the line is gone")
+            Assert.That(result, [Is].False)
+            other.Close()
+            port.close()
+        Finally
+            If Not socat.HasExited Then socat.Kill()
+        End Try
+    End Sub
+
 End Class
