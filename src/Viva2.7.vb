@@ -147,12 +147,12 @@ Partial Public Class Viva2
     Public Overrides Function WriteDateAndTime() As Boolean
         Dim ret As Boolean = False
         Dim Autosetting As Boolean = False
+        Dim BlowerStopped As Boolean = False
         Try
 
             Dim length As Integer
             Dim WriteOk As Boolean = True
             Dim BlowerState As Boolean = False
-            Dim BlowerStopped As Boolean = False
             ' Despite its name, this flag means only that a date or time field has a pending
             ' change. The blower is paused only in that case.
             If (Device.DevicePara(ParaNames.TimeSecond).Changed = 1) Or (Device.DevicePara(ParaNames.TimeMinute).Changed = 1) _
@@ -205,6 +205,21 @@ Partial Public Class Viva2
             If WriteOk Then Return (True) Else Return (False)
         Catch ex As Exception
             log.Error("error in Method WriteDateAndTime", ex)
+            ' A blower and automatic mode paused above are switched on again.
+            If BlowerStopped Then
+                Try
+                    ParaSend(15) = 1
+                    devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
+                    System.Threading.Thread.Sleep(200)
+                    If Autosetting = True Then
+                        prDeviceHandle.IniParaSend()
+                        ParaSend(10) = 1
+                        devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
+                    End If
+                Catch ex2 As Exception
+                    log.Error("error in Method WriteDateAndTime", ex2)
+                End Try
+            End If
         End Try
     End Function
     'Added for Outputbits
