@@ -87,6 +87,7 @@ Partial Public Class FrmMain
                         CloseAndFreeAll()
                         ErrorStr = ResourceTools.getResourceString(PRFrmMain.IniLng, CONST_GERAETEDATEN, "Unable to format SD-card. Please check whether SD-card is connected.")
                         MessageBox.Show(ErrorStr, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                        Exit Sub
                     Else
                         onStartSDwatchTimer()
                     End If
@@ -132,6 +133,10 @@ Partial Public Class FrmMain
         Catch ex As Exception
             log.ErrorFormat("Error in Method InitializeSDCard " + ex.ToString, ex.StackTrace)
             If portEngaged Then DeviceModel.getInstance.PortCommunication.disengageCurPort()
+        Finally
+            If FrmSDinit IsNot Nothing Then
+                FrmSDinit.Dispose()
+            End If
         End Try
 
     End Sub
