@@ -57,7 +57,7 @@ Partial Public Class PRISMA2
 
 				If Device.PatientPara(j).Changed = 1 Then
 					k = 0
-					Dim Para As String = Device.PatientPara(j).Value
+					Dim Para As String = VB.Left(Device.PatientPara(j).Value, 32)
 					For ii As Long = 0 To Len(Para) - 1
 						If ii = 0 Then
 							m = AscW(VB.Left(Para, 1))
@@ -100,7 +100,7 @@ Partial Public Class PRISMA2
 
 				If Device.PatientPara(j).Changed = 1 Then
 					k = 0
-					Dim Para As String = Device.PatientPara(j).Value
+					Dim Para As String = VB.Left(Device.PatientPara(j).Value, If(i <> 7, 32, 16))
 					For ii As Long = 0 To Len(Para) - 1
 						If ii = 0 Then
 							m = AscW(VB.Left(Para, 1))
@@ -241,7 +241,7 @@ Partial Public Class PRISMA2
 
 			If Device.PatientPara(j).Changed = 1 Then
 				k = 0
-				Dim Para As String = Device.PatientPara(j).Value
+				Dim Para As String = VB.Left(Device.PatientPara(j).Value, 32)
 				For ii As Long = 0 To Len(Para) - 1
 					If ii = 0 Then
 						m = AscW(VB.Left(Para, 1))
@@ -276,7 +276,7 @@ Partial Public Class PRISMA2
 
 				If Device.PatientPara(j).Changed = 1 Then
 					k = 0
-					Dim Para As String = Device.PatientPara(j).Value
+					Dim Para As String = VB.Left(Device.PatientPara(j).Value, 32)
 					For ii As Long = 0 To Len(Para) - 1
 						If ii = 0 Then
 							m = AscW(VB.Left(Para, 1))
