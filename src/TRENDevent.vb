@@ -1141,12 +1141,12 @@ Public Class TRENDevent
                     index = 0
 
                     Dim Name As String
-                    Name = PatientPara(para).Value
+                    Name = Microsoft.VisualBasic.Left(PatientPara(para).Value, 32)
                     Dim len As Long
                     Dim temp As Long
                     ' Each character goes out as two bytes of its UTF-16 code, low byte first.
-                    ' Names must not exceed 32 characters: there is no cut here, and longer text
-                    ' would run into the next field.
+                    ' Names are cut to the field's 32 characters, so no text runs into the next
+                    ' field.
                     For len = 0 To Microsoft.VisualBasic.Len(Name) - 1
                         If len = 0 Then
                             temp = AscW(Microsoft.VisualBasic.Left(Name, 1))
@@ -1189,7 +1189,7 @@ Public Class TRENDevent
                     Dim len As Long
                     Dim temp As Long
 
-                    Name = PatientPara(para).Value
+                    Name = Microsoft.VisualBasic.Left(PatientPara(para).Value, If(number <> 7, 32, 16))
                     For len = 0 To Microsoft.VisualBasic.Len(Name) - 1
                         If len = 0 Then
                             temp = AscW(Microsoft.VisualBasic.Left(Name, 1))
@@ -1326,7 +1326,7 @@ Public Class TRENDevent
                 Dim len As Long
                 Dim temp As Long
 
-                Name = PatientPara(para).Value
+                Name = Microsoft.VisualBasic.Left(PatientPara(para).Value, 32)
                 For len = 0 To Microsoft.VisualBasic.Len(Name) - 1
                     If len = 0 Then
                         temp = AscW(Microsoft.VisualBasic.Left(Name, 1))
@@ -1361,7 +1361,7 @@ Public Class TRENDevent
                     index = 0
 
                     Dim Name As String
-                    Name = PatientPara(para).Value
+                    Name = Microsoft.VisualBasic.Left(PatientPara(para).Value, 32)
                     Dim len As Long
                     Dim temp As Long
                     For len = 0 To Microsoft.VisualBasic.Len(Name) - 1
