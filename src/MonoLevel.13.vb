@@ -222,8 +222,8 @@ Partial Public Class MonoLevel
             Frm.ChkMenuActive.ForeColor = Drawing.Color.Black
 
         Catch ex As Exception
-            ' Errors are swallowed and logged only when Debugvar is set.
-            If Debugvar Then ErrorMessage("WriteValuesOfView(FrmTimesCounters), " & ex.ToString, "AutoTREND")
+            ' A failure stops the filling at the step that threw, and a message is shown.
+            ErrorMessage("WriteValuesOfView(FrmTimesCounters), " & ex.ToString, "AutoTREND")
         End Try
 
         gPen.Dispose()
