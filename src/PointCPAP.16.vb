@@ -325,7 +325,7 @@ Partial Public Class PointCPAP
             Frm.ChkMenuActive.ForeColor = Color.Black
 
         Catch ex As System.Exception
-            If Debugvar Then ErrorMessage("WriteValuesOfForm(FrmTimesCounters), " & ex.ToString, "POINT")
+            ErrorMessage("WriteValuesOfForm(FrmTimesCounters), " & ex.ToString, "POINT")
         End Try
     End Function
 #End Region
