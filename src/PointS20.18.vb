@@ -351,9 +351,8 @@ Partial Public Class PointS20
             Frm.ChkMenuActive.ForeColor = Color.Black
 
         Catch ex As Exception
-            ' Errors are reported only when Debugvar is set. Otherwise the form is simply left
-            ' partly filled.
-            If Debugvar Then ErrorMessage("WriteValuesOfForm(FrmTimesCounters), " + ex.ToString, "POINT")
+            ' A failure leaves the form partly filled, and a message is shown.
+            ErrorMessage("WriteValuesOfForm(FrmTimesCounters), " + ex.ToString, "POINT")
         End Try
     End Function
 
