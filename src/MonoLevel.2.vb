@@ -34,6 +34,7 @@ Partial Public Class MonoLevel
             FormatX.FormatFlags = StringFormatFlags.DisplayFormatControl
 
             Fonts = FontNormal
+            If Brush IsNot Nothing Then Brush.Dispose()
             Brush = New SolidBrush(Color.Black)
 
             PW = Frm.Width
