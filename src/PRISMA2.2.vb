@@ -33,6 +33,7 @@ Partial Public Class PRISMA2 : Inherits BiLevel
             ' Define the Fonts and Brushes that are to be used in the routine.
             '*******************************************************************************
             Fonts = FontNormal
+            If Brush IsNot Nothing Then Brush.Dispose()
             Brush = New SolidBrush(Color.Black)
             '''*****************************************************************************
             ''' Setup the Design
