@@ -151,6 +151,21 @@ Partial Public Class PRISMA2
             Return False
         Catch ex As Exception
             log.Error("error in Method WriteDateAndTime", ex)
+            ' A blower and automatic mode paused above are switched on again.
+            If BlowerStopped Then
+                Try
+                    ParaSend(15) = 1
+                    devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
+                    Thread.Sleep(200)
+                    If BlowerOnBefore Then
+                        prDeviceHandle.IniParaSend()
+                        ParaSend(10) = 1
+                        devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
+                    End If
+                Catch ex2 As Exception
+                    log.Error("error in Method WriteDateAndTime", ex2)
+                End Try
+            End If
         End Try
     End Function
 
