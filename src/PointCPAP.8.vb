@@ -90,6 +90,21 @@ Partial Public Class PointCPAP : Inherits MonoLevel
             ' After an exception, veryfy keeps its last value, which is False unless set otherwise
             ' before the failure.
             log.Error("error in Method WriteDateAndTime", ex)
+            ' A blower and automatic mode paused above are switched on again.
+            If BlowerSwitchedOff Then
+                Try
+                    ParaSend(15) = 1
+                    devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
+                    Threading.Thread.Sleep(200)
+                    If BlowerPrevOn Then
+                        prDeviceHandle.IniParaSend()
+                        ParaSend(10) = 1
+                        devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
+                    End If
+                Catch ex2 As Exception
+                    log.Error("error in Method WriteDateAndTime", ex2)
+                End Try
+            End If
         End Try
         Return veryfy
     End Function
