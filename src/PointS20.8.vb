@@ -156,6 +156,21 @@ Partial Public Class PointS20
         Catch ex As Exception
             ' On an exception Res keeps its default False.
             log.Error("error in Method WriteDateAndTime", ex)
+            ' A blower and automatic mode paused above are switched on again.
+            If BlowerSwitchedOff Then
+                Try
+                    Deklarationen.ParaSend(15) = 1
+                    devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
+                    Threading.Thread.Sleep(200)
+                    If AutoRunValueChanged Then
+                        prDeviceHandle.IniParaSend()
+                        Deklarationen.ParaSend(10) = 1
+                        devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
+                    End If
+                Catch ex2 As Exception
+                    log.Error("error in Method WriteDateAndTime", ex2)
+                End Try
+            End If
         End Try
 
         Return Res
