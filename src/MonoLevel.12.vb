@@ -280,6 +280,7 @@ Partial Public Class MonoLevel
                 End If
 
                 devicelog.DeviceModel.getInstance.PortCommunication.write("!")
+                BlowerStopped = False
 
                 Thread.Sleep(1000)
 
@@ -300,6 +301,14 @@ Partial Public Class MonoLevel
         Catch Ex As Exception
 
             log.[Error]("error in Method WriteDateAndTime", Ex)
+            ' A blower and automatic mode paused above are switched on again ("!" toggles the
+            ' blower, so it is written only while the blower is still stopped).
+            Try
+                If BlowerStopped Then devicelog.DeviceModel.getInstance.PortCommunication.write("!")
+                If AutoStateWasOn Then sendAutomaticONOFF(True)
+            Catch Ex2 As Exception
+                log.[Error]("error in Method WriteDateAndTime", Ex2)
+            End Try
 
         End Try
 
