@@ -431,6 +431,7 @@ Partial Public Class FrmMain
         ' A new limits dialog is shown modally each time. The main form waits until it closes.
         Dim GrenzenW = New FrmEventsLimit
         GrenzenW.ShowDialog(Me)
+        GrenzenW.Dispose()
     End Sub
 
     Private Sub FrmMain_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
