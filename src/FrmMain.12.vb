@@ -308,6 +308,7 @@ Partial Public Class FrmMain
         log.Info("User action:  MnuAbout_Click")
         prFrmInfo = New FrmInfo
         prFrmInfo.ShowDialog(Me)
+        prFrmInfo.Dispose()
     End Sub
 
     Private Sub MnuExit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MnuExit.Click
