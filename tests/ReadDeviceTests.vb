@@ -95,6 +95,15 @@ Public Class ReadDeviceTests
         Assert.That(frm.m_therapyCalendarView.Visible, [Is].True)
         Dim rows As IList = CType(GetType(gui.FrmTherapyCalendar).GetField("m_complianceTherapyList", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm.m_therapyCalendarView), IList)
         Assert.That(rows.Count, [Is].GreaterThanOrEqualTo(NIGHTS))
+        ' Scrolled to the last rows, then the window grows until every row fits: the rows shown
+        ' stay within the list.
+        Dim bar As VScrollBar = frm.m_therapyCalendarView.vscrollTherapy
+        Assume.That(bar.Visible, [Is].True)
+        bar.Value = bar.Maximum - bar.LargeChange + 1
+        frm.Height += 2000
+        Assume.That(bar.Visible, [Is].False)
+        Dim shown As Func(Of String, Integer) = Function(name) CInt(GetType(gui.FrmTherapyCalendar).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm.m_therapyCalendarView))
+        Assert.That(shown("m_upperDataIndex") + shown("m_lineCount"), [Is].LessThanOrEqualTo(rows.Count))
         ' The protocol is one form, opened again after it was closed; closing it frees the main window.
         WithDialog(Of gui.FrmTherapyProtocol)(AddressOf frm.m_therapyCalendarView.btnProtocol.PerformClick, Function(dialog) True)
         WithDialog(Of gui.FrmTherapyProtocol)(AddressOf frm.m_therapyCalendarView.btnProtocol.PerformClick, Function(dialog) True)
@@ -119,6 +128,13 @@ Public Class ReadDeviceTests
                 Assert.That(dialog.vscrollProt.Visible, [Is].True, "all rows fit the panel")
                 Assert.That(dialog.vscrollProt.Maximum, [Is].EqualTo(NIGHTS - 1))
                 Assert.That(dialog.vscrollProt.LargeChange * 20, [Is].LessThanOrEqualTo(dialog.pnlProtocol.Height))
+                ' Scrolled to the last rows, then the dialog grows until every row fits: the rows
+                ' shown stay within the list.
+                dialog.vscrollProt.Value = dialog.vscrollProt.Maximum - dialog.vscrollProt.LargeChange + 1
+                dialog.Height += 2000
+                Assume.That(dialog.vscrollProt.Visible, [Is].False)
+                Dim shown As Func(Of String, Integer) = Function(name) CInt(GetType(gui.FrmTherapyProtocol).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dialog))
+                Assert.That(shown("m_upperDataIndex") + shown("m_lineCount"), [Is].LessThanOrEqualTo(NIGHTS))
                 Return True
             End Function)
     End Sub
