@@ -234,6 +234,29 @@ Public Class ReadDeviceTests
         Assert.That(CLng(Device.DevicePara(ParaNames.FilterCycle).Value), [Is].EqualTo(33000), "read after the blower cycle counter")
     End Sub
 
+    ''' <summary>
+    ''' J9: a VetT2 device whose nights run at 13 hPa, so every pressure reading lies above 10 hPa:
+    ''' the statistic's minimum pressure is its lowest reading, not 10 hPa.
+    ''' </summary>
+    <Test, Order(13)>
+    Public Sub J9_VetT2StatisticMinimumPressureOfNightsAboveTenHpa()
+        Dim state As String = CopyOfDevice("vett2", Path.Combine(workDir, "vett2-13hpa"))
+        File.WriteAllText(Path.Combine(state, "therapy.txt"), "-3 22:30 420 13.0" & vbLf & "-2 22:40 430 13.2" & vbLf)
+        StartStandIn(state, VETT2_PORT, workDir, "--set serial=VAT0001300")
+        EndSearch(frm)
+        ClearMessages("No")
+        ConnectManually(frm, VETT2_PORT)
+        Wait(60000, Function() CurrentDevice() IsNot Nothing AndAlso CurrentDevice().SerialNumber.ToString = "VAT0001300" AndAlso CurrentDevice().DeviceLogs.THStherapyDaysList.Count > 0)
+        Assert.That(CurrentDevice().SerialNumber.ToString, [Is].EqualTo("VAT0001300"), AllMessages())
+        ' The calendar selects the nights read; the statistic is of the selected nights.
+        frm.MnuTherapy.PerformClick()
+        Wait(5000, Function() CurrentDevice().DeviceLogs.THStherapyDaysList.Cast(Of devicelog.TherapyDay)().All(Function(night) night.Selected))
+        frm.MnuStatistic.PerformClick()
+        Dim pressure As devicelog.CommonStatistics = CurrentDevice().DeviceLogs.StatisticModel.PressureStatistik
+        Assert.That(pressure.MinimumDate, [Is].Not.EqualTo(Date.MinValue), "no statistic of the nights")
+        Assert.That(pressure.Minimum, [Is].GreaterThan(10.0), "minimum pressure of nights at 13 hPa")
+    End Sub
+
     <Test, Order(7)>
     Public Sub J2_DeviceThatStopsAnsweringEndsInTheProgramsMessage()
         Assume.That(CurrentDevice(), [Is].Not.Null)
