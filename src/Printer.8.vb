@@ -51,6 +51,7 @@ Partial Public Class Printer
                                         curBrush = FrmTherapyInformations.getBrush(BarViewKind)
                                 End Select
                                 e.Graphics.FillRectangle(curBrush, New RectangleF(curRangeIntersectionPaintRegionLeft, curPaintRegion.Top, curRangeIntersectionPaintRegionRight - curRangeIntersectionPaintRegionLeft, curPaintRegion.Height))
+                                curBrush.Dispose()
                             End If
                         Next
                     Next
