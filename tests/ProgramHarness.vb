@@ -143,6 +143,13 @@ Friend Module ProgramHarness
                 devicelog.DeviceModel.getInstance().PortCommunication.close()
             Catch
             End Try
+            ' A log worker of the last read reports to the form through Invoke: it is stopped, and a
+            ' report it already sent is let through, so that it does not wait on a form that is gone.
+            devicelog.DeviceModel.getInstance().cancelLogsDetermining()
+            For i As Integer = 1 To 50
+                Application.DoEvents()
+                Threading.Thread.Sleep(20)
+            Next
             frm.Dispose()
         End If
         If closer IsNot Nothing Then closer.Dispose()
