@@ -179,9 +179,14 @@ Public Class VETS
                     If Device.DevicePara(Deklarationen.ParaNames.Mode).Value = 0 Then
                         .SelectedIndex = CInt((Device.DevicePara(Deklarationen.ParaNames.PressCPAP).Value - Device.DevicePara(Deklarationen.ParaNames.PressCPAP).Min) / Device.DevicePara(Deklarationen.ParaNames.PressCPAP).VStep)
                     Else
-                        ' The list is always built from the PressCPAP range, but here the index is
-                        ' taken from PressureInsp. The entry shown matches only while both share
-                        ' Min and VStep.
+                        ' In this mode the list is rebuilt from the PressureInsp range, the same
+                        ' range the index is taken from.
+                        .Items.Clear()
+                        i = 0
+                        Do While (i * Device.DevicePara(Deklarationen.ParaNames.PressureInsp).VStep) + Device.DevicePara(Deklarationen.ParaNames.PressureInsp).Min <= Device.DevicePara(Deklarationen.ParaNames.PressureInsp).Max
+                            .Items.Add(Format(((i * Device.DevicePara(Deklarationen.ParaNames.PressureInsp).VStep) + Device.DevicePara(Deklarationen.ParaNames.PressureInsp).Min) / Device.DevicePara(Deklarationen.ParaNames.PressureInsp).Convert, "0.0") & " " & bar)
+                            i += 1
+                        Loop
                         .SelectedIndex = CInt((Device.DevicePara(Deklarationen.ParaNames.PressureInsp).Value - Device.DevicePara(Deklarationen.ParaNames.PressureInsp).Min) / Device.DevicePara(Deklarationen.ParaNames.PressureInsp).VStep)
                     End If
                 End With
@@ -277,6 +282,7 @@ Public Class VETS
                 ' coordinates.
                 CanvasGra = Graphics.FromImage(.PicDrawCanvas.Image)
 
+                If .GraPnlGraphic IsNot Nothing Then .GraPnlGraphic.Dispose()
                 .GraPnlGraphic = .PnlGraphic.CreateGraphics
                 .GraPnlGraphic.Clear(ColorTranslator.FromOle(Deklarationen.COLOR_PANEL))
 
