@@ -435,6 +435,7 @@ Or (Device.DevicePara(Deklarationen.ParaNames.Mode).Value = DeviceMode.BIPAPT.Va
                 If .PicDrawCanvas.Image Is Nothing Then Exit Sub
 
                 GraphicDisplay = Graphics.FromImage(.PicDrawCanvas.Image)
+                If .GraPnlGraphic IsNot Nothing Then .GraPnlGraphic.Dispose()
                 .GraPnlGraphic = .PnlGraphic.CreateGraphics
                 ' Clearing the panel removes the previous curve's axis labels, which lie outside
                 ' the image.
