@@ -309,12 +309,17 @@ Partial Public Class VETHST30
                         .Items.Add(Format(((i * Device.DevicePara(ParaNames.PressCPAP).VStep + Device.DevicePara(ParaNames.PressCPAP).Min) / Device.DevicePara(ParaNames.PressCPAP).Convert), "0.0") + " " + strUnitName)
                         i += 1
                     End While
-                    ' The items always come from the PressCPAP range, even outside mode value 0.
-                    ' The index from PressureInsp only points at the right item when PressureInsp
-                    ' has the same Min and VStep as PressCPAP.
+                    ' Outside mode value 0 the items are rebuilt from the PressureInsp range, the
+                    ' same range the index is taken from.
                     If Device.DevicePara(ParaNames.Mode).Value = 0 Then
                         .SelectedIndex = (Device.DevicePara(ParaNames.PressCPAP).Value - Device.DevicePara(ParaNames.PressCPAP).Min) / Device.DevicePara(ParaNames.PressCPAP).VStep
                     Else
+                        .Items.Clear()
+                        i = 0
+                        While (i * Device.DevicePara(ParaNames.PressureInsp).VStep + Device.DevicePara(ParaNames.PressureInsp).Min) <= Device.DevicePara(ParaNames.PressureInsp).Max
+                            .Items.Add(Format(((i * Device.DevicePara(ParaNames.PressureInsp).VStep + Device.DevicePara(ParaNames.PressureInsp).Min) / Device.DevicePara(ParaNames.PressureInsp).Convert), "0.0") + " " + strUnitName)
+                            i += 1
+                        End While
                         .SelectedIndex = (Device.DevicePara(ParaNames.PressureInsp).Value - Device.DevicePara(ParaNames.PressureInsp).Min) / Device.DevicePara(ParaNames.PressureInsp).VStep
                     End If
                 End With
@@ -415,6 +420,7 @@ Partial Public Class VETHST30
                 ' centred by this point.
                 If .PicDrawCanvas.Image Is Nothing Then Exit Sub
                 Dim Draw As Graphics = Graphics.FromImage(.PicDrawCanvas.Image)
+                If .GraPnlGraphic IsNot Nothing Then .GraPnlGraphic.Dispose()
                 .GraPnlGraphic = .PnlGraphic.CreateGraphics()     ' Graphics object for .PnlGraphic
                 .GraPnlGraphic.Clear(ColorTranslator.FromOle(Deklarationen.COLOR_PANEL))
                 Draw.Clear(ColorTranslator.FromOle(Deklarationen.COLOR_DIAGRAMM))
