@@ -271,13 +271,16 @@ Partial Public Class VetT2
                         ElseIf Me.DevicePara(ParaNames.Mode).Value = 1 Then
                             maxpressure = Me.DevicePara(ParaNames.StartPress).Value / Me.DevicePara(ParaNames.StartPress).Convert
 
+                        ElseIf Me.DevicePara(ParaNames.Mode).Value = 2 Then
+                            maxpressure = Me.DevicePara(ParaNames.PressFlex).Value / Me.DevicePara(ParaNames.PressFlex).Convert
+
                         End If
 
                         CurrPen.Color = ColorTranslator.FromOle(COLOR_BACKGROUND)
                         For i = 0 To 8
                             ' The scale is centred on the set pressure, which sits on the
                             ' middle line (i = 4). For example, maxpressure 10 labels 14 down
-                            ' to 6. For a Mode other than 0 or 1, maxpressure stays 0 and the
+                            ' to 6. For a Mode other than 0, 1 or 2, maxpressure stays 0 and the
                             ' labels run from 4 to -4.
                             .LblTest.Text = Convert.ToString(maxpressure + 4 - i)
                             Posy = .PicTop + i * .StepY
