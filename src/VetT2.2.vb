@@ -1961,6 +1961,9 @@ Inherits Device
             ' Any exception in the layout ends up here. Controls handled before the failing step
             ' keep their new settings, and the rest keep their earlier ones.
             log.ErrorFormat("error while design times and counters form: " & ex.ToString, ex.StackTrace)
+        Finally
+            myPen.Dispose()
+            drawFormat.Dispose()
         End Try
 
     End Sub
