@@ -33,6 +33,7 @@ Partial Public Class VetT2
 
             sf.FormatFlags = Drawing.StringFormatFlags.DisplayFormatControl
 
+            If Brush IsNot Nothing Then Brush.Dispose()
             Brush = New Drawing.SolidBrush(Drawing.Color.Black)
 
 
@@ -716,7 +717,7 @@ Partial Public Class VetT2
             ' the two widths, and both buttons are 2.5 times that wide.
             Mid = CInt(Frm.LblTest.Width)
             With Frm.LblTest
-                .Text = PRFrmMain.PatLng(37)
+                .Text = PRFrmMain.PatLng(19)
             End With
             If (Mid < Frm.LblTest.Width) Then
                 Mid = CInt(Frm.LblTest.Width)
@@ -1649,6 +1650,9 @@ Partial Public Class VetT2
             ' Errors are logged and swallowed, so the form can stay partly laid out. The Function
             ' then returns Nothing.
             log.ErrorFormat("Error in designing Patientsenttings View" & ex.ToString(), ex.StackTrace)
+        Finally
+            Pen.Dispose()
+            sf.Dispose()
         End Try
     End Function
 
