@@ -122,9 +122,8 @@ Public Class VETHFLEX
             With prFrmSettings.CboPress1
                 .Items.Clear()
                 i = 0
-                ' The list always uses the PressCPAP range, but outside mode 0 the index comes
-                ' from PressFlex. The two therefore need the same Min and VStep to select the
-                ' right entry.
+                ' Outside mode 0 the list is rebuilt from the PressFlex range, the same range
+                ' the index comes from.
                 While i * DevicePara(ParaNames.PressCPAP).VStep + DevicePara(ParaNames.PressCPAP).Min <= DevicePara(ParaNames.PressCPAP).Max
                     .Items.Add(Format((i * DevicePara(ParaNames.PressCPAP).VStep + DevicePara(ParaNames.PressCPAP).Min) / DevicePara(ParaNames.PressCPAP).Convert, "0.0") & " " & Einheit)
                     i = i + 1
@@ -132,6 +131,12 @@ Public Class VETHFLEX
                 If DevicePara(ParaNames.Mode).Value = 0 Then
                     .SelectedIndex = CInt((DevicePara(ParaNames.PressCPAP).Value - DevicePara(ParaNames.PressCPAP).Min) / DevicePara(ParaNames.PressCPAP).VStep)
                 Else
+                    .Items.Clear()
+                    i = 0
+                    While i * DevicePara(ParaNames.PressFlex).VStep + DevicePara(ParaNames.PressFlex).Min <= DevicePara(ParaNames.PressFlex).Max
+                        .Items.Add(Format((i * DevicePara(ParaNames.PressFlex).VStep + DevicePara(ParaNames.PressFlex).Min) / DevicePara(ParaNames.PressFlex).Convert, "0.0") & " " & Einheit)
+                        i = i + 1
+                    End While
                     .SelectedIndex = CInt((DevicePara(ParaNames.PressFlex).Value - DevicePara(ParaNames.PressFlex).Min) / DevicePara(ParaNames.PressFlex).VStep)
                 End If
             End With
