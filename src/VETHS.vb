@@ -199,9 +199,14 @@ Public Class VETHS
                     If DevicePara(ParaNames.Mode).Value = 0 Then
                         .SelectedIndex = (DevicePara(ParaNames.PressCPAP).Value - DevicePara(ParaNames.PressCPAP).Min) / DevicePara(ParaNames.PressCPAP).VStep
                     Else
-                        ' The list above is built from the PressCPAP range, but this index is
-                        ' computed from PressureInsp's Min and VStep. The two only line up while
-                        ' both parameters share the same Min and VStep.
+                        ' Here the list is rebuilt from the PressureInsp range, the same range
+                        ' this index is computed from.
+                        .Items.Clear()
+                        i = 0
+                        Do While ((i * DevicePara(ParaNames.PressureInsp).VStep + DevicePara(ParaNames.PressureInsp).Min) <= DevicePara(ParaNames.PressureInsp).Max)
+                            .Items.Add(Format((i * DevicePara(ParaNames.PressureInsp).VStep + DevicePara(ParaNames.PressureInsp).Min) / DevicePara(ParaNames.PressureInsp).Convert, "0.0") & " " & UnitString)
+                            i = i + 1
+                        Loop
                         .SelectedIndex = (DevicePara(ParaNames.PressureInsp).Value - DevicePara(ParaNames.PressureInsp).Min) / DevicePara(ParaNames.PressureInsp).VStep
                     End If
                 End With
