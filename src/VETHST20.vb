@@ -332,9 +332,8 @@ Public Class VETHST20
                 With .CboPress1
                     .Items.Clear()
                     i = 0
-                    ' CboPress1 is always filled from the PressCPAP range, but outside mode 0 its
-                    ' index is taken from PressureInsp. Both parameters must therefore share Min
-                    ' and VStep, or the selected entry will not show the inspiration value.
+                    ' Outside mode 0 the list is refilled from the PressureInsp range, the same
+                    ' range its index is taken from.
                     Do While (i * DevicePara(ParaNames.PressCPAP).VStep + DevicePara(ParaNames.PressCPAP).Min) <= DevicePara(ParaNames.PressCPAP).Max
                         .Items.Add(Format((i * DevicePara(ParaNames.PressCPAP).VStep + DevicePara(ParaNames.PressCPAP).Min) / DevicePara(ParaNames.PressCPAP).Convert, "0.0") & " " & UnitText)
                         i += 1
@@ -342,6 +341,12 @@ Public Class VETHST20
                     If DevicePara(ParaNames.Mode).Value = 0 Then
                         .SelectedIndex = (DevicePara(ParaNames.PressCPAP).Value - DevicePara(ParaNames.PressCPAP).Min) / DevicePara(ParaNames.PressCPAP).VStep
                     Else
+                        .Items.Clear()
+                        i = 0
+                        Do While (i * DevicePara(ParaNames.PressureInsp).VStep + DevicePara(ParaNames.PressureInsp).Min) <= DevicePara(ParaNames.PressureInsp).Max
+                            .Items.Add(Format((i * DevicePara(ParaNames.PressureInsp).VStep + DevicePara(ParaNames.PressureInsp).Min) / DevicePara(ParaNames.PressureInsp).Convert, "0.0") & " " & UnitText)
+                            i += 1
+                        Loop
                         .SelectedIndex = (DevicePara(ParaNames.PressureInsp).Value - DevicePara(ParaNames.PressureInsp).Min) / DevicePara(ParaNames.PressureInsp).VStep
                     End If
                 End With
