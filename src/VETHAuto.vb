@@ -226,20 +226,20 @@ Public Class VETHAuto
                 With .CboPress1
                     .Items.Clear()
                     a = 0
-                    ' The item list is always built from the StartPress range, whatever the mode.
-                    Do While (a * DevicePara(ParaNames.StartPress).VStep + DevicePara(ParaNames.StartPress).Min) <= DevicePara(ParaNames.StartPress).Max
-                        .Items.Add(Format(((a * DevicePara(ParaNames.StartPress).VStep) + DevicePara(ParaNames.StartPress).Min) / DevicePara(ParaNames.StartPress).Convert, "0.0") + " " + PressString_Unit)
+                    ' The item list is built from the range the index below is taken from:
+                    ' PressCPAP in CPAP, PressFlex in FPAP and StartPress otherwise.
+                    Dim ListPara As Integer = ParaNames.StartPress
+                    If DevicePara(ParaNames.Mode).Value = 0 Then ListPara = ParaNames.PressCPAP
+                    If DevicePara(ParaNames.Mode).Value = 2 Then ListPara = ParaNames.PressFlex
+                    Do While (a * DevicePara(ListPara).VStep + DevicePara(ListPara).Min) <= DevicePara(ListPara).Max
+                        .Items.Add(Format(((a * DevicePara(ListPara).VStep) + DevicePara(ListPara).Min) / DevicePara(ListPara).Convert, "0.0") + " " + PressString_Unit)
                         a = a + 1
                     Loop
                     If DevicePara(ParaNames.Mode).Value = 1 Then    ' APAP
                         .SelectedIndex = (DevicePara(ParaNames.StartPress).Value - DevicePara(ParaNames.StartPress).Min) / DevicePara(ParaNames.StartPress).VStep
                     ElseIf DevicePara(ParaNames.Mode).Value = 0 Then    ' CPAP
-                        ' The CPAP index uses PressCPAP's own Min and VStep against the StartPress
-                        ' items, so it matches only while both ranges share the same start and
-                        ' step.
                         .SelectedIndex = (DevicePara(ParaNames.PressCPAP).Value - DevicePara(ParaNames.PressCPAP).Min) / DevicePara(ParaNames.PressCPAP).VStep
                     ElseIf DevicePara(ParaNames.Mode).Value = 2 Then    ' FPAP
-                        ' The FPAP index works the same way, against PressFlex's Min and VStep.
                         .SelectedIndex = (DevicePara(ParaNames.PressFlex).Value - DevicePara(ParaNames.PressFlex).Min) / DevicePara(ParaNames.PressFlex).VStep
                     End If
                 End With
