@@ -178,13 +178,15 @@ Public Class VETAuto
                 With .CboPress1
                     .Items.Clear()
                     Dim i As Integer = 0
-                    Do While (i * DevicePara(ParaNames.StartPress).VStep + DevicePara(ParaNames.StartPress).Min) <= DevicePara(ParaNames.StartPress).Max
-                        .Items.Add(Format((i * DevicePara(ParaNames.StartPress).VStep + DevicePara(ParaNames.StartPress).Min) / DevicePara(ParaNames.StartPress).Convert, "0.0") & " " & sunit)
+                    ' The list comes from the range the index below is taken from: PressCPAP in
+                    ' CPAP, PressFlex in FPAP and StartPress otherwise.
+                    Dim ListPara As Integer = ParaNames.StartPress
+                    If DevicePara(ParaNames.Mode).Value = 0 Then ListPara = ParaNames.PressCPAP
+                    If DevicePara(ParaNames.Mode).Value = 2 Then ListPara = ParaNames.PressFlex
+                    Do While (i * DevicePara(ListPara).VStep + DevicePara(ListPara).Min) <= DevicePara(ListPara).Max
+                        .Items.Add(Format((i * DevicePara(ListPara).VStep + DevicePara(ListPara).Min) / DevicePara(ListPara).Convert, "0.0") & " " & sunit)
                         i += 1
                     Loop
-                    ' The list always comes from the StartPress range, even in CPAP and FPAP. The
-                    ' index taken from PressCPAP or PressFlex is therefore only right when their
-                    ' Min and VStep match those of StartPress.
                     If DevicePara(ParaNames.Mode).Value = 1 Then
                         .SelectedIndex = CInt((DevicePara(ParaNames.StartPress).Value - DevicePara(ParaNames.StartPress).Min) / DevicePara(ParaNames.StartPress).VStep)
                         'catch the cpap/flex/auto mode and set amongst selected sip unit the global cpap/flex value
