@@ -40,6 +40,7 @@ Partial Public Class VetT2
         'Font and FontColor
         DefFonts.FormatFlags = Drawing.StringFormatFlags.DisplayFormatControl
         fonts = Deklarationen.FontNormal
+        If Brush IsNot Nothing Then Brush.Dispose()
         Brush = New System.Drawing.SolidBrush(System.Drawing.Color.Black)
 
         'Panel Device Counters (left side)
@@ -1970,6 +1971,9 @@ Partial Public Class VetT2
       If Debugvar Then
         ErrorMessage("DesignView(FrmTimesCounters), " & ex.ToString, "AutoTREND")
       End If
+    Finally
+      PenCircleDTA.Dispose()
+      DefFonts.Dispose()
     End Try
   End Sub
 #End Region
