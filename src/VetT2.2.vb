@@ -22,6 +22,7 @@ Inherits Device
             drawFormat.FormatFlags = StringFormatFlags.DisplayFormatControl
 
             Fonts = FontNormal 'Schriftart zuweisen
+            If Brush IsNot Nothing Then Brush.Dispose()
             Brush = New SolidBrush(Color.Black) 'Schriftfarbe zuweisen
             '___________________________________________________________________________________________________________
             'Variablendeklaration
