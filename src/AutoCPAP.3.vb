@@ -29,6 +29,7 @@ Partial Public Class AutoCPAP
         Try
             'Initializing-----------------------------------------------------------------------
             sf.FormatFlags = StringFormatFlags.DisplayFormatControl
+            If Brush IsNot Nothing Then Brush.Dispose()
             Brush = New SolidBrush(Color.Black)
 
             GraphWidth = Frm.Width
