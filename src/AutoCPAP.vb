@@ -32,6 +32,7 @@ Partial Public Class AutoCPAP
             ' These settings live on Deklarationen, not on this form, so they stay set after this
             ' method returns.
             Deklarationen.Fonts = Deklarationen.FontNormal
+            If Deklarationen.Brush IsNot Nothing Then Deklarationen.Brush.Dispose()
             Deklarationen.Brush = New SolidBrush(Color.Black)
 
             l_Width = Frm.Width
