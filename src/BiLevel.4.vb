@@ -30,6 +30,7 @@ Partial Public Class BiLevel
             myFormat.FormatFlags = StringFormatFlags.DisplayFormatControl
             Fonts = FontNormal
 
+            If Brush IsNot Nothing Then Brush.Dispose()
             Brush = New SolidBrush(Color.Black)
 
             ' These hold the form size only until the display section. Height is reused there as
