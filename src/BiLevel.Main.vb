@@ -100,6 +100,7 @@ Public Class TRENDlife
 
             'Default Font und Brush setzen
             Fonts = FontNormal
+            If Brush IsNot Nothing Then Brush.Dispose()
             Brush = New SolidBrush(Color.Black)
 
             Width = Frm.Width
@@ -855,6 +856,7 @@ Public Class TRENDlife
             UnusedDrawFormat.FormatFlags = StringFormatFlags.DisplayFormatControl
 
             Fonts = FontNormal
+            If Brush IsNot Nothing Then Brush.Dispose()
             Brush = New SolidBrush(Color.Black)
 
 
