@@ -42,6 +42,7 @@ Public Class BiLevelST20
         Try
             StFmt.FormatFlags = StringFormatFlags.DisplayFormatControl
             Fonts = FontNormal
+            If Deklarationen.Brush IsNot Nothing Then Deklarationen.Brush.Dispose()
             Deklarationen.Brush = New SolidBrush(Color.Black)
             FrmW = Frm.Width
             PicH = Frm.Height
