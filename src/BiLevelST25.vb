@@ -37,6 +37,7 @@ Public Class BiLevelST25
         Try
             StrFormat.FormatFlags = StringFormatFlags.DisplayFormatControl
             Fonts = FontNormal
+            If Brush IsNot Nothing Then Brush.Dispose()
             Brush = New SolidBrush(Color.Black)
             'get screensize
             Dim width As Long = Frm.Width
