@@ -42,6 +42,7 @@ Public Class BiLevelST33
         Try
             SFormat.FormatFlags = StringFormatFlags.DisplayFormatControl
             Fonts = FontNormal
+            If Brush IsNot Nothing Then Brush.Dispose()
             Brush = New SolidBrush(Color.Black)
 
             ' ***************************************************************************************************
