@@ -26,6 +26,7 @@ Partial Public Class BiLevel : Inherits Device
         Try
             StrFormat.FormatFlags = StringFormatFlags.DisplayFormatControl
             Fonts = FontNormal
+            If Brush IsNot Nothing Then Brush.Dispose()
             Brush = New SolidBrush(Color.Black)
             ' All the products below are Doubles. Assigning them to Integer control properties
             ' rounds, with halves going to the even number.
