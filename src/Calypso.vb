@@ -71,6 +71,7 @@ Public Class Calypso
       Try
          Form.FormatFlags = StringFormatFlags.DisplayFormatControl
          Fonts = FontNormal
+         If Brush IsNot Nothing Then Brush.Dispose()
          Brush = New SolidBrush(Color.Black)
 
          W = Frm.Width
@@ -834,6 +835,7 @@ Public Class Calypso
       Try
          Form.FormatFlags = StringFormatFlags.DisplayFormatControl
          Fonts = FontNormal
+         If Brush IsNot Nothing Then Brush.Dispose()
          Brush = New SolidBrush(Color.Black)
 
          W = Frm.Width
