@@ -31,6 +31,7 @@ Partial Public Class FlexTREND1700
       ' These are members of Deklarationen, not of the form, so the font and brush set here stay
       ' in effect after this call.
       Deklarationen.Fonts = Deklarationen.FontNormal
+      If Deklarationen.Brush IsNot Nothing Then Deklarationen.Brush.Dispose()
       Deklarationen.Brush = New System.Drawing.SolidBrush(Color.Black)
       ' Every size and position below is a fraction of this form size at the time of the call.
       lX = frm.Width : lY = frm.Height
