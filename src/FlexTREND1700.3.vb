@@ -32,6 +32,7 @@ Partial Public Class FlexTREND1700
         Try
             StrFormat.FormatFlags = StringFormatFlags.DisplayFormatControl
             Fonts = FontNormal
+            If Brush IsNot Nothing Then Brush.Dispose()
             Brush = New SolidBrush(Color.Black)
 
             ' All outer panels are sized as fractions of the form's own size.
