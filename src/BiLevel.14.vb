@@ -175,9 +175,8 @@ Partial Public Class BiLevel
 			Frm.ChkMenuActive.ForeColor = System.Drawing.Color.Black
 
 		Catch ex As Exception
-			' Errors are shown only when Debugvar is set. Controls after the failing step keep
-			' their old values.
-			If Debugvar Then ErrorMessage("WriteValuesOfView(FrmTimesCounters), " & ex.ToString, "AutoTREND")
+			' Errors are shown. Controls after the failing step keep their old values.
+			ErrorMessage("WriteValuesOfView(FrmTimesCounters), " & ex.ToString, "AutoTREND")
 
 		End Try
 
