@@ -3301,9 +3301,7 @@ Public Class TRENDlife
             End If
 
         Catch ex As Exception
-            If Debugvar Then
-                ErrorMessage("WriteValuesOfView(FrmTimesCounters), " & ex.ToString, "AutoTREND")
-            End If
+            ErrorMessage("WriteValuesOfView(FrmTimesCounters), " & ex.ToString, "AutoTREND")
         End Try
     End Function
 
