@@ -3019,7 +3019,7 @@ Public Class Calypso
             End If
          End If
       Catch ex As Exception
-         If Debugvar Then ErrorMessage("WriteValuesOfView(FrmTimesCounters), " & ex.ToString(), "AutoTREND")
+         ErrorMessage("WriteValuesOfView(FrmTimesCounters), " & ex.ToString(), "AutoTREND")
       End Try
    End Function
 
