@@ -306,9 +306,9 @@ Partial Public Class FlexTREND1700
             Frm.ChkMenuActive.ForeColor = Color.Black
 
         Catch ex As Exception
-			' Without Debugvar, the exception is dropped silently and the form keeps whatever was
-			' written before the failing step.
-			If Debugvar Then ErrorMessage("WriteValuesOfForm(FrmTimesCounters), " & ex.ToString, "AutoTREND")
+			' The exception is shown, and the form keeps whatever was written before the failing
+			' step.
+			ErrorMessage("WriteValuesOfForm(FrmTimesCounters), " & ex.ToString, "AutoTREND")
 		End Try
 	End Function
 	
