@@ -47,6 +47,7 @@ Partial Public Class MonoLevel
         Try
             StrFormat.FormatFlags = StringFormatFlags.DisplayFormatControl
             Fonts = FontNormal
+            If Brush IsNot Nothing Then Brush.Dispose()
             Brush = New SolidBrush(Color.Black)
 
             '***************************** Patient - Panel ****************************************************************************************
