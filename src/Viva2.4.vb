@@ -30,6 +30,7 @@ Partial Public Class Viva2
 
             TextStringFormat.FormatFlags = StringFormatFlags.DisplayFormatControl
             Fonts = FontNormal
+            If Brush IsNot Nothing Then Brush.Dispose()
             Brush = New SolidBrush(Color.Black)
             'Allgemeine Groessenbestimmen des Fensters
 
