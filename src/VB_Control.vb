@@ -71,6 +71,7 @@ Partial Public Class Viva2
 
         Galileo = System.Drawing.Graphics.FromImage(.PicDrawCanvas.Image)
 
+        If .GraPnlGraphic IsNot Nothing Then .GraPnlGraphic.Dispose()
         .GraPnlGraphic = .PnlGraphic.CreateGraphics
         .GraPnlGraphic.Clear(System.Drawing.ColorTranslator.FromOle(COLOR_PANEL))
 
