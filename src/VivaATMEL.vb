@@ -87,6 +87,7 @@ Public Class VivaATMEL
                 End If
 
                 GraphicOut = Drawing.Graphics.FromImage(.PicDrawCanvas.Image)
+                If .GraPnlGraphic IsNot Nothing Then .GraPnlGraphic.Dispose()
                 .GraPnlGraphic = .PnlGraphic.CreateGraphics
                 .GraPnlGraphic.Clear(Drawing.ColorTranslator.FromOle(COLOR_PANEL))
                 GraphicOut.Clear(Drawing.ColorTranslator.FromOle(COLOR_DIAGRAMM))
