@@ -92,7 +92,7 @@ Public Class APC_DATreference_Entry
                         End If
                     End If
                 Case APC_Entry_ID.PARA_MaxBurst
-                    If ObdeRa.devicelog.DeviceModel.getInstance().CurrentDevice.RCIprotocolVersion >= Convert.ToInt32(1) Then
+                    If ObdeRa.devicelog.DeviceModel.getInstance().CurrentDevice.RCIprotocolVersion >= 1 Then
                         ' The two-byte value spans indexes 208 and 209, so the length must be
                         ' at least 210.
                         If parameterSet.Length >= 210 Then
@@ -102,7 +102,7 @@ Public Class APC_DATreference_Entry
                         End If
                     End If
                 Case APC_Entry_ID.PARA_MinBurst
-                    If ObdeRa.devicelog.DeviceModel.getInstance().CurrentDevice.RCIprotocolVersion >= Convert.ToInt32(1) Then
+                    If ObdeRa.devicelog.DeviceModel.getInstance().CurrentDevice.RCIprotocolVersion >= 1 Then
                         ' The two-byte value spans indexes 213 and 214, so the length must be
                         ' at least 215.
                         If parameterSet.Length >= 215 Then
@@ -112,7 +112,7 @@ Public Class APC_DATreference_Entry
                         End If
                     End If
                 Case APC_Entry_ID.PARA_MaxTime
-                    If ObdeRa.devicelog.DeviceModel.getInstance().CurrentDevice.RCIprotocolVersion >= Convert.ToInt32(1) Then
+                    If ObdeRa.devicelog.DeviceModel.getInstance().CurrentDevice.RCIprotocolVersion >= 1 Then
                         If parameterSet.Length >= 218 Then
                             Return Convert.ToInt32(parameterSet(217))
                         Else
@@ -120,7 +120,7 @@ Public Class APC_DATreference_Entry
                         End If
                     End If
                 Case APC_Entry_ID.PARA_Increment
-                    If ObdeRa.devicelog.DeviceModel.getInstance().CurrentDevice.RCIprotocolVersion >= Convert.ToInt32(1) Then
+                    If ObdeRa.devicelog.DeviceModel.getInstance().CurrentDevice.RCIprotocolVersion >= 1 Then
                         If parameterSet.Length >= 219 Then
                             Return Convert.ToInt32(parameterSet(218))
                         Else
@@ -128,7 +128,7 @@ Public Class APC_DATreference_Entry
                         End If
                     End If
                 Case APC_Entry_ID.PARA_SilentThreshold
-                    If ObdeRa.devicelog.DeviceModel.getInstance().CurrentDevice.RCIprotocolVersion >= Convert.ToInt32(1) Then
+                    If ObdeRa.devicelog.DeviceModel.getInstance().CurrentDevice.RCIprotocolVersion >= 1 Then
                         If parameterSet.Length >= 220 Then
                             Return Convert.ToInt32(parameterSet(219))
                         Else
@@ -138,7 +138,7 @@ Public Class APC_DATreference_Entry
                 Case APC_Entry_ID.PARA_AutomaticEFlexControl
                     ' Only the high bit of byte 157 counts; And 128 yields 0 or 128, mapped
                     ' here to 0 or 1.
-                    If Convert.ToByte(parameterSet(157) And 128) > Convert.ToByte(0) Then Return 1
+                    If Convert.ToByte(parameterSet(157) And 128) > 0 Then Return 1
                     Return 0
                 Case APC_Entry_ID.PARA_BackupEndOfLife : Return Convert.ToInt32(parameterSet(177))
                 Case Else

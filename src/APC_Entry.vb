@@ -722,7 +722,7 @@ Public Class APC_Entry
                 Case APC_Entry_ID.DisableCompleteMenu
                     ' Only bit 7 is tested. aValue And 128 is always 0 or 128, so ToByte
                     ' cannot overflow, and all other bits are ignored.
-                    blnFlex = System.Convert.ToByte(aValue And 128) > System.Convert.ToByte(0)
+                    blnFlex = System.Convert.ToByte(aValue And 128) > 0
                     If blnFlex = True Then
                         strRet = common.ResourceTools.getResourceString(PRFrmMain.DeviceLng, 18, "On")
                     Else

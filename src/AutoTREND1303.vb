@@ -712,10 +712,10 @@ Public Class AutoTREND1303
             End If
 
             If Device.DevicePara(ParaNames.ExistingLanguage).Changed = 1 Then
-                ParaSend(153) = CInt(2)
-                ParaSend(154) = CInt(0)
-                ParaSend(155) = CInt(0)
-                ParaSend(156) = CInt(0)
+                ParaSend(153) = 2
+                ParaSend(154) = 0
+                ParaSend(155) = 0
+                ParaSend(156) = 0
             End If
 
             saveRCIParameter(ParaNames.MenuType, ParaSend)

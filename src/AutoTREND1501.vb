@@ -186,7 +186,7 @@ Public Class AutoTREND1501
                 'SerialNumber should be allways changed
                 If Deklarationen.prFrmTimesCounters.PnlSNSerivce.Visible Then
                     i = ParaNames.SerialNumber
-                    If Device.DevicePara(i).Changed = CStr("1") Then
+                    If Device.DevicePara(i).Changed = "1" Then
                         adress = 113
 
                         Text = Device.DevicePara(i).Value
@@ -274,7 +274,7 @@ Public Class AutoTREND1501
 
                     'SerialNumber should be allways changed
                     i = ParaNames.SerialNumber
-                    If Device.DevicePara(i).Changed = CStr("1") Then
+                    If Device.DevicePara(i).Changed = "1" Then
                         adress = 113
 
                         Text = Device.DevicePara(i).Value

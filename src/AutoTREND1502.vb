@@ -767,8 +767,8 @@ Public Class AutoTREND1502
                 ' State 0 sends a pressure of 0, which WriteDeviceParameters reads back as alarm
                 ' off.
                 If DevicePara(ParaNames.MaskAlarmState).Value = 0 Then
-                    ParaSend(&H2BS) = CByte(0)
-                    ParaSend(&H2CS) = CByte(0)
+                    ParaSend(&H2BS) = 0
+                    ParaSend(&H2CS) = 0
                 Else
                     ParaSend(&H2BS) = CByte(DevicePara(ParaNames.MaskAlarmPress).Value Mod 256)
                     ParaSend(&H2CS) = CByte(DevicePara(ParaNames.MaskAlarmPress).Value \ 256)

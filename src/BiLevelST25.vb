@@ -985,8 +985,8 @@ Public Class BiLevelST25
         Device.DevicePara(ParaNames.PressureInsp).Max = 250
         Device.DevicePara(ParaNames.PressureInsp).VStep = 10
         Device.DevicePara(ParaNames.PressureInsp).Def = 160
-        Device.DevicePara(ParaNames.PressureInsp).Saved = CInt(160)
-        Device.DevicePara(ParaNames.PressureInsp).Value = CInt(160)
+        Device.DevicePara(ParaNames.PressureInsp).Saved = 160
+        Device.DevicePara(ParaNames.PressureInsp).Value = 160
         ' Expiratory pressure gets the same range and step. Its default and current value stay
         ' as the base set them.
         Device.DevicePara(ParaNames.PressureExsp).Min = 50
@@ -994,9 +994,9 @@ Public Class BiLevelST25
         Device.DevicePara(ParaNames.PressureExsp).VStep = 10
         Device.DevicePara(ParaNames.InspirationPerCent).Def = 40
         ' Default, saved and current value are all set to 0.
-        Device.DevicePara(ParaNames.BlockTMode).Def = CInt(0)
-        Device.DevicePara(ParaNames.BlockTMode).Saved = CInt(0)
-        Device.DevicePara(ParaNames.BlockTMode).Value = CInt(0)
+        Device.DevicePara(ParaNames.BlockTMode).Def = 0
+        Device.DevicePara(ParaNames.BlockTMode).Saved = 0
+        Device.DevicePara(ParaNames.BlockTMode).Value = 0
     End Function
 
     ''' <summary>

@@ -1319,7 +1319,7 @@ Public Class BiLevelST33
                                 Brush.Color = Color.Black
                                 .GraPnlGraphic.DrawString(.LblTest.Text, FntArial, Brush, X - .LblTest.Width / 2, Y)
                             ElseIf I = 10 Then
-                                .LblTest.Text = CStr(0)
+                                .LblTest.Text = "0"
                                 Brush.Color = Color.Black
                                 .GraPnlGraphic.DrawString(.LblTest.Text, FntArial, Brush, X - .LblTest.Width / 2, Y)
                             End If

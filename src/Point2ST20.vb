@@ -31,29 +31,29 @@ Public Class Point2ST20
         Device.DevicePara(ParaNames.SlopeInsp).Convert = 100
         Device.DevicePara(ParaNames.SlopeInsp).Def = 200
         Device.DevicePara(ParaNames.SlopeInsp).Unit = ""
-        Device.DevicePara(ParaNames.SlopeInsp).Saved = CInt(200)
-        Device.DevicePara(ParaNames.SlopeInsp).Value = CInt(200)
+        Device.DevicePara(ParaNames.SlopeInsp).Saved = 200
+        Device.DevicePara(ParaNames.SlopeInsp).Value = 200
 
         Device.DevicePara(ParaNames.SlopeExsp).Min = 100
         Device.DevicePara(ParaNames.SlopeExsp).Max = 300
         Device.DevicePara(ParaNames.SlopeExsp).Convert = 100
         Device.DevicePara(ParaNames.SlopeExsp).Def = 200
         Device.DevicePara(ParaNames.SlopeExsp).Unit = ""
-        Device.DevicePara(ParaNames.SlopeExsp).Saved = CInt(200)
-        Device.DevicePara(ParaNames.SlopeExsp).Value = CInt(200)
+        Device.DevicePara(ParaNames.SlopeExsp).Saved = 200
+        Device.DevicePara(ParaNames.SlopeExsp).Value = 200
 
         ' Inspiration share starts at 35 and moves in steps of 5.
         Device.DevicePara(ParaNames.InspirationPerCent).Def = 35
-        Device.DevicePara(ParaNames.InspirationPerCent).Saved = CInt(35)
-        Device.DevicePara(ParaNames.InspirationPerCent).Value = CInt(35)
+        Device.DevicePara(ParaNames.InspirationPerCent).Saved = 35
+        Device.DevicePara(ParaNames.InspirationPerCent).Value = 35
 
 
         Device.DevicePara(ParaNames.InspirationPerCent).VStep = 5
 
         ' Auto mode is off by default on this model.
         Device.DevicePara(ParaNames.AutoActive).Def = 0
-        Device.DevicePara(ParaNames.AutoActive).Saved = CInt(0)
-        Device.DevicePara(ParaNames.AutoActive).Value = CInt(0)
+        Device.DevicePara(ParaNames.AutoActive).Saved = 0
+        Device.DevicePara(ParaNames.AutoActive).Value = 0
 
         ' The check uses the currently selected device model, not this class. Only these two
         ' IDs get the raised pressure maximum of 2500; every other model keeps the base

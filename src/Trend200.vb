@@ -157,7 +157,7 @@ Public Class Trend200
                                 Deklarationen.Brush.Color = Color.Black
                                 .GraPnlGraphic.DrawString(.LblTest.Text, TextFont, Deklarationen.Brush, PicX - .LblTest.Width / 2, PicY)
                             ElseIf Index = 10 Then
-                                .LblTest.Text = CStr(0)
+                                .LblTest.Text = "0"
                                 Deklarationen.Brush.Color = Color.Black
                                 .GraPnlGraphic.DrawString(.LblTest.Text, TextFont, Deklarationen.Brush, PicX - .LblTest.Width / 2, PicY)
                             End If

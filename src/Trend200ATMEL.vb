@@ -206,7 +206,7 @@ Public Class Trend200ATMEL
                                     Brush.Color = Color.Black
                                     .GraPnlGraphic.DrawString(.LblTest.Text, Font, Brush, SingleTemp - .LblTest.Width / 2, LineLenghtY)
                                 ElseIf i = 10 Then
-                                    .LblTest.Text = CStr(0)
+                                    .LblTest.Text = "0"
                                     Brush.Color = Color.Black
                                     .GraPnlGraphic.DrawString(.LblTest.Text, Font, Brush, SingleTemp - .LblTest.Width / 2, LineLenghtY)
                                 End If

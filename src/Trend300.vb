@@ -261,7 +261,7 @@ Public Class Trend300
                                 Brush.Color = Color.Black
                                 .GraPnlGraphic.DrawString(.LblTest.Text, Linefont, Brush, X - (.LblTest.Width / 2), Y)
                             ElseIf counter = 10 Then
-                                .LblTest.Text = CStr(0)
+                                .LblTest.Text = "0"
                                 Brush.Color = Color.Black
                                 .GraPnlGraphic.DrawString(.LblTest.Text, Linefont, Brush, X - (.LblTest.Width / 2), Y)
                             End If

@@ -187,7 +187,7 @@ Partial Public Class Viva2
                 Brush.Color = Color.Black
                 .GraPnlGraphic.DrawString(.LblTest.Text, ImgFont, Brush, PosX - .LblTest.Width / 2, PosY)
               ElseIf i = 10 Then
-                .LblTest.Text = CStr(0)
+                .LblTest.Text = "0"
                 Brush.Color = Color.Black
                 .GraPnlGraphic.DrawString(.LblTest.Text, ImgFont, Brush, PosX - .LblTest.Width / 2, PosY)
               End If

@@ -456,7 +456,7 @@ Public Class VETHS
                                 Brush.Color = Drawing.Color.Black
                                 .GraPnlGraphic.DrawString(.LblTest.Text, Font_Small, Brush, Hold_X - .LblTest.Width / 2, Hold_Y)
                             ElseIf (bt = 10) Then
-                                .LblTest.Text = CStr(0)
+                                .LblTest.Text = "0"
                                 Brush.Color = Drawing.Color.Black
                                 .GraPnlGraphic.DrawString(.LblTest.Text, Font_Small, Brush, Hold_X - .LblTest.Width / 2, Hold_Y)
                             End If

@@ -725,7 +725,7 @@ Public Class VETHST20
                                 Brush.Color = Color.Black
                                 .GraPnlGraphic.DrawString(.LblTest.Text, Font, Brush, X - .LblTest.Width / 2, Y)
                             ElseIf i = 10 Then
-                                .LblTest.Text = CStr(0)
+                                .LblTest.Text = "0"
                                 Brush.Color = Color.Black
                                 .GraPnlGraphic.DrawString(.LblTest.Text, Font, Brush, X - .LblTest.Width / 2, Y)
                             End If

@@ -412,7 +412,7 @@ Public Class VETS
                                 ' 40, so valueToDraw is 8 and the labels run 0.0 to 4.0 in steps
                                 ' of 0.8. In mode 3 it stays 60, giving 0.0 to 6.0 in steps of
                                 ' 1.2.
-                                loopInterval = CInt(600) / (Deklarationen.prDeviceHandle.DevicePara(Deklarationen.ParaNames.Frequency).Value / Deklarationen.prDeviceHandle.DevicePara(Deklarationen.ParaNames.Frequency).Convert)
+                                loopInterval = 600 / (Deklarationen.prDeviceHandle.DevicePara(Deklarationen.ParaNames.Frequency).Value / Deklarationen.prDeviceHandle.DevicePara(Deklarationen.ParaNames.Frequency).Convert)
                             End If
                             ' Convert.ToInt32 rounds halves to even: frequency 16 gives 37.5, and
                             ' 7.5 becomes 8. A frequency of zero cannot give a finite interval, so
@@ -478,7 +478,7 @@ Public Class VETS
                                 Deklarationen.Brush.Color = Color.Black
                                 .GraPnlGraphic.DrawString(.LblTest.Text, SFont, Deklarationen.Brush, CurX - .LblTest.Width / 2, CurY)
                             ElseIf i = 10 Then
-                                .LblTest.Text = CStr(0)
+                                .LblTest.Text = "0"
                                 Deklarationen.Brush.Color = Color.Black
                                 .GraPnlGraphic.DrawString(.LblTest.Text, SFont, Deklarationen.Brush, CurX - .LblTest.Width / 2, CurY)
                             End If

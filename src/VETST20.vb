@@ -717,7 +717,7 @@ Or (Device.DevicePara(Deklarationen.ParaNames.Mode).Value = DeviceMode.BIPAPT.Va
                                 Brush.Color = Color.Black
                                 .GraPnlGraphic.DrawString(.LblTest.Text, TmpFont, Brush, Left - .LblTest.Width / 2, Top)
                             ElseIf i = 10 Then
-                                .LblTest.Text = CStr(0)
+                                .LblTest.Text = "0"
                                 Brush.Color = Color.Black
                                 .GraPnlGraphic.DrawString(.LblTest.Text, TmpFont, Brush, Left - .LblTest.Width / 2, Top)
                             End If

@@ -426,7 +426,7 @@ Namespace ValueMeasuring
                                                                 ' so the window is judged one poll late. Readings
                                                                 ' are added until a pass begins with at least 1000
                                                                 ' ms measured since startTime.
-                                                                If curTime.Subtract(startTime).TotalMilliseconds < Convert.ToInt32(1000) Then
+                                                                If curTime.Subtract(startTime).TotalMilliseconds < 1000 Then
                                                                     averageValues.Add(calValues.ActualValue)
                                                                 Else
                                                                     For Each curValue As Integer In averageValues
@@ -807,7 +807,7 @@ Namespace ValueMeasuring
                                 System.Threading.Thread.Sleep(50)
                                 timeP2S_Now = Date.Now
                                 timeDiff = timeP2S_Now.Subtract(timeP2S)
-                            Loop While timeDiff.Seconds() < Convert.ToInt32(2)
+                            Loop While timeDiff.Seconds() < 2
                             stateAfter = DeviceModel.getInstance.PortCommunication.getMainParametersCI(IsCalypso)
                             ' The step value i is reported as the demand, and the device's display
                             ' pressure in hPa as the measured value.
@@ -894,7 +894,7 @@ Namespace ValueMeasuring
                     System.Threading.Thread.Sleep(500)
                     timeP2S_Now = Date.Now
                     timeDiff = timeP2S_Now.Subtract(timeP2S)
-                Loop While timeDiff.Seconds() < Convert.ToInt32(2)
+                Loop While timeDiff.Seconds() < 2
             Catch ex As Exception
                 log.ErrorFormat("error in Method getPressureValueAfter2Seconds " & ex.ToString, ex.StackTrace)
             End Try

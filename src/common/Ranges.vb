@@ -55,7 +55,7 @@ Public Class Range
                 'add one because the maximum is in the range
                 Count = CInt(m_max + 1 - m_min)
             Else
-                Count = CInt(0)
+                Count = 0
             End If
         End Get
     End Property

@@ -578,11 +578,11 @@ Namespace devicecom
         Private Shared Function ToFtdiStopBits(ByVal value As System.IO.Ports.StopBits) As Byte
             Select Case value
                 Case System.IO.Ports.StopBits.OnePointFive
-                    Return CByte(1)
+                    Return 1
                 Case System.IO.Ports.StopBits.Two
-                    Return CByte(2)
+                    Return 2
                 Case Else
-                    Return CByte(0)
+                    Return 0
             End Select
         End Function
 

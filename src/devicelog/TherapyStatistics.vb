@@ -789,7 +789,7 @@ Namespace devicelog
 						For Each datum In eventList
 							' A reading of zero is treated as no reading. It is left out of the
 							' minimum, the maximum, the weighted sum and the usage time.
-							If datum.Value <> Convert.ToByte(0) Then
+							If datum.Value <> 0 Then
 								If datum.Value < oxygenMin Then
 									eDp = oxygenMin
 								ElseIf datum.Value > oxygenMax Then
@@ -839,7 +839,7 @@ Namespace devicelog
 
 						Dim datum As TherapyDataEntry
 						For Each datum In eventList
-							If datum.Data <> Convert.ToInt32(0) Then
+							If datum.Data <> 0 Then
 								If datum.Data < pulsMin Then
 									eDp = pulsMin
 								ElseIf datum.Data > pulsMax Then
@@ -1359,7 +1359,7 @@ Namespace devicelog
 			Get
 				' The getter writes into the shared statistic. Without any non-zero readings it
 				' replaces the 1000/-1000 start values with 0.
-				If m_OxigeneStatistic.UsageTime.TotalSeconds > Convert.ToDouble(0) Then
+				If m_OxigeneStatistic.UsageTime.TotalSeconds > 0 Then
 					m_OxigeneStatistic.Average = m_OxigeneStatistic.Count / m_OxigeneStatistic.UsageTime.TotalSeconds
 				Else
 					m_OxigeneStatistic.Minimum = 0
@@ -1371,7 +1371,7 @@ Namespace devicelog
 
 		Public ReadOnly Property PulseStatistic() As CommonStatistics
 			Get
-				If m_PulseStatistic.UsageTime.TotalSeconds > Convert.ToDouble(0) Then
+				If m_PulseStatistic.UsageTime.TotalSeconds > 0 Then
 					m_PulseStatistic.Average = m_PulseStatistic.Count / m_PulseStatistic.UsageTime.TotalSeconds
 				Else
 					m_PulseStatistic.Minimum = 0
