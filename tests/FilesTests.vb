@@ -1,7 +1,7 @@
 
 ''' <summary>
-''' Data files (issue 12): open a .csw (new block format and the old chunk format), a .csa SD
-''' archive and a .csp preset (J14), save / save as (J15), presets (J16). One FrmMain is started
+''' Data files: open a .csw (new block format and the old chunk format), a .csa SD
+''' archive and a .csp preset, save / save as, presets. One FrmMain is started
 ''' as the program starts it; the menu items and toolbar buttons are clicked with PerformClick, and
 ''' the dialogs they open are worked like a user by a timer that runs in the dialog's own message
 ''' loop: the file dialogs get a file name typed and their Open/Save button pressed, the message
@@ -298,11 +298,11 @@ Public Class FilesTests
 #End Region
 
     ''' <summary>
-    ''' J14: File - Open with a .csw of the new block format creates the device from the file and
+    ''' File - Open with a .csw of the new block format creates the device from the file and
     ''' shows its therapy days, offline, with the file named in the title.
     ''' </summary>
     <Test, Order(1)>
-    Public Sub J14_MnuOpen_NewCsw_CreatesDeviceAndShowsTherapyDaysOffline()
+    Public Sub MnuOpen_NewCsw_CreatesDeviceAndShowsTherapyDaysOffline()
         Dim opened As String = CopyOfAutotrend("opened.csw")
         ClickWithFile(AddressOf frm.MnuOpen.PerformClick, opened)
 
@@ -317,12 +317,12 @@ Public Class FilesTests
     End Sub
 
     ''' <summary>
-    ''' J14: the old chunk format (file version up to 2, OpenCswFile) opened from the toolbar gives
+    ''' The old chunk format (file version up to 2, OpenCswFile) opened from the toolbar gives
     ''' the same device and days as the new format of the same data; an archive (.csa) written by
     ''' the program's archive writer from an SD file opens to the same days as well.
     ''' </summary>
     <Test, Order(2)>
-    Public Sub J14_OldFormatAndArchive_OpenToTheSameDays()
+    Public Sub OldFormatAndArchive_OpenToTheSameDays()
         Dim newPath As String = CopyOfAutotrend("new.csw")
         ClickWithFile(AddressOf frm.TSButtonOpen.PerformClick, newPath)
         Dim expected As List(Of String) = TherapyDays()
@@ -355,11 +355,11 @@ Public Class FilesTests
     End Sub
 
     ''' <summary>
-    ''' J14: a file whose checksum does not match (new and old format) and a file of another type
+    ''' A file whose checksum does not match (new and old format) and a file of another type
     ''' give the program's own messages and open nothing.
     ''' </summary>
     <Test, Order(3)>
-    Public Sub J14_WrongChecksumOrOtherType_GiveProgramsMessage()
+    Public Sub WrongChecksumOrOtherType_GiveProgramsMessage()
         Dim broken As Byte() = File.ReadAllBytes(Path.Combine(repoRoot, "tests", "data", "autotrend.csw"))
         broken(5000) = CByte(broken(5000) Xor &H55)
         Dim brokenPath As String = Path.Combine(workDir, "broken.csw")
@@ -382,12 +382,12 @@ Public Class FilesTests
     End Sub
 
     ''' <summary>
-    ''' J15: what was read from the device is saved with File - Save as into the storage folder (the
+    ''' What was read from the device is saved with File - Save as into the storage folder (the
     ''' documents folder here); Save from the toolbar writes it again; after closing, the saved file
     ''' opens again with the same therapy days.
     ''' </summary>
     <Test, Order(4)>
-    Public Sub J15_SaveAsFromDevice_ThenReopen_ShowsSameTherapyDays()
+    Public Sub SaveAsFromDevice_ThenReopen_ShowsSameTherapyDays()
         ConnectStandIn()
         Dim online As List(Of String) = TherapyDays()
         Assert.That(online.Count, [Is].GreaterThan(10), "therapy days read from the device")
@@ -413,12 +413,12 @@ Public Class FilesTests
     End Sub
 
     ''' <summary>
-    ''' J15: offline, Save as copies the opened file; the copy opens to the same days. Saving is
+    ''' Offline, Save as copies the opened file; the copy opens to the same days. Saving is
     ''' refused while the realtime monitoring runs is not reachable offline; with nothing open, Save
     ''' and Save as do nothing.
     ''' </summary>
     <Test, Order(5)>
-    Public Sub J15_SaveAsOffline_CopiesOpenedFile()
+    Public Sub SaveAsOffline_CopiesOpenedFile()
         CloseAll()
         ClickWithFile(AddressOf frm.MnuSaveAs.PerformClick, Path.Combine(workDir, "nothing.csw"))
         Assert.That(File.Exists(Path.Combine(workDir, "nothing.csw")), [Is].False, "nothing open, nothing saved")
@@ -436,13 +436,13 @@ Public Class FilesTests
     End Sub
 
     ''' <summary>
-    ''' J16: File - Save preset writes the connected device's parameters as a .csp under the name
+    ''' File - Save preset writes the connected device's parameters as a .csp under the name
     ''' the program suggests into the storage folder's Presets; the device's start pressure is then
     ''' changed (parameter popup, Send); opening the preset while online sets the saved pressure
     ''' again and Send writes it to the device, which the program's read-back confirms.
     ''' </summary>
     <Test, Order(6)>
-    Public Sub J16_SavePreset_ThenOpenOnline_AppliesItsParametersToTheDevice()
+    Public Sub SavePreset_ThenOpenOnline_AppliesItsParametersToTheDevice()
         ConnectStandIn()
         Assert.That(frm.MnuSavePreset.Visible, [Is].True, "Save preset offered for the VetT2 family")
         Dim press As Integer = CInt(Device.DevicePara(ParaNames.StartPress).Value)

@@ -1,6 +1,6 @@
 
 ''' <summary>
-''' Printing reports (J20, issue 14). One FrmMain is started as the program starts it and opens
+''' Printing reports. One FrmMain is started as the program starts it and opens
 ''' tests/data/autotrend.csw, a file the program wrote after reading the stand-in AUTOTREND
 ''' (stubs/device). The print menu item opens FrmPrint; a timer in the dialog's message loop ticks
 ''' the boxes and presses OK like a user, and the pages land as a PDF through the CUPS queue of

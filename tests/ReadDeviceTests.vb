@@ -1,9 +1,9 @@
 
 ''' <summary>
-''' The jobs that find a device and read and show its data (issue 10), against the stand-in device
-''' (stubs/device): find a device (J2), read therapy and compliance data (J3), therapy calendar and
-''' protocol (J7), data and events with realtime monitoring (J8), statistics (J9), alerts and
-''' parameter changes (J10), for an AUTOTREND (RCI) and a MONOLEVEL (CI). One FrmMain is started as
+''' The jobs that find a device and read and show its data, against the stand-in device
+''' (stubs/device): find a device, read therapy and compliance data, therapy calendar and
+''' protocol, data and events with realtime monitoring, statistics, alerts and
+''' parameter changes, for an AUTOTREND (RCI) and a MONOLEVEL (CI). One FrmMain is started as
 ''' the program starts it (ProgramHarness): its automatic search at start fills the start dialog,
 ''' where the stand-in's entry is chosen.
 ''' </summary>
@@ -64,7 +64,7 @@ Public Class ReadDeviceTests
     End Function
 
     <Test, Order(1)>
-    Public Sub J2J3_StartSearchListsTheStandInAndChoosingItReadsItsTherapyDays()
+    Public Sub StartSearchListsTheStandInAndChoosingItReadsItsTherapyDays()
         Dim listedName As String = Nothing
         ' Shown starts the automatic search and shows the start dialog, in which the user picks
         ' the device; then the program reads it (TransferMain).
@@ -78,7 +78,7 @@ Public Class ReadDeviceTests
     End Sub
 
     <Test, Order(2)>
-    Public Sub J3_ReadMemoryReadsTheSameDaysAgain()
+    Public Sub ReadMemoryReadsTheSameDaysAgain()
         Assume.That(CurrentDevice(), [Is].Not.Null)
         frm.MnuReadMemory.PerformClick()
         Wait(20000, Function() CurrentDevice() IsNot Nothing AndAlso CurrentDevice().DeviceLogs.THStherapyDaysList.Count = NIGHTS)
@@ -89,7 +89,7 @@ Public Class ReadDeviceTests
     End Sub
 
     <Test, Order(3)>
-    Public Sub J7_CalendarShowsTheDaysAndTheProtocolOpens()
+    Public Sub CalendarShowsTheDaysAndTheProtocolOpens()
         Assume.That(CurrentDevice(), [Is].Not.Null)
         frm.MnuTherapy.PerformClick()
         Assert.That(frm.m_therapyCalendarView.Visible, [Is].True)
@@ -111,7 +111,7 @@ Public Class ReadDeviceTests
     End Sub
 
     <Test, Order(3)>
-    Public Sub J7_ComplianceOverviewButtonIsReachableAndTheOverviewHasOneRowPerSession()
+    Public Sub ComplianceOverviewButtonIsReachableAndTheOverviewHasOneRowPerSession()
         Assume.That(CurrentDevice(), [Is].Not.Null)
         ' The main window maximized to the screen (1280x1024), as a window manager does.
         frm.Bounds = Screen.PrimaryScreen.Bounds
@@ -140,7 +140,7 @@ Public Class ReadDeviceTests
     End Sub
 
     <Test, Order(4)>
-    Public Sub J8_DataViewStartsAndStopsRealtimeMonitoring()
+    Public Sub DataViewStartsAndStopsRealtimeMonitoring()
         Assume.That(CurrentDevice(), [Is].Not.Null)
         frm.MnuData.PerformClick()
         Assert.That(frm.m_therapyInformationsView.Visible, [Is].True)
@@ -156,7 +156,7 @@ Public Class ReadDeviceTests
     End Sub
 
     <Test, Order(5)>
-    Public Sub J9_StatisticOfMoreThanThirtyDaysReadOnlineIsShownWithoutQuestionAndItsProtocolOpens()
+    Public Sub StatisticOfMoreThanThirtyDaysReadOnlineIsShownWithoutQuestionAndItsProtocolOpens()
         Assume.That(CurrentDevice(), [Is].Not.Null)
         frm.MnuTherapy.PerformClick()
         ClearMessages("Cancel")
@@ -175,7 +175,7 @@ Public Class ReadDeviceTests
     End Sub
 
     <Test, Order(6)>
-    Public Sub J10_AlertsViewIsOfferedOnlyForSdDataOfVetT2From214()
+    Public Sub AlertsViewIsOfferedOnlyForSdDataOfVetT2From214()
         Assume.That(CurrentDevice(), [Is].Not.Null)
         ' An AUTOTREND read online has no alerts and parameter changes (FrmMain.16).
         Assert.That(frm.MnuViews.MenuItems.Contains(frm.MnuAlertsNEvents), [Is].False)
@@ -188,7 +188,7 @@ Public Class ReadDeviceTests
     ''' night.
     ''' </summary>
     <Test, Order(11)>
-    Public Sub J3J7J9_VetT2CalendarListsTheNightsInDateOrderAndTheRecordingPeriodEndsAtTheLast()
+    Public Sub VetT2CalendarListsTheNightsInDateOrderAndTheRecordingPeriodEndsAtTheLast()
         Dim state As String = StartStandIn("vett2", VETT2_PORT, workDir)
         EndSearch(frm)
         ' Whether the data read before is to be saved: No.
@@ -215,11 +215,11 @@ Public Class ReadDeviceTests
     End Sub
 
     ''' <summary>
-    ''' J3: a VetT2 device whose blower cycle counter reads as an erased field (FF FF FF FF): the
+    ''' A VetT2 device whose blower cycle counter reads as an erased field (FF FF FF FF): the
     ''' parameters that follow it in the block are read as the device holds them.
     ''' </summary>
     <Test, Order(12)>
-    Public Sub J3_VetT2ErasedBlowerCycleCounterLeavesTheFollowingParametersRead()
+    Public Sub VetT2ErasedBlowerCycleCounterLeavesTheFollowingParametersRead()
         Dim state As String = CopyOfDevice("vett2", Path.Combine(workDir, "vett2-erased"))
         Dim parameters As String = Path.Combine(state, "parameters.txt")
         File.WriteAllText(parameters, File.ReadAllText(parameters).Replace("turbineServiceCycle=300000", "turbineServiceCycle=4294967295").Replace("filterCycle=30000", "filterCycle=33000"))
@@ -235,11 +235,11 @@ Public Class ReadDeviceTests
     End Sub
 
     ''' <summary>
-    ''' J9: a VetT2 device whose nights run at 13 hPa, so every pressure reading lies above 10 hPa:
+    ''' A VetT2 device whose nights run at 13 hPa, so every pressure reading lies above 10 hPa:
     ''' the statistic's minimum pressure is its lowest reading, not 10 hPa.
     ''' </summary>
     <Test, Order(13)>
-    Public Sub J9_VetT2StatisticMinimumPressureOfNightsAboveTenHpa()
+    Public Sub VetT2StatisticMinimumPressureOfNightsAboveTenHpa()
         Dim state As String = CopyOfDevice("vett2", Path.Combine(workDir, "vett2-13hpa"))
         File.WriteAllText(Path.Combine(state, "therapy.txt"), "-3 22:30 420 13.0" & vbLf & "-2 22:40 430 13.2" & vbLf)
         StartStandIn(state, VETT2_PORT, workDir, "--set serial=VAT0001300")
@@ -258,7 +258,7 @@ Public Class ReadDeviceTests
     End Sub
 
     <Test, Order(7)>
-    Public Sub J2_DeviceThatStopsAnsweringEndsInTheProgramsMessage()
+    Public Sub DeviceThatStopsAnsweringEndsInTheProgramsMessage()
         Assume.That(CurrentDevice(), [Is].Not.Null)
         ClearMessages("No")
         Try
@@ -271,7 +271,7 @@ Public Class ReadDeviceTests
     End Sub
 
     <Test, Order(8)>
-    Public Sub J2_ManualSearchOnAPortWithoutDeviceEndsInTheProgramsMessage()
+    Public Sub ManualSearchOnAPortWithoutDeviceEndsInTheProgramsMessage()
         ClearMessages()
         WithDialog(Of FrmComPorts)(AddressOf frm.MnuMSearch.PerformClick,
             Function(dialog)
@@ -289,7 +289,7 @@ Public Class ReadDeviceTests
     End Sub
 
     <Test, Order(9)>
-    Public Sub J2J3J7_ManualSearchFindsTheCiDeviceAndTheCalendarShowsItsDays()
+    Public Sub ManualSearchFindsTheCiDeviceAndTheCalendarShowsItsDays()
         ' A search still running from the reconnect above probes the CI port as well: it is
         ' cancelled as closing the start dialog does, and ends first.
         EndSearch(frm)
@@ -306,7 +306,7 @@ Public Class ReadDeviceTests
     ''' is -1 and names no parameter of its table.
     ''' </summary>
     <Test, Order(10)>
-    Public Sub J2_CiDeviceLayoutHasNoSecondAutoPressure()
+    Public Sub CiDeviceLayoutHasNoSecondAutoPressure()
         Assume.That(CurrentDevice(), [Is].Not.Null.And.Property("ID").EqualTo("MONOLEVEL"))
         Assert.That(Deklarationen.ParaNames.AutoPress2, [Is].EqualTo(-1))
     End Sub
@@ -316,7 +316,7 @@ Public Class ReadDeviceTests
     ''' clock is the stand-in's, the PC's) and the pressure points lie in the diagram's window.
     ''' </summary>
     <Test, Order(10)>
-    Public Sub J8_CiDeviceRealtimeDrawsThePressureInTheWindowOfTheDeviceClock()
+    Public Sub CiDeviceRealtimeDrawsThePressureInTheWindowOfTheDeviceClock()
         Assume.That(CurrentDevice(), [Is].Not.Null.And.Property("ID").EqualTo("MONOLEVEL"))
         frm.MnuPatient.PerformClick()
         prFrmPatient.BtnOnoff.PerformClick()
@@ -335,11 +335,11 @@ Public Class ReadDeviceTests
     End Sub
 
     ''' <summary>
-    ''' J2: the serial port reads a frame that reaches it in two pieces, as serial data does, and a
+    ''' The serial port reads a frame that reaches it in two pieces, as serial data does, and a
     ''' read ends (False) when the other end goes away before the frame is complete.
     ''' </summary>
     <Test, Order(13)>
-    Public Sub J2_SerialReadTakesAFrameInPiecesAndEndsWhenTheLineIsGone()
+    Public Sub SerialReadTakesAFrameInPiecesAndEndsWhenTheLineIsGone()
         ' socat waits until each end is opened (wait-slave), as it ends when an end is closed.
         Dim link As String = Path.Combine(workDir, "line")
         File.Delete(link & "-a")

@@ -1,6 +1,6 @@
 
 ''' <summary>
-''' SD card jobs (J17 read, J18 initialise / write parameters, J19 format, J10 delete alerts) through
+''' SD card jobs (read, initialise / write parameters, format, delete alerts) through
 ''' the program's own menus and toolbar on a card made and mounted by stubs/sdcard/make-card.sh (a
 ''' loop-mounted image at a mount point named THERAPY-SD; needs root). The program's dialogs are
 ''' answered from a timer on the test thread while they are shown.
@@ -175,12 +175,12 @@ Public Class SdCardTests
 #End Region
 
     ''' <summary>
-    ''' J17: the toolbar's SD button lists the card's patients; the chosen one's therapy reaches the
+    ''' The toolbar's SD button lists the card's patients; the chosen one's therapy reaches the
     ''' calendar and its device the main window; pulling the card makes the watch timer close
     ''' the session.
     ''' </summary>
     <Test>
-    Public Sub J17_ReadCard_ShowsChosenPatientsTherapy_ThenClosesWhenCardIsPulled()
+    Public Sub ReadCard_ShowsChosenPatientsTherapy_ThenClosesWhenCardIsPulled()
         MakeCard(ANNA & " " & CARL)
         Dim rows As New List(Of String)
         RunAction(Sub() m_main.TSButtonSDreading.PerformClick(), ChoosePatient("Carl", rows))
@@ -204,11 +204,11 @@ Public Class SdCardTests
     End Sub
 
     ''' <summary>
-    ''' J17: a damaged file is set aside as *.cs~ and named in the program's report; the intact
+    ''' A damaged file is set aside as *.cs~ and named in the program's report; the intact
     ''' files are still read.
     ''' </summary>
     <Test>
-    Public Sub J17_DamagedFile_IsSetAsideAsCsTilde_AndNamed()
+    Public Sub DamagedFile_IsSetAsideAsCsTilde_AndNamed()
         MakeCard(ANNA & " --corrupt")
         Dim report As String = Nothing
         RunAction(Sub() m_main.MnuSDsearch.PerformClick(),
@@ -226,11 +226,11 @@ Public Class SdCardTests
     End Sub
 
     ''' <summary>
-    ''' J18: sending parameters of a card's patient writes PAR00001.csw (made by the PC) into DEVDATA;
+    ''' Sending parameters of a card's patient writes PAR00001.csw (made by the PC) into DEVDATA;
     ''' reading the card again finds it among the patient's files.
     ''' </summary>
     <Test>
-    Public Sub J18_SendParametersToSD_WritesPar00001_ReadBackWithThePatient()
+    Public Sub SendParametersToSD_WritesPar00001_ReadBackWithThePatient()
         MakeCard(ANNA)
         Dim rows As New List(Of String)
         RunAction(Sub() m_main.TSButtonSDreading.PerformClick(), ChoosePatient("Anna", rows))
@@ -255,12 +255,12 @@ Public Class SdCardTests
     End Sub
 
     ''' <summary>
-    ''' J18: initialising starts with formatting a removable drive. Mono reports no drive as
+    ''' Initialising starts with formatting a removable drive. Mono reports no drive as
     ''' removable (DriveType comes from the file system type), so on this machine the dialog
     ''' finds none, the initialisation ends there and the empty card stays empty.
     ''' </summary>
     <Test>
-    Public Sub J18_InitialiseEmptyCard_EndsAtTheDriveChoice_WhenNoDriveIsRemovable()
+    Public Sub InitialiseEmptyCard_EndsAtTheDriveChoice_WhenNoDriveIsRemovable()
         MakeCard("")
         Dim head As String = Nothing
         Dim cancelVisible As Boolean
@@ -277,11 +277,11 @@ Public Class SdCardTests
     End Sub
 
     ''' <summary>
-    ''' J19: formatting lists removable drives only; on this machine there is none, the dialog says
+    ''' Formatting lists removable drives only; on this machine there is none, the dialog says
     ''' so and the card is left as it was.
     ''' </summary>
     <Test>
-    Public Sub J19_Format_FindsNoRemovableDrive_AndLeavesTheCard()
+    Public Sub Format_FindsNoRemovableDrive_AndLeavesTheCard()
         MakeCard(ANNA)
         Dim head As String = Nothing
         RunAction(Sub() m_main.MnuSDFormat.PerformClick(),
@@ -295,11 +295,11 @@ Public Class SdCardTests
     End Sub
 
     ''' <summary>
-    ''' J10: an APC file without the APC-ignore block (the rest and the checksum intact) is read as
+    ''' An APC file without the APC-ignore block (the rest and the checksum intact) is read as
     ''' valid: it is not set aside as *.cs~ and its events reach the alerts view.
     ''' </summary>
     <Test>
-    Public Sub J10_ApcFileWithoutIgnoreBlock_IsReadAndNotSetAside()
+    Public Sub ApcFileWithoutIgnoreBlock_IsReadAndNotSetAside()
         MakeCard("--patient ""vett2,software=2.140,param_blocks=61 52 64 23,first=Anna"" --apc")
         Dim apc As String = DEVDATA & "/APC00001.csw"
         Dim bytes As Byte() = IO.File.ReadAllBytes(apc)
@@ -331,13 +331,13 @@ Public Class SdCardTests
     End Function
 
     ''' <summary>
-    ''' J10: the alerts and parameter changes of a card made as the README says (a VetT2 device from
+    ''' The alerts and parameter changes of a card made as the README says (a VetT2 device from
     ''' software 2.14 on, its device folder's apc.txt) are listed at their times with their texts;
     ''' the filter boxes show only the kinds checked; deleting, after the Yes, removes the card's APC
     ''' file (its DAT file stays) and empties the list.
     ''' </summary>
     <Test>
-    Public Sub J10_AlertsView_ListsTheCardsEvents_FiltersThem_AndDeleteEmptiesIt()
+    Public Sub AlertsView_ListsTheCardsEvents_FiltersThem_AndDeleteEmptiesIt()
         MakeCard("--patient ""vett2,software=2.140,param_blocks=61 52 64 23,first=Anna"" --apc")
         Dim rows As New List(Of String)
         RunAction(Sub() m_main.MnuSDsearch.PerformClick(), ChoosePatient("Anna", rows))

@@ -1,6 +1,6 @@
 
 ''' <summary>
-''' The service tests (issue 11, J13) against the stand-in device (stubs/device, vett2): end
+''' The service tests against the stand-in device (stubs/device, vett2): end
 ''' check, motor voltage calibration and drift (ADU) test of a VECTORETIAUTO, then overpressure
 ''' calibration and sensor test of the same stand-in as a POINT2AUTOCPAP, the end check of an
 ''' AUTOTREND (stand-in autotrend), last times and counters of a MONOLEVEL (stand-in monolevel on a

@@ -1,8 +1,8 @@
 
 ''' <summary>
-''' The start of the program and the jobs of the main window that need no device (issue 9): start
-''' dialog (J1), language (J23), displayed events (J11), login/logout (J22), help and about (J24),
-''' close and exit (J25). One FrmMain is started as the program starts it; the menu items are clicked
+''' The start of the program and the jobs of the main window that need no device: start
+''' dialog, language, displayed events, login/logout, help and about,
+''' close and exit. One FrmMain is started as the program starts it; the menu items are clicked
 ''' with PerformClick, and the modal dialogs they open are worked like a user by a timer that runs
 ''' in the dialog's own message loop.
 ''' Needs an X display, MONO_IOMAP=all, and the language files and manuals installed

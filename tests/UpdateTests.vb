@@ -1,6 +1,6 @@
 
 ''' <summary>
-''' The firmware update (issue 11, J21) against the stand-in device (stubs/device, a VECTORETIAUTO
+''' The firmware update against the stand-in device (stubs/device, a VECTORETIAUTO
 ''' with its updater): FrmMain started as the program starts it, connected to the stand-in, logged
 ''' in at service level 1 (which shows Update), Update clicked and the update run in FrmUpdate with
 ''' an update file in the folder the updater reads (Documents/TRENDset/Update). The program's

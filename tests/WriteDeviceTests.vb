@@ -1,9 +1,9 @@
 
 ''' <summary>
-''' The jobs that change the device (issue 11), against the stand-in device (stubs/device, a
-''' VECTORETIAUTO of the VetT2 family): device parameters through the parameter popup (J4), the
-''' blower and patient data (J5), delete memory and factory settings (J6) and times and counters
-''' (J12). One FrmMain is started as the program starts it (ProgramHarness) and connected through
+''' The jobs that change the device, against the stand-in device (stubs/device, a
+''' VECTORETIAUTO of the VetT2 family): device parameters through the parameter popup, the
+''' blower and patient data, delete memory and factory settings and times and counters.
+''' One FrmMain is started as the program starts it (ProgramHarness) and connected through
 ''' its own manual device search; the menu items are clicked with PerformClick.
 ''' </summary>
 <TestFixture, Apartment(Threading.ApartmentState.STA), NonParallelizable>
@@ -176,7 +176,7 @@ Public Class WriteDeviceTests
     End Sub
 
     ''' <summary>
-    ''' J6 on an AUTOTREND (AutoTREND1700, a second stand-in) at user level: Restore Factory and
+    ''' On an AUTOTREND (AutoTREND1700, a second stand-in) at user level: Restore Factory and
     ''' Delete Memory and Factory Settings end without an error message, the device holding the
     ''' factory values sent (the brightness, which the family never writes, and the filter cycle,
     ''' written from service level 1 on, keep the device's values and are not checked).
