@@ -21,7 +21,7 @@ Partial Public Class FrmSettings
     End Enum
 
     ''' <summary>
-    ''' Device kinds compared with GetDeviceBigType in the pressure handlers (FrmSettings.9.vb);
+    ''' Device kinds compared with GetDeviceBigType in the pressure handlers (FrmSettings.Press1Changed.vb);
     ''' the numbers are those GetDeviceBigType gives (Deklarationen.vb), matched by what each
     ''' branch of the handler sets: Iridium/iVent201ST the auto CPAP devices (0 AutoTREND, 12 the
     ''' Point2/VET auto and flex models: start pressure in APAP mode), PremiumPC the BiLevel (2:
@@ -47,7 +47,7 @@ Partial Public Class FrmSettings
     End Enum
 
     ''' <summary>
-    ''' Device kinds compared with GetDeviceBigType in FrmSettings.19.vb and FrmSettings.21.vb.
+    ''' Device kinds compared with GetDeviceBigType in FrmSettings.HeatingCombos.vb and FrmSettings.Rsp1Changed.vb.
     ''' No source gives their numbers; they are matched by what the brightness handler
     ''' (CboHeating_SelectedIndexChanged) saves: LCD for the first six, the kinds whose parameter
     ''' tables hold it (0 AutoTREND, 12 to 15 the VET, Point2 and S/ST devices, 5 PointCPAP), and
@@ -67,7 +67,7 @@ Partial Public Class FrmSettings
     End Enum
 
     ''' <summary>
-    ''' Product kinds compared with GetDeviceBigType in FrmSettings.15.vb. No source gives their
+    ''' Product kinds compared with GetDeviceBigType in FrmSettings.Press4Changed.vb. No source gives their
     ''' numbers, so the members are appended in order of use.
     ''' </summary>
     Enum ePRODTYP
@@ -137,7 +137,7 @@ End Class
 Namespace devicedef
 
     ''' <summary>
-    ''' Device kinds compared with GetDeviceBigType in FrmSettings.10.vb. No source gives their
+    ''' Device kinds compared with GetDeviceBigType in FrmSettings.Press2Changed.vb. No source gives their
     ''' numbers, so the members are appended in order of use.
     ''' </summary>
     Public Enum EnDeviceBigType
