@@ -14,7 +14,7 @@ Partial Public Class FrmSettings
 
       ' With nothing selected, SelectedIndex is -1 and no Case below matches. Only the colour and
       ' handleAutomaticControls then apply.
-      i = CType(CboAutomatic.SelectedIndex, Integer)
+      i = CboAutomatic.SelectedIndex
 
       ' handleAutomaticControls reads the mode from DevicePara(AutoState).Value rather than from
       ' this combo, so the change is recorded before that call runs.
