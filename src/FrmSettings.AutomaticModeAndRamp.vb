@@ -9,7 +9,6 @@ Partial Public Class FrmSettings
 
   Private Sub CboAutomatic_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CboAutomatic.SelectedIndexChanged
     Try
-      Dim r As Integer
       Dim i As Long
 
       ' With nothing selected, SelectedIndex is -1 and no Case below matches. Only the colour and

@@ -84,8 +84,7 @@ Partial Public Class FrmSettings
         Try
 
             ' Without a current device nothing can be checked, so the frame stays as it was.
-            Dim e As Boolean = DeviceModel.getInstance.CurrentDevice Is Nothing
-            If e Then
+            If DeviceModel.getInstance.CurrentDevice Is Nothing Then
                 Exit Sub
             End If
 
