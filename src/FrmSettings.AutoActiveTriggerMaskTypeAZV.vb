@@ -81,16 +81,16 @@ Partial Public Class FrmSettings
                 ' Device value = index * VStep + Min. For example, index 3 with VStep 2 and Min 4
                 ' gives 10. That value is compared with Saved, while the raw index is what gets
                 ' staged.
-                Dim value_string = (CboPress6.SelectedIndex * prDeviceHandle.DevicePara(ParaNames.ITrigger).VStep) + prDeviceHandle.DevicePara(ParaNames.ITrigger).Min
-                If value_string <> prDeviceHandle.DevicePara(ParaNames.ITrigger).Saved Then
+                Dim deviceValue = (CboPress6.SelectedIndex * prDeviceHandle.DevicePara(ParaNames.ITrigger).VStep) + prDeviceHandle.DevicePara(ParaNames.ITrigger).Min
+                If deviceValue <> prDeviceHandle.DevicePara(ParaNames.ITrigger).Saved Then
                     CboPress6.ForeColor = ColorTranslator.FromOle(COLOR_RED)
                 Else
                     CboPress6.ForeColor = System.Drawing.Color.Black
                 End If
                 prDeviceHandle.SaveParaChanges(ParaNames.ITrigger, CboPress6.SelectedIndex)
             Else
-                Dim value_string = (CboPress6.SelectedIndex * prDeviceHandle.DevicePara(ParaNames.ETrigger).VStep) + prDeviceHandle.DevicePara(ParaNames.ETrigger).Min
-                If value_string <> prDeviceHandle.DevicePara(ParaNames.ETrigger).Saved Then
+                Dim deviceValue = (CboPress6.SelectedIndex * prDeviceHandle.DevicePara(ParaNames.ETrigger).VStep) + prDeviceHandle.DevicePara(ParaNames.ETrigger).Min
+                If deviceValue <> prDeviceHandle.DevicePara(ParaNames.ETrigger).Saved Then
                     CboPress6.ForeColor = ColorTranslator.FromOle(COLOR_RED)
                 Else
                     CboPress6.ForeColor = System.Drawing.Color.Black
@@ -108,17 +108,17 @@ Partial Public Class FrmSettings
     Public Sub BtnPress5_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnPress5.Click
         Try
             ' Toggle: 0 becomes 1, and any other value, not just 1, becomes 0.
-            Dim oldSwitchPress5 As Integer = prDeviceHandle.DevicePara(ParaNames.Trigger).Value
-            If oldSwitchPress5 = 0 Then
-                oldSwitchPress5 = 1
-            Else : oldSwitchPress5 = 0
+            Dim switchPress5 As Integer = prDeviceHandle.DevicePara(ParaNames.Trigger).Value
+            If switchPress5 = 0 Then
+                switchPress5 = 1
+            Else : switchPress5 = 0
             End If
 
             ' The new value is staged before the colour check so the label reflects what will be
             ' saved.
-            prDeviceHandle.SaveParaChanges(ParaNames.Trigger, oldSwitchPress5)
+            prDeviceHandle.SaveParaChanges(ParaNames.Trigger, switchPress5)
 
-            If oldSwitchPress5 <> prDeviceHandle.DevicePara(ParaNames.Trigger).Saved Then
+            If switchPress5 <> prDeviceHandle.DevicePara(ParaNames.Trigger).Saved Then
                 LblSwitchPress5.ForeColor = ColorTranslator.FromOle(COLOR_RED)
             Else
                 LblSwitchPress5.ForeColor = System.Drawing.Color.Black
@@ -126,7 +126,7 @@ Partial Public Class FrmSettings
 
             ' The label and button texts swap, so the button always names the other state. Only
             ' state 1 enables the field panel.
-            Select Case oldSwitchPress5
+            Select Case switchPress5
                 Case 1
                     LblSwitchPress5.Text = PRFrmMain.DeviceLng(18)
                     BtnPress5.Text = PRFrmMain.DeviceLng(19)
@@ -165,8 +165,8 @@ Partial Public Class FrmSettings
         Try
             ' Same mapping as the trigger combo: the index times VStep plus Min gives the device
             ' value. Only the red marking uses it, and the index itself is staged.
-            Dim vStep As Object = (CboMaskType.SelectedIndex * prDeviceHandle.DevicePara(ParaNames.MaskType).VStep) + prDeviceHandle.DevicePara(ParaNames.MaskType).Min
-            If vStep <> prDeviceHandle.DevicePara(ParaNames.MaskType).Saved Then
+            Dim deviceValue As Object = (CboMaskType.SelectedIndex * prDeviceHandle.DevicePara(ParaNames.MaskType).VStep) + prDeviceHandle.DevicePara(ParaNames.MaskType).Min
+            If deviceValue <> prDeviceHandle.DevicePara(ParaNames.MaskType).Saved Then
                 CboMaskType.ForeColor = ColorTranslator.FromOle(COLOR_RED)
             Else
                 CboMaskType.ForeColor = System.Drawing.Color.Black
@@ -181,8 +181,8 @@ Partial Public Class FrmSettings
         Try
             ' The device value is derived from the index as for the mask type. The index is what
             ' gets staged.
-            Dim vStep As Object = (CboAZV.SelectedIndex * prDeviceHandle.DevicePara(ParaNames.AZV).VStep) + prDeviceHandle.DevicePara(ParaNames.AZV).Min
-            If vStep <> prDeviceHandle.DevicePara(ParaNames.AZV).Saved Then
+            Dim deviceValue As Object = (CboAZV.SelectedIndex * prDeviceHandle.DevicePara(ParaNames.AZV).VStep) + prDeviceHandle.DevicePara(ParaNames.AZV).Min
+            If deviceValue <> prDeviceHandle.DevicePara(ParaNames.AZV).Saved Then
                 CboAZV.ForeColor = ColorTranslator.FromOle(COLOR_RED)
             Else
                 CboAZV.ForeColor = System.Drawing.Color.Black

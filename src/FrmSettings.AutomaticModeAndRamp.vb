@@ -9,17 +9,17 @@ Partial Public Class FrmSettings
 
   Private Sub CboAutomatic_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CboAutomatic.SelectedIndexChanged
     Try
-      Dim i As Long
+      Dim autoState As Long
 
       ' With nothing selected, SelectedIndex is -1 and no Case below matches. Only the colour and
       ' handleAutomaticControls then apply.
-      i = CboAutomatic.SelectedIndex
+      autoState = CboAutomatic.SelectedIndex
 
       ' handleAutomaticControls reads the mode from DevicePara(AutoState).Value rather than from
       ' this combo, so the change is recorded before that call runs.
-      prDeviceHandle.SaveParaChanges(ParaNames.AutoState, i)
+      prDeviceHandle.SaveParaChanges(ParaNames.AutoState, autoState)
 
-      If i <> prDeviceHandle.DevicePara(ParaNames.AutoState).Saved Then
+      If autoState <> prDeviceHandle.DevicePara(ParaNames.AutoState).Saved Then
         CboAutomatic.ForeColor = System.Drawing.ColorTranslator.FromOle(COLOR_RED)
       Else
         CboAutomatic.ForeColor = System.Drawing.Color.Black
@@ -28,7 +28,7 @@ Partial Public Class FrmSettings
 
       ' The mask alert controls are only touched when SelectedCurveIndex is 4. Modes 0 and 2
       ' enable them, and mode 1 greys out all three.
-      Select Case i
+      Select Case autoState
         Case 0
           If SelectedCurveIndex = 4 Then
             PnlMASwitch.BackColor = ColorTranslator.FromOle(COLOR_PANEL)

@@ -61,7 +61,7 @@ Partial Public Class FrmSettings
     End Function
 
     Public Function getEFlexCurvePointList(ByVal Xfrom As Single, ByVal Xto As Single, ByVal stepvalue As Single) As System.Collections.Generic.List(Of PointF)
-        Dim tmpPoint As New System.Collections.Generic.List(Of PointF)
+        Dim pointList As New System.Collections.Generic.List(Of PointF)
         Dim curYValue As Single
         Dim xpos, ypos As Single
         Dim zeroPoint As Point
@@ -74,19 +74,19 @@ Partial Public Class FrmSettings
                     ' screen.
                     xpos = zeroPoint.X - .StepX * curX
                     ypos = zeroPoint.Y + .StepY * curYValue
-                    tmpPoint.Add(New PointF(xpos, ypos))
+                    pointList.Add(New PointF(xpos, ypos))
                 Next
                 ' The Single step may not land exactly on Xto, so the end point is always added;
                 ' if it does land, Xto appears twice.
                 curYValue = CalcEFlexCurvePoint_Y(Xto)
                 xpos = zeroPoint.X - .StepX * Xto
                 ypos = zeroPoint.Y + .StepY * curYValue
-                tmpPoint.Add(New PointF(xpos, ypos))
+                pointList.Add(New PointF(xpos, ypos))
             End With
         Catch ex As Exception
             MsgBox("Error while calculating IFlex curve points" & ex.ToString)
         End Try
-        Return tmpPoint
+        Return pointList
     End Function
 
 #End Region

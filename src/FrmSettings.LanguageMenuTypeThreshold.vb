@@ -15,26 +15,26 @@ Partial Public Class FrmSettings
     Public Sub CboLanguage_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles CboLanguage.SelectedIndexChanged
         Try
 
-            Dim TmpLong As Long 'Hilfsvariable vom Typ Long
-            Dim TmpByte As Long
+            Dim languageIndex As Long 'Hilfsvariable vom Typ Long
+            Dim textOffset As Long
             ' These device types match the language by its text; all others use the list index
             ' directly.
             Select Case GetDeviceBigType()
                 Case 0, 3, 4, 5, 6, 7, 11, 12, 13, 14, 15
-                    ' If no entry matches, the loop ends with TmpLong one past UBound, which the
+                    ' If no entry matches, the loop ends with languageIndex one past UBound, which the
                     ' check below detects.
-                    For TmpLong = 0 To UBound(PRFrmMain.LngLng)
-                        If StrComp(CboLanguage.Text, PRFrmMain.LngLng(TmpLong), CompareMethod.Text) = 0 Then
+                    For languageIndex = 0 To UBound(PRFrmMain.LngLng)
+                        If StrComp(CboLanguage.Text, PRFrmMain.LngLng(languageIndex), CompareMethod.Text) = 0 Then
                             Exit For
                         End If
                     Next
                     'Wenn kein Wort gefunden, dann nichts speichern.
-                    If TmpLong > UBound(PRFrmMain.LngLng) Then
+                    If languageIndex > UBound(PRFrmMain.LngLng) Then
                         Exit Sub
                     End If
                     ' The position of the text in LngLng is compared with the saved value, but the
                     ' text itself is what gets stored.
-                    If TmpLong <> prDeviceHandle.DevicePara(ParaNames.Language).Saved Then
+                    If languageIndex <> prDeviceHandle.DevicePara(ParaNames.Language).Saved Then
                         CboLanguage.ForeColor = ColorTranslator.FromOle(COLOR_RED)
                     Else
                         'color normal
@@ -59,13 +59,13 @@ Partial Public Class FrmSettings
                         Case 0
                             ' A text offset is saved with every language change. Every index other
                             ' than 1, including -1 for no selection, gives 242.
-                            TmpByte = 242
+                            textOffset = 242
                         Case 1
-                            TmpByte = 248
+                            textOffset = 248
                         Case Else
-                            TmpByte = 242
+                            textOffset = 242
                     End Select
-                    prDeviceHandle.SaveParaChanges(ParaNames.TxtOffset, TmpByte)
+                    prDeviceHandle.SaveParaChanges(ParaNames.TxtOffset, textOffset)
             End Select
 
         Catch ex As Exception
@@ -87,10 +87,10 @@ Partial Public Class FrmSettings
     '****************************************************************
     Private Sub CboMenuType_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles CboMenuType.SelectedIndexChanged
 
-        Dim TmpByteA As Integer
+        Dim bigType As Integer
 
         Try
-            TmpByteA = GetDeviceBigType()
+            bigType = GetDeviceBigType()
             ' While IsInitialized is False, nothing is compared or saved, so index changes raised
             ' before then leave the device untouched. This is the only handler here that checks
             ' the flag.
@@ -99,15 +99,15 @@ Partial Public Class FrmSettings
             End If
             'Desired or Used MODE #############################################
 
-            If TmpByteA = 0 Or _
-                TmpByteA = 3 Or TmpByteA = 4 Or TmpByteA = 5 Or _
-                TmpByteA = 14 Or (TmpByteA = 12 And _
+            If bigType = 0 Or _
+                bigType = 3 Or bigType = 4 Or bigType = 5 Or _
+                bigType = 14 Or (bigType = 12 And _
                                   (devicelog.DeviceModel.getInstance.CurrentDevice.ID = devicedef.AcceptedDevices.POINT2AUTOCPAP.ID Or _
                                    devicelog.DeviceModel.getInstance.CurrentDevice.ID = devicedef.AcceptedDevices.POINT2CPAP.ID Or _
                                    devicelog.DeviceModel.getInstance.CurrentDevice.ID = devicedef.AcceptedDevices.PRUEFENPOINT2.ID Or _
                                    devicelog.DeviceModel.getInstance.CurrentDevice.ID = devicedef.AcceptedDevices.ATMOVITALAUTOCPAP.ID Or _
                                    devicelog.DeviceModel.getInstance.CurrentDevice.ID = devicedef.AcceptedDevices.ATMOVITALCPAP.ID)) Or _
-                (TmpByteA = 13 And (devicelog.DeviceModel.getInstance.CurrentDevice.ID = devicedef.AcceptedDevices.POINT2ST20.ID Or _
+                (bigType = 13 And (devicelog.DeviceModel.getInstance.CurrentDevice.ID = devicedef.AcceptedDevices.POINT2ST20.ID Or _
                                     devicelog.DeviceModel.getInstance.CurrentDevice.ID = devicedef.AcceptedDevices.ATMOVITALST20.ID Or _
                                     devicelog.DeviceModel.getInstance.CurrentDevice.ID = devicedef.AcceptedDevices.ATMOVITALS20.ID Or _
                                     devicelog.DeviceModel.getInstance.CurrentDevice.ID = devicedef.AcceptedDevices.ATMOVITALST25.ID Or _
@@ -124,7 +124,7 @@ Partial Public Class FrmSettings
                     CboMenuType.ForeColor = System.Drawing.Color.Black
                 End If
                 prDeviceHandle.SaveParaChanges(ParaNames.MenuType, CboMenuType.SelectedIndex)
-            ElseIf TmpByteA = 12 Or TmpByteA = 13 Or TmpByteA = 15 Then
+            ElseIf bigType = 12 Or bigType = 13 Or bigType = 15 Then
                 'Desired or Used UNIT ##############################################
                 If CboMenuType.SelectedIndex <> prDeviceHandle.DevicePara(ParaNames.PressureUnit).Saved Then
                     CboMenuType.ForeColor = ColorTranslator.FromOle(COLOR_RED)

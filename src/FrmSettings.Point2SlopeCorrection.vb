@@ -6,22 +6,22 @@ Partial Public Class FrmSettings
 ' Extra auto correct for Point 2 and Point4
 ' -----------------------------------------
 Private Sub Calcpoint2IslopeAndEslopeDependencys()
-Dim extraAutoCorrectTimeOfEndPressureInsp, AutoCorrectTimeOfEndPressureExsp, AutoCorrectTimeOfEndPressureInsp As Single
+Dim breathCycleTime, AutoCorrectTimeOfEndPressureExsp, AutoCorrectTimeOfEndPressureInsp As Single
 Dim maxPressureTimeSlope As Single
 try	
 
 	' One breath cycle in seconds, e.g. 15 per minute gives 4.
-	extraAutoCorrectTimeOfEndPressureInsp = 60 / Deklarationen.prDeviceHandle.DevicePara(Deklarationen.ParaNames.Frequency).value
+	breathCycleTime = 60 / Deklarationen.prDeviceHandle.DevicePara(Deklarationen.ParaNames.Frequency).value
 	
 	' Inspiration share of the cycle, e.g. 4 * 40 / 100 = 1.6.
-	AutoCorrectTimeOfEndPressureInsp = extraAutoCorrectTimeOfEndPressureInsp * Deklarationen.prDeviceHandle.DevicePara(Deklarationen.ParaNames.InspirationPerCent).value / 100  
+	AutoCorrectTimeOfEndPressureInsp = breathCycleTime * Deklarationen.prDeviceHandle.DevicePara(Deklarationen.ParaNames.InspirationPerCent).value / 100  
 	maxPressureTimeSlope = getCurrentSlopeTimeForPoint2(CboPress3.SelectedIndex)
 	' Moves only one step per call and stops at index 2, the fastest rate, so the ramp can still
 	' exceed its phase.
 	If maxPressureTimeSlope > AutoCorrectTimeOfEndPressureInsp And CboPress3.SelectedIndex < 2 Then  CboPress3.SelectedIndex = CboPress3.SelectedIndex + 1
 	
 	' Expiration gets the rest, e.g. 4 - 1.6 = 2.4.
-	AutoCorrectTimeOfEndPressureExsp = extraAutoCorrectTimeOfEndPressureInsp - AutoCorrectTimeOfEndPressureInsp
+	AutoCorrectTimeOfEndPressureExsp = breathCycleTime - AutoCorrectTimeOfEndPressureInsp
 	maxPressureTimeSlope = getCurrentSlopeTimeForPoint2(CboPress4.SelectedIndex)
 	If maxPressureTimeSlope > AutoCorrectTimeOfEndPressureExsp And CboPress4.SelectedIndex < 2 Then  CboPress4.SelectedIndex = CboPress4.SelectedIndex + 1
 catch ex as Exception

@@ -43,9 +43,9 @@ Partial Public Class FrmSettings
                 CboPress3.SelectedIndex = cboSender.SelectedIndex
             End If
 
-            Dim pulse As Integer
-            pulse = GetDeviceBigType()
-            If pulse = 0 Or pulse = 12 Then
+            Dim bigType As Integer
+            bigType = GetDeviceBigType()
+            If bigType = 0 Or bigType = 12 Then
                 ' In mode 0 nothing is stored and the diagram is not redrawn.
                 If prDeviceHandle.DevicePara(ParaNames.Mode).Value = 0 Then Exit Sub
                 If prDeviceHandle.DevicePara(ParaNames.Mode).Value = 1 Then
@@ -66,7 +66,7 @@ Partial Public Class FrmSettings
                     prDeviceHandle.SaveParaChanges(ParaNames.MaxPress, CboPress3.SelectedIndex)
                 End If
 
-            ElseIf pulse = 2 Then
+            ElseIf bigType = 2 Then
                 'Used for 0.63 pulse table Inspir/Slope Insp
                 'names CboSlopeInsp /Maximum Effluent Pressure
                 Dim I As Integer
@@ -80,8 +80,8 @@ Partial Public Class FrmSettings
                 Else : CboPress3.ForeColor = Color.Black
                 End If
                 prDeviceHandle.SaveParaChanges(ParaNames.SlopeInsp, CboPress3.SelectedIndex)
-            ElseIf pulse = 6 Or pulse = 7 _
-            Or pulse = 13 Or pulse = 14 Or pulse = 15 Then
+            ElseIf bigType = 6 Or bigType = 7 _
+            Or bigType = 13 Or bigType = 14 Or bigType = 15 Then
                 'Insrirationsleistung Effluentendruck Volumen
                 'Menge Verschluss 
                 If devicelog.DeviceModel.getInstance.CurrentDevice.ID = devicedef.AcceptedDevices.POINT2ST20.ID Or _

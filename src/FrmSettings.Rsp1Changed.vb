@@ -11,12 +11,12 @@ Partial Public Class FrmSettings
 #Region "CboRsp1_SelectedIndexChanged"
     Public Sub CboRsp1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CboRsp1.SelectedIndexChanged
         Dim BigType As Integer
-        Dim FREQMax As Integer
+        Dim inspTime As Integer
         Dim FreqMaxCalc As Single
         Dim IE As Integer
         Dim b As Integer
         Dim save As Boolean
-        Dim MaxFreq As Single
+        Dim cycleTime As Single
         Try
             If DeviceModel.getInstance().CurrentDevice Is Nothing Then
                 Exit Sub
@@ -51,22 +51,22 @@ Partial Public Class FrmSettings
                     ' Inspiration time that keeps the stored ratio: a cycle of 40 with
                     ' m_ratioToKeep 2 gives Floor(40 / 3) = 13.
                     IE = Math.Floor(FreqMaxCalc / (1 + m_ratioToKeep))
-                    Dim tmpIE As Integer
+                    Dim maxInspTime As Integer
                     ' Upper bound for inspiration time, 480 / 15 = 32 in the example, never above
                     ' 80.
-                    tmpIE = Math.Floor(480 / (prDeviceHandle.DevicePara(ParaNames.Frequency).Value / prDeviceHandle.DevicePara(ParaNames.Frequency).Convert))
-                    If (tmpIE > 80) Then
-                        tmpIE = 80
+                    maxInspTime = Math.Floor(480 / (prDeviceHandle.DevicePara(ParaNames.Frequency).Value / prDeviceHandle.DevicePara(ParaNames.Frequency).Convert))
+                    If (maxInspTime > 80) Then
+                        maxInspTime = 80
                     End If
                     ' Lower bound, 120 / 15 = 8 in the example.
-                    Dim tc As Integer = Math.Floor(120 / (prDeviceHandle.DevicePara(ParaNames.Frequency).Value / prDeviceHandle.DevicePara(ParaNames.Frequency).Convert))
+                    Dim minInspTime As Integer = Math.Floor(120 / (prDeviceHandle.DevicePara(ParaNames.Frequency).Value / prDeviceHandle.DevicePara(ParaNames.Frequency).Convert))
                     ' Only clamping to the upper bound recomputes the ratio. Clamping to the lower
                     ' bound keeps m_ratioToKeep.
                     save = False
-                    If IE < tc Then
-                        CboRsp2.SelectedIndex = (tc - prDeviceHandle.DevicePara(ParaNames.InspirationPerTime).Min) / prDeviceHandle.DevicePara(ParaNames.InspirationPerTime).VStep
-                    ElseIf IE > tmpIE Then
-                        CboRsp2.SelectedIndex = (tmpIE - prDeviceHandle.DevicePara(ParaNames.InspirationPerTime).Min) / prDeviceHandle.DevicePara(ParaNames.InspirationPerTime).VStep
+                    If IE < minInspTime Then
+                        CboRsp2.SelectedIndex = (minInspTime - prDeviceHandle.DevicePara(ParaNames.InspirationPerTime).Min) / prDeviceHandle.DevicePara(ParaNames.InspirationPerTime).VStep
+                    ElseIf IE > maxInspTime Then
+                        CboRsp2.SelectedIndex = (maxInspTime - prDeviceHandle.DevicePara(ParaNames.InspirationPerTime).Min) / prDeviceHandle.DevicePara(ParaNames.InspirationPerTime).VStep
                         save = True
                     Else
                         ' The flag is False only while CboRsp2.SelectedIndex is set here, so any
@@ -76,12 +76,12 @@ Partial Public Class FrmSettings
                         m_hasToCalculateRatio = True
                     End If
                     If save Then
-                        MaxFreq = 600 / (prDeviceHandle.DevicePara(ParaNames.Frequency).Value / prDeviceHandle.DevicePara(ParaNames.Frequency).Convert)
-                        FREQMax = prDeviceHandle.DevicePara(ParaNames.InspirationPerTime).Value
-                        LblRsp4Value.Text = "1:" + Format((MaxFreq - FREQMax) / FREQMax, "0.0")
+                        cycleTime = 600 / (prDeviceHandle.DevicePara(ParaNames.Frequency).Value / prDeviceHandle.DevicePara(ParaNames.Frequency).Convert)
+                        inspTime = prDeviceHandle.DevicePara(ParaNames.InspirationPerTime).Value
+                        LblRsp4Value.Text = "1:" + Format((cycleTime - inspTime) / inspTime, "0.0")
                         ' The ratio is cut to two decimals while the label rounds to one: cycle 40
                         ' and inspiration 32 keep 0.25 and show "1:0.3".
-                        m_ratioToKeep = Math.Floor(((MaxFreq - FREQMax) * 100) / FREQMax) / 100
+                        m_ratioToKeep = Math.Floor(((cycleTime - inspTime) * 100) / inspTime) / 100
                     End If
                 Else
                     BigType = GetDeviceBigType()

@@ -38,9 +38,9 @@ Partial Public Class FrmSettings
 
     Public Function ILimit(ByVal PDiff As Integer) As Integer
         Try
-            Dim i As System.Type = prDeviceHandle.GetType
-            Dim j As Integer = GetDeviceBigType()
-            If i.IsClass And (i.Name Like "BiLevelST25*" Or i.Name Like "BiLevelST33*") Then
+            Dim handleType As System.Type = prDeviceHandle.GetType
+            Dim bigType As Integer = GetDeviceBigType()
+            If handleType.IsClass And (handleType.Name Like "BiLevelST25*" Or handleType.Name Like "BiLevelST33*") Then
                 ' Scaled by 10, the cases cover PDiff 0 to 30 in steps of four, so 9 becomes 90
                 ' and then level 2. Any other value falls through and returns 0.
                 PDiff = PDiff * 10
@@ -62,14 +62,14 @@ Partial Public Class FrmSettings
                     Case 280 To 300
                         Return 7
                 End Select
-            ElseIf i.IsClass And (i.Name Like "PRISMA2*" Or i.Name Like "MELODY2*" Or j = 13 Or j = 15) Then
+            ElseIf handleType.IsClass And (handleType.Name Like "PRISMA2*" Or handleType.Name Like "MELODY2*" Or bigType = 13 Or bigType = 15) Then
                 ' Rounds PDiff / 8 to the nearest level: PDiff 12 gives 150 + 50 = 200, which is
                 ' level 2.
                 Dim Scaled As Long = CDbl(PDiff) / 2 * 100.0# / 4 + 50
                 Dim Level As Integer = Scaled \ 100
-                If j = 15 And Level > 6 Then Return 6
+                If bigType = 15 And Level > 6 Then Return 6
                 Return Level
-            ElseIf i.IsClass And j = 14 Then
+            ElseIf handleType.IsClass And bigType = 14 Then
                 'Phillips Resp = 22 bis 30[cmH2O] (d.h. der Bereich A entspricht lediglich 8[cmH2O])
                 'Resp:Bereich = (PDiff/2 * 100 / 2 + 50)/100          _ mathematisches auf-gerundetes _
                 '                                                   Ergebnis
@@ -160,8 +160,8 @@ Partial Public Class FrmSettings
 
     Public Function ELimit(ByVal PDiff As Integer) As Integer
         Try
-            Dim i As System.Type = prDeviceHandle.GetType
-            Dim j As Integer = GetDeviceBigType()
+            Dim handleType As System.Type = prDeviceHandle.GetType
+            Dim bigType As Integer = GetDeviceBigType()
             ' Stays -1 when no branch sets a value, and also after an exception raised below.
             ELimit = -1
 
@@ -177,13 +177,13 @@ Partial Public Class FrmSettings
             Else
                 ' Unlike in ILimit, type 15 is absent here, so it reaches the last branch and
                 ' keeps -1.
-                If i.IsClass And (i.Name Like "PRISMA2*" Or i.Name Like "MELODY2*" Or j = 13) Then
+                If handleType.IsClass And (handleType.Name Like "PRISMA2*" Or handleType.Name Like "MELODY2*" Or bigType = 13) Then
                     ELimit = 60000 / prDeviceHandle.devicepara(ParaNames.Frequency).value * prDeviceHandle.devicepara(ParaNames.InspirationPerCent).value / 100
                     ' The cycle minus inspiration: 4000 - 1320 = 2680. Dividing by 100 gives 26.8,
                     ' which the Integer assignment rounds to 27.
                     ELimit = 60000 / prDeviceHandle.devicepara(ParaNames.Frequency).value - ELimit
                     ELimit = ELimit / 100
-                ElseIf i.IsClass And (i.Name Like "BiLevelST20*" Or i.Name Like "BiLevelST25*" Or i.Name Like "BiLevelST33*" Or i.Name Like "Melody*") Then
+                ElseIf handleType.IsClass And (handleType.Name Like "BiLevelST20*" Or handleType.Name Like "BiLevelST25*" Or handleType.Name Like "BiLevelST33*" Or handleType.Name Like "Melody*") Then
                     ' PDiff 0-9 gives 1, 10-19 gives 2 and 20-30 gives 3. Other values keep -1.
                     PDiff = PDiff * 10
                     Select Case PDiff
@@ -195,7 +195,7 @@ Partial Public Class FrmSettings
                             ELimit = 3
                     End Select
                 Else
-                    If j = 14 Then
+                    If bigType = 14 Then
                         ' Adds 25 instead of 50, so the level rises only once PDiff / 16 is within
                         ' a quarter of it. PDiff 12 gives 75 + 25 = 100, which is level 1; PDiff
                         ' 11 gives 0.

@@ -16,14 +16,14 @@ Partial Public Class FrmSettings
 
             'Calculate current value
             Dim BigType As Integer
-            Dim ActVar, Var2 As Object
+            Dim currentValue, savedValue As Object
             ' The list index maps to a value as index * VStep + Min; with Min 0 and VStep 5, index
             ' 3 gives 15.
-            ActVar = CboSTime.SelectedIndex * prDeviceHandle.DevicePara(ParaNames.SoftStartTime).VStep + prDeviceHandle.DevicePara(ParaNames.SoftStartTime).Min
-            Var2 = prDeviceHandle.DevicePara(ParaNames.SoftStartTime).Saved
+            currentValue = CboSTime.SelectedIndex * prDeviceHandle.DevicePara(ParaNames.SoftStartTime).VStep + prDeviceHandle.DevicePara(ParaNames.SoftStartTime).Min
+            savedValue = prDeviceHandle.DevicePara(ParaNames.SoftStartTime).Saved
             ' The comparison is against the saved value, not the pending one, so red means it
             ' differs from what is saved on the device.
-            If ActVar <> Var2 Then
+            If currentValue <> savedValue Then
                 CboSTime.ForeColor = System.Drawing.ColorTranslator.FromOle(COLOR_RED)
             Else
                 CboSTime.ForeColor = Color.Black
@@ -53,10 +53,10 @@ Partial Public Class FrmSettings
             If Not IsInitialized Then Exit Sub
 
             'Calculate current value
-            Dim ActVar, Var2 As Object
-            ActVar = CboMaskTest.SelectedIndex * prDeviceHandle.DevicePara(ParaNames.MaskTestTime).VStep + prDeviceHandle.DevicePara(ParaNames.MaskTestTime).Min
-            Var2 = prDeviceHandle.DevicePara(ParaNames.MaskTestTime).Saved
-            If ActVar <> Var2 Then
+            Dim currentValue, savedValue As Object
+            currentValue = CboMaskTest.SelectedIndex * prDeviceHandle.DevicePara(ParaNames.MaskTestTime).VStep + prDeviceHandle.DevicePara(ParaNames.MaskTestTime).Min
+            savedValue = prDeviceHandle.DevicePara(ParaNames.MaskTestTime).Saved
+            If currentValue <> savedValue Then
                 CboMaskTest.ForeColor = System.Drawing.ColorTranslator.FromOle(COLOR_RED)
             Else
                 CboMaskTest.ForeColor = Color.Black
@@ -79,12 +79,12 @@ Partial Public Class FrmSettings
             If prDeviceHandle.DevicePara(ParaNames.MaskAlarmState).Value = 0 Then Exit Sub
 
             'Calculate current value
-            Dim ActVar, Var2 As Object
+            Dim currentValue, savedValue As Object
             ' This uses the same index-to-value mapping as the soft-start time, with the
             ' MaskAlarmTime step and minimum.
-            ActVar = CboAlarmDelay.SelectedIndex * prDeviceHandle.DevicePara(ParaNames.MaskAlarmTime).VStep + prDeviceHandle.DevicePara(ParaNames.MaskAlarmTime).Min
-            Var2 = prDeviceHandle.DevicePara(ParaNames.MaskAlarmTime).Saved
-            If ActVar <> Var2 Then
+            currentValue = CboAlarmDelay.SelectedIndex * prDeviceHandle.DevicePara(ParaNames.MaskAlarmTime).VStep + prDeviceHandle.DevicePara(ParaNames.MaskAlarmTime).Min
+            savedValue = prDeviceHandle.DevicePara(ParaNames.MaskAlarmTime).Saved
+            If currentValue <> savedValue Then
                 CboAlarmDelay.ForeColor = System.Drawing.ColorTranslator.FromOle(COLOR_RED)
             Else
                 CboAlarmDelay.ForeColor = Color.Black
@@ -105,10 +105,10 @@ Partial Public Class FrmSettings
             If prDeviceHandle.DevicePara(ParaNames.MaskAlarmState).Value = 0 Then Exit Sub
 
             'Calculate current value
-            Dim ActVar, Var2 As Object
-            ActVar = CboPressDiff.SelectedIndex * prDeviceHandle.DevicePara(ParaNames.MaskAlarmPress).VStep + prDeviceHandle.DevicePara(ParaNames.MaskAlarmPress).Min
-            Var2 = prDeviceHandle.DevicePara(ParaNames.MaskAlarmPress).Saved
-            If ActVar <> Var2 Then
+            Dim currentValue, savedValue As Object
+            currentValue = CboPressDiff.SelectedIndex * prDeviceHandle.DevicePara(ParaNames.MaskAlarmPress).VStep + prDeviceHandle.DevicePara(ParaNames.MaskAlarmPress).Min
+            savedValue = prDeviceHandle.DevicePara(ParaNames.MaskAlarmPress).Saved
+            If currentValue <> savedValue Then
                 CboPressDiff.ForeColor = System.Drawing.ColorTranslator.FromOle(COLOR_RED)
             Else
                 CboPressDiff.ForeColor = Color.Black
