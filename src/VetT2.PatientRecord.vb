@@ -1,7 +1,7 @@
 Imports ObdeRa.devicedef
 Imports ObdeRa.devicelog
 
-' The patient record of the VetT2 family: ReadPatientData and SendPatientData (VetT2.13, VetT2.19)
+' The patient record of the VetT2 family: ReadPatientData and SendPatientData (VetT2.PresetAndSendParameters.vb, VetT2.SendPatientDataAndDevicePower.vb)
 ' call WritePatientData, IniPatientSend and WritePatientSend, which the family did not hold. The
 ' record is the 2604-byte one of GetBlockNumber(128) (41 blocks of 64 bytes, the sixth of 44), the
 ' same record and block list as FlexTREND1700's, whose shared members serve both families.
