@@ -30,8 +30,8 @@ Partial Public Class ParaNameCollection
             ' A fresh table has nothing pending, so every entry starts with Changed = 0. Saved
             ' and Value both start at Def, so saved and current values agree.
             .Changed = 0
-            .Saved = CInt(0)
-            .Value = CInt(0)
+            .Saved = 0
+            .Value = 0
             .Form = 0
             ' Factory = True marks the entry as restored to Def by a factory reset. Counters,
             ' clock fields and identity strings below use False so a reset leaves them alone.
@@ -51,8 +51,8 @@ Partial Public Class ParaNameCollection
             .Unit = " "
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(1)
-            .Value = CInt(1)
+            .Saved = 1
+            .Value = 1
             .Form = 0
             .Factory = True
         End With
@@ -69,8 +69,8 @@ Partial Public Class ParaNameCollection
             .Unit = "s"
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(10)
-            .Value = CInt(10)
+            .Saved = 10
+            .Value = 10
             .Form = 0
             .Factory = True
         End With
@@ -88,8 +88,8 @@ Partial Public Class ParaNameCollection
             .Unit = "hPa"
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(30)
-            .Value = CInt(30)
+            .Saved = 30
+            .Value = 30
             .Form = 0
             .Factory = True
         End With
@@ -106,8 +106,8 @@ Partial Public Class ParaNameCollection
             .Unit = " "
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(3)
-            .Value = CInt(3)
+            .Saved = 3
+            .Value = 3
             .Form = 0
             .Factory = True
         End With
@@ -122,8 +122,8 @@ Partial Public Class ParaNameCollection
             .Unit = " "
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(0)
-            .Value = CInt(0)
+            .Saved = 0
+            .Value = 0
             .Form = 0
             ' This reads the software version of the current device while the table is built.
             ' A device must therefore be selected before this runs, and the table rebuilt when
@@ -146,8 +146,8 @@ Partial Public Class ParaNameCollection
             .Unit = " "
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(0)
-            .Value = CInt(0)
+            .Saved = 0
+            .Value = 0
             .Form = 0
             .Factory = True
         End With
@@ -182,8 +182,8 @@ Partial Public Class ParaNameCollection
             .Unit = "h"
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(0)
-            .Value = CInt(0)
+            .Saved = 0
+            .Value = 0
             .Form = 1
             .Factory = False
         End With
@@ -198,8 +198,8 @@ Partial Public Class ParaNameCollection
             .Unit = " "
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(0)
-            .Value = CInt(0)
+            .Saved = 0
+            .Value = 0
             .Form = 1
             .Factory = True
         End With
@@ -214,8 +214,8 @@ Partial Public Class ParaNameCollection
             .Unit = "h"
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(7)
-            .Value = CInt(7)
+            .Saved = 7
+            .Value = 7
             .Form = 1
             .Factory = True
         End With
@@ -230,8 +230,8 @@ Partial Public Class ParaNameCollection
             .Unit = "min"
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(0)
-            .Value = CInt(0)
+            .Saved = 0
+            .Value = 0
             .Form = 1
             .Factory = True
         End With
@@ -247,8 +247,8 @@ Partial Public Class ParaNameCollection
             .Unit = "min"
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(5)
-            .Value = CInt(5)
+            .Saved = 5
+            .Value = 5
             .Form = 1
             .Factory = True
         End With
@@ -263,8 +263,8 @@ Partial Public Class ParaNameCollection
             .Unit = " "
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(5)
-            .Value = CInt(5)
+            .Saved = 5
+            .Value = 5
             .Form = 0
             .Factory = True
         End With
@@ -279,8 +279,8 @@ Partial Public Class ParaNameCollection
             .Unit = " "
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(1)
-            .Value = CInt(1)
+            .Saved = 1
+            .Value = 1
             .Form = 0
             .Factory = True
         End With
@@ -295,8 +295,8 @@ Partial Public Class ParaNameCollection
             .Unit = " "
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(0)
-            .Value = CInt(0)
+            .Saved = 0
+            .Value = 0
             .Form = 0
             .Factory = False
         End With
@@ -313,8 +313,8 @@ Partial Public Class ParaNameCollection
             .Unit = "h"
             .Mode = "Extern"
             .Changed = 0
-            .Saved = CInt(250)
-            .Value = CInt(250)
+            .Saved = 250
+            .Value = 250
             .Form = 1
             .Factory = True
         End With
@@ -331,8 +331,8 @@ Partial Public Class ParaNameCollection
             .Unit = "h"
             .Mode = "Extern"
             .Changed = 0
-            .Saved = CInt(5000)
-            .Value = CInt(5000)
+            .Saved = 5000
+            .Value = 5000
             .Form = 1
             .Factory = True
         End With
@@ -347,8 +347,8 @@ Partial Public Class ParaNameCollection
             .Unit = "h"
             .Mode = "Extern"
             .Changed = 0
-            .Saved = CInt(0)
-            .Value = CInt(0)
+            .Saved = 0
+            .Value = 0
             .Form = 1
             .Factory = False
         End With
@@ -363,8 +363,8 @@ Partial Public Class ParaNameCollection
             .Unit = "h"
             .Mode = "Extern"
             .Changed = 0
-            .Saved = CInt(0)
-            .Value = CInt(0)
+            .Saved = 0
+            .Value = 0
             .Form = 1
             .Factory = False
         End With
@@ -379,8 +379,8 @@ Partial Public Class ParaNameCollection
             .Unit = "h"
             .Mode = "Extern"
             .Changed = 0
-            .Saved = CInt(0)
-            .Value = CInt(0)
+            .Saved = 0
+            .Value = 0
             .Form = 1
             .Factory = False
         End With
@@ -429,8 +429,8 @@ Partial Public Class ParaNameCollection
             .Unit = ""
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(0)
-            .Value = CInt(0)
+            .Saved = 0
+            .Value = 0
             .Form = 0
             .Factory = True
         End With
@@ -447,8 +447,8 @@ Partial Public Class ParaNameCollection
             .Unit = "h"
             .Mode = "Intern"
             .Changed = 0
-            .Saved = CInt(17500)
-            .Value = CInt(17500)
+            .Saved = 17500
+            .Value = 17500
             .Form = 1
             .Factory = True
         End With
@@ -463,8 +463,8 @@ Partial Public Class ParaNameCollection
             .Unit = "h"
             .Mode = "Intern"
             .Changed = 0
-            .Saved = CInt(0)
-            .Value = CInt(0)
+            .Saved = 0
+            .Value = 0
             .Form = 1
             .Factory = False
         End With
@@ -479,8 +479,8 @@ Partial Public Class ParaNameCollection
             .Unit = "h"
             .Mode = "Intern"
             .Changed = 0
-            .Saved = CInt(0)
-            .Value = CInt(0)
+            .Saved = 0
+            .Value = 0
             .Form = 1
             .Factory = False
         End With
@@ -497,8 +497,8 @@ Partial Public Class ParaNameCollection
             .Unit = "hPa"
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(120)
-            .Value = CInt(120)
+            .Saved = 120
+            .Value = 120
             .Form = 0
             .Factory = True
         End With
@@ -515,8 +515,8 @@ Partial Public Class ParaNameCollection
             .Unit = "hPa"
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(60)
-            .Value = CInt(60)
+            .Saved = 60
+            .Value = 60
             .Form = 0
             .Factory = True
         End With
@@ -533,8 +533,8 @@ Partial Public Class ParaNameCollection
             .Unit = "s"
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(3)
-            .Value = CInt(3)
+            .Saved = 3
+            .Value = 3
             .Form = 0
             .Factory = True
         End With
@@ -549,8 +549,8 @@ Partial Public Class ParaNameCollection
             .Unit = "s"
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(3)
-            .Value = CInt(3)
+            .Saved = 3
+            .Value = 3
             .Form = 0
             .Factory = True
         End With
@@ -565,8 +565,8 @@ Partial Public Class ParaNameCollection
             .Unit = " "
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(1)
-            .Value = CInt(1)
+            .Saved = 1
+            .Value = 1
             .Form = 0
             .Factory = True
         End With
@@ -581,8 +581,8 @@ Partial Public Class ParaNameCollection
             .Unit = " "
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(0)
-            .Value = CInt(0)
+            .Saved = 0
+            .Value = 0
             .Form = 0
             .Factory = True
         End With
@@ -597,8 +597,8 @@ Partial Public Class ParaNameCollection
             .Unit = " "
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(3)
-            .Value = CInt(3)
+            .Saved = 3
+            .Value = 3
             .Form = 0
             .Factory = True
         End With
@@ -613,8 +613,8 @@ Partial Public Class ParaNameCollection
             .Unit = " "
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(0)
-            .Value = CInt(0)
+            .Saved = 0
+            .Value = 0
             .Form = 0
             .Factory = True
         End With
@@ -629,8 +629,8 @@ Partial Public Class ParaNameCollection
             .Unit = "bpm"
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(10)
-            .Value = CInt(10)
+            .Saved = 10
+            .Value = 10
             .Form = 0
             .Factory = True
         End With
@@ -645,8 +645,8 @@ Partial Public Class ParaNameCollection
             .Unit = "%"
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(30)
-            .Value = CInt(30)
+            .Saved = 30
+            .Value = 30
             .Form = 0
             .Factory = True
         End With
@@ -661,8 +661,8 @@ Partial Public Class ParaNameCollection
             .Unit = "s"
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(5)
-            .Value = CInt(5)
+            .Saved = 5
+            .Value = 5
             .Form = 0
             .Factory = True
         End With
@@ -677,8 +677,8 @@ Partial Public Class ParaNameCollection
             .Unit = " "
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(0)
-            .Value = CInt(0)
+            .Saved = 0
+            .Value = 0
             .Form = 0
             .Factory = True
         End With
@@ -693,8 +693,8 @@ Partial Public Class ParaNameCollection
             .Unit = "min"
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(10)
-            .Value = CInt(10)
+            .Saved = 10
+            .Value = 10
             .Form = 0
             .Factory = True
         End With
@@ -709,8 +709,8 @@ Partial Public Class ParaNameCollection
             .Unit = " "
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(1)
-            .Value = CInt(1)
+            .Saved = 1
+            .Value = 1
             .Form = 0
             .Factory = True
         End With
@@ -725,8 +725,8 @@ Partial Public Class ParaNameCollection
             .Unit = " "
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(0)
-            .Value = CInt(0)
+            .Saved = 0
+            .Value = 0
             .Form = 0
             .Factory = False
         End With
@@ -741,8 +741,8 @@ Partial Public Class ParaNameCollection
             .Unit = " "
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(242)
-            .Value = CInt(242)
+            .Saved = 242
+            .Value = 242
             .Form = 0
             .Factory = False
         End With
@@ -757,8 +757,8 @@ Partial Public Class ParaNameCollection
             .Unit = " "
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(1)
-            .Value = CInt(1)
+            .Saved = 1
+            .Value = 1
             .Form = 1
             .Factory = False
         End With
@@ -773,8 +773,8 @@ Partial Public Class ParaNameCollection
             .Unit = " "
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(1)
-            .Value = CInt(1)
+            .Saved = 1
+            .Value = 1
             .Form = 1
             .Factory = False
         End With
@@ -791,8 +791,8 @@ Partial Public Class ParaNameCollection
             .Unit = " "
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(0)
-            .Value = CInt(0)
+            .Saved = 0
+            .Value = 0
             .Form = 1
             .Factory = False
         End With
@@ -807,8 +807,8 @@ Partial Public Class ParaNameCollection
             .Unit = " "
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(0)
-            .Value = CInt(0)
+            .Saved = 0
+            .Value = 0
             .Form = 1
             .Factory = False
         End With
@@ -823,8 +823,8 @@ Partial Public Class ParaNameCollection
             .Unit = " "
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(0)
-            .Value = CInt(0)
+            .Saved = 0
+            .Value = 0
             .Form = 1
             .Factory = False
         End With
@@ -839,8 +839,8 @@ Partial Public Class ParaNameCollection
             .Unit = " "
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(0)
-            .Value = CInt(0)
+            .Saved = 0
+            .Value = 0
             .Form = 1
             .Factory = False
         End With
@@ -856,8 +856,8 @@ Partial Public Class ParaNameCollection
             .Unit = " "
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(1)
-            .Value = CInt(1)
+            .Saved = 1
+            .Value = 1
             .Form = 1
             .Factory = False
         End With
@@ -872,8 +872,8 @@ Partial Public Class ParaNameCollection
             .Unit = "min"
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(0)
-            .Value = CInt(0)
+            .Saved = 0
+            .Value = 0
             .Form = 0
             .Factory = True
         End With
@@ -888,8 +888,8 @@ Partial Public Class ParaNameCollection
             .Unit = " "
             .Mode = "All"
             .Changed = 0
-            .Saved = CInt(0)
-            .Value = CInt(0)
+            .Saved = 0
+            .Value = 0
             .Form = 0
             .Factory = True
         End With
