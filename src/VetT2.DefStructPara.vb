@@ -209,7 +209,7 @@ Partial Public Class VetT2
             ParaNames.IFlex = -1
             ParaNames.EFlex = -1
             ParaNames.SalesVersion = -1
-            If devicelog.DeviceModel.getInstance().CurrentDevice.SoftwareVersion >= Convert.ToSingle(3) Then
+            If devicelog.DeviceModel.getInstance().CurrentDevice.SoftwareVersion >= 3 Then
 
                 'iFlex
                 ParaNames.IFlex = 88

@@ -1796,7 +1796,7 @@ Inherits Device
                 ' Calibration is shown only when all of these hold: the device does not use the CI
                 ' protocol, its software version is from 2 up to but not including 5.251 (compared
                 ' as Single), it is not a POINT, and ServiceMode is 1 or 2.
-                If (devicelog.DeviceModel.getInstance.CurrentDevice.SoftwareVersion >= Convert.ToSingle(2) And devicelog.DeviceModel.getInstance.CurrentDevice.SoftwareVersion < Convert.ToSingle(5.251) And Not (devicelog.DeviceModel.getInstance.CurrentDevice.ID.Equals(devicedef.AcceptedDevices.POINT.ID))) Then
+                If (devicelog.DeviceModel.getInstance.CurrentDevice.SoftwareVersion >= 2 And devicelog.DeviceModel.getInstance.CurrentDevice.SoftwareVersion < Convert.ToSingle(5.251) And Not (devicelog.DeviceModel.getInstance.CurrentDevice.ID.Equals(devicedef.AcceptedDevices.POINT.ID))) Then
                     Select Case ServiceMode
                         Case 1, 2
                             x.BtnCalibration.Visible = True

@@ -715,12 +715,12 @@ Partial Public Class VetT2
             End With
             ' LblTest is used to measure both button captions. Mid ends up holding the larger of
             ' the two widths, and both buttons are 2.5 times that wide.
-            Mid = CInt(Frm.LblTest.Width)
+            Mid = Frm.LblTest.Width
             With Frm.LblTest
                 .Text = PRFrmMain.PatLng(19)
             End With
             If (Mid < Frm.LblTest.Width) Then
-                Mid = CInt(Frm.LblTest.Width)
+                Mid = Frm.LblTest.Width
             End If
 
             Frm.BtnReset.Text = PRFrmMain.PatLng(18)
@@ -741,7 +741,7 @@ Partial Public Class VetT2
             ' This must follow the button placement. The panel ends below the buttons by the same
             ' margin as LblPatient.Top, and the two lower panels take their size and position from
             ' this height.
-            Frm.PnlPatient.Height = CInt(Frm.BtnReset.Top + Frm.BtnReset.Height + Frm.LblPatient.Top)
+            Frm.PnlPatient.Height = Frm.BtnReset.Top + Frm.BtnReset.Height + Frm.LblPatient.Top
 
 
             ' ----------------------------------------------------------------------------
@@ -763,10 +763,10 @@ Partial Public Class VetT2
             With Frm.PnlCharacter
                 .BorderStyle = BorderStyle.Fixed3D
                 .Width = CInt(2 * Abstand + Breite)
-                .Height = CInt(Frm.PnlDisplay.Height)
-                .Top = CInt(Frm.PnlDisplay.Top)
+                .Height = Frm.PnlDisplay.Height
+                .Top = Frm.PnlDisplay.Top
                 ' This aligns the right edge of PnlCharacter with the right edge of PnlPatient.
-                .Left = CInt(Frm.PnlPatient.Left + (Frm.PnlPatient.Width - Frm.PnlCharacter.Width))
+                .Left = Frm.PnlPatient.Left + (Frm.PnlPatient.Width - Frm.PnlCharacter.Width)
                 .Parent = Frm
             End With
             With Frm.LblDisplay
@@ -944,7 +944,7 @@ Partial Public Class VetT2
                     SaeulenBreite = CLng(0.94 * Breite / 60) 'Breite einer Säule
                     ' Bottom stops holding the form height here and becomes the 2-pixel gap
                     ' between bars. Nothing after the Select may read it as the form height.
-                    Bottom = CLng(2) ' Breite zwischen den Säulen
+                    Bottom = 2 ' Breite zwischen den Säulen
                     SaeulenBreite -= 2
 
                     ' The chart is rebuilt only when IsInitialized is False. Once it is True,
@@ -963,10 +963,10 @@ Partial Public Class VetT2
 
                         With Frm.PnlColor
                             .BackColor = Drawing.ColorTranslator.FromOle(Deklarationen.COLOR_PANEL)
-                            .Top = CInt(0)
+                            .Top = 0
                             .Height = CInt(0.1 * v)
                             .Width = Convert.ToInt32((SaeulenBreite * 60) + (Bottom * 61))
-                            .Left = CInt(0)
+                            .Left = 0
                             .Parent = Frm.PnlBack
                         End With
 
@@ -1050,7 +1050,7 @@ Partial Public Class VetT2
                     ' Fifty bars cover 0 to 25, half a unit per bar. The layout is the same as the
                     ' 60-bar case, with 49 separators and 51 gaps.
                     SaeulenBreite = CLng(0.94 * Breite / 50) 'Breite einer Säule
-                    Bottom = CLng(2) ' Breite zwischen den Säulen
+                    Bottom = 2 ' Breite zwischen den Säulen
                     SaeulenBreite -= 2
 
                     If (Frm.IsInitialized = False) Then
@@ -1064,10 +1064,10 @@ Partial Public Class VetT2
 
                         With Frm.PnlColor
                             .BackColor = Drawing.ColorTranslator.FromOle(Deklarationen.COLOR_PANEL)
-                            .Top = CInt(0)
+                            .Top = 0
                             .Height = CInt(0.1 * v)
                             .Width = Convert.ToInt32((SaeulenBreite * 50) + (Bottom * 51))
-                            .Left = CInt(0)
+                            .Left = 0
                             .Parent = Frm.PnlBack
                         End With
 
@@ -1165,10 +1165,10 @@ Partial Public Class VetT2
 
                         With Frm.PnlColor
                             .BackColor = Drawing.ColorTranslator.FromOle(Deklarationen.COLOR_PANEL)
-                            .Top = CInt(0)
+                            .Top = 0
                             .Height = CInt(0.1 * v)
                             .Width = CInt((SaeulenBreite * 40) + (Bottom * 21) + (L * 20))
-                            .Left = CInt(0)
+                            .Left = 0
 
                             .Parent = Frm.PnlBack
                         End With
@@ -1189,7 +1189,7 @@ Partial Public Class VetT2
 
                             PnlPressureBack.AddNewPanel()
                             Frm.PnlColor.Controls.Add(PnlPressureBack.Item(i))
-                            PnlPressureBack.Item(i).Top = CInt(0)
+                            PnlPressureBack.Item(i).Top = 0
                             PnlPressureBack.Item(i).Height = CInt(v)
 
                             PnlPressureBack.Item(i).Left = CInt(Bottom + SaeulenBreite + (i * SaeulenBreite) + temp)

@@ -131,7 +131,7 @@ Partial Public Class VetT2
                 ' area of 1.5 rows. From software version 3 there are 7.5 rows, including the
                 ' extra sales version row. For example, a panel height of 392 and a border of 56
                 ' give 392 / 6.5 - 11.2 = 49, or 392 / 7.5 - 11.2 = 41.
-                If DeviceModel.getInstance.CurrentDevice.SoftwareVersion < Convert.ToSingle(3) Then
+                If DeviceModel.getInstance.CurrentDevice.SoftwareVersion < 3 Then
                     pnlItemsButtonHeight = .Height / 6.5 - 0.2 * pnlBaseBorder
                 Else
                     pnlItemsButtonHeight = .Height / 7.5 - 0.2 * pnlBaseBorder
@@ -281,7 +281,7 @@ Partial Public Class VetT2
             ' and pushes the intro area to row 7.
             Dim itemCounter As Integer = 6
 
-            If DeviceModel.getInstance.CurrentDevice.SoftwareVersion >= Convert.ToSingle(3) Then
+            If DeviceModel.getInstance.CurrentDevice.SoftwareVersion >= 3 Then
 
                 'PnlSalesVersion
                 With prForm.PnlSalesversion

@@ -177,7 +177,7 @@ Partial Public Class VetT2
 				DevicePara(ParaNames.EDS).Value = RawData(198)
 			End If
 			'** Version 1 >= 3.0 *************************************************************
-			If devicelog.DeviceModel.getInstance.CurrentDevice.SoftwareVersion >= Convert.ToSingle(3.0) And UBound(RawData) >= 201 Then
+			If devicelog.DeviceModel.getInstance.CurrentDevice.SoftwareVersion >= 3.0 And UBound(RawData) >= 201 Then
 				DevicePara(ParaNames.IFlex).Value = RawData(200)
 				DevicePara(ParaNames.EFlex).Value = RawData(201)
 			End If

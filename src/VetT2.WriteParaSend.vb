@@ -336,7 +336,7 @@ Partial Public Class VetT2
             End If
 
             ' IFlex and EFlex at 200 and 201 are written only for firmware 3 and later.
-            If DeviceModel.getInstance().CurrentDevice.SoftwareVersion >= Convert.ToSingle(3) Then
+            If DeviceModel.getInstance().CurrentDevice.SoftwareVersion >= 3 Then
                 If DevicePara(ParaNames.IFlex).Changed = 1 Then
                     ParaSend(200) = CByte(DevicePara(ParaNames.IFlex).Value)
                 End If
