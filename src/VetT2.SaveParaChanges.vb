@@ -287,7 +287,7 @@ Partial Public Class VetT2
                 ' send.
                 If MsgBox(PRFrmMain.IniLng(7) & vbCrLf & PRFrmMain.IniLng(25), vbQuestion + vbYesNo, ProgName) = vbYes Then
                     PRFrmMain.MnuASearch_Click(Nothing, Nothing)
-                    'EZM, bugfix 1196:  check if device normally is online
+                    'EZM: check if device normally is online
                 End If
             End If
         Catch ex As Exception
