@@ -16,8 +16,7 @@ Partial Public Class VetT2
             ' them.
             If prDeviceHandle.DevicePara(ParaNames.AutoState).Saved = 1 Then ParaSend(10) = 0
             ParaSend(15) = 0
-            Dim result As Integer = DeviceModel.getInstance.PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
-            Return result
+            Return DeviceModel.getInstance.PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
         Catch exp As Exception
             ' The exception is only logged; the function then returns 0, the default value of
             ' Integer.
