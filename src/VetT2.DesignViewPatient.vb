@@ -25,7 +25,7 @@ Partial Public Class VetT2
         Dim h, L As Long
         Dim R As Integer
         Dim Pen As New Drawing.Pen(Drawing.Color.DarkGoldenrod)
-        Dim Ftemp1, Ftemp2 As Single
+        Dim BMIWeight, BMIHeight As Single
         sf = New Drawing.StringFormat
         Dim PressUnit As String
 
@@ -615,9 +615,9 @@ Partial Public Class VetT2
             If (Frm.TxtWeight.Text <> "" And Frm.TxtHeight.Text <> "") Then
 
                 If (PatientPara(9).Value <> 0) Then
-                    Ftemp1 = (PatientPara(8).Value / PatientPara(8).Convert)
-                    Ftemp2 = (PatientPara(9).Value / PatientPara(9).Convert / 100)
-                    Frm.LblBMIValue.Text = Format(Ftemp1 / (Ftemp2 ^ 2), "0.0")
+                    BMIWeight = (PatientPara(8).Value / PatientPara(8).Convert)
+                    BMIHeight = (PatientPara(9).Value / PatientPara(9).Convert / 100)
+                    Frm.LblBMIValue.Text = Format(BMIWeight / (BMIHeight ^ 2), "0.0")
                 End If
 
             End If

@@ -170,7 +170,7 @@ Partial Public Class VetT2
         changeSendButtonState(ParaIndex)
     End Function
     Public Overridable Function saveParaChanges(ByVal ParaIndex As Integer, ByVal sValue As String)
-        Dim blnState As Boolean, Helpvar As Integer
+        Dim blnState As Boolean, LanguageIndex As Integer
         Dim cHChar As Char, lngFor As Integer
         If ParaIndex < 256 Then
             Select Case ParaIndex
@@ -189,19 +189,19 @@ Partial Public Class VetT2
                         Device.DevicePara(ParaIndex).Value = sValue
                     End If
                 Case ParaNames.Language
-                    For Helpvar = 0 To UBound(PRFrmMain.LngLng)
-                        If StrComp(sValue, PRFrmMain.LngLng(Helpvar), Microsoft.VisualBasic.CompareMethod.Text) = 0 Then Exit For
+                    For LanguageIndex = 0 To UBound(PRFrmMain.LngLng)
+                        If StrComp(sValue, PRFrmMain.LngLng(LanguageIndex), Microsoft.VisualBasic.CompareMethod.Text) = 0 Then Exit For
                     Next
-                    ' If no match is found, the loop leaves Helpvar one past the last index. The
+                    ' If no match is found, the loop leaves LanguageIndex one past the last index. The
                     ' language then falls back to Saved and counts as unchanged.
-                    If Helpvar > UBound(PRFrmMain.LngLng) Then
+                    If LanguageIndex > UBound(PRFrmMain.LngLng) Then
                         Device.DevicePara(ParaIndex).Value = Device.DevicePara(ParaIndex).Saved
                         Device.DevicePara(ParaIndex).Changed = 0
                     Else
-                        blnState = Helpvar <> Device.DevicePara(ParaIndex).Saved
+                        blnState = LanguageIndex <> Device.DevicePara(ParaIndex).Saved
                         If blnState Then Device.DevicePara(ParaIndex).Changed = 1 Else Device.DevicePara(ParaIndex).Changed = 0
                         ' The language is stored as its position in LngLng, not as the text.
-                        Device.DevicePara(ParaIndex).Value = Helpvar
+                        Device.DevicePara(ParaIndex).Value = LanguageIndex
                     End If
             End Select
         Else
@@ -220,7 +220,7 @@ Partial Public Class VetT2
     End Function
     Public Overridable Function saveParaChanges(ByVal ParaIndex As Integer, ByVal dValue As Date)
         Dim blnState As Boolean
-        Dim Helpvar As Integer
+        Dim PackedDate As Integer
         If ParaIndex >= 256 Then
             Select Case ParaIndex - 256
                 Case 7
@@ -228,10 +228,10 @@ Partial Public Class VetT2
                     ' 15 + 768 + 132382720 = 132383503. The Long overload also handles patient
                     ' index 7, so a value given there must use the same packing to compare equal
                     ' to Saved.
-                    Helpvar = dValue.Day + (dValue.Month * 256) + (dValue.Year * 65536)
-                    blnState = Device.PatientPara(ParaIndex - 256).Saved = Helpvar
+                    PackedDate = dValue.Day + (dValue.Month * 256) + (dValue.Year * 65536)
+                    blnState = Device.PatientPara(ParaIndex - 256).Saved = PackedDate
                     If blnState Then Device.PatientPara(ParaIndex - 256).Changed = 0 Else Device.PatientPara(ParaIndex - 256).Changed = 1
-                    Device.PatientPara(ParaIndex - 256).Value = Helpvar
+                    Device.PatientPara(ParaIndex - 256).Value = PackedDate
             End Select
         End If
         changeSendButtonState(ParaIndex)

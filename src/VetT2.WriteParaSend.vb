@@ -138,15 +138,15 @@ Partial Public Class VetT2
 
             If DevicePara(ParaNames.IntroText).Changed = 1 Then
 
-                Dim Parameterr As String
+                Dim IntroTextValue As String
                 Dim Para As String
                 Dim Pos As Long
 
-                Parameterr = CStr(DevicePara(ParaNames.IntroText).Value)
+                IntroTextValue = CStr(DevicePara(ParaNames.IntroText).Value)
 
                 ' InStr looks for the line break vbCrLf, and Mid from Pos + 2 drops exactly those
                 ' two characters. Only the first occurrence is removed.
-                Pos = InStr(Parameterr, vbCrLf)
+                Pos = InStr(IntroTextValue, vbCrLf)
 
                 If Pos = 0 Then
                     Para = CStr(DevicePara(ParaNames.IntroText).Value)
