@@ -254,11 +254,8 @@ Partial Public Class VetT2
 	End Function
 
 	Public Overridable Function SendParametersClicked()
-		Dim sp As Boolean
-
 		Try
-			sp = False
-			SendParameters(sp)
+			SendParameters(False)
 			WriteValuesOfView(prFrmSettings)
 		Catch ex As Exception
 			log.Error("error in Mehtod SendParametersClicked", ex)
