@@ -334,7 +334,7 @@ Partial Public Class VetT2
 		Dim ReturnCode As Long
 		Dim i As Long
 		Dim errstr As String
-		Dim e As Integer
+		Dim SentForm As Integer
 		Const WriteAlarm As Integer = &H10
 
 		Try
@@ -348,12 +348,12 @@ Partial Public Class VetT2
 					WriteParaSend()
 					'Write Therapiedruck1 (also Flex) per InsppPress
 					'WORKAROUND 94
-					e = 0
+					SentForm = 0
 				Else
 					WriteServiceParaSend()
 					'Write Therapiedruck1 per InsppPress
 					'WORKAROUND 94
-					e = 1
+					SentForm = 1
 				End If
 			End If
 
@@ -415,10 +415,10 @@ Partial Public Class VetT2
 			End If
 
 			For i = 0 To UBound(TempStore)
-				' Only parameters flagged as changed and belonging to the sent form (e = 0 for
+				' Only parameters flagged as changed and belonging to the sent form (SentForm = 0 for
 				' settings, 1 for service values) are checked. A match clears the flag; a mismatch
 				' keeps it at 1 and raises error 1080.
-				If DevicePara(i).Changed = 1 And DevicePara(i).Form = e Then  'only changed paramter, who have the same value as selected device are checked.
+				If DevicePara(i).Changed = 1 And DevicePara(i).Form = SentForm Then  'only changed paramter, who have the same value as selected device are checked.
 					' TimeSecond is never compared, only cleared.
 					If Not i = ParaNames.TimeSecond Then
 						If DevicePara(i).Value = TempStore(i) Then

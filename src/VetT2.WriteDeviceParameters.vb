@@ -16,7 +16,7 @@ Partial Public Class VetT2
     ''' failure keep their new values, and the Saved snapshot at the end is skipped.
     ''' </summary>
     Public Overridable Function WriteDeviceParameters(ByVal werks As Integer, ByVal ParameterRawData() As Byte)
-        Dim a As String
+        Dim IntroTextChar As String
         Try
             Dim Data() As Byte
             ' Arrays are reference types, so Data is the caller's array and not a copy. Writes to
@@ -250,25 +250,25 @@ Partial Public Class VetT2
                     ' matching Chr codes. Every other byte is passed straight to Chr.
                     Select Case (Data(j))
                         Case 132
-                            a = Chr(228) '"ä"
+                            IntroTextChar = Chr(228) '"ä"
                         Case 142
-                            a = Chr(196) '"Ä"
+                            IntroTextChar = Chr(196) '"Ä"
                         Case 129
-                            a = Chr(252) '"ü"
+                            IntroTextChar = Chr(252) '"ü"
                         Case 154
-                            a = Chr(220) '"Ü"
+                            IntroTextChar = Chr(220) '"Ü"
                         Case 148
-                            a = Chr(246) '"ö"
+                            IntroTextChar = Chr(246) '"ö"
                         Case 153
-                            a = Chr(214) '"Ö"
+                            IntroTextChar = Chr(214) '"Ö"
 
                         Case 224
-                            a = Chr(223) '"ß"
+                            IntroTextChar = Chr(223) '"ß"
                         Case Else
-                            a = Chr(Data(j)) 'Standard
+                            IntroTextChar = Chr(Data(j)) 'Standard
                     End Select
 
-                    DevicePara(ParaNames.IntroText).Value = DevicePara(ParaNames.IntroText).Value & a
+                    DevicePara(ParaNames.IntroText).Value = DevicePara(ParaNames.IntroText).Value & IntroTextChar
 
                     j = j + 1
                 Loop
