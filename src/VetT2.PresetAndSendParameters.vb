@@ -347,12 +347,10 @@ Partial Public Class VetT2
 				If TimesCounters = False Then
 					WriteParaSend()
 					'Write Therapiedruck1 (also Flex) per InsppPress
-					'WORKAROUND 94
 					SentForm = 0
 				Else
 					WriteServiceParaSend()
 					'Write Therapiedruck1 per InsppPress
-					'WORKAROUND 94
 					SentForm = 1
 				End If
 			End If
