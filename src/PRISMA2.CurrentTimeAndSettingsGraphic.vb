@@ -112,7 +112,7 @@ Partial Public Class PRISMA2
                                     .GraPnlGraphic.DrawString(.LblTest.Text, Font, Brush, x - .LblTest.Width, CSng(y - .LblTest.Height / 2))
 
                                     If j <> 0 And j <> GraphicHeight Then
-                                        DiagramGraphics.DrawLine(GreyPen, 0, y - .PicTop, CInt(.PicWidth), y - .PicTop)
+                                        DiagramGraphics.DrawLine(GreyPen, 0, y - .PicTop, .PicWidth, y - .PicTop)
                                     End If
 
                                 Next j
@@ -146,7 +146,7 @@ Partial Public Class PRISMA2
                                     End If
 
                                     If j <> 0 And j <> GraphicHeight Then
-                                        DiagramGraphics.DrawLine(GreyPen, 0, y - .PicTop, CInt(.PicWidth), y - .PicTop)
+                                        DiagramGraphics.DrawLine(GreyPen, 0, y - .PicTop, .PicWidth, y - .PicTop)
                                     End If
 
                                 Next j
@@ -166,19 +166,19 @@ Partial Public Class PRISMA2
                                 ' Time grid lines go at columns 3, 5 and 7, and 13, 15 and 17, out
                                 ' of 20.
                                 x = 3 * .StepX
-                                DiagramGraphics.DrawLine(GreyPen, x, 0, x, CInt(.PicHeight))
+                                DiagramGraphics.DrawLine(GreyPen, x, 0, x, .PicHeight)
                                 x = 5 * .StepX
-                                DiagramGraphics.DrawLine(GreyPen, x, 0, x, CInt(.PicHeight))
+                                DiagramGraphics.DrawLine(GreyPen, x, 0, x, .PicHeight)
                                 x = 7 * .StepX
-                                DiagramGraphics.DrawLine(GreyPen, x, 0, x, CInt(.PicHeight))
+                                DiagramGraphics.DrawLine(GreyPen, x, 0, x, .PicHeight)
 
                                 'linker und rechter bereich die nach den pfeil hin
                                 x = 13 * .StepX
-                                DiagramGraphics.DrawLine(GreyPen, x, 0, x, CInt(.PicHeight))
+                                DiagramGraphics.DrawLine(GreyPen, x, 0, x, .PicHeight)
                                 x = 15 * .StepX
-                                DiagramGraphics.DrawLine(GreyPen, x, 0, x, CInt(.PicHeight))
+                                DiagramGraphics.DrawLine(GreyPen, x, 0, x, .PicHeight)
                                 x = 17 * .StepX
-                                DiagramGraphics.DrawLine(GreyPen, x, 0, x, CInt(.PicHeight))
+                                DiagramGraphics.DrawLine(GreyPen, x, 0, x, .PicHeight)
 
                                 'Links
                                 x = 13 * .StepX
@@ -236,7 +236,7 @@ Partial Public Class PRISMA2
                                 End If
 
                                 If j <> 0 And j <> GraphicHeight Then
-                                    DiagramGraphics.DrawLine(GreyPen, 0, y - .PicTop, CInt(.PicWidth), y - .PicTop)
+                                    DiagramGraphics.DrawLine(GreyPen, 0, y - .PicTop, .PicWidth, y - .PicTop)
                                 End If
 
                             Next j
@@ -247,7 +247,7 @@ Partial Public Class PRISMA2
                             ' For example, 30 levels with Min 40 and Convert 10 give j = 26, which
                             ' is the line at 4.
                             GreyPen.Color = Color.Black
-                            DiagramGraphics.DrawLine(GreyPen, 0, .StepY * j, CInt(.PicWidth), .StepY * j)
+                            DiagramGraphics.DrawLine(GreyPen, 0, .StepY * j, .PicWidth, .StepY * j)
 
                             'Zeitachse 
                             x = .PicLeft
@@ -275,7 +275,7 @@ Partial Public Class PRISMA2
                                     Brush.Color = Color.Black
                                     .GraPnlGraphic.DrawString(.LblTest.Text, Font, Brush, x - .LblTest.Width / 2, y)
                                 ElseIf i = 10 Then
-                                    .LblTest.Text = CStr(0)
+                                    .LblTest.Text = "0"
                                     Brush.Color = Color.Black
                                     .GraPnlGraphic.DrawString(.LblTest.Text, Font, Brush, x - .LblTest.Width / 2, y)
                                 End If
@@ -287,7 +287,7 @@ Partial Public Class PRISMA2
                                 End If
 
                                 ' Subtracting PicLeft turns the panel x into a canvas x.
-                                DiagramGraphics.DrawLine(GreyPen, x - .PicLeft, 0, x - .PicLeft, CInt(.PicHeight))
+                                DiagramGraphics.DrawLine(GreyPen, x - .PicLeft, 0, x - .PicLeft, .PicHeight)
                             Next i
 
                             .HorBitmap1 = CType(.PicAux4.Image, Bitmap)
@@ -317,7 +317,7 @@ Partial Public Class PRISMA2
                                     GreyPen.Color = ColorTranslator.FromOle(COLOR_BACKGROUND)
                                 End If
 
-                                DiagramGraphics.DrawLine(GreyPen, 0, y - .PicTop, CInt(.PicWidth), y - .PicTop)
+                                DiagramGraphics.DrawLine(GreyPen, 0, y - .PicTop, .PicWidth, y - .PicTop)
                             Next i
 
                             'Zeitachse 
@@ -341,7 +341,7 @@ Partial Public Class PRISMA2
                                 End If
 
                                 If i <> 0 And i < 13 Then
-                                    DiagramGraphics.DrawLine(GreyPen, x - .PicLeft, 0, x - .PicLeft, CInt(.PicHeight))
+                                    DiagramGraphics.DrawLine(GreyPen, x - .PicLeft, 0, x - .PicLeft, .PicHeight)
                                 End If
 
                             Next i

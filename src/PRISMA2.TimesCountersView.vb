@@ -66,8 +66,8 @@ Partial Public Class PRISMA2 : Inherits BiLevel
                 .BackColor = PRFrmMain.BackColor
                 .AutoSize = True
                 .Text = PRFrmMain.ServiceLng(0)
-                .Left = FWidth * CDbl(2.82) / 100
-                .Top = FHeight * CDbl(0.675) / 100
+                .Left = FWidth * 2.82 / 100
+                .Top = FHeight * 0.675 / 100
             End With
 
             ' The counter panel is split into rows sized to fit its height. Worked example: a
@@ -75,9 +75,9 @@ Partial Public Class PRISMA2 : Inherits BiLevel
             ' 320. Spacing is 320 x 1.5% = 4.8, stored as 5. PosTop is 800 x 5.4% = 43.2,
             ' stored as 43. LineHeight is (320 - 7*5 - 43) / 6 = 40.3, stored as 40. Assigning
             ' to Long rounds each value.
-            Spacing = Frm.PnlCounter.Height * CDbl(1.5) / 100
+            Spacing = Frm.PnlCounter.Height * 1.5 / 100
             Len = Frm.PnlCounter.Width * CDbl(2) / 100
-            PosTop = FHeight * CDbl(5.4) / 100
+            PosTop = FHeight * 5.4 / 100
             ' Line width : 96%
             InTerval = Frm.PnlCounter.Width * CDbl(96) / 100
             'pnlFilterD, pnlFilterAge, pnlStandby, pnlBlowerR
@@ -520,15 +520,15 @@ Partial Public Class PRISMA2 : Inherits BiLevel
                 .BackColor = PRFrmMain.BackColor
                 .AutoSize = True
                 .Text = PRFrmMain.ServiceLng(32)
-                .Left = FWidth * CDbl(2.82) / 100
-                .Top = FHeight * CDbl(0.675) / 100
+                .Left = FWidth * 2.82 / 100
+                .Top = FHeight * 0.675 / 100
             End With
             ' Spacing is still taken from the counter panel's height, so rows in the right
             ' column line up with rows in the left column. Len and InTerval follow the
             ' date/time panel's width instead.
-            Spacing = Frm.PnlCounter.Height * CDbl(1.5) / 100
+            Spacing = Frm.PnlCounter.Height * 1.5 / 100
             Len = Frm.PnlDTA.Width * CDbl(2) / 100
-            PosTop = FHeight * CDbl(5.4) / 100
+            PosTop = FHeight * 5.4 / 100
             InTerval = Frm.PnlDTA.Width * CDbl(96) / 100
             '*****************Date Panel ******************************************************
             With Frm.PnlDate
@@ -611,14 +611,14 @@ Partial Public Class PRISMA2 : Inherits BiLevel
                 .BackColor = PRFrmMain.BackColor
                 .AutoSize = True
                 .Text = PRFrmMain.ServiceLng(48)
-                .Left = FWidth * CDbl(2.82) / 100
-                .Top = FHeight * CDbl(0.675) / 100
+                .Left = FWidth * 2.82 / 100
+                .Top = FHeight * 0.675 / 100
             End With
             ' Len and InTerval are taken from PnlDTA, which has the same 45% width as
             ' PnlAlarm, so both right-hand panels share one row geometry.
-            Spacing = Frm.PnlCounter.Height * CDbl(1.5) / 100
+            Spacing = Frm.PnlCounter.Height * 1.5 / 100
             Len = Frm.PnlDTA.Width * CDbl(2) / 100
-            PosTop = FHeight * CDbl(5.4) / 100
+            PosTop = FHeight * 5.4 / 100
             InTerval = Frm.PnlDTA.Width * CDbl(96) / 100
             '*****************Date Panel for ActiveAlarm ******************************************************
             With Frm.PnlActiveAlarm
@@ -787,7 +787,7 @@ Partial Public Class PRISMA2 : Inherits BiLevel
                 ' panel. LineHeight is reused from PnlFilterD, so internal rows match the
                 ' counter rows.
                 PosTop = FHeight * CDbl(3) / 100 + Frm.PnlCounter.Top + Frm.PnlCounter.Height
-                Spacing = Frm.PnlCounter.Height * CDbl(1.5) / 100
+                Spacing = Frm.PnlCounter.Height * 1.5 / 100
                 Len = Frm.PnlCounter.Width * CDbl(2) / 100
                 LineHeight = Frm.PnlFilterD.Height
                 InTerval = Frm.PnlCounter.Width * CDbl(96) / 100
@@ -804,8 +804,8 @@ Partial Public Class PRISMA2 : Inherits BiLevel
                     .BackColor = PRFrmMain.BackColor
                     .AutoSize = True
                     .Text = PRFrmMain.ServiceLng(22)
-                    .Left = FWidth * CDbl(2.82) / 100
-                    .Top = FHeight * CDbl(0.675) / 100
+                    .Left = FWidth * 2.82 / 100
+                    .Top = FHeight * 0.675 / 100
                 End With
                 With Frm.PnlDIntro
                     .Visible = False
@@ -838,7 +838,7 @@ Partial Public Class PRISMA2 : Inherits BiLevel
                     .Visible = True
                 End With
 
-                PosTop = FHeight * CDbl(5.4) / 100
+                PosTop = FHeight * 5.4 / 100
                 '*****************Real time StandBy Panel ******************************************************
                 With Frm.PnlIStandby
                     .Left = Len
@@ -973,7 +973,7 @@ Partial Public Class PRISMA2 : Inherits BiLevel
                 ' form height below the counter panel and shows all its rows except
                 ' PnlIStandbyD.
                 PosTop = FHeight * CDbl(4) / 100 + Frm.PnlCounter.Top + Frm.PnlCounter.Height
-                Spacing = Frm.PnlCounter.Height * CDbl(1.5) / 100
+                Spacing = Frm.PnlCounter.Height * 1.5 / 100
                 Len = Frm.PnlCounter.Width * CDbl(2) / 100
                 LineHeight = Frm.PnlFilterD.Height
                 InTerval = Frm.PnlCounter.Width * CDbl(96) / 100
@@ -990,8 +990,8 @@ Partial Public Class PRISMA2 : Inherits BiLevel
                     .BackColor = PRFrmMain.BackColor
                     .AutoSize = True
                     .Text = PRFrmMain.ServiceLng(21)
-                    .Left = FWidth * CDbl(2.82) / 100
-                    .Top = FHeight * CDbl(0.675) / 100
+                    .Left = FWidth * 2.82 / 100
+                    .Top = FHeight * 0.675 / 100
                 End With
                 With Frm.PnlDIntro
                     .Visible = True
@@ -1023,7 +1023,7 @@ Partial Public Class PRISMA2 : Inherits BiLevel
                 End With
                 ' The left column holds intro, software version, therapy display and PnlMC,
                 ' four rows from this offset.
-                PosTop = FHeight * CDbl(5.4) / 100
+                PosTop = FHeight * 5.4 / 100
                 '*****************Intro Panel ******************************************************
                 With Frm.PnlDIntro
                     .Left = Len
@@ -1187,7 +1187,7 @@ Partial Public Class PRISMA2 : Inherits BiLevel
                 Len = Frm.PnlInternal.Width - Len - InTerval
                 ' The right column starts again at the top offset and holds pause cancel, real
                 ' standby, real blower and serial number, also four rows.
-                PosTop = FHeight * CDbl(5.4) / 100
+                PosTop = FHeight * 5.4 / 100
                 With Frm.PnlPCancel
                     .Left = Len
                     .Top = PosTop
@@ -1461,13 +1461,13 @@ Partial Public Class PRISMA2 : Inherits BiLevel
                         .BackColor = PRFrmMain.BackColor
                         .AutoSize = True
                         .Text = PRFrmMain.ServiceLng(29)
-                        .Left = FWidth * CDbl(2.82) / 100
-                        .Top = FHeight * CDbl(0.05) / 100
+                        .Left = FWidth * 2.82 / 100
+                        .Top = FHeight * 0.05 / 100
                     End With
 
                     ' Row geometry follows the date/time panel width, but LineHeight is still
                     ' the counter row height set in the SM_SERVICE branch.
-                    Spacing = Frm.PnlCounter.Height * CDbl(1.5) / 100
+                    Spacing = Frm.PnlCounter.Height * 1.5 / 100
                     Len = Frm.PnlDTA.Width * CDbl(2) / 100
                     PosTop = FHeight * CDbl(4) / 100
                     InTerval = Frm.PnlDTA.Width * CDbl(96) / 100
@@ -1494,7 +1494,7 @@ Partial Public Class PRISMA2 : Inherits BiLevel
                         .Width = InTerval * CDbl(20) / 100
                         ' Starts just after the label, at 110% of its width. LblSNPnl's Text
                         ' must be set first so its AutoSize width is current.
-                        .Left = InTerval * CDbl(2) / 100 + CDbl(1.1) * Frm.LblSNPnl.Width
+                        .Left = InTerval * CDbl(2) / 100 + 1.1 * Frm.LblSNPnl.Width
                         .Top = (LineHeight - .Height) / 2
 
                         .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
