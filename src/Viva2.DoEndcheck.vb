@@ -222,7 +222,7 @@ Partial Public Class Viva2
                 ' and skips the comparison.
                 Dim result As Integer = devicelog.DeviceModel.getInstance().PortCommunication.ReadData(0, devicecom.RCISubCommand.EMPTY_COMMAND)
 
-                If result <> CLng(0) Then
+                If result <> 0 Then
                     If Not DataSendOk Then
                         MsgBox(PRFrmMain.IniLng(4) & "1070" & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
                     End If
@@ -307,7 +307,7 @@ Partial Public Class Viva2
 
                 ' Both 0 and 99999 continue. 99999 means the device confirmed the write, and any
                 ' other value is shown as an error code.
-                If BytesWritten <> CLng(0) And BytesWritten <> CLng(99999) Then
+                If BytesWritten <> 0 And BytesWritten <> 99999 Then
                     MsgBox(PRFrmMain.IniLng(4) & BytesWritten & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
                     PRFrmMain.Enabled = True
                     prFrmEndcheck.Enabled = True
@@ -315,7 +315,7 @@ Partial Public Class Viva2
                     Exit Function
                 End If
 
-                If BytesWritten = CLng(99999) Then 'Bestätigung des Gerätes
+                If BytesWritten = 99999 Then 'Bestätigung des Gerätes
                     Dim dataRead(15) As Integer
                     For i = 0 To 15
                         dataRead(i) = 0
@@ -324,7 +324,7 @@ Partial Public Class Viva2
                     Thread.Sleep(50)
 
                     Dim result As Integer = devicelog.DeviceModel.getInstance().PortCommunication.ReadData(112, devicecom.RCISubCommand.EMPTY_COMMAND)
-                    If result = CLng(0) Then
+                    If result = 0 Then
 
                         For j = 0 To 40
                             If j <= LastReadSequenz Then
@@ -380,7 +380,7 @@ Partial Public Class Viva2
                 ChangeProgressComment(newTime)
 
                 ' A failed read shows error 1070 and the function returns False.
-                If devicelog.DeviceModel.getInstance().PortCommunication.ReadData(112, devicecom.RCISubCommand.EMPTY_COMMAND) <> CLng(0) Then
+                If devicelog.DeviceModel.getInstance().PortCommunication.ReadData(112, devicecom.RCISubCommand.EMPTY_COMMAND) <> 0 Then
                     If Not DataSendOk Then
                         MsgBox(PRFrmMain.IniLng(4) & "1070" & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
                     End If

@@ -158,25 +158,25 @@ Partial Public Class [Viva2]
 				a = buffer(f + 2) + buffer(f + 3) * 256
 				st = c = 0 And b = 0 And a = 0
                 If st Then
-                    Device.PatientPara(7).Saved = CType(0, Object)
+                    Device.PatientPara(7).Saved = 0
                 Else
-                    Device.PatientPara(7).Saved = CType(a * 65536 + b * 256 + c, Object)
+                    Device.PatientPara(7).Saved = a * 65536 + b * 256 + c
                 End If
 				f = 357
-                Device.PatientPara(8).Saved = CType(buffer(f) + buffer(f + 1) * 256, Object)
+                Device.PatientPara(8).Saved = buffer(f) + buffer(f + 1) * 256
 
 
 				f = 359
-                Device.PatientPara(9).Saved = CType(buffer(f), Object)
+                Device.PatientPara(9).Saved = buffer(f)
 
 				' Year
 				f = 360
                 c = buffer(f) + buffer(f + 1) * CType(256, Long)
-                Device.PatientPara(10).Saved = CType(c, Object)
+                Device.PatientPara(10).Saved = c
 				' Month
 				f = 362
                 c = buffer(f) + buffer(f + 1) * CType(256, Long)
-                Device.PatientPara(11).Saved = CType(c, Object)
+                Device.PatientPara(11).Saved = c
 
 				' diagnosis 
 				f = 364
@@ -234,7 +234,7 @@ Partial Public Class [Viva2]
 
 			Else ' Unsaved
 				For i = 0 To UBound(Device.PatientPara)
-                    Device.PatientPara(i).Value = CType(Device.PatientPara(i).Saved, Object)
+                    Device.PatientPara(i).Value = Device.PatientPara(i).Saved
                 Next i
 
 			End If
@@ -261,22 +261,22 @@ Partial Public Class [Viva2]
 		Try
 			' these blocks has to be readed to get one line 
 			If CMD = 16 Then
-				ReDim blocka(CType(3, Integer))
-                blocka(0) = CType(13 + 16 * 3, Byte)
-                blocka(1) = CType(4 + 16 * 3, Byte)
-                blocka(2) = CType(0 + 16 * 4, Byte)
-                blocka(3) = CType(12, Byte)
+				ReDim blocka(3)
+                blocka(0) = 13 + 16 * 3
+                blocka(1) = 4 + 16 * 3
+                blocka(2) = 0 + 16 * 4
+                blocka(3) = 12
                 GetBlockNumber = blocka
             End If
             If CMD = 128 Then
 
-                ReDim blocka(CType(40, Integer))
+                ReDim blocka(40)
 
                 For i = 0 To 40
-                    blocka(i) = CType(0 + 16 * 4, Byte)
+                    blocka(i) = 0 + 16 * 4
                 Next
 
-                blocka(5) = CType(12 + 16 * 2, Byte)
+                blocka(5) = 12 + 16 * 2
                 GetBlockNumber = blocka
             End If
 
@@ -304,30 +304,30 @@ Partial Public Class [Viva2]
             ' ******* Parameter 
             For i = 0 To 44
 
-                ParaSend(i) = CType(255, Byte)
+                ParaSend(i) = 255
             Next i
             ' From 45 to 80 the bytes at multiples of four (48, 52 ... 80) get 127 instead of 255.
             ' The range 145 to 156 does the same for 148, 152 and 156.
             For i = 45 To 80
                 If i Mod 4 = 0 Then
-                    ParaSend(i) = CType(127, Byte)
+                    ParaSend(i) = 127
                 Else
-                    ParaSend(i) = CType(255, Byte)
+                    ParaSend(i) = 255
                 End If
 
             Next i
             For i = 81 To 144
-                ParaSend(i) = CType(255, Byte)
+                ParaSend(i) = 255
             Next i
             For i = 145 To 156 ' high byte / low byte
                 If i Mod 4 = 0 Then
-                    ParaSend(i) = CType(127, Byte)
+                    ParaSend(i) = 127
                 Else
-                    ParaSend(i) = CType(255, Byte)
+                    ParaSend(i) = 255
                 End If
             Next i
             For i = 157 To lParaLength
-                ParaSend(i) = CType(255, Byte)
+                ParaSend(i) = 255
             Next i
         Catch ex As Exception
             If Debugvar Then ErrorMessage("IniParaSend, " & ex.ToString, "AutoTREND.vb")
@@ -353,7 +353,7 @@ Partial Public Class [Viva2]
             ReDim ParaSend(2603)
             For i = 0 To 352
                 'patientpara
-                ParaSend(i) = CType(255, Byte)
+                ParaSend(i) = 255
 				' block 0
 			Next i
             ' Only index 356 is a multiple of four here, so it gets 127. The other bytes of the
@@ -361,14 +361,14 @@ Partial Public Class [Viva2]
             For i = 353 To 356
                 'patientpara ' high byte / low byte
                 If i Mod 4 = 0 Then
-                    ParaSend(i) = CType(127, Byte) 
+                    ParaSend(i) = 127 
                 Else
-                    ParaSend(i) = CType(255, Byte) 
+                    ParaSend(i) = 255 
                 End If
 
             Next i
             For i = 357 To 2603
-                ParaSend(i) = CType(255, Byte)
+                ParaSend(i) = 255
             Next i
         Catch ex As Exception
 			If Debugvar Then ErrorMessage("IniPatientSend, " & ex.ToString, "AutoTREND.vb")
