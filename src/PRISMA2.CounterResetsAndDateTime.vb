@@ -7,7 +7,7 @@ Partial Public Class PRISMA2
     Public Overrides Function BlowerDeleteClicked()
         Try
             Dim Counter As Long = 0
-            If ServiceMode = 2 Then
+            If ServiceMode = eSERVICEMODE.SM_DEVELOPER Then
                 prFrmTimesCounters.TxtBlowerR.Text = Counter
             Else
                 ' In every mode other than 2 the label shows "0.0 h".
@@ -32,7 +32,7 @@ Partial Public Class PRISMA2
     Public Overrides Function TherapyDeleteClicked()
         Try
             Dim Counter As Long = 0
-            If ServiceMode = 2 Then
+            If ServiceMode = eSERVICEMODE.SM_DEVELOPER Then
                 prFrmTimesCounters.TxtTherapy.Text = Counter
             Else
                 prFrmTimesCounters.LblTherapyValue.Text = Format(Counter, "0.0") & " h"
@@ -55,10 +55,10 @@ Partial Public Class PRISMA2
             Dim Counter As Long = 0
             ' The texts change only in mode 1 or 2. Colors and the saved changes apply in every
             ' mode.
-            If ServiceMode = 2 Then
+            If ServiceMode = eSERVICEMODE.SM_DEVELOPER Then
                 prFrmTimesCounters.TxtSStandby.Text = Counter
                 prFrmTimesCounters.TxtSBlowerR.Text = Counter
-            ElseIf ServiceMode = 1 Then
+            ElseIf ServiceMode = eSERVICEMODE.SM_SERVICE Then
                 ' These labels show "0 h" without a decimal, unlike the blower and therapy labels.
                 prFrmTimesCounters.LblSStandbyValue.Text = Counter & " h"
                 prFrmTimesCounters.LblSBlowerRValue.Text = Counter & " h"

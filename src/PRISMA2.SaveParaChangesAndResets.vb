@@ -282,7 +282,7 @@ ExitSub:
         Try
             Dim sgDTA As Long = 0
 
-            If ServiceMode = 2 Then
+            If ServiceMode = eSERVICEMODE.SM_DEVELOPER Then
                 prFrmTimesCounters.TxtFilterAge.Text = sgDTA
             Else
                 prFrmTimesCounters.LblFilterAgeValue.Text = Format$(sgDTA, "0.0") & " h"
@@ -306,7 +306,7 @@ ExitSub:
     Public Overrides Function SBDeleteClicked()
         Try
             Dim sgDTA As Long = 0
-            If ServiceMode = 2 Then
+            If ServiceMode = eSERVICEMODE.SM_DEVELOPER Then
                 prFrmTimesCounters.TxtStandby.Text = sgDTA
             Else
                 prFrmTimesCounters.LblStandbyValue.Text = Format$(sgDTA, "0.0") & " h"

@@ -146,13 +146,13 @@ Partial Public Class PRISMA2
             ' so no later field is written.
             Frm.CboFilterD.ForeColor = Color.Black
             'Set FilterT
-            If ServiceMode = 0 Then
+            If ServiceMode = eSERVICEMODE.SM_SAFETY Then
                 ' The filter cycle label is written only in mode 0.
                 Frm.LblFilterDValue.Text = Format((Device.DevicePara(ParaNames.FilterCycle).Value / Device.DevicePara(ParaNames.FilterCycle).Convert), "0") & " h"
                 Frm.LblFilterDValue.ForeColor = Color.Black
             End If
             'Set FilterAge
-            If ServiceMode = 2 Then
+            If ServiceMode = eSERVICEMODE.SM_DEVELOPER Then
                 ' Text boxes get the bare number without " h", and labels get the unit. Example:
                 ' Value 7230 with Convert 60 shows "120.5".
                 Frm.TxtFilterAge.Text = Format((Device.DevicePara(ParaNames.FilterTime).Value / Device.DevicePara(ParaNames.FilterTime).Convert), "0.0")
@@ -163,13 +163,13 @@ Partial Public Class PRISMA2
                 Frm.LblFilterAgeValue.ForeColor = Color.Black
             End If
             'Set Standby
-            If ServiceMode = 0 Then
+            If ServiceMode = eSERVICEMODE.SM_SAFETY Then
                 'Set Confirmation Level 0
                 With Frm.LblStandbyValue
                     .Text = Format((Device.DevicePara(ParaNames.StandByTime).Value / Device.DevicePara(ParaNames.StandByTime).Convert), "0.0") & " h"
                     .ForeColor = Color.Black
                 End With
-            ElseIf ServiceMode = 1 Then
+            ElseIf ServiceMode = eSERVICEMODE.SM_SERVICE Then
                 'Set Confirmation Level 1
                 Frm.LblStandbyValue.Text = Format((Device.DevicePara(ParaNames.StandByTime).Value / Device.DevicePara(ParaNames.StandByTime).Convert), "0.0") & " h"
                 Frm.LblStandbyValue.ForeColor = Color.Black
@@ -182,11 +182,11 @@ Partial Public Class PRISMA2
                 End With
             End If
             'Set BlowerRuntime
-            If ServiceMode = 0 Then
+            If ServiceMode = eSERVICEMODE.SM_SAFETY Then
                 'Set Confirmation Level 0
                 Frm.LblBlowerRValue.Text = Format((Device.DevicePara(ParaNames.BlowerTime).Value / Device.DevicePara(ParaNames.BlowerTime).Convert), "0.0") & " h"
                 Frm.LblBlowerRValue.ForeColor = Color.Black
-            ElseIf ServiceMode = 1 Then
+            ElseIf ServiceMode = eSERVICEMODE.SM_SERVICE Then
                 'Set Confirmation Level 1
                 Frm.LblBlowerRValue.Text = Format((Device.DevicePara(ParaNames.BlowerTime).Value / Device.DevicePara(ParaNames.BlowerTime).Convert), "0.0") & " h"
                 Frm.LblBlowerRValue.ForeColor = Color.Black
@@ -196,15 +196,15 @@ Partial Public Class PRISMA2
                 Frm.TxtBlowerR.ForeColor = Color.Black
             End If
             'Set Therapy
-            If ServiceMode = 0 Then
+            If ServiceMode = eSERVICEMODE.SM_SAFETY Then
                 'Set Confirmation Level 0
                 Frm.LblTherapyValue.Text = Format((Device.DevicePara(ParaNames.TherapyTime).Value / Device.DevicePara(ParaNames.TherapyTime).Convert), "0.0") & " h"
                 Frm.LblTherapyValue.ForeColor = Color.Black
-            ElseIf ServiceMode = 1 Then
+            ElseIf ServiceMode = eSERVICEMODE.SM_SERVICE Then
                 'Set Confirmation Level 1
                 Frm.LblTherapyValue.Text = Format((Device.DevicePara(ParaNames.TherapyTime).Value / Device.DevicePara(ParaNames.TherapyTime).Convert), "0.0") & " h"
                 Frm.LblTherapyValue.ForeColor = Color.Black
-            ElseIf ServiceMode = 2 Then
+            ElseIf ServiceMode = eSERVICEMODE.SM_DEVELOPER Then
                 'Set Confirmation Level 2
                 Frm.TxtTherapy.Text = Format((Device.DevicePara(ParaNames.TherapyTime).Value / Device.DevicePara(ParaNames.TherapyTime).Convert), "0.0")
                 Frm.TxtTherapy.ForeColor = Color.Black
@@ -236,7 +236,7 @@ Partial Public Class PRISMA2
                 Frm.CboSlumber.Enabled = False
             End If
             'Set StandbyService
-            If ServiceMode = 1 Then
+            If ServiceMode = eSERVICEMODE.SM_SERVICE Then
                 'Set Confirmation Level 1
                 Frm.LblSStandbyValue.Text = Format((Device.DevicePara(ParaNames.StandByServiceTime).Value / Device.DevicePara(ParaNames.StandByServiceTime).Convert), "0.0") & " h"
                 Frm.LblSStandbyValue.ForeColor = Color.Black
@@ -291,7 +291,7 @@ Partial Public Class PRISMA2
             End If
 
             'SNPNL doesn´t exist in PRISMA so it is dvice card
-            If ServiceMode = 1 Then
+            If ServiceMode = eSERVICEMODE.SM_SERVICE Then
                 ' In mode 1 the panel serial box is filled only when the first 16 characters fail
                 ' isSerialNumberValid. Otherwise the box keeps its previous text.
                 Dim SNPNLValid As Boolean = False

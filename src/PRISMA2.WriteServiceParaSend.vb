@@ -76,7 +76,7 @@ Partial Public Class PRISMA2
 
             ' Everything below runs only when ServiceMode is 1 or higher. ServiceMode 2 adds the
             ' display options and the extra counters further down.
-            If Not ServiceMode < 1 Then
+            If Not ServiceMode < eSERVICEMODE.SM_SERVICE Then
 
                 ' Service Buttons. Times:
 
@@ -173,7 +173,7 @@ Partial Public Class PRISMA2
                 End If
                 ' These display flags, the remaining counters and the unconditional serial write
                 ' apply only in ServiceMode 2.
-                If ServiceMode = 2 Then
+                If ServiceMode = eSERVICEMODE.SM_DEVELOPER Then
 
                     PARA = ParaNames.DisplayIntro
                     If Device.DevicePara(PARA).Changed = 1 Then
