@@ -18,7 +18,7 @@ Partial Public Class Viva2
             Value = 0
             ' Service mode 2 shows an editable text box; any other mode shows a read-only
             ' label.
-            If ServiceMode = 2 Then
+            If ServiceMode = ServiceModes.Manufacturer Then
                 prFrmTimesCounters.TxtStandby.Text = Value
             Else
                 prFrmTimesCounters.LblStandbyValue.Text = Format(Value, "0.0") & " h"
@@ -50,7 +50,7 @@ Partial Public Class Viva2
 
         Try
             Value = 0
-            If ServiceMode = 2 Then
+            If ServiceMode = ServiceModes.Manufacturer Then
                 prFrmTimesCounters.TxtBlowerR.Text = Value
             Else
                 prFrmTimesCounters.LblBlowerRValue.Text = Format(Value, "0.0") & " h"
@@ -78,7 +78,7 @@ Partial Public Class Viva2
 
         Try
             Value = 0
-            If ServiceMode = 2 Then
+            If ServiceMode = ServiceModes.Manufacturer Then
                 prFrmTimesCounters.TxtTherapy.Text = Value
             Else
                 prFrmTimesCounters.LblTherapyValue.Text = Format(Value, "0.0") & " h"
@@ -109,10 +109,10 @@ Partial Public Class Viva2
             Value = 0
             ' In modes other than 1 and 2 no text is updated, but the colours and pending
             ' changes are still set.
-            If ServiceMode = 2 Then
+            If ServiceMode = ServiceModes.Manufacturer Then
                 prFrmTimesCounters.TxtSStandby.Text = Value
                 prFrmTimesCounters.TxtSBlowerR.Text = Value
-            ElseIf ServiceMode = 1 Then
+            ElseIf ServiceMode = ServiceModes.Service Then
                 prFrmTimesCounters.LblSStandbyValue.Text = Value & " h"
                 prFrmTimesCounters.LblSBlowerRValue.Text = Value & " h"
             End If

@@ -382,7 +382,7 @@ Ext0:
    iTemp = 0
    ' In service mode 2 the filter age is an editable box. Otherwise it is a label in hours with
    ' one decimal.
-   If ServiceMode = 2 Then
+   If ServiceMode = ServiceModes.Manufacturer Then
     prFrmTimesCounters.TxtFilterAge.Text = iTemp
    Else
     prFrmTimesCounters.LblFilterAgeValue.Text = Format(iTemp, "0.0") + " h"

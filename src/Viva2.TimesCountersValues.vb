@@ -167,21 +167,21 @@ Partial Public Class Viva2
             Frm.CboFilterD.SelectedIndex = (DevicePara(ParaNames.FilterCycle).Value - DevicePara(ParaNames.FilterCycle).Min) / DevicePara(ParaNames.FilterCycle).VStep
             Frm.CboFilterD.ForeColor = Color.Black
             ' In mode 0 the cycle is also shown as a read-only label, rounded to whole hours.
-            If ServiceMode = 0 Then
+            If ServiceMode = ServiceModes.Factory Then
                 Frm.LblFilterDValue.Text = Format(DevicePara(ParaNames.FilterCycle).Value / DevicePara(ParaNames.FilterCycle).Convert, "0") & " h"
                 Frm.LblFilterDValue.ForeColor = COLOR.Black
             End If
 
             Frm.CboBlowerD.SelectedIndex = (DevicePara(ParaNames.BlowerCycle).Value - DevicePara(ParaNames.BlowerCycle).Min) / DevicePara(ParaNames.BlowerCycle).VStep
             Frm.CboBlowerD.ForeColor = Color.Black
-            If ServiceMode = 0 Then
+            If ServiceMode = ServiceModes.Factory Then
                 Frm.LblBlowerDValue.Text = Format(DevicePara(ParaNames.BlowerCycle).Value / DevicePara(ParaNames.BlowerCycle).Convert, "0") & " h"
                 Frm.LblBlowerDValue.ForeColor = COLOR.Black
             End If
 
             ' Only mode 2 puts the filter age into an editable text box. Text boxes get the
             ' bare number without " h", while labels carry the unit.
-            If ServiceMode = 2 Then
+            If ServiceMode = ServiceModes.Manufacturer Then
                 Frm.TxtFilterAge.Text = Format(DevicePara(ParaNames.FilterTime).Value / DevicePara(ParaNames.FilterTime).Convert, "0.0")
                 Frm.TxtFilterAge.ForeColor = COLOR.Black
             Else
@@ -189,13 +189,13 @@ Partial Public Class Viva2
                 Frm.LblFilterAgeValue.ForeColor = COLOR.Black
             End If
 
-            If ServiceMode = 0 Then
+            If ServiceMode = ServiceModes.Factory Then
                 With Frm.LblStandbyValue
                     .Text = Format(DevicePara(ParaNames.StandByTime).Value / DevicePara(ParaNames.StandByTime).Convert, "0.0") & " h"
                     .ForeColor = COLOR.Black
                 End With
             Else
-                If ServiceMode = 1 Then
+                If ServiceMode = ServiceModes.Service Then
                     Frm.LblStandbyValue.Text = Format(DevicePara(ParaNames.StandByTime).Value / DevicePara(ParaNames.StandByTime).Convert, "0.0") & " h"
                     Frm.LblStandbyValue.ForeColor = COLOR.Black
                 Else
@@ -206,11 +206,11 @@ Partial Public Class Viva2
                 End If
             End If
 
-            If ServiceMode = 0 Then
+            If ServiceMode = ServiceModes.Factory Then
                 Frm.LblBlowerRValue.Text = Format(DevicePara(ParaNames.BlowerTime).Value / DevicePara(ParaNames.BlowerTime).Convert, "0.0") & " h"
                 Frm.LblBlowerRValue.ForeColor = COLOR.Black
             Else
-                If ServiceMode = 1 Then
+                If ServiceMode = ServiceModes.Service Then
                     Frm.LblBlowerRValue.Text = Format(DevicePara(ParaNames.BlowerTime).Value / DevicePara(ParaNames.BlowerTime).Convert, "0.0") & " h"
                     Frm.LblBlowerRValue.ForeColor = COLOR.Black
                 Else
@@ -221,15 +221,15 @@ Partial Public Class Viva2
 
             ' For a ServiceMode other than 0, 1 or 2, the therapy time is not written
             ' anywhere.
-            If ServiceMode = 0 Then
+            If ServiceMode = ServiceModes.Factory Then
                 Frm.LblTherapyValue.Text = Format(DevicePara(ParaNames.TherapyTime).Value / DevicePara(ParaNames.TherapyTime).Convert, "0.0") & " h"
                 Frm.LblTherapyValue.ForeColor = COLOR.Black
             Else
-                If ServiceMode = 1 Then
+                If ServiceMode = ServiceModes.Service Then
                     Frm.LblTherapyValue.Text = Format(DevicePara(ParaNames.TherapyTime).Value / DevicePara(ParaNames.TherapyTime).Convert, "0.0") & " h"
                     Frm.LblTherapyValue.ForeColor = COLOR.Black
                 Else
-                    If ServiceMode = 2 Then
+                    If ServiceMode = ServiceModes.Manufacturer Then
                         Frm.TxtTherapy.Text = Format(DevicePara(ParaNames.TherapyTime).Value / DevicePara(ParaNames.TherapyTime).Convert, "0.0")
                         Frm.TxtTherapy.ForeColor = COLOR.Black
                     End If
@@ -288,7 +288,7 @@ Partial Public Class Viva2
             ' the editable text boxes instead and also sets the selections of the display,
             ' storage, cancel and standby lists. In mode 1 those lists keep whatever selection
             ' they already had.
-            If ServiceMode = 1 Then
+            If ServiceMode = ServiceModes.Service Then
                 Frm.LblSStandbyValue.Text = Format(DevicePara(ParaNames.StandByServiceTime).Value / DevicePara(ParaNames.StandByServiceTime).Convert, "0.0") & " h"
                 Frm.LblSStandbyValue.ForeColor = COLOR.Black
                 Frm.LblSBlowerRValue.Text = Format(DevicePara(ParaNames.BlowerServiceTime).Value / DevicePara(ParaNames.BlowerServiceTime).Convert, "0.0") & " h"
@@ -347,7 +347,7 @@ Partial Public Class Viva2
 
             End If
             ' Definieren der Serialnummer anhand des Serialnumberstausdruchs
-            If (ServiceMode = 1) Then
+            If (ServiceMode = ServiceModes.Service) Then
                 ' In mode 1 the panel serial box is written only when isSerialNumberValid
                 ' rejects the first 16 characters. When the check passes, TxtSNPnl keeps
                 ' whatever text it already held.

@@ -45,7 +45,7 @@ Partial Public Class Viva2
             Frm.PnlCounter.Width = Width * 0.45
             ' Only mode 2 shrinks the counter panel. Every other value keeps 0.4 of the form
             ' height, including values above 2 that take the Else branches further down.
-            If ServiceMode = 2 Then
+            If ServiceMode = ServiceModes.Manufacturer Then
                 Frm.PnlCounter.Height = Height * 0.35
             Else
                 Frm.PnlCounter.Height = Height * 0.4
@@ -108,7 +108,7 @@ Partial Public Class Viva2
                 ' list, so the assignment throws and the layout stops in the Catch.
                 .SelectedIndex = (DevicePara(ParaNames.FilterCycle).Value - DevicePara(ParaNames.FilterCycle).Min) / DevicePara(ParaNames.FilterCycle).VStep
             End With
-            If ServiceMode = 0 Then
+            If ServiceMode = ServiceModes.Factory Then
                 With Frm.LblFilterDValue
                     .Visible = True
                     .AutoSize = True
@@ -155,7 +155,7 @@ Partial Public Class Viva2
                 Loop
                 .SelectedIndex = (DevicePara(ParaNames.BlowerCycle).Value - DevicePara(ParaNames.BlowerCycle).Min) / DevicePara(ParaNames.BlowerCycle).VStep
             End With
-            If ServiceMode = 0 Then
+            If ServiceMode = ServiceModes.Factory Then
                 With Frm.LblBlowerD
                     .Visible = True
                     .AutoSize = True
@@ -223,7 +223,7 @@ Partial Public Class Viva2
             ' The filter age is editable only in mode 2; every other mode shows it as a label.
             ' Its reset button is shown in every mode, unlike the standby, blower and therapy
             ' rows, which hide theirs in mode 0.
-            If ServiceMode = 2 Then
+            If ServiceMode = ServiceModes.Manufacturer Then
                 With Frm.TxtFilterAge
                     .Visible = True
                     .BorderStyle = BorderStyle.None
@@ -301,7 +301,7 @@ Partial Public Class Viva2
             ' The standby, blower and therapy rows all follow one pattern. Mode 0 shows the
             ' value only. Mode 1 adds a reset button. Other modes show an editable box with
             ' the unit label and the reset button.
-            If ServiceMode = 0 Then
+            If ServiceMode = ServiceModes.Factory Then
                 Frm.TxtStandby.Visible = False
                 With Frm.LblStandbyValue
                     .AutoSize = True
@@ -314,7 +314,7 @@ Partial Public Class Viva2
                 With Frm.BtnSBDelete
                     .Visible = False
                 End With
-            ElseIf ServiceMode = 1 Then
+            ElseIf ServiceMode = ServiceModes.Service Then
                 Frm.TxtStandby.Visible = False
                 With Frm.LblStandbyValue
                     .AutoSize = True
@@ -383,7 +383,7 @@ Partial Public Class Viva2
                 .Top = (PnlHeight - .Height) / 2
                 .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
             End With
-            If ServiceMode = 0 Then
+            If ServiceMode = ServiceModes.Factory Then
                 Frm.TxtBlowerR.Visible = False
                 With Frm.LblBlowerRValue
 
@@ -398,7 +398,7 @@ Partial Public Class Viva2
                 With Frm.BtnBlowerRDelete
                     .Visible = False
                 End With
-            ElseIf ServiceMode = 1 Then
+            ElseIf ServiceMode = ServiceModes.Service Then
                 Frm.TxtBlowerR.Visible = False
                 With Frm.LblBlowerRValue
                     .AutoSize = True
@@ -467,7 +467,7 @@ Partial Public Class Viva2
                 .Top = (PnlHeight - .Height) / 2
                 .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
             End With
-            If ServiceMode = 0 Then
+            If ServiceMode = ServiceModes.Factory Then
                 Frm.TxtTherapy.Visible = False
                 With Frm.LblTherapyValue
                     .AutoSize = True
@@ -480,7 +480,7 @@ Partial Public Class Viva2
                 With Frm.BtnTherapyDelete
                     .Visible = False
                 End With
-            ElseIf ServiceMode = 1 Then
+            ElseIf ServiceMode = ServiceModes.Service Then
                 Frm.TxtTherapy.Visible = False
                 With Frm.LblTherapyValue
                     .AutoSize = True
@@ -764,7 +764,7 @@ Partial Public Class Viva2
                     .Enabled = False
                 End If
             End With
-            If ServiceMode = 0 Then
+            If ServiceMode = ServiceModes.Factory Then
                 Frm.PnlSCounter.Visible = False
                 Frm.PnlInternal.Visible = False
                 'Buttons
@@ -801,7 +801,7 @@ Partial Public Class Viva2
                     .Top = (Frm.PnlButtons.Height - .Height) / 2
                 End With
 
-            ElseIf ServiceMode = 1 Then
+            ElseIf ServiceMode = ServiceModes.Service Then
                 Frm.PnlSCounter.Visible = False
                 Frm.PnlInternal.Visible = True
                 'Layout
@@ -1387,7 +1387,7 @@ Partial Public Class Viva2
                 End With
             End If
             '---------------------------------------------------------------------------------------
-            If ServiceMode = 1 Then
+            If ServiceMode = ServiceModes.Service Then
                 Window = False
                 StrSN = Trim(Left(Device.DevicePara(ParaNames.SerialNumber).Value, 16))
                 ' Only mode 1 checks the first 16 characters of the serial number. When they

@@ -74,7 +74,7 @@ Partial Public Class Viva2
             End If
 
 
-            If ServiceMode >= 1 Then
+            If ServiceMode >= ServiceModes.Service Then
                 i = ParaNames.StandByTime
                 If Device.DevicePara(i).Changed = 1 Then
                     ParaSend(45) = CByte(Device.DevicePara(i).Value Mod 256)
@@ -168,7 +168,7 @@ Partial Public Class Viva2
 
                 ' The display options, the standby cycle and the real time counters are written
                 ' only at service level 2.
-                If ServiceMode = 2 Then
+                If ServiceMode = ServiceModes.Manufacturer Then
                     i = ParaNames.DisplayIntro
                     If Device.DevicePara(i).Changed = 1 Then
                         ParaSend(16) = CByte(Device.DevicePara(i).Value)
