@@ -19,8 +19,8 @@ Partial Public Class PRISMA2
         Dim StandardWidth As Long
         Dim SumPics As Integer
         Dim SumPictureWidth As Long
-        Dim blaTemp As Single
-        Dim bp As Single
+        Dim Weight As Single
+        Dim Height As Single
         Dim lblNPBuffer As System.Windows.Forms.Label
         Dim StandardSpacing As Long
         Dim SumCaptionWidth As Long
@@ -586,9 +586,9 @@ Partial Public Class PRISMA2
                 ' Without this zero check the height squared would be 0 and the division would
                 ' fail.
                 If PatientPara(9).Value <> 0 Then
-                    blaTemp = (PatientPara(8).Value / PatientPara(8).Convert)
-                    bp = ((PatientPara(9).Value / PatientPara(9).Convert) / 100)
-                    Frm.LblBMIValue.Text = Format(((blaTemp) / (bp ^ 2)), "0.0")
+                    Weight = (PatientPara(8).Value / PatientPara(8).Convert)
+                    Height = ((PatientPara(9).Value / PatientPara(9).Convert) / 100)
+                    Frm.LblBMIValue.Text = Format(((Weight) / (Height ^ 2)), "0.0")
                 End If
             Else
                 Frm.LblBMIValue.Text = ""

@@ -212,7 +212,7 @@ LoadDevice_Err:
         Dim ReturnCode As Integer
         Dim PreviousData() As Object
 
-        Dim ParaEndine As Boolean
+        Dim SendFailed As Boolean
         Dim CheckCNT As Long
 
 
@@ -223,7 +223,7 @@ LoadDevice_Err:
         Try
 
             CorrectionInProcess = False
-            ParaEndine = False
+            SendFailed = False
 
 
             ' With Clock set, ParaSend is not rebuilt and the send uses its current contents, and
@@ -258,7 +258,7 @@ LoadDevice_Err:
 
             If Clock = True And ReturnCode <> 0 And ReturnCode <> 16 Then
                 MsgBox(PRFrmMain.IniLng(4) & ReturnCode & vbNewLine & PRFrmMain.IniLng(5) & vbNewLine & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
-                ParaEndine = True
+                SendFailed = True
             End If
 
             If Clock = True Then
@@ -268,7 +268,7 @@ LoadDevice_Err:
 
             If Clock = False And ReturnCode <> 0 Then
                 MsgBox(PRFrmMain.IniLng(4) & ReturnCode & vbNewLine & PRFrmMain.IniLng(5) & vbNewLine & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
-                ParaEndine = True
+                SendFailed = True
             End If
 
 
@@ -279,13 +279,13 @@ LoadDevice_Err:
             ' Reads back what the device now holds. Message 1070 is skipped when a write error was
             ' already shown, so only one message appears.
             If devicelog.DeviceModel.getInstance.PortCommunication.ReadData(0, devicecom.RCISubCommand.EMPTY_COMMAND) <> 0 Then
-                If Not ParaEndine Then
+                If Not SendFailed Then
                     MsgBox(PRFrmMain.IniLng(4) & "1070" & vbNewLine & PRFrmMain.IniLng(5) & vbNewLine & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
                 End If
-                ParaEndine = True
+                SendFailed = True
             End If
 
-            If ParaEndine = True Then
+            If SendFailed = True Then
                 Exit Sub
             End If
 

@@ -149,14 +149,14 @@ Partial Public Class PRISMA2
             prDeviceHandle.DeleteMemory()
             System.Threading.Thread.Sleep(500)
 
-            Dim CSsdLBL45 As String = ResourceTools.getResourceString(PRFrmMain.IniLng, 36, "Data Export")
-            ChangeProgressCaption(CSsdLBL45)
-            Dim CSsdLBL46 As String = ResourceTools.getResourceString(PRFrmMain.IniLng, 47, "Deleting Patient Data")
+            Dim ProgressCaption As String = ResourceTools.getResourceString(PRFrmMain.IniLng, 36, "Data Export")
+            ChangeProgressCaption(ProgressCaption)
+            Dim ProgressComment As String = ResourceTools.getResourceString(PRFrmMain.IniLng, 47, "Deleting Patient Data")
 
-            ChangeProgressComment(CSsdLBL46)
+            ChangeProgressComment(ProgressComment)
             prDeviceHandle.DeletePatientData()
-            CSsdLBL46 = ResourceTools.getResourceString(PRFrmMain.ServiceLng, 8, "Send Original Factory Parameters")
-            ChangeProgressComment(CSsdLBL46)
+            ProgressComment = ResourceTools.getResourceString(PRFrmMain.ServiceLng, 8, "Send Original Factory Parameters")
+            ChangeProgressComment(ProgressComment)
             ' Only parameters marked Factory are reset to their default. They are flagged Changed
             ' so that they are sent and can be checked after the read-back.
             For i = 0 To UBound(DevicePara)
@@ -197,8 +197,8 @@ Partial Public Class PRISMA2
                 ErrorStatus = True
             End If
             System.Threading.Thread.Sleep(50)
-            CSsdLBL46 = ResourceTools.getResourceString(PRFrmMain.IniLng, 38, "Checking Parameters")
-            ChangeProgressComment(CSsdLBL46)
+            ProgressComment = ResourceTools.getResourceString(PRFrmMain.IniLng, 38, "Checking Parameters")
+            ChangeProgressComment(ProgressComment)
 
             ' read device parameters
             If DeviceModel.getInstance().PortCommunication.ReadData(&H0, RCISubCommand.EMPTY_COMMAND) <> 0 Then
@@ -280,23 +280,23 @@ ExitSub:
 
     Public Overrides Function FADeleteClicked()
         Try
-            Dim sgDTA As Long = 0
+            Dim Counter As Long = 0
 
             If ServiceMode = eSERVICEMODE.SM_DEVELOPER Then
-                prFrmTimesCounters.TxtFilterAge.Text = sgDTA
+                prFrmTimesCounters.TxtFilterAge.Text = Counter
             Else
-                prFrmTimesCounters.LblFilterAgeValue.Text = Format$(sgDTA, "0.0") & " h"
+                prFrmTimesCounters.LblFilterAgeValue.Text = Format$(Counter, "0.0") & " h"
             End If
             ' The filter counter is stored in minutes, hence hours * 60. The field turns red
             ' whenever the stored counter is not already zero.
-            If sgDTA * 60 <> prDeviceHandle.DevicePara(ParaNames.FilterTime).Saved Then
+            If Counter * 60 <> prDeviceHandle.DevicePara(ParaNames.FilterTime).Saved Then
                 prFrmTimesCounters.LblFilterAgeValue.ForeColor = ColorTranslator.FromOle(COLOR_RED)
             Else
                 prFrmTimesCounters.LblFilterAgeValue.ForeColor = Color.Black
             End If
             ' Passing a Long selects the numeric overload, which marks FilterTime changed unless
             ' its saved value is already 0.
-            prDeviceHandle.SaveParaChanges(ParaNames.FilterTime, sgDTA)
+            prDeviceHandle.SaveParaChanges(ParaNames.FilterTime, Counter)
         Catch ex As Exception
             If Debugvar Then ErrorMessage("FADeleteClicked, " & ex.ToString, "AutoCPAP")
         End Try
@@ -305,22 +305,22 @@ ExitSub:
 
     Public Overrides Function SBDeleteClicked()
         Try
-            Dim sgDTA As Long = 0
+            Dim Counter As Long = 0
             If ServiceMode = eSERVICEMODE.SM_DEVELOPER Then
-                prFrmTimesCounters.TxtStandby.Text = sgDTA
+                prFrmTimesCounters.TxtStandby.Text = Counter
             Else
-                prFrmTimesCounters.LblStandbyValue.Text = Format$(sgDTA, "0.0") & " h"
+                prFrmTimesCounters.LblStandbyValue.Text = Format$(Counter, "0.0") & " h"
             End If
             ' The standby counter uses the parameter's own Convert factor rather than the fixed 60
             ' used for the filter time.
-            If sgDTA * prDeviceHandle.DevicePara(ParaNames.StandByTime).Convert <> prDeviceHandle.DevicePara(ParaNames.StandByTime).Saved Then
+            If Counter * prDeviceHandle.DevicePara(ParaNames.StandByTime).Convert <> prDeviceHandle.DevicePara(ParaNames.StandByTime).Saved Then
                 prFrmTimesCounters.TxtStandby.ForeColor = ColorTranslator.FromOle(COLOR_RED)
                 prFrmTimesCounters.LblStandbyValue.ForeColor = ColorTranslator.FromOle(COLOR_RED)
             Else
                 prFrmTimesCounters.TxtStandby.ForeColor = Color.Black
                 prFrmTimesCounters.LblStandbyValue.ForeColor = Color.Black
             End If
-            prDeviceHandle.SaveParaChanges(ParaNames.StandByTime, sgDTA)
+            prDeviceHandle.SaveParaChanges(ParaNames.StandByTime, Counter)
         Catch ex As Exception
             If Debugvar Then ErrorMessage("BtnSBDelete_Click, " & ex.ToString, "FrmTimesCounters")
         End Try

@@ -23,7 +23,7 @@ Partial Public Class PRISMA2
         Dim i As Integer
         Dim tempvar As Integer
 
-        Dim char_Renamed As String
+        Dim IntroChar As String
 
         Try
 
@@ -245,30 +245,30 @@ Partial Public Class PRISMA2
 
                     '  "ä"
                     If CInt(DevP(i)) = 132 Then
-                        char_Renamed = Chr(228)
+                        IntroChar = Chr(228)
                         '   "Ä"
                     ElseIf CInt(DevP(i)) = 142 Then
-                        char_Renamed = Chr(196)
+                        IntroChar = Chr(196)
                         '   "ü"
                     ElseIf CInt(DevP(i)) = 129 Then
-                        char_Renamed = Chr(252)
+                        IntroChar = Chr(252)
                         '   "Ü"
                     ElseIf CInt(DevP(i)) = 154 Then
-                        char_Renamed = Chr(220)
+                        IntroChar = Chr(220)
                         '  "ö"
                     ElseIf CInt(DevP(i)) = 148 Then
-                        char_Renamed = Chr(246)
+                        IntroChar = Chr(246)
                         '   "Ö"
                     ElseIf CInt(DevP(i)) = 153 Then
-                        char_Renamed = Chr(214)
+                        IntroChar = Chr(214)
                         '   "ß"
                     ElseIf CInt(DevP(i)) = 224 Then
-                        char_Renamed = Chr(223)
+                        IntroChar = Chr(223)
                     Else
-                        char_Renamed = Chr(CInt(DevP(i)))
+                        IntroChar = Chr(CInt(DevP(i)))
                     End If
 
-                    DevicePara(ParaNames.IntroText).Value = DevicePara(ParaNames.IntroText).Value & char_Renamed
+                    DevicePara(ParaNames.IntroText).Value = DevicePara(ParaNames.IntroText).Value & IntroChar
                     i = i + 1
                 Loop
 
