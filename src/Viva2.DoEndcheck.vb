@@ -12,7 +12,7 @@ Partial Public Class Viva2
     ''' </summary>
     Public Overrides Function DoEndcheck() As Boolean
         Dim functionReturnValue As Boolean = False
-        Dim BytesWritten, i, j As Integer
+        Dim ReturnCode, i, j As Integer
         Dim DataSendOk, ClearAll, ClassCorrection As Boolean
         Dim tmp() As Object
         Dim CurrentSerial As Boolean = False
@@ -202,11 +202,11 @@ Partial Public Class Viva2
 
                 ' A non-zero result is an error code and is shown in the message. The function
                 ' then returns False after re-enabling the forms.
-                BytesWritten = devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, GetBlockNumber(16))
+                ReturnCode = devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, GetBlockNumber(16))
 
                 DataSendOk = False
-                If BytesWritten <> 0 Then
-                    MsgBox(PRFrmMain.IniLng(4) & BytesWritten & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
+                If ReturnCode <> 0 Then
+                    MsgBox(PRFrmMain.IniLng(4) & ReturnCode & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
                     PRFrmMain.Enabled = True
                     prFrmEndcheck.Enabled = True
                     prFrmEndcheck.Activate()
@@ -303,19 +303,19 @@ Partial Public Class Viva2
                 IniPatientSend()
                 WritePatientSend()
 
-                BytesWritten = devicelog.DeviceModel.getInstance().PortCommunication.WriteData(128, ParaSend, prDeviceHandle.GetBlockNumber(128))
+                ReturnCode = devicelog.DeviceModel.getInstance().PortCommunication.WriteData(128, ParaSend, prDeviceHandle.GetBlockNumber(128))
 
                 ' Both 0 and 99999 continue. 99999 means the device confirmed the write, and any
                 ' other value is shown as an error code.
-                If BytesWritten <> 0 And BytesWritten <> 99999 Then
-                    MsgBox(PRFrmMain.IniLng(4) & BytesWritten & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
+                If ReturnCode <> 0 And ReturnCode <> 99999 Then
+                    MsgBox(PRFrmMain.IniLng(4) & ReturnCode & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
                     PRFrmMain.Enabled = True
                     prFrmEndcheck.Enabled = True
                     prFrmEndcheck.Activate()
                     Exit Function
                 End If
 
-                If BytesWritten = 99999 Then 'Bestätigung des Gerätes
+                If ReturnCode = 99999 Then 'Bestätigung des Gerätes
                     Dim dataRead(15) As Integer
                     For i = 0 To 15
                         dataRead(i) = 0

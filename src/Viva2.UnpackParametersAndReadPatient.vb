@@ -23,9 +23,9 @@ Partial Public Class Viva2
         ' past the end of a short array, ends the read at that point. Parameters set before it
         ' keep their new values, Saved is not refreshed, and the error is reported only when
         ' Debugvar is set.
-        Dim straTmp As String
+        Dim IntroChar As String
         Dim itemp, i, j As Integer
-        Dim lontemp As Long
+        Dim CharCode As Long
         Dim bytAlarmClock As Byte
 
         Try
@@ -217,27 +217,27 @@ Partial Public Class Viva2
                     ' And does not short-circuit in VB, so GetValue(113) is still evaluated when j
                     ' reaches 113. The array must extend past the text field.
                     Do While (j < 113) And (.GetValue(j) <> 0) And (.GetValue(j) <> 255)
-                        lontemp = .GetValue(j)
+                        CharCode = .GetValue(j)
                         ' Seven byte values are remapped to other characters. Every other byte is
                         ' passed through Chr unchanged.
-                        If lontemp = 132 Then
-                            straTmp = Chr(228)
-                        ElseIf lontemp = 142 Then
-                            straTmp = Chr(196)
-                        ElseIf lontemp = 129 Then
-                            straTmp = Chr(252)
-                        ElseIf lontemp = 154 Then
-                            straTmp = Chr(220)
-                        ElseIf lontemp = 148 Then
-                            straTmp = Chr(246)
-                        ElseIf lontemp = 153 Then
-                            straTmp = Chr(214)
-                        ElseIf lontemp = 224 Then
-                            straTmp = Chr(223)
+                        If CharCode = 132 Then
+                            IntroChar = Chr(228)
+                        ElseIf CharCode = 142 Then
+                            IntroChar = Chr(196)
+                        ElseIf CharCode = 129 Then
+                            IntroChar = Chr(252)
+                        ElseIf CharCode = 154 Then
+                            IntroChar = Chr(220)
+                        ElseIf CharCode = 148 Then
+                            IntroChar = Chr(246)
+                        ElseIf CharCode = 153 Then
+                            IntroChar = Chr(214)
+                        ElseIf CharCode = 224 Then
+                            IntroChar = Chr(223)
                         Else
-                            straTmp = Chr(.GetValue(j))
+                            IntroChar = Chr(.GetValue(j))
                         End If
-                        Device.DevicePara(Deklarationen.ParaNames.IntroText).Value = Device.DevicePara(Deklarationen.ParaNames.IntroText).Value & straTmp
+                        Device.DevicePara(Deklarationen.ParaNames.IntroText).Value = Device.DevicePara(Deklarationen.ParaNames.IntroText).Value & IntroChar
                         j = j + 1
                     Loop
                     ' The intro text is marked as saved right away, independent of the loop at the

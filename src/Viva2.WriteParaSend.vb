@@ -77,51 +77,51 @@ Inherits MonoLevel
             End If
 
             If DevicePara(ParaNames.IntroText).Changed = 1 Then
-                Dim Lenght As Long
+                Dim Pos As Long
                 Dim Stringvar As String
-                Dim Chachar As Byte
+                Dim CharCode As Byte
                 '------------------------------------------------------
                 ' cut 1st vbCrLf 
                 '------------------------------------------------------
-                Lenght = InStr(DevicePara(ParaNames.IntroText).Value, vbCrLf)
-                ' The search is for the line break vbCrLf, and Mid from Lenght + 2 resumes just
+                Pos = InStr(DevicePara(ParaNames.IntroText).Value, vbCrLf)
+                ' The search is for the line break vbCrLf, and Mid from Pos + 2 resumes just
                 ' after it; only the first occurrence is removed.
-                If Lenght = 0 Then
+                If Pos = 0 Then
                     Stringvar = DevicePara(ParaNames.IntroText).Value
                 Else
-                    Stringvar = Left(DevicePara(ParaNames.IntroText).Value, Lenght - 1)
-                    Stringvar = Stringvar & Mid(DevicePara(ParaNames.IntroText).Value, Lenght + 2)
+                    Stringvar = Left(DevicePara(ParaNames.IntroText).Value, Pos - 1)
+                    Stringvar = Stringvar & Mid(DevicePara(ParaNames.IntroText).Value, Pos + 2)
                 End If
                 '-------------------------------
-                For Lenght = 81 To 112
+                For Pos = 81 To 112
                     ' The text field is bytes 81 to 112: at most 32 characters are sent, extra
                     ' ones are dropped, and a shorter text is padded with zeros.
                     If Len(Stringvar) > 0 Then
-                        ParaSend(Lenght) = Asc(Left(Stringvar, 1))
-                        Chachar = ParaSend(Lenght)
+                        ParaSend(Pos) = Asc(Left(Stringvar, 1))
+                        CharCode = ParaSend(Pos)
                         ' German umlauts and ß are changed from their Windows character values to
                         ' the device's codes; all other characters are sent unchanged.
-                        Select Case Chachar
+                        Select Case CharCode
                             Case 228
-                                ParaSend(Lenght) = 132 'ae
+                                ParaSend(Pos) = 132 'ae
                             Case 196
-                                ParaSend(Lenght) = 142 ' Ae
+                                ParaSend(Pos) = 142 ' Ae
                             Case 252
-                                ParaSend(Lenght) = 129 'ue
+                                ParaSend(Pos) = 129 'ue
                             Case 220
-                                ParaSend(Lenght) = 154 'Ue
+                                ParaSend(Pos) = 154 'Ue
                             Case 246
-                                ParaSend(Lenght) = 148 'oe
+                                ParaSend(Pos) = 148 'oe
                             Case 214
-                                ParaSend(Lenght) = 153 'Oe
+                                ParaSend(Pos) = 153 'Oe
                             Case 223
-                                ParaSend(Lenght) = 224 'ss
+                                ParaSend(Pos) = 224 'ss
                         End Select
                         Stringvar = Mid(Stringvar, 2)
                     Else
-                        ParaSend(Lenght) = 0
+                        ParaSend(Pos) = 0
                     End If
-                Next Lenght
+                Next Pos
             End If
 
 
