@@ -254,8 +254,7 @@ Partial Public Class PRISMA2
 
 
                 If prFrmEndcheck.EndcheckOptions(0) = True And PrSWVersion >= 1.502F Then
-                    Dim TmpProzComment As String = getResourceString(PRFrmMain.IniLng, 36, "Data Export")
-                    ChangeProgressCaption(TmpProzComment)
+                    ChangeProgressCaption(getResourceString(PRFrmMain.IniLng, 36, "Data Export"))
 
                     ProzComment = getResourceString(PRFrmMain.IniLng, 47, "Deleting Patient Data")
                     ChangeProgressComment(ProzComment)

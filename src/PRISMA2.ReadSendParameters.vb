@@ -273,8 +273,7 @@ LoadDevice_Err:
 
 
             System.Threading.Thread.Sleep(50)
-            Dim comment = common.ResourceTools.getResourceString(PRFrmMain.IniLng, 38, "Checking Parameters")
-            ChangeProgressComment(comment)
+            ChangeProgressComment(common.ResourceTools.getResourceString(PRFrmMain.IniLng, 38, "Checking Parameters"))
 
             ' Reads back what the device now holds. Message 1070 is skipped when a write error was
             ' already shown, so only one message appears.

@@ -149,8 +149,7 @@ Partial Public Class PRISMA2
             prDeviceHandle.DeleteMemory()
             System.Threading.Thread.Sleep(500)
 
-            Dim ProgressCaption As String = ResourceTools.getResourceString(PRFrmMain.IniLng, 36, "Data Export")
-            ChangeProgressCaption(ProgressCaption)
+            ChangeProgressCaption(ResourceTools.getResourceString(PRFrmMain.IniLng, 36, "Data Export"))
             Dim ProgressComment As String = ResourceTools.getResourceString(PRFrmMain.IniLng, 47, "Deleting Patient Data")
 
             ChangeProgressComment(ProgressComment)

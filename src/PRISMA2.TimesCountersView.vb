@@ -629,8 +629,7 @@ Partial Public Class PRISMA2 : Inherits BiLevel
                 .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
             End With
             With Frm.ChkActiveAlarm
-                Dim sText As String = getResourceString(PRFrmMain.ServiceLng, 34, "Activate Alarm Clock")
-                .Text = sText
+                .Text = getResourceString(PRFrmMain.ServiceLng, 34, "Activate Alarm Clock")
                 .Left = InTerval * CDbl(2) / 100
                 .Top = (LineHeight - .Height) / 2
                 .Width = InTerval * CDbl(80) / 100
