@@ -294,10 +294,10 @@ Partial Public Class PRISMA2
             If ServiceMode = eSERVICEMODE.SM_SERVICE Then
                 ' In mode 1 the panel serial box is filled only when the first 16 characters fail
                 ' isSerialNumberValid. Otherwise the box keeps its previous text.
-                Dim SNPNLValid As Boolean = False
-                Dim SNPNLTEMP As String = Trim(Left(Device.DevicePara(ParaNames.SerialNumber).Value, 16))
-                SNPNLValid = RCIParameterDefinition.isSerialNumberValid(SNPNLTEMP)
-                If SNPNLValid = False Then
+                Dim SerialNumberValid As Boolean = False
+                Dim SerialNumberText As String = Trim(Left(Device.DevicePara(ParaNames.SerialNumber).Value, 16))
+                SerialNumberValid = RCIParameterDefinition.isSerialNumberValid(SerialNumberText)
+                If SerialNumberValid = False Then
                     Frm.TxtSNPnl.Text = Trim(Left(Device.DevicePara(ParaNames.SerialNumber).Value, 16))
                     Frm.TxtSNPnl.ForeColor = Color.Black
                 End If
