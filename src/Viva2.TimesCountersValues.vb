@@ -352,8 +352,8 @@ Partial Public Class Viva2
                 ' rejects the first 16 characters. When the check passes, TxtSNPnl keeps
                 ' whatever text it already held.
                 Dim isSerialOK As Boolean = False
-                Dim g As String = Trim(Left(DevicePara(ParaNames.SerialNumber).Value, 16))
-                isSerialOK = RCIParameterDefinition.isSerialNumberValid(g)
+                Dim SerialNumberText As String = Trim(Left(DevicePara(ParaNames.SerialNumber).Value, 16))
+                isSerialOK = RCIParameterDefinition.isSerialNumberValid(SerialNumberText)
                 If (isSerialOK = False) Then
                     Frm.TxtSNPnl.Text = Trim(Left(DevicePara(ParaNames.SerialNumber).Value, 16))
                     Frm.TxtSNPnl.ForeColor = Color.Black
