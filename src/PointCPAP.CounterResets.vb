@@ -44,7 +44,6 @@ Partial Public Class PointCPAP
 
             ' 0 * Convert is 0, so red means the device still holds a non-zero stored value.
             If f_long * prDeviceHandle.DevicePara(ParaNames.StandByTime).Convert <> prDeviceHandle.DevicePara(ParaNames.StandByTime).Saved Then
-                '20091130, #335
                 prFrmTimesCounters.TxtStandby.ForeColor = ColorTranslator.FromOle(COLOR_RED)
                 prFrmTimesCounters.LblStandbyValue.ForeColor = ColorTranslator.FromOle(COLOR_RED)
             Else
@@ -65,7 +64,6 @@ Partial Public Class PointCPAP
             Else
                 prFrmTimesCounters.LblBlowerRValue.Text = Format(f_long, "0.0") & " h"
             End If
-            '20091130, #335
             If f_long * prDeviceHandle.DevicePara(ParaNames.BlowerTime).Convert <> prDeviceHandle.DevicePara(ParaNames.BlowerTime).Saved Then
                 prFrmTimesCounters.TxtBlowerR.ForeColor = ColorTranslator.FromOle(COLOR_RED)
                 prFrmTimesCounters.LblBlowerRValue.ForeColor = ColorTranslator.FromOle(COLOR_RED)
@@ -120,7 +118,6 @@ Partial Public Class PointCPAP
             ' The two service counters are compared and coloured separately, so one can show
             ' red while the other is black.
             If f_long * prDeviceHandle.DevicePara(ParaNames.StandByServiceTime).Convert <> prDeviceHandle.DevicePara(ParaNames.StandByServiceTime).Saved Then
-                '20091130, #335
                 prFrmTimesCounters.TxtSStandby.ForeColor = ColorTranslator.FromOle(COLOR_RED)
                 prFrmTimesCounters.LblSStandbyValue.ForeColor = ColorTranslator.FromOle(COLOR_RED)
             Else
@@ -129,7 +126,6 @@ Partial Public Class PointCPAP
             End If
 
             If f_long * prDeviceHandle.DevicePara(ParaNames.BlowerServiceTime).Convert <> prDeviceHandle.DevicePara(ParaNames.BlowerServiceTime).Saved Then
-                '20091130, #335
                 prFrmTimesCounters.TxtSBlowerR.ForeColor = ColorTranslator.FromOle(COLOR_RED)
                 prFrmTimesCounters.LblSBlowerRValue.ForeColor = ColorTranslator.FromOle(COLOR_RED)
             Else
