@@ -147,10 +147,10 @@ Partial Public Class PointCPAP
                 Frm.PnlMinPressure.Top = Positionlabel
             End If
 
-            Dim dp2 As Object = prDeviceHandle.devicePara(ParaNames.PressureUnit)
+            Dim PressureUnitPara As Object = prDeviceHandle.devicePara(ParaNames.PressureUnit)
             ' nachdem das Objekt über prDeviceHandle initialisiert wurde,
             ' kann es als eigenständiges Objekt benutzt werden
-            Dim unitString As String = ViewUtils.getUnitString(dp2.Saved)
+            Dim unitString As String = ViewUtils.getUnitString(PressureUnitPara.Saved)
             ' Mode 0 is CPAP and mode 2 is FLEX. Any other mode leaves the pressure labels and
             ' panels as they were.
             If Device.DevicePara(ParaNames.Mode).Value = 0 Then

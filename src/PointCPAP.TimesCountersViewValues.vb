@@ -310,11 +310,11 @@ Partial Public Class PointCPAP
             ' In mode 1 the serial panel is filled only when the first 16 characters fail
             ' isSerialNumberValid. Otherwise it keeps its current text.
             If Deklarationen.ServiceMode = 1 Then
-                Dim It As Boolean = False
+                Dim SerialValid As Boolean = False
                 Dim SNvar As String
                 SNvar = Trim(Strings.Left(Devicepara(ParaNames.SerialNumber).Value, 16))
-                It = RCIParameterDefinition.isSerialNumberValid(SNvar)
-                If It = False Then
+                SerialValid = RCIParameterDefinition.isSerialNumberValid(SNvar)
+                If SerialValid = False Then
                     Frm.TxtSNPnl.Text = Trim(Strings.Left(Devicepara(ParaNames.SerialNumber).Value, 16))
                     Frm.TxtSNPnl.ForeColor = Color.Black
                 End If

@@ -301,7 +301,7 @@ Partial Public Class PointCPAP
     ''' if all were already in range and on their step.
     ''' </summary>
     Public Function PlausibilityPatientPara() As Boolean
-        Dim Error1 As Boolean
+        Dim AllPlausible As Boolean
         Dim Was_Error As Boolean
 
         Dim x As Integer
@@ -309,7 +309,7 @@ Partial Public Class PointCPAP
 
         Try
 
-            Error1 = True
+            AllPlausible = True
             Was_Error = False
 
             For x = 0 To UBound(Device.PatientPara)
@@ -338,7 +338,7 @@ Partial Public Class PointCPAP
                         ' value reset to Def is tested again against range and step before moving
                         ' on. A parameter that needed any fix is therefore checked twice.
                         x = x - 1
-                        Error1 = False
+                        AllPlausible = False
                         Was_Error = False
                     End If
 
@@ -350,7 +350,7 @@ Partial Public Class PointCPAP
 
         End Try
 
-        Return Error1
+        Return AllPlausible
     End Function
 
     ''' <summary>
