@@ -124,9 +124,9 @@ Partial Public Class PointS20
             Dim i As Integer
             ' One unit suffix is used for every list filled below.
             Dim strPress As String = getUnitString(CInt(DevicePara(ParaNames.PressureUnit).Value))
-            Dim push As FrmSettings = PRFrmSettings
+            Dim SettingsForm As FrmSettings = PRFrmSettings
 
-            With push.CboSPress
+            With SettingsForm.CboSPress
                 .Items.Clear()
                 i = 0
                 ' Mode value 0 uses the CPAP soft-pressure range; any other value uses the BIPAP
@@ -152,7 +152,7 @@ Partial Public Class PointS20
                 End If
             End With
 
-            With push.CboPress1
+            With SettingsForm.CboPress1
                 .Items.Clear()
                 i = 0
                 ' This list always uses the PressCPAP range, even in bilevel mode.
@@ -169,7 +169,7 @@ Partial Public Class PointS20
                 End If
             End With
 
-            With push.CboPress2
+            With SettingsForm.CboPress2
                 .Items.Clear()
                 i = 0
                 Do While (i * DevicePara(ParaNames.PressureExsp).VStep + DevicePara(ParaNames.PressureExsp).Min) <= DevicePara(ParaNames.PressureExsp).Max
@@ -180,7 +180,7 @@ Partial Public Class PointS20
             End With
 
             ' Druck-Wechsel-Alarm
-            With push.CboPressDiff
+            With SettingsForm.CboPressDiff
                 .Items.Clear()
                 i = 0
                 Do While (i * DevicePara(ParaNames.MaskAlarmPress).VStep + DevicePara(ParaNames.MaskAlarmPress).Min) <= DevicePara(ParaNames.MaskAlarmPress).Max

@@ -13,12 +13,12 @@ Partial Public Class PointS20
     Public Overridable Overloads Function DesignView(ByVal Frm As FrmPatient)
         Dim StrFmt As New StringFormat
         Dim g As Graphics
-        Dim fHelp As Single
+        Dim PatientWeight As Single
         Dim Pen As Pen = New Pen(Color.DarkGoldenrod)
         Dim LoopCount As Integer
         Dim PatientPanelHeigth As Long, PatientPanelWidth As Long
         Dim Height As Long, LeftMargin As Long
-        Dim h0 As Single, PnlHeight As Long, PnlWidth As Long, TextboxOffset As Long
+        Dim PatientHeight As Single, PnlHeight As Long, PnlWidth As Long, TextboxOffset As Long
         Dim LblTest As Label
         Dim ButtonsWidth As Integer
         Dim PanelWidth As Long, PressureWidth As Long
@@ -412,9 +412,9 @@ Partial Public Class PointS20
                     ' BMI uses the stored values, not the shown text, so the kg/lb and cm/in
                     ' choice does not change it. The result is in kg/m² only if the two Convert
                     ' factors yield kilograms and metres. Example: 75.5 / 1.8² = 23.3.
-                    fHelp = Device.PatientPara(8).value / Device.PatientPara(8).Convert
-                    h0 = Device.PatientPara(9).value / Device.PatientPara(9).Convert
-                    Frm.lblBMIValue.Text = Format(fHelp / (h0 ^ 2), "0.0")
+                    PatientWeight = Device.PatientPara(8).value / Device.PatientPara(8).Convert
+                    PatientHeight = Device.PatientPara(9).value / Device.PatientPara(9).Convert
+                    Frm.lblBMIValue.Text = Format(PatientWeight / (PatientHeight ^ 2), "0.0")
                 End If
             End If
             TextboxOffset = TextboxOffset + PnlHeight + Height

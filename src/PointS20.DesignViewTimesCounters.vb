@@ -58,22 +58,22 @@ Partial Public Class PointS20
             ' size is set. With PnlCounter 240 high and 360 wide, pnlSpace is 4 and lftLbl is 7.
             Dim pnlSpace As Long = CInt(0.015 * Frm.PnlCounter.Height)
             Dim lftLbl As Long = CInt(0.02 * Frm.PnlCounter.Width)
-            Dim tpnxt As Long
+            Dim NextTop As Long
             Dim wdth As Long
             Dim hgtPnl As Long
 
             'Filter cycle
-            tpnxt = CInt(0.054 * j)
+            NextTop = CInt(0.054 * j)
             wdth = CInt(0.96 * Frm.PnlCounter.Width)
             ' Height of one counter row. The panel holds the caption offset, six row heights and
             ' seven gaps. For a 600-pixel form outside install mode, PnlCounter.Height is 240,
-            ' pnlSpace is CInt(3.6) = 4 and tpnxt is 32. That gives (240 - 28 - 32) / 6 = 30.
+            ' pnlSpace is CInt(3.6) = 4 and NextTop is 32. That gives (240 - 28 - 32) / 6 = 30.
             ' Every later row reuses this height, in the right-hand panels and in the panels
             ' below.
-            hgtPnl = (Frm.PnlCounter.Height - 7 * pnlSpace - tpnxt) / 6
+            hgtPnl = (Frm.PnlCounter.Height - 7 * pnlSpace - NextTop) / 6
             With Frm.PnlFilterD
                 .Left = lftLbl
-                .Top = tpnxt
+                .Top = NextTop
                 .Width = wdth
                 .Height = hgtPnl
                 .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
@@ -137,10 +137,10 @@ Partial Public Class PointS20
             'Blower cycle
             With Frm.PnlBlowerD
                 ' The blower cycle panel takes the same position as the filter cycle panel, which
-                ' is why tpnxt is not advanced here. This method never makes it visible.
+                ' is why NextTop is not advanced here. This method never makes it visible.
                 .Visible = False
                 .Left = lftLbl
-                .Top = tpnxt
+                .Top = NextTop
                 .Width = wdth
                 .Height = hgtPnl
                 .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
@@ -215,10 +215,10 @@ Partial Public Class PointS20
 
 
             'Filter age
-            tpnxt = tpnxt + hgtPnl + pnlSpace
+            NextTop = NextTop + hgtPnl + pnlSpace
             With Frm.PnlFilterAge
                 .Left = lftLbl
-                .Top = tpnxt
+                .Top = NextTop
                 .Width = wdth
                 .Height = hgtPnl
                 .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
@@ -296,10 +296,10 @@ Partial Public Class PointS20
             End If
 
             'Standby
-            tpnxt = tpnxt + hgtPnl + pnlSpace
+            NextTop = NextTop + hgtPnl + pnlSpace
             With Frm.PnlStandby
                 .Left = lftLbl
-                .Top = tpnxt
+                .Top = NextTop
                 .Width = wdth
                 .Height = hgtPnl
                 .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
@@ -385,10 +385,10 @@ Partial Public Class PointS20
             End If
 
             'Blower cycle runtime
-            tpnxt = tpnxt + hgtPnl + pnlSpace
+            NextTop = NextTop + hgtPnl + pnlSpace
             With Frm.PnlBlowerR
                 .Left = lftLbl
-                .Top = tpnxt
+                .Top = NextTop
                 .Width = wdth
                 .Height = hgtPnl
                 .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
@@ -469,10 +469,10 @@ Partial Public Class PointS20
             End If
 
             'Therapy
-            tpnxt = tpnxt + hgtPnl + pnlSpace
+            NextTop = NextTop + hgtPnl + pnlSpace
             With Frm.PnlTherapy
                 .Left = lftLbl
-                .Top = tpnxt
+                .Top = NextTop
                 .Width = wdth
                 .Height = hgtPnl
                 .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
@@ -578,12 +578,12 @@ Partial Public Class PointS20
             ' same height and spacing.
             pnlSpace = CInt(0.015 * Frm.PnlCounter.Height)
             lftLbl = CInt(0.02 * Frm.PnlDTA.Width)
-            tpnxt = CInt(0.054 * j)
+            NextTop = CInt(0.054 * j)
             wdth = CInt(0.96 * Frm.PnlDTA.Width)
             'Date
             With Frm.PnlDate
                 .Left = lftLbl
-                .Top = tpnxt
+                .Top = NextTop
                 .Width = wdth
                 .Height = hgtPnl
                 .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
@@ -620,10 +620,10 @@ Partial Public Class PointS20
 
             ' Second row of the date panel. It holds only the send-PC-time button and is drawn in
             ' the background colour.
-            tpnxt = tpnxt + hgtPnl + pnlSpace
+            NextTop = NextTop + hgtPnl + pnlSpace
             With Frm.PnlTime
                 .Left = lftLbl
-                .Top = tpnxt
+                .Top = NextTop
                 .Width = wdth
                 .Height = hgtPnl
                 .BackColor = ColorTranslator.FromOle(COLOR_BACKGROUND)
@@ -663,15 +663,15 @@ Partial Public Class PointS20
 
             pnlSpace = CInt(0.015 * Frm.PnlCounter.Height)
             ' PnlAlarm has the same width as PnlDTA, both 0.45 of the form width, so widths taken
-            ' from PnlDTA fit the alarm rows as well. tpnxt restarts at the caption offset inside
+            ' from PnlDTA fit the alarm rows as well. NextTop restarts at the caption offset inside
             ' the alarm panel.
             lftLbl = CInt(0.02 * Frm.PnlDTA.Width)
-            tpnxt = CInt(0.054 * j)
+            NextTop = CInt(0.054 * j)
             wdth = CInt(0.96 * Frm.PnlDTA.Width)
 
             With Frm.PnlActiveAlarm
                 .Left = lftLbl
-                .Top = tpnxt
+                .Top = NextTop
                 .Width = wdth
                 .Height = hgtPnl
                 .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
@@ -694,10 +694,10 @@ Partial Public Class PointS20
                 End If
             End With
 
-            tpnxt = tpnxt + hgtPnl + pnlSpace
+            NextTop = NextTop + hgtPnl + pnlSpace
             With Frm.PnlAlarmPara
                 .Left = lftLbl
-                .Top = tpnxt
+                .Top = NextTop
                 .Width = wdth
                 .Height = hgtPnl
                 ' The alarm time and slumber rows take their colour and enabled state from the
@@ -831,13 +831,13 @@ Partial Public Class PointS20
                 ' match the rows above.
                 hgtPnl = Frm.PnlFilterD.Height
                 wdth = CInt(0.96 * Frm.PnlCounter.Width)
-                tpnxt = CInt(0.054 * j)
+                NextTop = CInt(0.054 * j)
 
                 With Frm.PnlSCounter
                     .BorderStyle = BorderStyle.Fixed3D
                     .Width = CInt(i * 0.93)
                     ' Provisional height; it is recomputed once the row position is final.
-                    .Height = tpnxt + hgtPnl + pnlSpace
+                    .Height = NextTop + hgtPnl + pnlSpace
                     .Top = CInt(j * 0.03 + Frm.PnlCounter.Top + Frm.PnlCounter.Height)
                     .Left = CInt(i * 0.04)
                     .Parent = Frm
@@ -853,7 +853,7 @@ Partial Public Class PointS20
                 'Standby
                 With Frm.PnlSStandby
                     .Left = lftLbl
-                    .Top = tpnxt
+                    .Top = NextTop
                     .Height = hgtPnl
                     .Width = CInt(Frm.PnlSCounter.Width * 0.3)
                     .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
@@ -881,7 +881,7 @@ Partial Public Class PointS20
                     ' The second counter column starts at 40% of the panel width plus the margin.
                     ' With both panels 30% wide, this leaves a 10% gap between them.
                     .Left = lftLbl + Frm.PnlSCounter.Width * 0.4
-                    .Top = tpnxt
+                    .Top = NextTop
                     .Height = hgtPnl
                     .Width = CInt(Frm.PnlSCounter.Width * 0.3)
                     .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
@@ -911,9 +911,9 @@ Partial Public Class PointS20
                     ' The delete button sits 10% past the blower panel's right edge and is 15%
                     ' wide. It ends at 95% of the panel width plus the left margin.
                     .Left = CInt(Frm.PnlSBlowerR.Left + Frm.PnlSBlowerR.Width + Frm.PnlSCounter.Width * 0.1)
-                    ' Adding tpnxt puts the button in the same coordinates as the row panels,
+                    ' Adding NextTop puts the button in the same coordinates as the row panels,
                     ' centred on their height.
-                    .Top = tpnxt + (hgtPnl - .Height) / 2
+                    .Top = NextTop + (hgtPnl - .Height) / 2
                     .BackColor = PRFrmMain.BackColor
                 End With
 
@@ -922,7 +922,7 @@ Partial Public Class PointS20
                 Frm.PnlSCounter.Height = pnlSpace * 2 + Frm.PnlSStandby.Top + Frm.PnlSStandby.Height
                 ' PnlSCounter was made invisible above, so PnlInternal takes its Top. The metrics
                 ' are then reset to the counter-row values for the internal rows.
-                tpnxt = Frm.PnlSCounter.Top
+                NextTop = Frm.PnlSCounter.Top
                 pnlSpace = CInt(0.015 * Frm.PnlCounter.Height)
                 lftLbl = CInt(0.02 * Frm.PnlCounter.Width)
                 hgtPnl = Frm.PnlFilterD.Height
@@ -932,7 +932,7 @@ Partial Public Class PointS20
                     .BackColor = PRFrmMain.BackColor
                     .Width = CInt(0.93 * i)
                     .Left = CInt(0.04 * i)
-                    .Top = tpnxt
+                    .Top = NextTop
                     .BorderStyle = BorderStyle.Fixed3D
                     .Parent = Frm
                 End With
@@ -960,10 +960,10 @@ Partial Public Class PointS20
                 'Standby runtime
                 Frm.PnlIStandby.Visible = True
                 Frm.PnlIBlowerR.Visible = True
-                tpnxt = CInt(0.054 * j)
+                NextTop = CInt(0.054 * j)
                 With Frm.PnlIStandby
                     .Left = lftLbl
-                    .Top = tpnxt
+                    .Top = NextTop
                     .Width = wdth
                     .Height = hgtPnl
                     .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
@@ -994,7 +994,7 @@ Partial Public Class PointS20
                     ' same margin as on the left. PnlInternal.Width must be set before this line,
                     ' which happens above.
                     .Left = Frm.PnlInternal.Width - lftLbl - wdth
-                    .Top = tpnxt
+                    .Top = NextTop
                     .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
                 End With
                 With Frm.LblIBlowerR
@@ -1016,23 +1016,23 @@ Partial Public Class PointS20
                 Frm.TxtIBlowerR.Visible = False
                 Frm.BtnIBlowerR.Visible = False
 
-                ' The internal panel ends two gaps below its lowest row. Both rows share tpnxt, so
+                ' The internal panel ends two gaps below its lowest row. Both rows share NextTop, so
                 ' PnlIBlowerR stands for both.
                 Frm.PnlInternal.Height = Frm.PnlIBlowerR.Height + Frm.PnlIBlowerR.Top + pnlSpace * 2
                 ' Top for the next block, 3% of the form height below the internal panel. This
                 ' value is handed to the form's layoutMenuActive and layoutSerialPanel.
-                tpnxt = Frm.PnlInternal.Height + Frm.PnlInternal.Top + 0.03 * j
+                NextTop = Frm.PnlInternal.Height + Frm.PnlInternal.Top + 0.03 * j
 
-                Frm.layoutMenuActive(i, j, tpnxt, wdth, hgtPnl)
-                Frm.layoutSerialPanel(i, j, tpnxt, wdth, hgtPnl)
+                Frm.layoutMenuActive(i, j, NextTop, wdth, hgtPnl)
+                Frm.layoutSerialPanel(i, j, NextTop, wdth, hgtPnl)
 
                 'BUTTONS
-                tpnxt = Frm.PnlMenu.Height + Frm.PnlMenu.Top + 0.03 * j
+                NextTop = Frm.PnlMenu.Height + Frm.PnlMenu.Top + 0.03 * j
                 With Frm.PnlButtons
                     .BorderStyle = BorderStyle.Fixed3D
                     .Width = CInt(i * 0.93)
                     .Height = CInt(j * 0.1)
-                    .Top = tpnxt
+                    .Top = NextTop
                     .Left = CInt(i * 0.04)
                     .Parent = Frm
                 End With
@@ -1081,12 +1081,12 @@ Partial Public Class PointS20
                 lftLbl = CInt(0.02 * Frm.PnlCounter.Width)
                 hgtPnl = Frm.PnlFilterD.Height
                 wdth = CInt(0.96 * Frm.PnlCounter.Width)
-                tpnxt = CInt(0.054 * j)
+                NextTop = CInt(0.054 * j)
 
                 With Frm.PnlSCounter
                     .BorderStyle = BorderStyle.Fixed3D
                     .Width = CInt(i * 0.93)
-                    .Height = tpnxt + hgtPnl + pnlSpace
+                    .Height = NextTop + hgtPnl + pnlSpace
                     .Top = CInt(j * 0.04 + Frm.PnlCounter.Top + Frm.PnlCounter.Height)
                     .Left = CInt(i * 0.04)
                     .Parent = Frm
@@ -1103,7 +1103,7 @@ Partial Public Class PointS20
                 'Standby
                 With Frm.PnlSStandby
                     .Left = lftLbl
-                    .Top = tpnxt
+                    .Top = NextTop
                     .Height = hgtPnl
                     .Width = CInt(Frm.PnlSCounter.Width * 0.3)
                     .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
@@ -1142,7 +1142,7 @@ Partial Public Class PointS20
                 'Runtime servicefan
                 With Frm.PnlSBlowerR
                     .Left = lftLbl + Frm.PnlSCounter.Width * 0.4
-                    .Top = tpnxt
+                    .Top = NextTop
                     .Height = hgtPnl
                     .Width = CInt(Frm.PnlSCounter.Width * 0.3)
                     .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
@@ -1181,14 +1181,14 @@ Partial Public Class PointS20
                     .Height = CInt(hgtPnl * 0.8)
                     .Width = CInt(Frm.PnlSCounter.Width * 0.15)
                     .Left = CInt(Frm.PnlSBlowerR.Left + Frm.PnlSBlowerR.Width + Frm.PnlSCounter.Width * 0.1)
-                    .Top = tpnxt + (hgtPnl - .Height) / 2
+                    .Top = NextTop + (hgtPnl - .Height) / 2
                     .BackColor = PRFrmMain.BackColor
                 End With
 
                 Frm.PnlSCounter.Height = pnlSpace * 2 + Frm.PnlSStandby.Top + Frm.PnlSStandby.Height
                 ' PnlInternal takes the Top of the hidden PnlSCounter, which in this mode sits 4%
                 ' of the form height below PnlCounter instead of 3%.
-                tpnxt = Frm.PnlSCounter.Top
+                NextTop = Frm.PnlSCounter.Top
                 pnlSpace = CInt(0.015 * Frm.PnlCounter.Height)
                 lftLbl = CInt(0.02 * Frm.PnlCounter.Width)
                 hgtPnl = Frm.PnlFilterD.Height
@@ -1198,7 +1198,7 @@ Partial Public Class PointS20
                     .BackColor = PRFrmMain.BackColor
                     .Width = CInt(0.93 * i)
                     .Left = CInt(0.04 * i)
-                    .Top = tpnxt
+                    .Top = NextTop
                     .BorderStyle = BorderStyle.Fixed3D
                     .Parent = Frm
                 End With
@@ -1225,10 +1225,10 @@ Partial Public Class PointS20
 
 
                 'choose introducing
-                tpnxt = CInt(0.054 * j)
+                NextTop = CInt(0.054 * j)
                 With Frm.PnlDIntro
                     .Left = lftLbl
-                    .Top = tpnxt
+                    .Top = NextTop
                     .Width = wdth
                     .Height = hgtPnl
                     .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
@@ -1264,10 +1264,10 @@ Partial Public Class PointS20
                 End With
 
                 'software version
-                tpnxt = tpnxt + (hgtPnl + pnlSpace)
+                NextTop = NextTop + (hgtPnl + pnlSpace)
                 With Frm.PnlDSVersion
                     .Left = lftLbl
-                    .Top = tpnxt
+                    .Top = NextTop
                     .Width = wdth
                     .Height = hgtPnl
                     .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
@@ -1299,10 +1299,10 @@ Partial Public Class PointS20
                 End With
 
                 'Therapy
-                tpnxt = tpnxt + (hgtPnl + pnlSpace)
+                NextTop = NextTop + (hgtPnl + pnlSpace)
                 With Frm.PnlDTherapy
                     .Left = lftLbl
-                    .Top = tpnxt
+                    .Top = NextTop
                     .Width = wdth
                     .Height = hgtPnl
                     .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
@@ -1334,10 +1334,10 @@ Partial Public Class PointS20
                 End With
 
                 'Monitor configuration
-                tpnxt = tpnxt + (hgtPnl + pnlSpace)
+                NextTop = NextTop + (hgtPnl + pnlSpace)
                 With Frm.PnlMC
                     .Left = lftLbl
-                    .Top = tpnxt
+                    .Top = NextTop
                     .Width = wdth
                     .Height = hgtPnl
                     .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
@@ -1370,10 +1370,10 @@ Partial Public Class PointS20
 
                 'Parameter canceled
                 lftLbl = Frm.PnlInternal.Width - lftLbl - wdth
-                tpnxt = CInt(0.054 * j)
+                NextTop = CInt(0.054 * j)
                 With Frm.PnlPCancel
                     .Left = lftLbl
-                    .Top = tpnxt
+                    .Top = NextTop
                     .Width = wdth
                     .Height = hgtPnl
                     .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
@@ -1405,10 +1405,10 @@ Partial Public Class PointS20
                 End With
 
                 ' Standby cycle runtime
-                tpnxt = tpnxt + (hgtPnl + pnlSpace)
+                NextTop = NextTop + (hgtPnl + pnlSpace)
                 With Frm.PnlIStandby
                     .Left = lftLbl
-                    .Top = tpnxt
+                    .Top = NextTop
                     .Width = wdth
                     .Height = hgtPnl
                     .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
@@ -1453,12 +1453,12 @@ Partial Public Class PointS20
                 End With
 
                 'Runtime servicefan
-                tpnxt = tpnxt + (hgtPnl + pnlSpace)
+                NextTop = NextTop + (hgtPnl + pnlSpace)
                 With Frm.PnlIBlowerR
                     .Width = wdth
                     .Height = hgtPnl
                     .Left = lftLbl
-                    .Top = tpnxt
+                    .Top = NextTop
                     .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
                 End With
                 With Frm.LblIBlowerR
@@ -1500,10 +1500,10 @@ Partial Public Class PointS20
                     .Text = PRFrmMain.ServiceLng(44)
                 End With
                 'Serial number
-                tpnxt = tpnxt + (hgtPnl + pnlSpace)
+                NextTop = NextTop + (hgtPnl + pnlSpace)
                 With Frm.PnlSN
                     .Left = lftLbl
-                    .Top = tpnxt
+                    .Top = NextTop
                     .Width = wdth
                     .Height = hgtPnl
                     .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
@@ -1550,7 +1550,7 @@ Partial Public Class PointS20
 
                 ' The internal panel height follows PnlMC, the fourth row of the left column. The
                 ' right column also has four rows (PCancel, IStandby, IBlowerR, SN) starting at
-                ' the same tpnxt, so both columns end at the same height.
+                ' the same NextTop, so both columns end at the same height.
                 Frm.PnlInternal.Height = Frm.PnlMC.Height + Frm.PnlMC.Top + pnlSpace * 2
 
                 'BUTTONS

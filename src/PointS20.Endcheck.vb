@@ -25,9 +25,9 @@ Partial Public Class PointS20
         Dim Sequenz As Integer
 
         Dim MsgText, MsgCaption As String
-        Dim nOptions As Integer
-        Dim nCancel As Boolean
-        Dim Def1 As String
+        Dim ProgressSteps As Integer
+        Dim ShowCancel As Boolean
+        Dim CancelText As String
 
         Try
 
@@ -85,19 +85,19 @@ Partial Public Class PointS20
                     getResourceString(Deklarationen.PRFrmMain.IniLng, 36, "Data export")
                 MsgText = _
                     getResourceString(Deklarationen.PRFrmMain.IniLng, 37, "Sending Parameters")
-                Def1 = _
+                CancelText = _
                     getResourceString(Deklarationen.PRFrmMain.BtnLng, 3, "Cancel")
 
                 ' Use 120 progress steps when patient data is reset as well (the same test as
                 ' further down), otherwise 12. Keep both conditions in step.
                 If Deklarationen.prFrmEndcheck.EndcheckOptions(0) = True And PrSWVersion >= 1.502F Then
-                    nOptions = 120
+                    ProgressSteps = 120
                 Else
-                    nOptions = 12
+                    ProgressSteps = 12
                 End If
 
-                nCancel = False
-                Deklarationen.PRFrmMain.TryToInitProgressView(MsgCaption, MsgText, nOptions, Def1, nCancel)
+                ShowCancel = False
+                Deklarationen.PRFrmMain.TryToInitProgressView(MsgCaption, MsgText, ProgressSteps, CancelText, ShowCancel)
                 Deklarationen.PRFrmMain.TryToShowProgressView()
 
                 IniParaSend()
