@@ -116,7 +116,7 @@ Partial Public Class PointCPAP
             Frm.TxtPatID.Left = 0.37 * PnlWidth
             Frm.TxtPatID.Top = (PnlHeight - Frm.TxtPatID.Height) / 2
             Frm.TxtPatID.ForeColor = Color.Black
-            Frm.TxtPatID.Text = CStr(Device.PatientPara(0).Value)
+            Frm.TxtPatID.Text = CStr(Device.PatientPara(PatNames.PatID).Value)
 
             'LNAME
 
@@ -139,7 +139,7 @@ Partial Public Class PointCPAP
             Frm.TxtLName.Left = 0.37 * PnlWidth
             Frm.TxtLName.Top = (PnlHeight - Frm.TxtLName.Height) / 2
             Frm.TxtLName.ForeColor = Color.Black
-            Frm.TxtLName.Text = CStr(Device.PatientPara(1).Value)
+            Frm.TxtLName.Text = CStr(Device.PatientPara(PatNames.LName).Value)
 
 
             'FNAME
@@ -163,7 +163,7 @@ Partial Public Class PointCPAP
             Frm.TxtFName.Left = 0.37 * PnlWidth
             Frm.TxtFName.Top = (PnlHeight - Frm.TxtFName.Height) / 2
             Frm.TxtFName.ForeColor = Color.Black
-            Frm.TxtFName.Text = CStr(Device.PatientPara(2).Value)
+            Frm.TxtFName.Text = CStr(Device.PatientPara(PatNames.FName).Value)
 
             'Sex
 
@@ -197,9 +197,9 @@ Partial Public Class PointCPAP
             Frm.RBtnFemale.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
 
             ' Sex code 1 checks Male and 2 checks Female. Any other value clears both buttons.
-            If Device.PatientPara(6).Value = 1 Then
+            If Device.PatientPara(PatNames.Sex).Value = 1 Then
                 Frm.RBtnMale.Checked = True
-            ElseIf Device.PatientPara(6).Value = 2 Then
+            ElseIf Device.PatientPara(PatNames.Sex).Value = 2 Then
                 Frm.RBtnFemale.Checked = True
             Else
                 Frm.RBtnMale.Checked = False
@@ -235,12 +235,12 @@ Partial Public Class PointCPAP
             ' whether to build the pressure bar changes meaning.
             Frm.IsInitialized = Not Frm.IsInitialized
 
-            If Device.PatientPara(7).Value <> 0 Then
+            If Device.PatientPara(PatNames.DOB).Value <> 0 Then
                 ' The birthday is packed into one integer as year × &H10000 + month × &H100 +
                 ' day. `\` binds tighter than `And`, so the month part reads as (Value \ 256)
                 ' And 255. For example, 129107203 unpacks to year 1970, month 5, day 3. A
                 ' stored 0 means no date and leaves the box empty.
-                Frm.TxtBirthday.Text = (DateSerial(Device.PatientPara(7).Value \ &H10000, Device.PatientPara(7).Value \ &H100 And &HFF, Device.PatientPara(7).Value And &HFF)).ToShortDateString
+                Frm.TxtBirthday.Text = (DateSerial(Device.PatientPara(PatNames.DOB).Value \ &H10000, Device.PatientPara(PatNames.DOB).Value \ &H100 And &HFF, Device.PatientPara(PatNames.DOB).Value And &HFF)).ToShortDateString
             Else
                 Frm.TxtBirthday.Text = ""
             End If
@@ -268,7 +268,7 @@ Partial Public Class PointCPAP
             Frm.TxtStreet.Left = 0.37 * PnlWidth
             Frm.TxtStreet.Top = (PnlHeight - Frm.TxtStreet.Height) / 2
             Frm.TxtStreet.ForeColor = Color.Black
-            Frm.TxtStreet.Text = CStr(Device.PatientPara(3).Value)
+            Frm.TxtStreet.Text = CStr(Device.PatientPara(PatNames.Street).Value)
 
 
             'CITY
@@ -293,7 +293,7 @@ Partial Public Class PointCPAP
             Frm.TxtCity.Left = 0.37 * Frm.PnlCity.Width
             Frm.TxtCity.Top = (PnlHeight - Frm.TxtCity.Height) / 2
             Frm.TxtCity.ForeColor = Color.Black
-            Frm.TxtCity.Text = CStr(Device.PatientPara(4).Value)
+            Frm.TxtCity.Text = CStr(Device.PatientPara(PatNames.City).Value)
 
             'ZIPCODE
 
@@ -317,7 +317,7 @@ Partial Public Class PointCPAP
             Frm.TxtZipCode.Left = 0.37 * PnlWidth
             Frm.TxtZipCode.Top = (PnlHeight - Frm.TxtZipCode.Height) / 2
             Frm.TxtZipCode.ForeColor = Color.Black
-            Frm.TxtZipCode.Text = CStr(Device.PatientPara(5).Value)
+            Frm.TxtZipCode.Text = CStr(Device.PatientPara(PatNames.ZipCode).Value)
 
 
             'Phone
@@ -341,7 +341,7 @@ Partial Public Class PointCPAP
             Frm.TxtPhone.Left = 0.37 * PnlWidth
             Frm.TxtPhone.Top = (PnlHeight - Frm.TxtPhone.Height) / 2
             Frm.TxtPhone.ForeColor = Color.Black
-            Frm.TxtPhone.Text = CStr(Device.PatientPara(12).Value)
+            Frm.TxtPhone.Text = CStr(Device.PatientPara(PatNames.Phone).Value)
 
 
             'Height and Width of the panels and textboxes second column
@@ -448,26 +448,26 @@ Partial Public Class PointCPAP
                 Frm.LblHeightUnit.Text = "in"
             End If
 
-            If Device.PatientPara(8).Value <> 0 Then
+            If Device.PatientPara(PatNames.Weight).Value <> 0 Then
                 If UnitWeight = 1 Then
                     ' The weight is Value / Convert in kilograms. Pounds multiply by 2.204623.
                     ' For example, Value 750 with Convert 10 shows "75.0", or "165.3" in
                     ' pounds. A stored 0 leaves the box empty.
-                    Frm.TxtWeight.Text = (Format((2.204623 * Device.PatientPara(8).Value) / Device.PatientPara(8).Convert, "0.0"))
+                    Frm.TxtWeight.Text = (Format((2.204623 * Device.PatientPara(PatNames.Weight).Value) / Device.PatientPara(PatNames.Weight).Convert, "0.0"))
                 Else
-                    Frm.TxtWeight.Text = (Format((Device.PatientPara(8).Value) / Device.PatientPara(8).Convert, "0.0"))
+                    Frm.TxtWeight.Text = (Format((Device.PatientPara(PatNames.Weight).Value) / Device.PatientPara(PatNames.Weight).Convert, "0.0"))
                 End If
             Else
                 Frm.TxtWeight.Text = ""
             End If
 
-            If Device.PatientPara(9).Value <> 0 Then
+            If Device.PatientPara(PatNames.Height).Value <> 0 Then
                 If UnitHeight = 1 Then
                     ' The height is shown as Value in centimetres, or rounded to whole inches
                     ' at 0.393701 per cm. For example, 180 shows as 180, or as 71 in inches.
-                    Frm.TxtHeight.Text = (Math.Round(Device.PatientPara(9).Value * 0.393701, 0))
+                    Frm.TxtHeight.Text = (Math.Round(Device.PatientPara(PatNames.Height).Value * 0.393701, 0))
                 Else
-                    Frm.TxtHeight.Text = CStr(Device.PatientPara(9).Value)
+                    Frm.TxtHeight.Text = CStr(Device.PatientPara(PatNames.Height).Value)
                 End If
 
             Else
@@ -522,8 +522,8 @@ Partial Public Class PointCPAP
 
             ' Blood pressure values of 0 show as empty boxes. Max (parameter 10) sits left of
             ' the slash at 0.6 of the panel, and Min (parameter 11) sits right of it at 0.8.
-            If Device.PatientPara(11).Value <> 0 Then
-                Frm.TxtMin.Text = CStr(Device.PatientPara(11).Value)
+            If Device.PatientPara(PatNames.PMin).Value <> 0 Then
+                Frm.TxtMin.Text = CStr(Device.PatientPara(PatNames.PMin).Value)
             Else
                 Frm.TxtMin.Text = ""
             End If
@@ -540,8 +540,8 @@ Partial Public Class PointCPAP
             Frm.TxtMax.Top = (PnlHeight - Frm.TxtMax.Height) / 2
             Frm.TxtMax.ForeColor = Color.Black
 
-            If Device.PatientPara(10).Value <> 0 Then
-                Frm.TxtMax.Text = CStr(Device.PatientPara(10).Value)
+            If Device.PatientPara(PatNames.PMax).Value <> 0 Then
+                Frm.TxtMax.Text = CStr(Device.PatientPara(PatNames.PMax).Value)
             Else
                 Frm.TxtMax.Text = ""
             End If
@@ -550,14 +550,14 @@ Partial Public Class PointCPAP
             If Frm.TxtWeight.Text <> "" And Frm.TxtHeight.Text <> "" Then
                 ' This repeats the zero check on the stored height so that the squared divisor
                 ' is never built from 0.
-                If Device.PatientPara(9).Value <> 0 Then
+                If Device.PatientPara(PatNames.Height).Value <> 0 Then
                     Dim x As Single
                     Dim y As Single
-                    x = Device.PatientPara(8).Value / Device.PatientPara(8).Convert  'in kg
+                    x = Device.PatientPara(PatNames.Weight).Value / Device.PatientPara(PatNames.Weight).Convert  'in kg
                     ' The BMI uses Value / Convert as metres, while the text box shows Value
                     ' as centimetres. The two agree only when Convert for this parameter is
                     ' 100.
-                    y = Device.PatientPara(9).Value / Device.PatientPara(9).Convert  'in m
+                    y = Device.PatientPara(PatNames.Height).Value / Device.PatientPara(PatNames.Height).Convert  'in m
 
                     ' BMI = kg / m². For example, 75 / 1.80² = 23.15 gives "23.1". If weight
                     ' or height is missing, LblBMIValue stays empty.
@@ -589,7 +589,7 @@ Partial Public Class PointCPAP
             Frm.TxtInsurance.Left = 0.37 * PnlWidth
             Frm.TxtInsurance.Top = (PnlHeight - Frm.TxtInsurance.Height) / 2
             Frm.TxtInsurance.ForeColor = Color.Black
-            Frm.TxtInsurance.Text = CStr(Device.PatientPara(13).Value)
+            Frm.TxtInsurance.Text = CStr(Device.PatientPara(PatNames.Insurance).Value)
 
 
             'GP
@@ -613,7 +613,7 @@ Partial Public Class PointCPAP
             Frm.TxtGP.Left = 0.37 * PnlWidth
             Frm.TxtGP.Top = (PnlHeight - Frm.TxtGP.Height) / 2
             Frm.TxtGP.ForeColor = Color.Black
-            Frm.TxtGP.Text = CStr(Device.PatientPara(14).Value)
+            Frm.TxtGP.Text = CStr(Device.PatientPara(PatNames.PCP).Value)
 
 
             'Comment
@@ -628,7 +628,7 @@ Partial Public Class PointCPAP
             Frm.LblComment.Top = BlTop + 0.02 * Frm.PnlPatient.Height
 
             Frm.TxtComment.ForeColor = Color.Black
-            Frm.TxtComment.Text = CStr(Device.PatientPara(15).Value)
+            Frm.TxtComment.Text = CStr(Device.PatientPara(PatNames.Note).Value)
 
             BlTop = BlTop + PnlHeight + BlLeft
 

@@ -107,11 +107,11 @@ Partial Public Class PointCPAP
                 If .TxtWeight.Text <> "" And .TxtHeight.Text <> "" Then
                     ' A height of zero would divide by zero, so no BMI is shown and the previous
                     ' label text stays.
-                    If Device.PatientPara(9).Value <> 0 Then
+                    If Device.PatientPara(PatNames.Height).Value <> 0 Then
                         ' Indexes 8 and 9 are the weight and height slots that the counter c
                         ' reaches above.
-                        mWeight = Device.PatientPara(8).Value / Device.PatientPara(8).Convert
-                        mSize = Device.PatientPara(9).Value
+                        mWeight = Device.PatientPara(PatNames.Weight).Value / Device.PatientPara(PatNames.Weight).Convert
+                        mSize = Device.PatientPara(PatNames.Height).Value
                         If .RBtnLb.Checked = True Then
                             mWeight = mWeight * 0.45359237
                         End If

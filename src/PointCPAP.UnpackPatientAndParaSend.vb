@@ -25,102 +25,102 @@ Partial Public Class PointCPAP
 					' 65, which is "A". Zero characters are dropped anywhere in the field, not
 					' only at the end.
 					TempBN = DatenArray(adr) + (DatenArray(adr + 1) * 256)
-					If TempBN <> 0 Then PatientPara(0).Saved = PatientPara(0).Saved & ChrW(TempBN)
+					If TempBN <> 0 Then PatientPara(PatNames.PatID).Saved = PatientPara(PatNames.PatID).Saved & ChrW(TempBN)
 					adr = adr + 2
 				Next
-				PatientPara(0).Saved = RTrim(PatientPara(0).Saved)
+				PatientPara(PatNames.PatID).Saved = RTrim(PatientPara(PatNames.PatID).Saved)
 				' Text fields are &H40 (64) bytes, which is 32 characters each. Field n starts at
 				' n * 64. Path is only 16 characters (320 to 351), so the fixed offsets start at
 				' 352.
 				adr = (1 * &H40)
 				For cnt = 0 To 31 'Name
 					TempBN = DatenArray(adr) + (DatenArray(adr + 1) * 256)
-					If TempBN <> 0 Then PatientPara(1).Saved = PatientPara(1).Saved & ChrW(TempBN)
+					If TempBN <> 0 Then PatientPara(PatNames.LName).Saved = PatientPara(PatNames.LName).Saved & ChrW(TempBN)
 					adr = adr + 2
 				Next
-				PatientPara(1).Saved = RTrim(PatientPara(1).Saved)
+				PatientPara(PatNames.LName).Saved = RTrim(PatientPara(PatNames.LName).Saved)
 				adr = (2 * &H40)
 				For cnt = 0 To 31 'Vorname
 					TempBN = DatenArray(adr) + (DatenArray(adr + 1) * 256)
-					If TempBN <> 0 Then PatientPara(2).Saved = PatientPara(2).Saved & ChrW(TempBN)
+					If TempBN <> 0 Then PatientPara(PatNames.FName).Saved = PatientPara(PatNames.FName).Saved & ChrW(TempBN)
 					adr = adr + 2
 				Next
-				PatientPara(2).Saved = RTrim(PatientPara(2).Saved)
+				PatientPara(PatNames.FName).Saved = RTrim(PatientPara(PatNames.FName).Saved)
 				adr = (3 * &H40)
 				For cnt = 0 To 31 'Geburtsdatum
 					TempBN = DatenArray(adr) + (DatenArray(adr + 1) * 256)
-					If TempBN <> 0 Then PatientPara(3).Saved = PatientPara(3).Saved & ChrW(TempBN)
+					If TempBN <> 0 Then PatientPara(PatNames.Street).Saved = PatientPara(PatNames.Street).Saved & ChrW(TempBN)
 					adr = adr + 2
 				Next
-				PatientPara(3).Saved = RTrim(PatientPara(3).Saved)
+				PatientPara(PatNames.Street).Saved = RTrim(PatientPara(PatNames.Street).Saved)
 				adr = (4 * &H40)
 				For cnt = 0 To 31 'Kommentar
 					TempBN = DatenArray(adr) + (DatenArray(adr + 1) * 256)
-					If TempBN <> 0 Then PatientPara(4).Saved = PatientPara(4).Saved & ChrW(TempBN)
+					If TempBN <> 0 Then PatientPara(PatNames.City).Saved = PatientPara(PatNames.City).Saved & ChrW(TempBN)
 					adr = adr + 2
 				Next
-				PatientPara(4).Saved = RTrim(PatientPara(4).Saved)
+				PatientPara(PatNames.City).Saved = RTrim(PatientPara(PatNames.City).Saved)
 				adr = (5 * &H40)
 				For cnt = 0 To 15 'Path
 					TempBN = DatenArray(adr) + (DatenArray(adr + 1) * 256)
-					If TempBN <> 0 Then PatientPara(5).Saved = PatientPara(5).Saved & ChrW(TempBN)
+					If TempBN <> 0 Then PatientPara(PatNames.ZipCode).Saved = PatientPara(PatNames.ZipCode).Saved & ChrW(TempBN)
 					adr = adr + 2
 				Next
-				PatientPara(5).Saved = RTrim(PatientPara(5).Saved)
+				PatientPara(PatNames.ZipCode).Saved = RTrim(PatientPara(PatNames.ZipCode).Saved)
 				adr = 352 'Hcp User
-				PatientPara(6).Saved = CLng(DatenArray(adr))
+				PatientPara(PatNames.Sex).Saved = CLng(DatenArray(adr))
 				adr = 353 'Date of last Access
 				l1bit = DatenArray(adr)
 				l2bit = DatenArray(adr + 1)
 				l3bit = DatenArray(adr + 2) + (DatenArray(adr + 3) * 256)
 				If l1bit = 0 And l2bit = 0 And l3bit = 0 Then
-					PatientPara(7).Saved = 0
+					PatientPara(PatNames.DOB).Saved = 0
 				Else
 					' This combines the four bytes low byte first. For example, bytes 01 02 03 00
 					' give 3*65536 + 2*256 + 1 = 197121.
-					PatientPara(7).Saved = l3bit * 65536 + l2bit * 256 + l1bit
+					PatientPara(PatNames.DOB).Saved = l3bit * 65536 + l2bit * 256 + l1bit
 				End If
 				adr = 357 'Time of last Access
-				PatientPara(8).Saved = DatenArray(adr) + (DatenArray(adr + 1) * 256)
+				PatientPara(PatNames.Weight).Saved = DatenArray(adr) + (DatenArray(adr + 1) * 256)
 				adr = 359 'Language
-				PatientPara(9).Saved = DatenArray(adr)
+				PatientPara(PatNames.Height).Saved = DatenArray(adr)
 				adr = 360 'Device Type
 				TempBN = DatenArray(adr) + (DatenArray(adr + 1) * 256)
-				PatientPara(10).Saved = TempBN
+				PatientPara(PatNames.PMax).Saved = TempBN
 				adr = 362 'Version
 				TempBN = DatenArray(adr) + (DatenArray(adr + 1) * 256)
-				PatientPara(11).Saved = TempBN
+				PatientPara(PatNames.PMin).Saved = TempBN
 				adr = 364 'Name Backup
 				For cnt = 0 To 31
 					TempBN = DatenArray(adr) + (DatenArray(adr + 1) * 256)
-					If TempBN <> 0 Then PatientPara(12).Saved = PatientPara(12).Saved & ChrW(TempBN)
+					If TempBN <> 0 Then PatientPara(PatNames.Phone).Saved = PatientPara(PatNames.Phone).Saved & ChrW(TempBN)
 					adr = adr + 2
 				Next
-				PatientPara(12).Saved = RTrim(PatientPara(12).Saved)
+				PatientPara(PatNames.Phone).Saved = RTrim(PatientPara(PatNames.Phone).Saved)
 				adr = 428 'First Name Backup
 				For cnt = 0 To 31
 					TempBN = DatenArray(adr) + (DatenArray(adr + 1) * 256)
-					If TempBN <> 0 Then PatientPara(13).Saved = PatientPara(13).Saved & ChrW(TempBN)
+					If TempBN <> 0 Then PatientPara(PatNames.Insurance).Saved = PatientPara(PatNames.Insurance).Saved & ChrW(TempBN)
 					adr = adr + 2
 				Next
-				PatientPara(13).Saved = RTrim(PatientPara(13).Saved)
+				PatientPara(PatNames.Insurance).Saved = RTrim(PatientPara(PatNames.Insurance).Saved)
 				adr = 492 'Birthdate Backup
 				For cnt = 0 To 31
 					TempBN = DatenArray(adr) + (DatenArray(adr + 1) * 256)
-					If TempBN <> 0 Then PatientPara(14).Saved = PatientPara(14).Saved & ChrW(TempBN)
+					If TempBN <> 0 Then PatientPara(PatNames.PCP).Saved = PatientPara(PatNames.PCP).Saved & ChrW(TempBN)
 					adr = adr + 2
 				Next
-				PatientPara(14).Saved = RTrim(PatientPara(14).Saved)
+				PatientPara(PatNames.PCP).Saved = RTrim(PatientPara(PatNames.PCP).Saved)
 				adr = 556 'Therapeut ASCII
 				' This field is 1024 characters, so bytes 556 to 2603. PatientRawData must hold at
 				' least 2604 bytes. Shorter input throws, the exception is caught, and the fields
 				' after the failing read keep partial or old values.
 				For cnt = 0 To 1023
 					TempBN = DatenArray(adr) + (DatenArray(adr + 1) * 256)
-					If TempBN <> 0 Then PatientPara(15).Saved = PatientPara(15).Saved & ChrW(TempBN)
+					If TempBN <> 0 Then PatientPara(PatNames.Note).Saved = PatientPara(PatNames.Note).Saved & ChrW(TempBN)
 					adr = adr + 2
 				Next
-				PatientPara(15).Saved = RTrim(PatientPara(15).Saved)
+				PatientPara(PatNames.Note).Saved = RTrim(PatientPara(PatNames.Note).Saved)
 			Else
 				' In this branch, no raw data is read; saved values are copied into Value.
 				For cnt = 0 To UBound(PatientPara) 'Überschreiben der Patientendaten
