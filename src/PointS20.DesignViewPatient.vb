@@ -75,7 +75,7 @@ Partial Public Class PointS20
             Frm.txtPatID.Left = 0.37 * PnlWidth
             Frm.txtPatID.Top = (PnlHeight - Frm.txtPatID.Height) / 2
             Frm.txtPatID.ForeColor = Color.Black
-            Frm.txtPatID.Text = Device.PatientPara(0).value
+            Frm.txtPatID.Text = Device.PatientPara(Deklarationen.PatientNames.ID).value
             ' Each new row starts one row height plus a gap of 1% of the panel height further
             ' down. With a panel 400 high, rows start at 48, 92, 136 and so on.
             TextboxOffset = TextboxOffset + PnlHeight + Height
@@ -94,7 +94,7 @@ Partial Public Class PointS20
             Frm.txtLName.Left = 0.37 * PnlWidth
             Frm.txtLName.Top = (PnlHeight - Frm.txtLName.Height) / 2
             Frm.txtLName.ForeColor = Color.Black
-            Frm.txtLName.Text = Device.PatientPara(1).value
+            Frm.txtLName.Text = Device.PatientPara(Deklarationen.PatientNames.LastName).value
             TextboxOffset = TextboxOffset + PnlHeight + Height
             Frm.pnlFName.Left = LeftMargin
             Frm.pnlFName.Top = TextboxOffset
@@ -111,7 +111,7 @@ Partial Public Class PointS20
             Frm.txtFName.Left = 0.37 * PnlWidth
             Frm.txtFName.Top = (PnlHeight - Frm.txtFName.Height) / 2
             Frm.txtFName.ForeColor = Color.Black
-            Frm.txtFName.Text = Device.PatientPara(2).value
+            Frm.txtFName.Text = Device.PatientPara(Deklarationen.PatientNames.FirstName).value
             TextboxOffset = TextboxOffset + PnlHeight + Height
 
 
@@ -141,9 +141,9 @@ Partial Public Class PointS20
             Frm.rbtnFemale.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
             ' 1 selects male and 2 selects female. Any other stored value leaves both buttons
             ' unchecked.
-            If Device.PatientPara(6).value = 1 Then
+            If Device.PatientPara(Deklarationen.PatientNames.Sex).value = 1 Then
                 Frm.rbtnMale.Checked = True
-            ElseIf Device.PatientPara(6).value = 2 Then
+            ElseIf Device.PatientPara(Deklarationen.PatientNames.Sex).value = 2 Then
                 Frm.rbtnFemale.Checked = True
             Else
                 Frm.rbtnMale.Checked = False
@@ -166,11 +166,11 @@ Partial Public Class PointS20
             Frm.txtBirthday.Top = (PnlHeight - Frm.txtBirthday.Height) / 2
             Frm.txtBirthday.ForeColor = Color.Black
             Frm.IsInitialized = Not Frm.IsInitialized
-            If Device.PatientPara(7).value <> 0 Then
+            If Device.PatientPara(Deklarationen.PatientNames.Birthday).value <> 0 Then
                 ' The birthday is packed into one integer as year * 65536 + month * 256 + day, so
                 ' 17 May 2001 is stored as 131138833. Zero means no date, and the box is then left
                 ' empty.
-                Frm.txtBirthday.Text = DateSerial(CInt(Device.PatientPara(7).value \ 65536), CInt((Device.PatientPara(7).value \ 256) And 255), CInt(Device.PatientPara(7).value And 255)).ToShortDateString
+                Frm.txtBirthday.Text = DateSerial(CInt(Device.PatientPara(Deklarationen.PatientNames.Birthday).value \ 65536), CInt((Device.PatientPara(Deklarationen.PatientNames.Birthday).value \ 256) And 255), CInt(Device.PatientPara(Deklarationen.PatientNames.Birthday).value And 255)).ToShortDateString
             Else
                 Frm.txtBirthday.Text = ""
             End If
@@ -191,7 +191,7 @@ Partial Public Class PointS20
             Frm.txtStreet.Left = 0.37 * PnlWidth
             Frm.txtStreet.Top = (PnlHeight - Frm.txtStreet.Height) / 2
             Frm.txtStreet.ForeColor = Color.Black
-            Frm.txtStreet.Text = Device.PatientPara(3).value
+            Frm.txtStreet.Text = Device.PatientPara(Deklarationen.PatientNames.Street).value
             TextboxOffset = TextboxOffset + PnlHeight + Height
             Frm.pnlCity.Left = LeftMargin
             Frm.pnlCity.Top = TextboxOffset
@@ -208,7 +208,7 @@ Partial Public Class PointS20
             Frm.txtCity.Left = 0.37 * Frm.pnlCity.Width
             Frm.txtCity.Top = (PnlHeight - Frm.txtCity.Height) / 2
             Frm.txtCity.ForeColor = Color.Black
-            Frm.txtCity.Text = Device.PatientPara(4).value
+            Frm.txtCity.Text = Device.PatientPara(Deklarationen.PatientNames.City).value
             TextboxOffset = TextboxOffset + PnlHeight + Height
             Frm.pnlZipCode.Left = LeftMargin
             Frm.pnlZipCode.Top = TextboxOffset
@@ -225,7 +225,7 @@ Partial Public Class PointS20
             Frm.txtZipCode.Left = 0.37 * PnlWidth
             Frm.txtZipCode.Top = (PnlHeight - Frm.txtZipCode.Height) / 2
             Frm.txtZipCode.ForeColor = Color.Black
-            Frm.txtZipCode.Text = Device.PatientPara(5).value
+            Frm.txtZipCode.Text = Device.PatientPara(Deklarationen.PatientNames.Zip).value
             TextboxOffset = TextboxOffset + PnlHeight + Height
             Frm.pnlPhone.Left = LeftMargin
             Frm.pnlPhone.Top = TextboxOffset
@@ -242,7 +242,7 @@ Partial Public Class PointS20
             Frm.txtPhone.Left = 0.37 * PnlWidth
             Frm.txtPhone.Top = (PnlHeight - Frm.txtPhone.Height) / 2
             Frm.txtPhone.ForeColor = Color.Black
-            Frm.txtPhone.Text = Device.PatientPara(12).value
+            Frm.txtPhone.Text = Device.PatientPara(Deklarationen.PatientNames.Phone).value
             'next column
             TextboxOffset = Frm.pnlPatID.Top
             LeftMargin = 0.5312765957446809 * Frm.pnlPatient.Width
@@ -324,25 +324,25 @@ Partial Public Class PointS20
                 Frm.rbtnIn.Checked = True
                 Frm.lblHeightUnit.Text = "in"
             End If
-            If Device.PatientPara(8).value <> 0 Then
+            If Device.PatientPara(Deklarationen.PatientNames.Weight).value <> 0 Then
                 If UnitWeight = 1 Then
                     ' Weight is stored as value / Convert in kilograms and shown in pounds when
                     ' UnitWeight is 1. For example, 75.5 kg * 2.204623 shows as 166.4.
-                    Frm.txtWeight.Text = Format(2.204623 * Device.PatientPara(8).value / Device.PatientPara(8).Convert, "0.0")
+                    Frm.txtWeight.Text = Format(2.204623 * Device.PatientPara(Deklarationen.PatientNames.Weight).value / Device.PatientPara(Deklarationen.PatientNames.Weight).Convert, "0.0")
                 Else
-                    Frm.txtWeight.Text = Format(Device.PatientPara(8).value / Device.PatientPara(8).Convert, "0.0")
+                    Frm.txtWeight.Text = Format(Device.PatientPara(Deklarationen.PatientNames.Weight).value / Device.PatientPara(Deklarationen.PatientNames.Weight).Convert, "0.0")
                 End If
             Else
                 Frm.txtWeight.Text = ""
             End If
-            If Device.PatientPara(9).value <> 0 Then
+            If Device.PatientPara(Deklarationen.PatientNames.Height).value <> 0 Then
                 If UnitHeight = 1 Then
                     ' Height is stored in centimetres and shown in whole inches when UnitHeight is
                     ' 1. For example, 180 * 0.393701 = 70.87, which shows as 71. In cm mode the
                     ' raw value is shown without Convert.
-                    Frm.txtHeight.Text = Math.Round(Device.PatientPara(9).value * 0.393701, 0)
+                    Frm.txtHeight.Text = Math.Round(Device.PatientPara(Deklarationen.PatientNames.Height).value * 0.393701, 0)
                 Else
-                    Frm.txtHeight.Text = Device.PatientPara(9).value
+                    Frm.txtHeight.Text = Device.PatientPara(Deklarationen.PatientNames.Height).value
                 End If
             Else
                 Frm.txtHeight.Text = ""
@@ -383,8 +383,8 @@ Partial Public Class PointS20
             Frm.txtMin.ForeColor = Color.Black
             ' A stored zero is shown as an empty box, as it is for weight, height and the
             ' birthday.
-            If Device.PatientPara(11).value <> 0 Then
-                Frm.txtMin.Text = Device.PatientPara(11).value
+            If Device.PatientPara(Deklarationen.PatientNames.BPdias).value <> 0 Then
+                Frm.txtMin.Text = Device.PatientPara(Deklarationen.PatientNames.BPdias).value
             Else
                 Frm.txtMin.Text = ""
             End If
@@ -398,8 +398,8 @@ Partial Public Class PointS20
             Frm.txtMax.Left = 0.6 * Frm.pnlBP.Width
             Frm.txtMax.Top = (PnlHeight - Frm.txtMax.Height) / 2
             Frm.txtMax.ForeColor = Color.Black
-            If Device.PatientPara(10).value <> 0 Then
-                Frm.txtMax.Text = Device.PatientPara(10).value
+            If Device.PatientPara(Deklarationen.PatientNames.BPsys).value <> 0 Then
+                Frm.txtMax.Text = Device.PatientPara(Deklarationen.PatientNames.BPsys).value
             Else
                 Frm.txtMax.Text = ""
             End If
@@ -408,12 +408,12 @@ Partial Public Class PointS20
             ' check fails, lblBMIValue stays empty.
             Frm.lblBMIValue.Text = ""
             If Frm.txtWeight.Text <> "" And Frm.txtHeight.Text <> "" Then
-                If Device.PatientPara(9).value <> 0 Then
+                If Device.PatientPara(Deklarationen.PatientNames.Height).value <> 0 Then
                     ' BMI uses the stored values, not the shown text, so the kg/lb and cm/in
                     ' choice does not change it. The result is in kg/m² only if the two Convert
                     ' factors yield kilograms and metres. Example: 75.5 / 1.8² = 23.3.
-                    PatientWeight = Device.PatientPara(8).value / Device.PatientPara(8).Convert
-                    PatientHeight = Device.PatientPara(9).value / Device.PatientPara(9).Convert
+                    PatientWeight = Device.PatientPara(Deklarationen.PatientNames.Weight).value / Device.PatientPara(Deklarationen.PatientNames.Weight).Convert
+                    PatientHeight = Device.PatientPara(Deklarationen.PatientNames.Height).value / Device.PatientPara(Deklarationen.PatientNames.Height).Convert
                     Frm.lblBMIValue.Text = Format(PatientWeight / (PatientHeight ^ 2), "0.0")
                 End If
             End If
@@ -433,7 +433,7 @@ Partial Public Class PointS20
             Frm.txtInsurance.Left = 0.37 * PnlWidth
             Frm.txtInsurance.Top = (PnlHeight - Frm.txtInsurance.Height) / 2
             Frm.txtInsurance.ForeColor = Color.Black
-            Frm.txtInsurance.Text = Device.PatientPara(13).value
+            Frm.txtInsurance.Text = Device.PatientPara(Deklarationen.PatientNames.Insurance).value
             TextboxOffset = TextboxOffset + PnlHeight + Height
             Frm.pnlGP.Left = LeftMargin
             Frm.pnlGP.Top = TextboxOffset
@@ -450,7 +450,7 @@ Partial Public Class PointS20
             Frm.txtGP.Left = 0.37 * PnlWidth
             Frm.txtGP.Top = (PnlHeight - Frm.txtGP.Height) / 2
             Frm.txtGP.ForeColor = Color.Black
-            Frm.txtGP.Text = Device.PatientPara(14).value
+            Frm.txtGP.Text = Device.PatientPara(Deklarationen.PatientNames.Physician).value
             TextboxOffset = TextboxOffset + PnlHeight + Height
             Frm.lblComment.ForeColor = ColorTranslator.FromOle(COLOR_FONT)
             Frm.lblComment.BackColor = PRFrmMain.BackColor
@@ -459,7 +459,7 @@ Partial Public Class PointS20
             Frm.lblComment.Left = LeftMargin + Frm.lblPatient.Left
             Frm.lblComment.Top = TextboxOffset + 0.02 * Frm.pnlPatient.Height
             Frm.txtComment.ForeColor = Color.Black
-            Frm.txtComment.Text = Device.PatientPara(15).value
+            Frm.txtComment.Text = Device.PatientPara(Deklarationen.PatientNames.Comment).value
             TextboxOffset = TextboxOffset + PnlHeight + Height
             ' The comment box is three rows plus two gaps high, so it lines up with three field
             ' rows.

@@ -146,9 +146,9 @@ Partial Public Class PointS20
 				If ((.TxtWeight.Text <> "") And (.TxtHeight.Text <> "")) Then
 					' Indices 8 and 9 are the weight and height read in the sequence above. A
 					' nonzero height keeps the BMI division from dividing by zero.
-					If (Device.PatientPara(9).Value <> 0) Then
-						gewicht = Device.PatientPara(8).Value / Device.PatientPara(8).Convert 'Gewicht
-						haut = Device.PatientPara(9).Value 'Hoehe
+					If (Device.PatientPara(Deklarationen.PatientNames.Height).Value <> 0) Then
+						gewicht = Device.PatientPara(Deklarationen.PatientNames.Weight).Value / Device.PatientPara(Deklarationen.PatientNames.Weight).Convert 'Gewicht
+						haut = Device.PatientPara(Deklarationen.PatientNames.Height).Value 'Hoehe
 
 						If (.RBtnLb.Checked = True) Then
 							' Pounds to kilograms.

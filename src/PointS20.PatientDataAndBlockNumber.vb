@@ -96,57 +96,57 @@ Partial Public Class PointS20
 					' still appended.
 					value = PatientRaw(parameter) + PatientRaw(parameter + 1) * 256
 					If value <> 0 Then
-						PatientPara(0).Saved = PatientPara(0).Saved & ChrW(value)
+						PatientPara(Deklarationen.PatientNames.ID).Saved = PatientPara(Deklarationen.PatientNames.ID).Saved & ChrW(value)
 					End If
 					parameter = parameter + 2
 				Next packetcount
 				' raustrimmen der unnötigen Leerzeichen
-				PatientPara(0).Saved = RTrim(PatientPara(0).Saved)
+				PatientPara(Deklarationen.PatientNames.ID).Saved = RTrim(PatientPara(Deklarationen.PatientNames.ID).Saved)
 
 				' Patientenzusatzinformation holen
 				parameter = 64
 				For PacketCount = 0 To 31
 					value = PatientRaw(parameter) + PatientRaw(parameter + 1) * 256
 					If value <> 0 Then
-						PatientPara(1).Saved = PatientPara(1).Saved & ChrW(value)
+						PatientPara(Deklarationen.PatientNames.LastName).Saved = PatientPara(Deklarationen.PatientNames.LastName).Saved & ChrW(value)
 					End If
 					parameter = parameter + 2
 				Next packetcount
 				' raustrimmen der unnötigen Leerzeichen
-				PatientPara(1).Saved = RTrim(PatientPara(1).Saved)
+				PatientPara(Deklarationen.PatientNames.LastName).Saved = RTrim(PatientPara(Deklarationen.PatientNames.LastName).Saved)
 				'Vorname
 				parameter = 128
 				For PacketCount = 0 To 31
 					value = PatientRaw(parameter) + PatientRaw(parameter + 1) * 256
 					If value <> 0 Then
-						PatientPara(2).Saved = PatientPara(2).Saved & ChrW(value)
+						PatientPara(Deklarationen.PatientNames.FirstName).Saved = PatientPara(Deklarationen.PatientNames.FirstName).Saved & ChrW(value)
 					End If
 					parameter = parameter + 2
 				Next packetcount
 				' raustrimmen der unnötigen Leerzeichen
-				PatientPara(2).Saved = RTrim(PatientPara(2).Saved)
+				PatientPara(Deklarationen.PatientNames.FirstName).Saved = RTrim(PatientPara(Deklarationen.PatientNames.FirstName).Saved)
 				'Patienten ID
 				parameter = 192
 				For PacketCount = 0 To 31
 					value = PatientRaw(parameter) + PatientRaw(parameter + 1) * 256
 					If value <> 0 Then
-						PatientPara(3).Saved = PatientPara(3).Saved & ChrW(value)
+						PatientPara(Deklarationen.PatientNames.Street).Saved = PatientPara(Deklarationen.PatientNames.Street).Saved & ChrW(value)
 					End If
 					parameter = parameter + 2
 				Next packetcount
 				' raustrimmen der unnötigen Leerzeichen
-				PatientPara(3).Saved = RTrim(PatientPara(3).Saved)
+				PatientPara(Deklarationen.PatientNames.Street).Saved = RTrim(PatientPara(Deklarationen.PatientNames.Street).Saved)
 				' Überweiser
 				parameter = 256
 				For PacketCount = 0 To 31
 					value = PatientRaw(parameter) + PatientRaw(parameter + 1) * 256
 					If value <> 0 Then
-						PatientPara(4).Saved = PatientPara(4).Saved & ChrW(value)
+						PatientPara(Deklarationen.PatientNames.City).Saved = PatientPara(Deklarationen.PatientNames.City).Saved & ChrW(value)
 					End If
 					parameter = parameter + 2
 				Next packetcount
 				' raustrimmen der unnötigen Leerzeichen
-				PatientPara(4).Saved = RTrim(PatientPara(4).Saved)
+				PatientPara(Deklarationen.PatientNames.City).Saved = RTrim(PatientPara(Deklarationen.PatientNames.City).Saved)
 				' Zusatzfeld 
 				parameter = 320
 				' This field is only 16 characters (bytes 320 to 351), because byte 352 holds a
@@ -154,15 +154,15 @@ Partial Public Class PointS20
 				For PacketCount = 0 To 15
 					value = PatientRaw(parameter) + PatientRaw(parameter + 1) * 256
 					If value <> 0 Then
-						PatientPara(5).Saved = PatientPara(5).Saved & ChrW(value)
+						PatientPara(Deklarationen.PatientNames.Zip).Saved = PatientPara(Deklarationen.PatientNames.Zip).Saved & ChrW(value)
 					End If
 					parameter = parameter + 2
 				Next packetcount
 				' raustrimmen der unnötigen Leerzeichen
-				PatientPara(5).Saved = RTrim(PatientPara(5).Saved)
+				PatientPara(Deklarationen.PatientNames.Zip).Saved = RTrim(PatientPara(Deklarationen.PatientNames.Zip).Saved)
 
 				parameter = 352
-				PatientPara(6).Saved = CLng(PatientRaw(parameter))
+				PatientPara(Deklarationen.PatientNames.Sex).Saved = CLng(PatientRaw(parameter))
 
 				'GBTUM Geburtsdatum
 				parameter = 353
@@ -171,62 +171,62 @@ Partial Public Class PointS20
 				c = PatientRaw(parameter + 2) + PatientRaw(parameter + 3) * 256
 
 				If d = 0 And b = 0 And c = 0 Then
-					PatientPara(7).Saved = 0
+					PatientPara(Deklarationen.PatientNames.Birthday).Saved = 0
 				Else
 					' Packs the date as c * 65536 + b * 256 + d, so d = 15, b = 6, c = 1980 gives
 					' 129762831; all three bytes zero stays 0.
-					PatientPara(7).Saved = c * 65536 + b * 256 + d
+					PatientPara(Deklarationen.PatientNames.Birthday).Saved = c * 65536 + b * 256 + d
 				End If
 
 				'Alter
 				parameter = 357
 				' Age, height and weight are each 16-bit values with the low byte first; sex at
 				' 359 is a single byte.
-				PatientPara(8).Saved = PatientRaw(parameter) + PatientRaw(parameter + 1) * 256
+				PatientPara(Deklarationen.PatientNames.Weight).Saved = PatientRaw(parameter) + PatientRaw(parameter + 1) * 256
 				'GSEXC' Geschlecht Patient
 				parameter = 359
-				PatientPara(9).Saved = PatientRaw(parameter)
+				PatientPara(Deklarationen.PatientNames.Height).Saved = PatientRaw(parameter)
 				'Grösse 
 				parameter = 360
 				icount = PatientRaw(parameter) + PatientRaw(parameter + 1) * 256
-				PatientPara(10).Saved = icount
+				PatientPara(Deklarationen.PatientNames.BPsys).Saved = icount
 				' Gewicht 
 				parameter = 362
 				icount = PatientRaw(parameter) + PatientRaw(parameter + 1) * 256
-				PatientPara(11).Saved = icount
+				PatientPara(Deklarationen.PatientNames.BPdias).Saved = icount
 				' MRF Mathematischer Rechenfaktor
 				parameter = 364
 				For PacketCount = 0 To 31
 					value = PatientRaw(parameter) + PatientRaw(parameter + 1) * 256
 					If value <> 0 Then
-						PatientPara(12).Saved = PatientPara(12).Saved & ChrW(value)
+						PatientPara(Deklarationen.PatientNames.Phone).Saved = PatientPara(Deklarationen.PatientNames.Phone).Saved & ChrW(value)
 					End If
 					parameter = parameter + 2
 				Next packetcount
 				' raustrimmen der unnötigen Leerzeichen
-				PatientPara(12).Saved = RTrim(PatientPara(12).Saved)
+				PatientPara(Deklarationen.PatientNames.Phone).Saved = RTrim(PatientPara(Deklarationen.PatientNames.Phone).Saved)
 				' PTF Patientenzuordnungstext (5Zeilen 1 Zeile =64 Byte)=320 Byte
 				parameter = 428
 				For PacketCount = 0 To 31
 					value = PatientRaw(parameter) + PatientRaw(parameter + 1) * 256
 					If value <> 0 Then
-						PatientPara(13).Saved = PatientPara(13).Saved & ChrW(value)
+						PatientPara(Deklarationen.PatientNames.Insurance).Saved = PatientPara(Deklarationen.PatientNames.Insurance).Saved & ChrW(value)
 					End If
 					parameter = parameter + 2
 				Next packetcount
 				' raustrimmen der unnötigen Leerzeichen
-				PatientPara(13).Saved = RTrim(PatientPara(13).Saved)
+				PatientPara(Deklarationen.PatientNames.Insurance).Saved = RTrim(PatientPara(Deklarationen.PatientNames.Insurance).Saved)
 				' DTT ärztlicher Kommentar (5Zeilen 1 Zeile =64 Byte)=320 Byte
 				parameter = 492
 				For PacketCount = 0 To 31
 					value = PatientRaw(parameter) + PatientRaw(parameter + 1) * 256
 					If value <> 0 Then
-						PatientPara(14).Saved = PatientPara(14).Saved & ChrW(value)
+						PatientPara(Deklarationen.PatientNames.Physician).Saved = PatientPara(Deklarationen.PatientNames.Physician).Saved & ChrW(value)
 					End If
 					parameter = parameter + 2
 				Next packetcount
 				' raustrimmen der unnötigen Leerzeichen
-				PatientPara(14).Saved = RTrim(PatientPara(14).Saved)
+				PatientPara(Deklarationen.PatientNames.Physician).Saved = RTrim(PatientPara(Deklarationen.PatientNames.Physician).Saved)
 				' Intensivpluse Name 
 				parameter = 556
 				' 1024 characters of 2 bytes each from offset 556 use bytes 556 to 2603, the full
@@ -234,12 +234,12 @@ Partial Public Class PointS20
 				For PacketCount = 0 To 1023
 					value = PatientRaw(parameter) + PatientRaw(parameter + 1) * 256
 					If value <> 0 Then
-						PatientPara(15).Saved = PatientPara(15).Saved & ChrW(value)
+						PatientPara(Deklarationen.PatientNames.Comment).Saved = PatientPara(Deklarationen.PatientNames.Comment).Saved & ChrW(value)
 					End If
 					parameter = parameter + 2
 				Next packetcount
 				' raustrimmen der unnötigen Leerzeichen
-				PatientPara(15).Saved = RTrim(PatientPara(15).Saved)
+				PatientPara(Deklarationen.PatientNames.Comment).Saved = RTrim(PatientPara(Deklarationen.PatientNames.Comment).Saved)
 			Else
 				For icount = 0 To UBound(PatientPara)
 					PatientPara(icount).Value = PatientPara(icount).Saved

@@ -12,16 +12,16 @@ Partial Public Class PointS20
             Dim PressUnit As String
 
             With Frm
-                .TxtPatID.Text = CStr(Device.PatientPara(0).Value)
+                .TxtPatID.Text = CStr(Device.PatientPara(Deklarationen.PatientNames.ID).Value)
                 .TxtPatID.ForeColor = System.Drawing.Color.Black
-                .TxtLName.Text = CStr(Device.PatientPara(1).Value)
+                .TxtLName.Text = CStr(Device.PatientPara(Deklarationen.PatientNames.LastName).Value)
                 .TxtLName.ForeColor = System.Drawing.Color.Black
-                .TxtFName.Text = CStr(Device.PatientPara(2).Value)
+                .TxtFName.Text = CStr(Device.PatientPara(Deklarationen.PatientNames.FirstName).Value)
                 .TxtFName.ForeColor = System.Drawing.Color.Black
                 ' 1 is male and 2 is female. Any other value clears both buttons.
-                If Device.PatientPara(6).Value = 1 Then
+                If Device.PatientPara(Deklarationen.PatientNames.Sex).Value = 1 Then
                     .RBtnMale.Checked = True
-                ElseIf Device.PatientPara(6).Value = 2 Then
+                ElseIf Device.PatientPara(Deklarationen.PatientNames.Sex).Value = 2 Then
                     .RBtnFemale.Checked = True
                 Else
                     .RBtnMale.Checked = False
@@ -32,22 +32,22 @@ Partial Public Class PointS20
                 ' Flipped here and again after the birthday, so the flag ends unchanged and
                 ' only the birthday assignment runs with it inverted.
                 .IsInitialized = Not .IsInitialized
-                If Device.PatientPara(7).Value <> 0 Then
+                If Device.PatientPara(Deklarationen.PatientNames.Birthday).Value <> 0 Then
                     ' Birthday is packed as year * 65536 + month * 256 + day, e.g. 17 May 1970
                     ' is 129107217. Zero means no birthday and leaves the box empty.
-                    .TxtBirthday.Text = DateSerial(CInt(Device.PatientPara(7).Value \ &H10000), CInt(Device.PatientPara(7).Value \ 256 And 255), CInt(Device.PatientPara(7).Value And 255)).ToShortDateString
+                    .TxtBirthday.Text = DateSerial(CInt(Device.PatientPara(Deklarationen.PatientNames.Birthday).Value \ &H10000), CInt(Device.PatientPara(Deklarationen.PatientNames.Birthday).Value \ 256 And 255), CInt(Device.PatientPara(Deklarationen.PatientNames.Birthday).Value And 255)).ToShortDateString
                 Else
                     .TxtBirthday.Text = ""
                 End If
                 .TxtBirthday.ForeColor = System.Drawing.Color.Black
                 .IsInitialized = Not .IsInitialized
-                .TxtStreet.Text = CStr(Device.PatientPara(3).Value)
+                .TxtStreet.Text = CStr(Device.PatientPara(Deklarationen.PatientNames.Street).Value)
                 .TxtStreet.ForeColor = System.Drawing.Color.Black
-                .TxtCity.Text = CStr(Device.PatientPara(4).Value)
+                .TxtCity.Text = CStr(Device.PatientPara(Deklarationen.PatientNames.City).Value)
                 .TxtCity.ForeColor = System.Drawing.Color.Black
-                .TxtZipCode.Text = CStr(Device.PatientPara(5).Value)
+                .TxtZipCode.Text = CStr(Device.PatientPara(Deklarationen.PatientNames.Zip).Value)
                 .TxtZipCode.ForeColor = System.Drawing.Color.Black
-                .TxtPhone.Text = CStr(Device.PatientPara(12).Value)
+                .TxtPhone.Text = CStr(Device.PatientPara(Deklarationen.PatientNames.Phone).Value)
                 .TxtPhone.ForeColor = System.Drawing.Color.Black
 
                 ' Any nonzero unit setting means pounds, and the same holds for inches below.
@@ -72,38 +72,38 @@ Partial Public Class PointS20
                 End If
 
                 ' A stored zero means not entered and shows as empty rather than 0.
-                If Device.PatientPara(8).Value <> 0 Then
+                If Device.PatientPara(Deklarationen.PatientNames.Weight).Value <> 0 Then
                     If UnitWeight = 1 Then
                         ' Value / Convert gives kilograms, e.g. 800 / 10 = 80.0 kg, which is
                         ' 176.4 lb.
-                        .TxtWeight.Text = Format((2.204623 * Device.PatientPara(8).Value / Device.PatientPara(8).Convert), "0.0")
+                        .TxtWeight.Text = Format((2.204623 * Device.PatientPara(Deklarationen.PatientNames.Weight).Value / Device.PatientPara(Deklarationen.PatientNames.Weight).Convert), "0.0")
                     Else
-                        .TxtWeight.Text = Format((Device.PatientPara(8).Value / Device.PatientPara(8).Convert), "0.0")
+                        .TxtWeight.Text = Format((Device.PatientPara(Deklarationen.PatientNames.Weight).Value / Device.PatientPara(Deklarationen.PatientNames.Weight).Convert), "0.0")
                     End If
                 Else
                     .TxtWeight.Text = ""
                 End If
                 .TxtWeight.ForeColor = System.Drawing.Color.Black
-                If Device.PatientPara(9).Value <> 0 Then
+                If Device.PatientPara(Deklarationen.PatientNames.Height).Value <> 0 Then
                     If UnitHeight = 1 Then
                         ' The stored height is used as centimetres and rounded to whole
                         ' inches, e.g. 180 cm * 0.393701 = 70.87, shown as 71.
-                        .TxtHeight.Text = System.Math.Round(Device.PatientPara(9).Value * 0.393701, 0)
+                        .TxtHeight.Text = System.Math.Round(Device.PatientPara(Deklarationen.PatientNames.Height).Value * 0.393701, 0)
                     Else
-                        .TxtHeight.Text = Device.PatientPara(9).Value
+                        .TxtHeight.Text = Device.PatientPara(Deklarationen.PatientNames.Height).Value
                     End If
                 Else
                     .TxtHeight.Text = ""
                 End If
                 .TxtHeight.ForeColor = System.Drawing.Color.Black
-                If Device.PatientPara(11).Value <> 0 Then
-                    .TxtMin.Text = CStr(Device.PatientPara(11).Value)
+                If Device.PatientPara(Deklarationen.PatientNames.BPdias).Value <> 0 Then
+                    .TxtMin.Text = CStr(Device.PatientPara(Deklarationen.PatientNames.BPdias).Value)
                 Else
                     .TxtMin.Text = ""
                 End If
                 .TxtMin.ForeColor = System.Drawing.Color.Black
-                If Device.PatientPara(10).Value <> 0 Then
-                    .TxtMax.Text = CStr(Device.PatientPara(10).Value)
+                If Device.PatientPara(Deklarationen.PatientNames.BPsys).Value <> 0 Then
+                    .TxtMax.Text = CStr(Device.PatientPara(Deklarationen.PatientNames.BPsys).Value)
                 Else
                     .TxtMax.Text = ""
                 End If
@@ -115,20 +115,20 @@ Partial Public Class PointS20
                 .LblBMIValue.Text = ""
                 If .TxtWeight.Text <> "" And .TxtHeight.Text <> "" Then
                     ' Guards the division by the squared height.
-                    If Device.PatientPara(9).Value <> 0 Then
-                        Weight = Device.PatientPara(8).Value / Device.PatientPara(8).Convert
-                        Height = Device.PatientPara(9).Value / Device.PatientPara(9).Convert
+                    If Device.PatientPara(Deklarationen.PatientNames.Height).Value <> 0 Then
+                        Weight = Device.PatientPara(Deklarationen.PatientNames.Weight).Value / Device.PatientPara(Deklarationen.PatientNames.Weight).Convert
+                        Height = Device.PatientPara(Deklarationen.PatientNames.Height).Value / Device.PatientPara(Deklarationen.PatientNames.Height).Convert
                         Height = Height / 100 ' in m umrechnen
                         .LblBMIValue.Visible = True
                         .LblBMIValue.Text = Format((Weight / Height ^ 2), "0.0")
                     End If
                 End If
 
-                .TxtInsurance.Text = CStr(Device.PatientPara(13).Value)
+                .TxtInsurance.Text = CStr(Device.PatientPara(Deklarationen.PatientNames.Insurance).Value)
                 .TxtInsurance.ForeColor = System.Drawing.Color.Black
-                .TxtGP.Text = CStr(Device.PatientPara(14).Value)
+                .TxtGP.Text = CStr(Device.PatientPara(Deklarationen.PatientNames.Physician).Value)
                 .TxtGP.ForeColor = System.Drawing.Color.Black
-                .TxtComment.Text = CStr(Device.PatientPara(15).Value)
+                .TxtComment.Text = CStr(Device.PatientPara(Deklarationen.PatientNames.Comment).Value)
                 .TxtComment.ForeColor = System.Drawing.Color.Black
                 ' The gap between the mode panel and the start-pressure panel is reused as the
                 ' spacing for every row stacked below.
