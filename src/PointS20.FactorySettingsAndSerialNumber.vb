@@ -37,7 +37,7 @@ Partial Public Class PointS20
 		''''''''''''''''''''''''''''''''''''''''''''''''''''
 		Try
 			Dim indexMinPara As Integer = 0
-			Dim haut As Single
+			Dim hoehe As Single
 			Dim gewicht As Single
 
 			With Deklarationen.prFrmPatient
@@ -148,7 +148,7 @@ Partial Public Class PointS20
 					' nonzero height keeps the BMI division from dividing by zero.
 					If (Device.PatientPara(Deklarationen.PatientNames.Height).Value <> 0) Then
 						gewicht = Device.PatientPara(Deklarationen.PatientNames.Weight).Value / Device.PatientPara(Deklarationen.PatientNames.Weight).Convert 'Gewicht
-						haut = Device.PatientPara(Deklarationen.PatientNames.Height).Value 'Hoehe
+						hoehe = Device.PatientPara(Deklarationen.PatientNames.Height).Value 'Hoehe
 
 						If (.RBtnLb.Checked = True) Then
 							' Pounds to kilograms.
@@ -156,13 +156,13 @@ Partial Public Class PointS20
 						End If
 						If (.RBtnIn.Checked = True) Then
 							' Inches to metres, otherwise centimetres to metres.
-							haut = haut * 0.0254
+							hoehe = hoehe * 0.0254
 						Else
-							haut = haut / 100
+							hoehe = hoehe / 100
 						End If
 
 						' Height is in metres here, e.g. 70 / 1.75^2 = 22.857, shown as "22.9".
-						.LblBMIValue.Text = Format((gewicht / haut ^ 2), "0.0")
+						.LblBMIValue.Text = Format((gewicht / hoehe ^ 2), "0.0")
 					End If
 				Else
 					.LblBMIValue.Text = ""
