@@ -45,7 +45,7 @@ Partial Public Class PointCPAP
                         ' the trimmed new text begin with a NUL character.
                         lRest = Left(Device.DevicePara(ParaIndex).Saved, 1)
                         lValue = Left(Trim(sValue), 1)
-                        If lRest = Chr(Convert.ToByte(0)) And lValue = Chr(Convert.ToByte(0)) Then Device.DevicePara(ParaIndex).Changed = 0 Else Device.DevicePara(ParaIndex).Changed = 1
+                        If lRest = Chr(0) And lValue = Chr(0) Then Device.DevicePara(ParaIndex).Changed = 0 Else Device.DevicePara(ParaIndex).Changed = 1
                     End If
                     Device.DevicePara(ParaIndex).Value = sValue
 
