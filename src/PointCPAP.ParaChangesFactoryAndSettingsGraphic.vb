@@ -19,8 +19,8 @@ Partial Public Class PointCPAP
     ''' </summary>
     Public Overridable Overloads Function saveParaChanges(ByVal ParaIndex As Integer, ByVal sValue As String)
 
-        Dim lRest As Char
-        Dim lValue As Char
+        Dim SavedFirstChar As Char
+        Dim NewFirstChar As Char
 
         Dim i As Integer
         Dim lCnt As Integer
@@ -43,9 +43,9 @@ Partial Public Class PointCPAP
                     Else
                         ' Texts that still differ count as unchanged when both the saved text and
                         ' the trimmed new text begin with a NUL character.
-                        lRest = Left(Device.DevicePara(ParaIndex).Saved, 1)
-                        lValue = Left(Trim(sValue), 1)
-                        If lRest = Chr(0) And lValue = Chr(0) Then Device.DevicePara(ParaIndex).Changed = 0 Else Device.DevicePara(ParaIndex).Changed = 1
+                        SavedFirstChar = Left(Device.DevicePara(ParaIndex).Saved, 1)
+                        NewFirstChar = Left(Trim(sValue), 1)
+                        If SavedFirstChar = Chr(0) And NewFirstChar = Chr(0) Then Device.DevicePara(ParaIndex).Changed = 0 Else Device.DevicePara(ParaIndex).Changed = 1
                     End If
                     Device.DevicePara(ParaIndex).Value = sValue
 
