@@ -344,7 +344,7 @@ Partial Public Class MELODY2
 			If GetRealtimeDataRCI() = True Then
 				' From software version 1.502 on, the status byte is read from CurrentValues(2);
 				' older versions use CurrentValues(1).
-				If PrSWVersion >= 1.502 Then          'Bug1043
+				If PrSWVersion >= 1.502 Then
 					'version 1.509
 					For index = 0 To 7
 						' Bits are taken lowest first, so data(k) is bit k of the low byte. The
