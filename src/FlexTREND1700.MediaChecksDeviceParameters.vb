@@ -398,7 +398,7 @@ Partial Public Class FlexTREND1700
                 If Wert(Laenge) <> 0 And Wert(Laenge) <> 255 Then
                     DevicePara(ParaNames.SerialNumber).Value = DevicePara(ParaNames.SerialNumber).Value & Chr(Wert(Laenge))
                 Else
-                    DevicePara(ParaNames.SerialNumber).Value = DevicePara(ParaNames.SerialNumber).Value & CStr(" ")
+                    DevicePara(ParaNames.SerialNumber).Value = DevicePara(ParaNames.SerialNumber).Value & " "
                 End If
             Next
             DevicePara(ParaNames.PressFlex).Value = Wert(160)                                'Flex Druck
