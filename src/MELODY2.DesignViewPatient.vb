@@ -804,10 +804,10 @@ Partial Public Class MELODY2
 
                 'PnlGreenBar
                 Frm.PnlColor.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
-                Frm.PnlColor.Top = CInt(0)
+                Frm.PnlColor.Top = 0
                 Frm.PnlColor.Height = CInt(0.1 * LblHigh)
                 Frm.PnlColor.Width = CInt(PressureSpace * 40 + BarWidth * 21 + LineWidth * 20)
-                Frm.PnlColor.Left = CInt(0)
+                Frm.PnlColor.Left = 0
                 Frm.PnlColor.Parent = Frm.PnlBack
 
                 If PnlPressureBack IsNot Nothing AndAlso PnlPressureBack.Count > 0 Then
@@ -825,7 +825,7 @@ Partial Public Class MELODY2
                 For i = 0 To 38
                     PnlPressureBack.AddNewPanel()
                     Frm.PnlColor.Controls.Add(PnlPressureBack(i))
-                    PnlPressureBack(i).Top = CInt(0)
+                    PnlPressureBack(i).Top = 0
                     ' Markers are a full row high but sit in PnlColor, which is only 0.1 * LblHigh
                     ' tall. Only that top strip of each marker shows.
                     PnlPressureBack(i).Height = CInt(LblHigh)

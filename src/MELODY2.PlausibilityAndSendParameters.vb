@@ -88,16 +88,16 @@ Partial Public Class MELODY2
         ' Def, Saved and Value are given the same number so the parameter starts without a pending
         ' change.
         DevicePara(ParaNames.SoftPressBIPAP).Def = 500
-        DevicePara(ParaNames.SoftPressBIPAP).Saved = CInt(500)
-        DevicePara(ParaNames.SoftPressBIPAP).Value = CInt(500)
+        DevicePara(ParaNames.SoftPressBIPAP).Saved = 500
+        DevicePara(ParaNames.SoftPressBIPAP).Value = 500
         DevicePara(ParaNames.SoftPressCPAP).Min = 500
         DevicePara(ParaNames.SoftPressCPAP).Max = 2000
         DevicePara(ParaNames.SoftPressCPAP).Def = 500
-        DevicePara(ParaNames.SoftPressCPAP).Saved = CInt(500)
-        DevicePara(ParaNames.SoftPressCPAP).Value = CInt(500)
-        DevicePara(ParaNames.MenuType).Def = CInt(1)
-        DevicePara(ParaNames.MenuType).Saved = CInt(1)
-        DevicePara(ParaNames.MenuType).Value = CInt(1)
+        DevicePara(ParaNames.SoftPressCPAP).Saved = 500
+        DevicePara(ParaNames.SoftPressCPAP).Value = 500
+        DevicePara(ParaNames.MenuType).Def = 1
+        DevicePara(ParaNames.MenuType).Saved = 1
+        DevicePara(ParaNames.MenuType).Value = 1
     End Function
 
     Public Overrides Function ReadParameters() As Boolean

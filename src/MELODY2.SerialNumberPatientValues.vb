@@ -51,13 +51,13 @@ Partial Public Class MELODY2
         Try
             With Frm
                 ' Patient ID
-                .TxtPatID.Text = CStr(PatientPara(CInt(0)).Value)
+                .TxtPatID.Text = CStr(PatientPara(0).Value)
                 .TxtPatID.ForeColor = Color.Black
                 ' Patient name
-                .TxtLName.Text = CStr(PatientPara(CInt(1)).Value)
+                .TxtLName.Text = CStr(PatientPara(1).Value)
                 .TxtLName.ForeColor = Color.Black
                 ' Patient first name
-                .TxtFName.Text = CStr(PatientPara(CInt(2)).Value)
+                .TxtFName.Text = CStr(PatientPara(2).Value)
                 .TxtFName.ForeColor = Color.Black
                 ' Patient sex
                 If PatientPara(6).Value = 1 Then
