@@ -58,7 +58,7 @@ Inherits Device
         Try
             Dim Height, Weight As Single
             Dim LastPosition As Integer
-            Dim EinsctanzHohe As Integer
+            Dim PanelGap As Integer
 
             With Frm
                 .TxtPatID.Text = CStr(Device.PatientPara(0).Value)
@@ -192,12 +192,12 @@ Inherits Device
 
                     ' This is the vertical gap between the mode panel and the start-pressure
                     ' panel. Each panel placed below steps down by this gap plus one panel height.
-                    EinsctanzHohe = .PnlStartPressure.Top - .PnlMode.Top - .PnlMode.Height
+                    PanelGap = .PnlStartPressure.Top - .PnlMode.Top - .PnlMode.Height
                     LastPosition = .PnlStartPressure.Top
                     ' In FLEX mode, the min-pressure panel takes the row below start pressure, so
                     ' the panels below shift down one more row.
                     If Device.DevicePara(ParaNames.Mode).Value = 2 Then
-                        LastPosition = LastPosition + EinsctanzHohe + .PnlStartPressure.Height
+                        LastPosition = LastPosition + PanelGap + .PnlStartPressure.Height
                         .PnlMinPressure.Top = LastPosition
                     End If
 
@@ -223,9 +223,9 @@ Inherits Device
                         .PnlMaxPressure.Visible = False
                     End If
 
-                LastPosition = LastPosition + EinsctanzHohe + .PnlStartPressure.Height
+                LastPosition = LastPosition + PanelGap + .PnlStartPressure.Height
                 .PnlSN.Top = LastPosition
-                LastPosition = LastPosition + EinsctanzHohe + .PnlStartPressure.Height
+                LastPosition = LastPosition + PanelGap + .PnlStartPressure.Height
                 .PnlSVersion.Top = LastPosition
 
                 ' Only the first 16 characters of the serial are shown, with surrounding spaces

@@ -9,7 +9,7 @@ Partial Public Class FlexTREND1700
 
     Public Sub UpdateSettingsGraphicDisplay()
         Dim IBound As Integer
-        Dim a As Integer
+        Dim curveIndex As Integer
         Dim UpperGridBound As Integer
         Dim h As Single
         Dim ee As Integer
@@ -29,10 +29,10 @@ Partial Public Class FlexTREND1700
             ' be drawn.
             With prFrmSettings
                 'Get the curve index from the form
-                a = .SelectedCurveIndex
+                curveIndex = .SelectedCurveIndex
 
                 'Set the correct title
-                Select Case a
+                Select Case curveIndex
                     Case 1
                         .LblGraphic.Text = .LblPressure.Text
                     Case 2
@@ -83,7 +83,7 @@ Partial Public Class FlexTREND1700
                     IBound = 3
                 End If
 
-                Select Case a
+                Select Case curveIndex
                     Case 1
                         'Pressure graphic
                         'Calculate the required metrics
