@@ -159,7 +159,7 @@ Partial Public Class MELODY2
     ' Änderungen: 04.07.07
     '---------------------------------------------------------------------------------------------------
     Public Overrides Function WriteDateAndTime() As Boolean
-        Dim Bs As Boolean = False, IntS As Boolean = False, BlowerStopped As Boolean = False
+        Dim AutoModeStopped As Boolean = False, DateTimeChanged As Boolean = False, BlowerStopped As Boolean = False
         Dim ResultS As Integer
         Dim WriteOk As Boolean = True
 
@@ -172,20 +172,20 @@ Partial Public Class MELODY2
                 Device.DevicePara(ParaNames.DateDay).Changed = 1 Or
                 Device.DevicePara(ParaNames.DateMonth).Changed = 1 Or
                 Device.DevicePara(ParaNames.DateYear).Changed = 1 Then
-                IntS = True
+                DateTimeChanged = True
             End If
-            Bs = False
+            AutoModeStopped = False
 
             ' The user is asked only when a date or time change is pending and the blower is
             ' running. Answering No returns False before anything is sent.
-            If IntS = True And prDeviceHandle.PrBlowerState = True Then                      'Para Nr. = 0 
+            If DateTimeChanged = True And prDeviceHandle.PrBlowerState = True Then                      'Para Nr. = 0 
                 If MsgBox(PRFrmMain.ServiceLng(38) + vbCr + vbLf + PRFrmMain.IniLng(30), CType(MsgBoxStyle.Exclamation + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, MsgBoxStyle), ProgName) = vbYes Then
                     prDeviceHandle.IniParaSend()
-                    ' If auto mode is saved as on, entry 10 is cleared for this write, and Bs
+                    ' If auto mode is saved as on, entry 10 is cleared for this write, and AutoModeStopped
                     ' remembers to switch auto mode back on afterwards.
                     If prDeviceHandle.DevicePara(ParaNames.AutoState).Saved = 1 Then
                         ParaSend(10) = 0
-                        Bs = True
+                        AutoModeStopped = True
                     End If
                     ' Entry 15 is cleared here and set back to 1 after the parameters are sent.
                     ParaSend(15) = 0
@@ -208,7 +208,7 @@ Partial Public Class MELODY2
                 ResultS = devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
                 If ResultS <> 0 Then WriteOk = False
                 Thread.Sleep(200)
-                If Bs = True Then
+                If AutoModeStopped = True Then
                     ' ParaSend is prepared again so this write carries entry 10 = 1 and not the
                     ' entry 15 value from the previous write.
                     prDeviceHandle.IniParaSend()
@@ -238,7 +238,7 @@ Partial Public Class MELODY2
                     ParaSend(15) = 1
                     devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
                     Thread.Sleep(200)
-                    If Bs Then
+                    If AutoModeStopped Then
                         prDeviceHandle.IniParaSend()
                         ParaSend(10) = 1
                         devicelog.DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))

@@ -25,7 +25,7 @@ Partial Public Class MELODY2
         Dim DoCommand As Boolean
 
         Dim TmpParaSend() As Object           'Variable to hold actual parameter data (17.07.08)
-        Dim v As FrmEndcheck
+        Dim EndcheckForm As FrmEndcheck
 
         Try
             DoEndcheck = False
@@ -36,17 +36,17 @@ Partial Public Class MELODY2
             Dim userdata As Boolean = False
 
             'Searching for the commandnumber to execute (added: 16.01.09)
-            v = PRFrmEndcheck
-            For i = 0 To UBound(v.EndcheckOptions)
+            EndcheckForm = PRFrmEndcheck
+            For i = 0 To UBound(EndcheckForm.EndcheckOptions)
                 'deleting of the userdata
-                If i = 1 And v.EndcheckOptions(i) Then
+                If i = 1 And EndcheckForm.EndcheckOptions(i) Then
                     userdata = True
                     'only restore
-                ElseIf v.EndcheckOptions(i) Then
+                ElseIf EndcheckForm.EndcheckOptions(i) Then
                     BackupExecuted = True
                 End If
             Next
-            v = Nothing
+            EndcheckForm = Nothing
 
             ' Index 1 is the delete option and every other index belongs to the send-and-restore
             ' path. If any of those is also checked, the send path wins, but memory is still
