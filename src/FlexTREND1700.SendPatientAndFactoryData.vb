@@ -82,8 +82,7 @@ Partial Public Class FlexTREND1700
             End If
 
             System.Threading.Thread.Sleep(50)        'sleep 50ms
-            Dim Text As String = getResourceString(PRFrmMain.IniLng, 45, "Checking Patient Data")
-            ChangeProgressComment(Text)
+            ChangeProgressComment(getResourceString(PRFrmMain.IniLng, 45, "Checking Patient Data"))
             ' A failed read-back shows 1070 only if no write error was reported already, so
             ' one send raises at most one message. It then stops before the stored patient
             ' data is replaced.
