@@ -220,8 +220,7 @@ Partial Public Class MELODY2
             End If
 
             Threading.Thread.Sleep(50)
-            Dim emptyLogEvent As String = ResourceTools.getResourceString(PRFrmMain.IniLng, 38, "Checking Parameters")
-            ChangeProgressComment(emptyLogEvent)
+            ChangeProgressComment(ResourceTools.getResourceString(PRFrmMain.IniLng, 38, "Checking Parameters"))
             If DeviceModel.getInstance().PortCommunication.ReadData(0, devicecom.RCISubCommand.EMPTY_COMMAND) <> 0 Then
                 ' The 1070 message is shown only if the write has not already reported an error,
                 ' so one failure gives one dialog.
