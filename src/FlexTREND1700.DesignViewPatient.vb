@@ -15,8 +15,6 @@ Partial Public Class FlexTREND1700
         Dim PenPatient As New System.Drawing.Pen(System.Drawing.Color.DarkGoldenrod)
         Dim I, K As Integer
         Dim StrFormat As New System.Drawing.StringFormat
-        Dim Graph As System.Drawing.Graphics
-        Dim PfeilBreite As Single
         Dim Y, YPosition, YDelta, XPosition, XDelta, Width, Height, IconSize As Long
         Dim PnlY, PnlX, PnlDX, PnlDY As Long
         Dim PnlPatID_Y, PnlPatID_X, PnlPatID_DY As Long

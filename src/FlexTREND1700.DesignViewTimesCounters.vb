@@ -21,7 +21,6 @@ Partial Public Class FlexTREND1700
     ' differ by a pixel from the exact fraction.
     Dim lX, lY, i, lW, lH, lT, lHGrid, lLGrid As Long, p As New Pen(Color.DarkGoldenrod)
     Dim strFormat As New System.Drawing.StringFormat
-    Dim err As String
     Dim time As DateTime
 
     Try

@@ -128,8 +128,6 @@ Partial Public Class FlexTREND1700
 
         Dim ix As Integer, lang As Integer, i As Integer
 
-        Dim j As Integer
-        Dim iCnt As Integer
         Dim c1 As Char
         Dim c As Char
 

@@ -19,7 +19,6 @@ Partial Public Class FlexTREND1700
             Dim PatientChanged As Boolean
             Dim block As Int64
             Dim X, SequenzeCount As Int64
-            Dim Para As Int64
             Dim DeletePatientSequenz() As Int64
             Dim DeletePatSeq(2603) As Byte
 

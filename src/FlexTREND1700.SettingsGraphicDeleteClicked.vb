@@ -14,7 +14,6 @@ Partial Public Class FlexTREND1700
         Dim h As Single
         Dim ee As Integer
         Dim fnt1 As New System.Drawing.Font(System.Drawing.FontFamily.GenericSansSerif, 8, System.Drawing.FontStyle.Regular)
-        Dim y As Integer
         Dim TempSingle As Single
         Dim gp1 As Drawing.Graphics
         Dim pnt1 As New Pen(ColorTranslator.FromOle(COLOR_BACKGROUND))
