@@ -38,8 +38,6 @@ Partial Public Class MELODY2
     Public Overrides Sub UpdateSettingsGraphicDisplay()
         Dim I As Integer ' Index for scaling aka dimension of Grid
         Dim J As Integer ' Step between axis labels
-        Dim K As Integer ' Counting Variable
-        Dim L As Integer
         Dim M As Integer ' Maximum of the pressure axis
 
         Dim BlackPen As New Pen(System.Drawing.ColorTranslator.FromOle(COLOR_BACKGROUND))

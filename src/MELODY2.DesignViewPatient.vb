@@ -26,11 +26,8 @@ Partial Public Class MELODY2
         Dim Height As Long
         Dim GraphPen As New Pen(Color.DarkGoldenrod)
         Dim Format As New StringFormat
-        Dim Graph As Graphics
         Dim PressureSpace As Long
         Dim Lbl As Label
-        Dim LblOrgHigh As Integer
-        Dim DevParaNumber As Integer
         Dim DateBirthday As Date
 
         Dim LineWidth As Long

@@ -17,7 +17,6 @@ Partial Public Class MELODY2
         Dim Blockanteil As Long
         Dim x As Long
         Dim Blocknummer As Long
-        Dim TransVorhanden As Long
         Dim Flag() As Long
         Dim ParaError As Boolean
         Try
