@@ -40,7 +40,7 @@ Partial Public Class FlexTREND1700
       FormEndcheck = prFrmEndcheck
       ' Option 1 sets the erase flag. Any other checked option turns on the parameter path.
       For index = 0 To UBound(FormEndcheck.EndcheckOptions)
-        If index = 1 And FormEndcheck.EndcheckOptions(index) Then
+        If index = EndcheckSteps.Memory And FormEndcheck.EndcheckOptions(index) Then
           EraseMemoryWithFactorySettings = True
         ElseIf FormEndcheck.EndcheckOptions(index) Then
           EndcheckOption2 = True
@@ -69,7 +69,7 @@ Partial Public Class FlexTREND1700
       Else
 
         ' The 4000 ms pause after erasing comes before any parameter is written.
-        If prFrmEndcheck.EndcheckOptions(1) Then
+        If prFrmEndcheck.EndcheckOptions(EndcheckSteps.Memory) Then
           prDeviceHandle.DeleteMemory()
           System.Threading.Thread.Sleep(4000)
         End If
@@ -82,7 +82,7 @@ Partial Public Class FlexTREND1700
           Dim progCancelBtnText As String = common.ResourceTools.getResourceString(PRFrmMain.BtnLng, 3, "Cancel")
           Dim progMax As Int32
           ' The larger range of 120 is used only when the patient-data step below will also run.
-          If prFrmEndcheck.EndcheckOptions(0) And PrSWVersion >= 1.502F Then '1700 synchronize clock for checking time parameter
+          If prFrmEndcheck.EndcheckOptions(EndcheckSteps.Para) And PrSWVersion >= 1.502F Then '1700 synchronize clock for checking time parameter
             progMax = 120
           Else
             progMax = 12
@@ -96,7 +96,7 @@ Partial Public Class FlexTREND1700
 
           ' Only parameters flagged Factory are reset to their defaults. They are marked changed
           ' so they are written and then verified.
-          If prFrmEndcheck.EndcheckOptions(0) Then
+          If prFrmEndcheck.EndcheckOptions(EndcheckSteps.Para) Then
             For index = 0 To UBound(DevicePara)
               If DevicePara(index).Factory Then
                 DevicePara(index).Changed = 1
@@ -105,7 +105,7 @@ Partial Public Class FlexTREND1700
             Next
           End If
 
-          If prFrmEndcheck.EndcheckOptions(2) Then
+          If prFrmEndcheck.EndcheckOptions(EndcheckSteps.TimeCounters) Then
             'reset Paras, even if it is already zero
             'because the write of SSP1500 parameter lacks of the phase values
             DevicePara(ParaNames.FilterTime).Value = 0 : DevicePara(ParaNames.FilterTime).Changed = 1
@@ -125,19 +125,19 @@ Partial Public Class FlexTREND1700
             DevicePara(ParaNames.StandByServiceTime).Value = DevicePara(ParaNames.StandByServiceTime).Saved : DevicePara(ParaNames.StandByServiceTime).Changed = 0
           End If
 
-          If prFrmEndcheck.EndcheckOptions(3) Then
+          If prFrmEndcheck.EndcheckOptions(EndcheckSteps.Language) Then
             DevicePara(ParaNames.Language).Changed = 1
             DevicePara(ParaNames.Language).Value = prFrmEndcheck.SavedLanguageIndex
           End If
 
           ' Serial number and intro text are written only when options 4 and 5 are checked.
           ' Otherwise the saved value is restored and left unchecked.
-          If Not prFrmEndcheck.EndcheckOptions(4) Then
+          If Not prFrmEndcheck.EndcheckOptions(EndcheckSteps.SerialNumber) Then
             DevicePara(ParaNames.SerialNumber).Changed = 0
             DevicePara(ParaNames.SerialNumber).Value = DevicePara(ParaNames.SerialNumber).Saved
           End If
 
-          If Not prFrmEndcheck.EndcheckOptions(5) Then
+          If Not prFrmEndcheck.EndcheckOptions(EndcheckSteps.IntroText) Then
             DevicePara(ParaNames.IntroText).Changed = 0
             DevicePara(ParaNames.IntroText).Value = DevicePara(ParaNames.IntroText).Saved
           End If
@@ -254,7 +254,7 @@ Partial Public Class FlexTREND1700
           wantToContinue = False
 
           ' Patient data is cleared only with option 0 and software version 1.502 or later.
-          If prFrmEndcheck.EndcheckOptions(0) And PrSWVersion >= 1.502F Then
+          If prFrmEndcheck.EndcheckOptions(EndcheckSteps.Para) And PrSWVersion >= 1.502F Then
 
             'patient_data
 

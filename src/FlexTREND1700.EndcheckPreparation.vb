@@ -252,12 +252,12 @@ Partial Public Class FlexTREND1700
 
                 'section to write the options in an array for easy access
                 EndcheckUpdateDisplayData()
-                If .ChkFactory.Checked Then .EndcheckOptions(0) = True Else .EndcheckOptions(0) = False
-                If .ChkMemory.Checked Then .EndcheckOptions(1) = True Else .EndcheckOptions(1) = False
-                If .ChkCounter.Checked Then .EndcheckOptions(2) = True Else .EndcheckOptions(2) = False
-                If .ChkLanguage.Checked Then .EndcheckOptions(3) = True Else .EndcheckOptions(3) = False
-                If .ChkSerial.Checked Then .EndcheckOptions(4) = True Else .EndcheckOptions(4) = False
-                If .ChkIntro.Checked Then .EndcheckOptions(5) = True Else .EndcheckOptions(5) = False
+                If .ChkFactory.Checked Then .EndcheckOptions(EndcheckSteps.Para) = True Else .EndcheckOptions(EndcheckSteps.Para) = False
+                If .ChkMemory.Checked Then .EndcheckOptions(EndcheckSteps.Memory) = True Else .EndcheckOptions(EndcheckSteps.Memory) = False
+                If .ChkCounter.Checked Then .EndcheckOptions(EndcheckSteps.TimeCounters) = True Else .EndcheckOptions(EndcheckSteps.TimeCounters) = False
+                If .ChkLanguage.Checked Then .EndcheckOptions(EndcheckSteps.Language) = True Else .EndcheckOptions(EndcheckSteps.Language) = False
+                If .ChkSerial.Checked Then .EndcheckOptions(EndcheckSteps.SerialNumber) = True Else .EndcheckOptions(EndcheckSteps.SerialNumber) = False
+                If .ChkIntro.Checked Then .EndcheckOptions(EndcheckSteps.IntroText) = True Else .EndcheckOptions(EndcheckSteps.IntroText) = False
 
 
                 .PnlBase.Visible = True
