@@ -39,7 +39,7 @@ Partial Public Class MELODY2
             EndcheckForm = PRFrmEndcheck
             For i = 0 To UBound(EndcheckForm.EndcheckOptions)
                 'deleting of the userdata
-                If i = 1 And EndcheckForm.EndcheckOptions(i) Then
+                If i = EndcheckSteps.Memory And EndcheckForm.EndcheckOptions(i) Then
                     userdata = True
                     'only restore
                 ElseIf EndcheckForm.EndcheckOptions(i) Then
@@ -65,7 +65,7 @@ Partial Public Class MELODY2
             If userdata Then
                 'delete data without backup
                 PrDeviceHandle.DeleteMemory()
-            ElseIf PrFrmEndcheck.EndcheckOptions(1) Then
+            ElseIf PrFrmEndcheck.EndcheckOptions(EndcheckSteps.Memory) Then
                 'delete data and backup were activated
                 PrDeviceHandle.DeleteMemory()
             End If
@@ -78,7 +78,7 @@ Partial Public Class MELODY2
                 Dim maxJobCount As Integer
                 ' 120 steps are reserved only when the patient-data pass at the end will run. Keep
                 ' this condition the same as the one guarding that pass.
-                If PrFrmEndcheck.EndcheckOptions(0) And PrSWVersion >= 1.502F Then
+                If PrFrmEndcheck.EndcheckOptions(EndcheckSteps.Para) And PrSWVersion >= 1.502F Then
                     maxJobCount = 120
                 Else
                     maxJobCount = 12
@@ -87,7 +87,7 @@ Partial Public Class MELODY2
                 PrFrmMain.TryToInitProgressView(progresscap, comment, maxJobCount, btnCancelCaption, cancelButtonEnabled)
                 PrFrmMain.TryToShowProgressView()
                 ' Write full reset of parameter
-                If PrFrmEndcheck.EndcheckOptions(0) Then
+                If PrFrmEndcheck.EndcheckOptions(EndcheckSteps.Para) Then
                     ' These display and storage parameters are marked Factory only for this reset
                     ' pass, so the loop below also returns them to defaults. Their flags are
                     ' cleared again right after.
@@ -113,7 +113,7 @@ Partial Public Class MELODY2
                     Device.DevicePara(ParaNames.DisplayParameter).Factory = False
                 End If
                 ' Reset Filter and operating hours
-                If PrFrmEndcheck.EndcheckOptions(2) Then
+                If PrFrmEndcheck.EndcheckOptions(EndcheckSteps.TimeCounters) Then
                     Device.DevicePara(ParaNames.FilterTime).Value = 0
                     Device.DevicePara(ParaNames.FilterTime).Changed = 1
                     Device.DevicePara(ParaNames.StandByTime).Value = 0
@@ -143,7 +143,7 @@ Partial Public Class MELODY2
                     Device.DevicePara(ParaNames.StandByServiceTime).Value = Device.DevicePara(ParaNames.StandByServiceTime).Saved
                     Device.DevicePara(ParaNames.StandByServiceTime).Changed = 0
                 End If
-                If PrFrmEndcheck.EndcheckOptions(3) Then
+                If PrFrmEndcheck.EndcheckOptions(EndcheckSteps.Language) Then
                     ' Write saved language in endcheck
                     Device.DevicePara(ParaNames.Language).Changed = 1
                     ' The language comes from the index remembered by the check form, not from the
@@ -151,14 +151,14 @@ Partial Public Class MELODY2
                     Device.DevicePara(ParaNames.Language).Value = PrFrmEndcheck.SavedLanguageIndex
                 End If
                 ' Write saved serial number in endcheck or previous (dt, nicht geänderteBackup) SerialNumber
-                If Not PrFrmEndcheck.EndcheckOptions(4) Then
+                If Not PrFrmEndcheck.EndcheckOptions(EndcheckSteps.SerialNumber) Then
                     ' Without option 4 the serial number reverts to the saved value and is not
                     ' sent. With it, whatever the form left in the parameter is kept.
                     Device.DevicePara(ParaNames.SerialNumber).Changed = 0
                     Device.DevicePara(ParaNames.SerialNumber).Value = Device.DevicePara(ParaNames.SerialNumber).Saved
                 End If
                 ' Write saved intro text in endcheck or previous (dt, nicht geänderteBackup) IntroText
-                If Not PrFrmEndcheck.EndcheckOptions(5) Then
+                If Not PrFrmEndcheck.EndcheckOptions(EndcheckSteps.IntroText) Then
                     ' Same rule for the intro text with option 5.
                     Device.DevicePara(ParaNames.IntroText).Changed = 0
                     Device.DevicePara(ParaNames.IntroText).Value = Device.DevicePara(ParaNames.IntroText).Saved
@@ -267,7 +267,7 @@ Partial Public Class MELODY2
                 DoCommand = False
                 ' Patient data is reset only for a full parameter reset on device software 1.502
                 ' or later, matching the progress sizing above.
-                If PrFrmEndcheck.EndcheckOptions(0) And PrSWVersion >= 1.502F Then
+                If PrFrmEndcheck.EndcheckOptions(EndcheckSteps.Para) And PrSWVersion >= 1.502F Then
 
                     ' Delete Patient Data
                     progresscap = ResourceTools.getResourceString(PrFrmMain.IniLng, 36, "Data Export")
