@@ -26,7 +26,7 @@ Partial Public Class MELODY2
             Rdata = 0                'Neuer Zählerstand erhält den Wert 0
             ' Service mode 2 shows the counter in an editable text box. Any other mode shows it in
             ' a label with one decimal place, e.g. "0.0 h".
-            If ServiceMode = 2 Then
+            If ServiceMode = ServiceModes.Manufacturer Then
                 prFrmTimesCounters.TxtBlowerR.Text = CStr(Rdata)
             Else
                 prFrmTimesCounters.LblBlowerRValue.Text = Format(Rdata, "0.0") + " h"
@@ -70,7 +70,7 @@ Partial Public Class MELODY2
         Try
             Rdata = 0               'Neuer Zählerstand erhält den Wert 0
 
-            If ServiceMode = 2 Then
+            If ServiceMode = ServiceModes.Manufacturer Then
                 prFrmTimesCounters.TxtTherapy.Text = CStr(Rdata)
             Else
                 prFrmTimesCounters.LblTherapyValue.Text = Format(Rdata, "0.0") + " h"
@@ -108,13 +108,13 @@ Partial Public Class MELODY2
 
         Try
             Rdata = 0               'Neuer Zählerstand erhält den Wert 0
-            If ServiceMode = 2 Then
+            If ServiceMode = ServiceModes.Manufacturer Then
                 prFrmTimesCounters.TxtSStandby.Text = CStr(Rdata)
                 prFrmTimesCounters.TxtSBlowerR.Text = CStr(Rdata)
             Else
                 ' Labels are only written in service mode 1. In any other mode except 2 the text
                 ' stays as it was, but the colours below are still updated.
-                If ServiceMode = 1 Then
+                If ServiceMode = ServiceModes.Service Then
                     prFrmTimesCounters.LblSStandbyValue.Text = CStr(Rdata) + " h"
                     prFrmTimesCounters.LblSBlowerRValue.Text = CStr(Rdata) + " h"
                 End If

@@ -282,7 +282,7 @@ Partial Public Class MELODY2
             resetValue = 0
             ' ServiceMode 2 shows the counter in an editable text box. Other modes show a
             ' read-only label with one decimal and " h".
-            If ServiceMode = 2 Then
+            If ServiceMode = ServiceModes.Manufacturer Then
                 prFrmTimesCounters.TxtFilterAge.Text = resetValue
             Else
                 prFrmTimesCounters.LblFilterAgeValue.Text = Format((resetValue), "0.0") & " h"
@@ -311,7 +311,7 @@ Partial Public Class MELODY2
         Dim resetValue As Long
         Try
             resetValue = 0
-            If ServiceMode = 2 Then
+            If ServiceMode = ServiceModes.Manufacturer Then
                 prFrmTimesCounters.TxtStandby.Text = resetValue
             Else
                 prFrmTimesCounters.LblStandbyValue.Text = Format((resetValue), "0.0") & " h"

@@ -118,7 +118,7 @@ Partial Public Class MELODY2
             ' nothing after the failing line is filled in.
             Frm.CboFilterD.SelectedIndex = CInt((DevicePara(ParaNames.FilterCycle).Value - DevicePara(ParaNames.FilterCycle).Min) / DevicePara(ParaNames.FilterCycle).VStep)
             Frm.CboFilterD.ForeColor = Color.Black
-            If ServiceMode = 0 Then
+            If ServiceMode = ServiceModes.Factory Then
                 ' This label uses format "0", with no decimals, while the hour counters use "0.0".
                 ' For example, Value 36000 with Convert 60 gives "600" here and "600.0 h" in the
                 ' counter labels.
@@ -127,7 +127,7 @@ Partial Public Class MELODY2
             End If
 
             ' Mode 2 is the only mode that edits the filter age. Modes 0 and 1 show it as a label.
-            If ServiceMode = 2 Then
+            If ServiceMode = ServiceModes.Manufacturer Then
                 Frm.TxtFilterAge.Text = Format(DevicePara(ParaNames.FilterTime).Value / DevicePara(ParaNames.FilterTime).Convert, "0.0")
                 Frm.TxtFilterAge.ForeColor = Color.Black
             Else
@@ -135,13 +135,13 @@ Partial Public Class MELODY2
                 Frm.LblFilterAgeValue.ForeColor = Color.Black
             End If
 
-            If ServiceMode = 0 Then
+            If ServiceMode = ServiceModes.Factory Then
                 With Frm.LblStandbyValue
                     .Text = Format(DevicePara(ParaNames.StandByTime).Value / DevicePara(ParaNames.StandByTime).Convert, "0.0") & " h"
                     .ForeColor = Color.Black
                 End With
             Else
-                If ServiceMode = 1 Then
+                If ServiceMode = ServiceModes.Service Then
                     Frm.LblStandbyValue.Text = Format(DevicePara(ParaNames.StandByTime).Value / DevicePara(ParaNames.StandByTime).Convert, "0.0") & " h" '(Integer) nur lesen
                     Frm.LblStandbyValue.ForeColor = Color.Black
                 Else
@@ -152,11 +152,11 @@ Partial Public Class MELODY2
                 End If
             End If
 
-            If ServiceMode = 0 Then
+            If ServiceMode = ServiceModes.Factory Then
                 Frm.LblBlowerRValue.Text = Format(DevicePara(ParaNames.BlowerTime).Value / DevicePara(ParaNames.BlowerTime).Convert, "0.0") & " h"
                 Frm.LblBlowerRValue.ForeColor = Color.Black
             Else
-                If ServiceMode = 1 Then
+                If ServiceMode = ServiceModes.Service Then
 
                     Frm.LblBlowerRValue.Text = Format(DevicePara(ParaNames.BlowerTime).Value / DevicePara(ParaNames.BlowerTime).Convert, "0.0") & " h"
                     Frm.LblBlowerRValue.ForeColor = Color.Black
@@ -166,17 +166,17 @@ Partial Public Class MELODY2
                 End If
             End If
 
-            If ServiceMode = 0 Then
+            If ServiceMode = ServiceModes.Factory Then
                 Frm.LblTherapyValue.Text = Format(DevicePara(ParaNames.TherapyTime).Value / DevicePara(ParaNames.TherapyTime).Convert, "0.0") & " h"
                 Frm.LblTherapyValue.ForeColor = Color.Black
             Else
-                If ServiceMode = 1 Then
+                If ServiceMode = ServiceModes.Service Then
                     Frm.LblTherapyValue.Text = Format(DevicePara(ParaNames.TherapyTime).Value / DevicePara(ParaNames.TherapyTime).Convert, "0.0") & " h"
                     Frm.LblTherapyValue.ForeColor = Color.Black
                 Else
                     ' For a ServiceMode other than 0, 1 or 2, the therapy time is not shown at
                     ' all.
-                    If ServiceMode = 2 Then
+                    If ServiceMode = ServiceModes.Manufacturer Then
                         Frm.TxtTherapy.Text = Format(DevicePara(ParaNames.TherapyTime).Value / DevicePara(ParaNames.TherapyTime).Convert, "0.0")
                         Frm.TxtTherapy.ForeColor = Color.Black
                     End If
@@ -220,7 +220,7 @@ Partial Public Class MELODY2
             ' Mode 1 shows these counters read-only. Every other mode, including 0, takes the Else
             ' branch, which fills the editable boxes and sets the display and storage combo
             ' indices.
-            If ServiceMode = 1 Then
+            If ServiceMode = ServiceModes.Service Then
                 'Status-Anzeige
                 Frm.LblSStandbyValue.Text = Format(DevicePara(ParaNames.StandByServiceTime).Value / DevicePara(ParaNames.StandByServiceTime).Convert, "0.0") & " h"
                 Frm.LblSStandbyValue.ForeColor = System.Drawing.Color.Black
@@ -261,7 +261,7 @@ Partial Public Class MELODY2
                 Frm.TxtController.Text = Trim(Right(DevicePara(ParaNames.SerialNumber).Value, 16))
                 Frm.TxtController.ForeColor = Color.Black
             End If
-            If ServiceMode = 1 Then
+            If ServiceMode = ServiceModes.Service Then
                 SNValid = False
 
                 ' In mode 1 the panel box gets the serial text only when the check fails. With a

@@ -167,7 +167,7 @@ Partial Public Class MELODY2
                     End If
 
                     ' Display options and the additional counters are packed only at level 2.
-                    If ServiceMode = 2 Then
+                    If ServiceMode = ServiceModes.Manufacturer Then
                         i = ParaNames.DisplayIntro
                         If .DevicePara(i).Changed = 1 Then
                             ParaSend(16) = .DevicePara(i).Value
