@@ -131,7 +131,7 @@ Partial Public Class BiLevel
         Try
             errors = False
             If Not Clock Then
-                IniParaSend(CInt(79))
+                IniParaSend(79)
                 If Not TimesCounters Then
                     WriteParaSend()
                     Form = 0

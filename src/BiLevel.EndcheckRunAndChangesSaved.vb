@@ -173,7 +173,7 @@ Partial Public Class BiLevel
                     If Not dummy Then
                         Dim str1(4) As String
                         str1(0) = PRFrmMain.IniLng(4)
-                        str1(1) = CStr(1070) + vbCrLf
+                        str1(1) = "1070" + vbCrLf
                         str1(2) = PRFrmMain.IniLng(5)
                         str1(3) = vbCrLf
                         str1(4) = PRFrmMain.IniLng(39)
@@ -187,7 +187,7 @@ Partial Public Class BiLevel
                     WriteDeviceParameters(0, DeviceModel.getInstance.PortCommunication.Data)
                     ' A failed plausibility check only warns; the comparison still runs.
                     If PlausibilityPara() = False Then
-                        Dim strArray2() As String = {PRFrmMain.IniLng(4), CStr(1060) + vbCrLf, PRFrmMain.IniLng(34), vbCrLf, PRFrmMain.IniLng(35)}
+                        Dim strArray2() As String = {PRFrmMain.IniLng(4), "1060" + vbCrLf, PRFrmMain.IniLng(34), vbCrLf, PRFrmMain.IniLng(35)}
                         MsgBox(strArray2(0) + strArray2(1) + strArray2(2) + strArray2(3) + strArray2(4), MsgBoxStyle.Exclamation, ProgName)
                     End If
 
@@ -215,7 +215,7 @@ Partial Public Class BiLevel
 
                     ' One message covers all mismatches; entries that differ stay marked Changed.
                     If dummy Then
-                        Dim strArray4() As String = {PRFrmMain.IniLng(4), CStr(1080) + vbCrLf, PRFrmMain.IniLng(5), vbCrLf, PRFrmMain.IniLng(39)}
+                        Dim strArray4() As String = {PRFrmMain.IniLng(4), "1080" + vbCrLf, PRFrmMain.IniLng(5), vbCrLf, PRFrmMain.IniLng(39)}
                         MsgBox(strArray4(0) + strArray4(1) + strArray4(2) + strArray4(3) + strArray4(4), MsgBoxStyle.Exclamation, ProgName)
                     End If
                     PRFrmMain.updateCurrentDeviceData(serial, modeChange)
@@ -333,7 +333,7 @@ Partial Public Class BiLevel
             Dim sender As Object
             Dim result As Long
 
-            For i = 0 To CInt(UBound(PatientPara))
+            For i = 0 To UBound(PatientPara)
                 If PatientPara(i).Changed = 1 Then prPatientChanged = True
             Next
             ' PatDataSave being False alone triggers the save prompt below.
