@@ -129,7 +129,7 @@ Partial Public Class FrmTimesCounters
                 End If
             Else
                 ' Sending is refused while real-time monitoring is running.
-                MsgBox(PRFrmMain.DataLng(23), CType(MsgBoxStyle.OkOnly, MsgBoxStyle), ProgName)
+                MsgBox(PRFrmMain.DataLng(23), MsgBoxStyle.OkOnly, ProgName)
             End If
         Catch ex As Exception
             ' Errors are only logged and never shown to the user.
@@ -185,7 +185,7 @@ Partial Public Class FrmTimesCounters
                             aduForm.Dispose()
                         Else
                             Dim msg As String = getResourceString(PRFrmMain.DataLng, 23, "Please conclude the transmitting of the real time monitoring first.")
-                            MsgBox(msg, CType(MsgBoxStyle.OkOnly, MsgBoxStyle), ProgName)
+                            MsgBox(msg, MsgBoxStyle.OkOnly, ProgName)
                         End If
                     Else
                         ' dann müsste jetzt noch angeboten werden, eine Verbindung herzustellen...
@@ -243,7 +243,7 @@ Partial Public Class FrmTimesCounters
                             End If
                         Else
                             Dim msg As String = getResourceString(PRFrmMain.DataLng, 23, "Please conclude the transmitting of the real time monitoring first.")
-                            MsgBox(msg, CType(MsgBoxStyle.OkOnly, MsgBoxStyle), ProgName)
+                            MsgBox(msg, MsgBoxStyle.OkOnly, ProgName)
                         End If
                     Else
                         ' dann müsste jetzt noch angeboten werden, eine Verbindung herzustellen...
@@ -290,7 +290,7 @@ Partial Public Class FrmTimesCounters
                             End If
                         Else
                             Dim msg As String = getResourceString(PRFrmMain.DataLng, 23, "Please conclude the transmitting of the real time monitoring first.")
-                            MsgBox(msg, CType(MsgBoxStyle.OkOnly, MsgBoxStyle), ProgName)
+                            MsgBox(msg, MsgBoxStyle.OkOnly, ProgName)
                         End If
                     Else
                         ' dann müsste jetzt noch angeboten werden, eine Verbindung herzustellen...
@@ -326,7 +326,7 @@ Partial Public Class FrmTimesCounters
                     prFrmEndcheck.ShowDialog(Me)
 
                 Else
-                    MsgBox(PRFrmMain.DataLng(23), CType(MsgBoxStyle.OkOnly, MsgBoxStyle), ProgName)
+                    MsgBox(PRFrmMain.DataLng(23), MsgBoxStyle.OkOnly, ProgName)
                 End If
             End If
 

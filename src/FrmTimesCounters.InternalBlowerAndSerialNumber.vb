@@ -68,7 +68,7 @@ Partial Public Class FrmTimesCounters
         Try
             If Len(TxtIBlowerR.Text) = 0 Then
                 ' Assigning Text raises TextChanged, which stages 0.
-                TxtIBlowerR.Text = CStr(0)
+                TxtIBlowerR.Text = "0"
             End If
         Catch excep As Exception
             If Debugvar Then

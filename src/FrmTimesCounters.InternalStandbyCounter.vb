@@ -122,7 +122,7 @@ Partial Public Class FrmTimesCounters
 
         Try
             If Len(TxtIStandby.Text) = 0 Then
-                TxtIStandby.Text = CStr(0)
+                TxtIStandby.Text = "0"
             End If
 
         Catch ex As Exception

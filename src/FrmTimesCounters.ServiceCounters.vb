@@ -58,7 +58,7 @@ Partial Public Class FrmTimesCounters
                 TxtSStandby.ForeColor = ColorTranslator.FromOle(COLOR_RED)
                 ' The typed text times Convert is rounded into the Long; this raw value is what
                 ' gets queued.
-                lSValueL = CStr(TxtSStandby.Text) * prDeviceHandle.DevicePara(ParaNames.StandByServiceTime).Convert
+                lSValueL = TxtSStandby.Text * prDeviceHandle.DevicePara(ParaNames.StandByServiceTime).Convert
                 prDeviceHandle.SaveParaChanges(ParaNames.StandByServiceTime, lSValueL)
             Else
                 LblSStandbyValue.ForeColor = Color.Black
@@ -120,7 +120,7 @@ Partial Public Class FrmTimesCounters
             Or prDeviceHandle.DevicePara(ParaNames.BlowerServiceTime).Saved > lSTotalValue) Then
                 LblSBlowerRValue.ForeColor = ColorTranslator.FromOle(COLOR_RED)
                 TxtSBlowerR.ForeColor = ColorTranslator.FromOle(COLOR_RED)
-                lSValueL = CStr(TxtSBlowerR.Text) * prDeviceHandle.DevicePara(ParaNames.BlowerServiceTime).Convert
+                lSValueL = TxtSBlowerR.Text * prDeviceHandle.DevicePara(ParaNames.BlowerServiceTime).Convert
                 prDeviceHandle.SaveParaChanges(ParaNames.BlowerServiceTime, lSValueL)
             Else
                 LblSBlowerRValue.ForeColor = Color.Black
