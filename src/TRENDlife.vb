@@ -1644,14 +1644,14 @@ Public Class TRENDlife
                 .Text = prFrmMain.PatLng(30)
             End With
 
-            Dim UnusedDummy As New Windows.Forms.Label
-            UnusedDummy.AutoSize = True
-            UnusedDummy.Font = FontNormal
-            UnusedDummy.Text = prFrmMain.BtnLng(5) + " / " + prFrmMain.BtnLng(6)
+            Dim onoffLabel As New Windows.Forms.Label
+            onoffLabel.AutoSize = True
+            onoffLabel.Font = FontNormal
+            onoffLabel.Text = prFrmMain.BtnLng(5) + " / " + prFrmMain.BtnLng(6)
             ' When 70 % of the row is less than the height of a new Label given the Start/Stop
             ' caption and normal font, the button is made 71 % high. It is then set 7.5 % of the
             ' row from the top instead of being centred.
-            If 0.7 * iBoxheight < UnusedDummy.Height Then
+            If 0.7 * iBoxheight < onoffLabel.Height Then
                 With Frm.BtnOnoff
                     .Height = 0.71 * iBoxheight
                     .Top = 0.15 * iBoxheight / 2
@@ -2059,7 +2059,7 @@ Public Class TRENDlife
         Dim Bitindex As Integer
         Dim ByteValue As Byte
         Dim byteTemp As String
-        Dim Mother As Integer
+        Dim paraIndex As Integer
         Dim wertInt As Long
         Dim i As Integer
 
@@ -2157,8 +2157,8 @@ Public Class TRENDlife
             Device.DevicePara(ParaNames.IntroText).Saved = Device.DevicePara(ParaNames.IntroText).Value
 
             ' Value and Saved are equal after a read, so freshly read data counts as unchanged.
-            For Mother = 0 To UBound(Device.DevicePara)
-                Device.DevicePara(Mother).Saved = Device.DevicePara(Mother).Value
+            For paraIndex = 0 To UBound(Device.DevicePara)
+                Device.DevicePara(paraIndex).Saved = Device.DevicePara(paraIndex).Value
             Next
 
         Catch ex As Exception
@@ -2177,16 +2177,16 @@ Public Class TRENDlife
         Dim UnusedDummy As Bitmap
         Dim iIndex As Integer
         Dim GraphicsImage As Graphics
-        Dim UnusedindexX As Integer
-        Dim Dummy3 As Single
+        Dim lineIndex As Integer
+        Dim pointX As Single
         Dim Fnt As Font = New Font(FontFamily.GenericSansSerif, 8, FontStyle.Regular)
         Dim dPen As Pen = New Pen(ColorTranslator.FromOle(COLOR_BACKGROUND))
-        Dim iTest As Integer
-        Dim iTest2 As Integer
+        Dim maxPressure As Integer
+        Dim minPressure As Integer
         Dim ystep2 As Integer
 
         'Default Font setzen
-        Dim UnusedLine As Single
+        Dim pointY As Single
 
 
         Try
@@ -2232,18 +2232,18 @@ Public Class TRENDlife
                 GraphicsImage.Clear(ColorTranslator.FromOle(COLOR_DIAGRAMM))
 
                 'Berechnung der Einheitenmarkierungen
-                iTest = Device.DevicePara(ParaNames.PressureInsp).Max / Device.DevicePara(ParaNames.PressureInsp).Convert
+                maxPressure = Device.DevicePara(ParaNames.PressureInsp).Max / Device.DevicePara(ParaNames.PressureInsp).Convert
                 'Y-Ordinate zusammenstellen
-                If iTest Mod 5 = 0 Then
+                If maxPressure Mod 5 = 0 Then
                     ystep2 = 5
-                ElseIf iTest Mod 3 = 0 Then
+                ElseIf maxPressure Mod 3 = 0 Then
                     ystep2 = 3
                 Else
                     ystep2 = 3
                 End If
 
                 'Berechne unteren Wert / Dummy
-                iTest2 = Device.DevicePara(ParaNames.PressureInsp).Min / Device.DevicePara(ParaNames.PressureInsp).Convert
+                minPressure = Device.DevicePara(ParaNames.PressureInsp).Min / Device.DevicePara(ParaNames.PressureInsp).Convert
 
                 ' There is one grid step per pressure unit of the Max / Convert range, rounded to
                 ' Integer. A 200-high picture with a range of 20 gives StepY 10, labels from 20
@@ -2252,13 +2252,13 @@ Public Class TRENDlife
                     'Hintergrund Pressure
                     Case 1
                         'Berechne Schritt fuer Wert
-                        .StepY = .PicHeight / (iTest)
+                        .StepY = .PicHeight / (maxPressure)
                         .StepX = .PicWidth / 6
 
                         'Definiere Mittelpunkt(x-obere Kante) der aktuellen Box(siehe Seiteneigenschaften)
-                        Dummy3 = 0
+                        pointX = 0
                         'Mittelpunkt(y-linke Kante) der aktuellen Box
-                        UnusedLine = .LblGraphic.Top + .LblGraphic.Height
+                        pointY = .LblGraphic.Top + .LblGraphic.Height
 
                         'Beschrifte die aktuelle Y-Ordinate
                         .LblTest.Text = "hPa"
@@ -2267,30 +2267,30 @@ Public Class TRENDlife
                         ' Text is drawn straight onto the panel through a CreateGraphics handle
                         ' and is lost on the panel's next repaint. Only lines drawn into the
                         ' canvas image persist.
-                        .GraPnlGraphic.DrawString(.LblTest.Text, Fnt, Brush, Dummy3, UnusedLine)
+                        .GraPnlGraphic.DrawString(.LblTest.Text, Fnt, Brush, pointX, pointY)
 
 
                         'Punkt(x-obere Kante) der aktuellen Box(siehe Seiteneigenschaften)
-                        Dummy3 = .PicLeft
+                        pointX = .PicLeft
                         'Punkt(y-linke Kante) der aktuellen Box
-                        UnusedLine = .PicTop
+                        pointY = .PicTop
                         'erstelle einen Zeichenstift
                         dPen.Color = ColorTranslator.FromOle(COLOR_BACKGROUND)
 
                         'Zeichne Hintergrund
-                        For UnusedindexX = 0 To iTest
+                        For lineIndex = 0 To maxPressure
 
                             'Beschrifte die aktuelle Y-Ordinate
                             ' hier muss der Hintergrund des Graphikenzeigers zugewiesen werden
-                            .LblTest.Text = iTest - UnusedindexX
-                            UnusedLine = .PicTop + UnusedindexX * .StepY
-                            .GraPnlGraphic.DrawString(.LblTest.Text, Fnt, Brush, Dummy3 - .LblTest.Width, UnusedLine - .LblTest.Height / 2)
+                            .LblTest.Text = maxPressure - lineIndex
+                            pointY = .PicTop + lineIndex * .StepY
+                            .GraPnlGraphic.DrawString(.LblTest.Text, Fnt, Brush, pointX - .LblTest.Width, pointY - .LblTest.Height / 2)
 
                             'Zeichne die H?ilfslinien Rest der Werte
-                            If UnusedindexX <> 0 And UnusedindexX <> iTest Then
+                            If lineIndex <> 0 And lineIndex <> maxPressure Then
                                 ' Grid lines go into the image in image coordinates, which is why
                                 ' PicTop is subtracted; labels use panel coordinates.
-                                GraphicsImage.DrawLine(dPen, 0, UnusedLine - .PicTop, .PicWidth, UnusedLine - .PicTop)
+                                GraphicsImage.DrawLine(dPen, 0, pointY - .PicTop, .PicWidth, pointY - .PicTop)
                             End If
                         Next
                         'weise dieses orginale und nicht beschriftete Bild der gesamten Bitmapfolge neu zu
@@ -2300,79 +2300,79 @@ Public Class TRENDlife
 
                     Case 3
                         'Berechne Schritt für Wert
-                        .StepY = .PicHeight / (iTest)
+                        .StepY = .PicHeight / (maxPressure)
                         .StepX = .PicWidth / 10
 
                         'Definiere Mittelpunkt(x-obere Kante) der aktuellen Box(siehe Seiteneigenschaften)
-                        Dummy3 = 0
+                        pointX = 0
                         'Mittelpunkt(y-linke Kante) der aktuellen Box
-                        UnusedLine = .LblGraphic.Top + .LblGraphic.Height
+                        pointY = .LblGraphic.Top + .LblGraphic.Height
 
                         'Beschrifte die aktuelle Y-Ordinate
                         .LblTest.Text = "hPa"
                         'erstelle den Schreibstift
                         Brush.Color = Color.Black
-                        .GraPnlGraphic.DrawString(.LblTest.Text, Fnt, Brush, Dummy3, UnusedLine)
+                        .GraPnlGraphic.DrawString(.LblTest.Text, Fnt, Brush, pointX, pointY)
 
 
                         ' Punkt(x-obere Kante) der aktuellen Box(siehe Seiteneigenschaften)
-                        Dummy3 = .PicLeft
+                        pointX = .PicLeft
                         'Punkt(y-linke Kante) der aktuellen Box
-                        UnusedLine = .PicTop
+                        pointY = .PicTop
                         'erstelle einen Zeichenstift
                         dPen.Color = ColorTranslator.FromOle(COLOR_BACKGROUND)
                         'Zeichne Hintergrund
-                        For UnusedindexX = 0 To iTest
+                        For lineIndex = 0 To maxPressure
 
                             'Beschrifte die aktuelle Y-Ordinate
                             ' hier muss der Hintergrund des Graphikenzeigers zugewiesen werden
-                            .LblTest.Text = iTest - UnusedindexX
-                            UnusedLine = .PicTop + UnusedindexX * .StepY
-                            .GraPnlGraphic.DrawString(.LblTest.Text, Fnt, Brush, Dummy3 - .LblTest.Width, UnusedLine - .LblTest.Height / 2)
+                            .LblTest.Text = maxPressure - lineIndex
+                            pointY = .PicTop + lineIndex * .StepY
+                            .GraPnlGraphic.DrawString(.LblTest.Text, Fnt, Brush, pointX - .LblTest.Width, pointY - .LblTest.Height / 2)
 
                             'Zeichne die Hilfslinien Rest der Werte
-                            If UnusedindexX <> 0 And UnusedindexX <> iTest Then
-                                GraphicsImage.DrawLine(dPen, 0, UnusedLine - .PicTop, .PicWidth, UnusedLine - .PicTop)
+                            If lineIndex <> 0 And lineIndex <> maxPressure Then
+                                GraphicsImage.DrawLine(dPen, 0, pointY - .PicTop, .PicWidth, pointY - .PicTop)
                             End If
                         Next
 
                         dPen.Color = Color.Black
                         ' Draws a black line at the minimum pressure. With a range of 20, a
                         ' minimum of 4 and StepY 10, it lies at y = 10 * (20 - 4) = 160.
-                        GraphicsImage.DrawLine(dPen, 0, .StepY * (iTest - iTest2), .PicWidth, .StepY * (iTest - iTest2))
+                        GraphicsImage.DrawLine(dPen, 0, .StepY * (maxPressure - minPressure), .PicWidth, .StepY * (maxPressure - minPressure))
 
                         'Minuten Beschriftung und 1. - 4. Ordinate Linie
                         'Definiere Mittelpunkt(x-obere Kante) der aktuellen Box(siehe Seiteneigenschaften)
-                        Dummy3 = .PicLeft
-                        UnusedLine = .PicTop + .PicHeight
+                        pointX = .PicLeft
+                        pointY = .PicTop + .PicHeight
                         'erstelle den Schreibstift
                         Brush.Color = Color.Black
                         .LblTest.Text = ("min.")
 
                         ' hier muss der Hintergrund des Graphikenzeigers zugewiesen werden
-                        .GraPnlGraphic.DrawString(.LblTest.Text, Fnt, Brush, Dummy3 + .PicWidth - .LblTest.Width, UnusedLine)
+                        .GraPnlGraphic.DrawString(.LblTest.Text, Fnt, Brush, pointX + .PicWidth - .LblTest.Width, pointY)
 
-                        For UnusedindexX = 1 To 9
+                        For lineIndex = 1 To 9
 
                             'Definiere Mittelpunkt(x-obere Kante) der aktuellen Box(siehe Seiteneigenschaften)
-                            Dummy3 = .PicLeft + UnusedindexX * .StepX
+                            pointX = .PicLeft + lineIndex * .StepX
                             'Zeichne die Beschriftung der jeweiligen Linien
-                            If UnusedindexX >= 5 And UnusedindexX <= 8 Then
+                            If lineIndex >= 5 And lineIndex <= 8 Then
 
-                                .LblTest.Text = (UnusedindexX - 5) * 10
+                                .LblTest.Text = (lineIndex - 5) * 10
                                 'erstelle den Schreibstift
                                 Brush.Color = Color.Black
                                 ' hier muss der Hintergrund des Graphikenzeigers zugewiesen werden
-                                .GraPnlGraphic.DrawString(.LblTest.Text, Fnt, Brush, Dummy3 - .LblTest.Width / 2, UnusedLine)
+                                .GraPnlGraphic.DrawString(.LblTest.Text, Fnt, Brush, pointX - .LblTest.Width / 2, pointY)
                             End If
 
                             'erstelle die Linien
-                            If UnusedindexX = 5 Then
+                            If lineIndex = 5 Then
                                 dPen.Color = Color.Black
                             Else
                                 dPen.Color = ColorTranslator.FromOle(COLOR_FONT)
                             End If
-                            GraphicsImage.DrawLine(dPen, Dummy3 - .PicLeft, 0, Dummy3 - .PicLeft, .PicHeight)
+                            GraphicsImage.DrawLine(dPen, pointX - .PicLeft, 0, pointX - .PicLeft, .PicHeight)
 
                         Next
 
@@ -2443,8 +2443,8 @@ Public Class TRENDlife
     ''' </summary>
     Public Overrides Sub SendParameters(ByVal Clock As Boolean, ByVal TimesCounters As Boolean)
         'Gesendete Daten
-        Dim bOnoff As Boolean = False
-        Dim bool As Boolean = False
+        Dim serialNumberChanged As Boolean = False
+        Dim modeChanged As Boolean = False
         'empfangensdaten
         Dim pIndex As Integer
         Dim error_ As Boolean
@@ -2562,11 +2562,11 @@ Public Class TRENDlife
                         ' on to the branches below. An accepted serial number or mode sets the
                         ' flags handed to updateCurrentDeviceData.
                         If pIndex = ParaNames.SerialNumber Then
-                            bOnoff = True
+                            serialNumberChanged = True
                         End If
 
                         If pIndex = ParaNames.Mode Then
-                            bool = True
+                            modeChanged = True
                         End If
                         Device.DevicePara(pIndex).Changed = 0
 
@@ -2602,7 +2602,7 @@ Public Class TRENDlife
 
             End If
             ' The main form is updated even after the 1080 message.
-            prFrmMain.updateCurrentDeviceData(bOnoff, bool)
+            prFrmMain.updateCurrentDeviceData(serialNumberChanged, modeChanged)
 
         Catch ex As Exception
             Log.Error("error in Method SendParameters", ex)
