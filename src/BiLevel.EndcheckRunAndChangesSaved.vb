@@ -10,11 +10,11 @@ Partial Public Class BiLevel
     ''' do the endcheck, process the selected options and send them to the device
     ''' </summary>
     Public Overridable Function DoEndcheck() As Boolean
-        Dim ff As Boolean = False
+        Dim completed As Boolean = False
         Dim serial As Boolean = False
         Dim modeChange As Boolean = False
         Try
-            Dim dummy As Boolean
+            Dim checkFailed As Boolean
             Dim deleteData As Boolean
             Dim saveOnly As Boolean
 
@@ -152,7 +152,7 @@ Partial Public Class BiLevel
                 ' On a write error the forms are re-enabled and the function returns False;
                 ' nothing is read back.
                 errorCode = DeviceModel.getInstance.PortCommunication.WriteData(&H41S, ParaSend) 'put parameters
-                dummy = False
+                checkFailed = False
                 If errorCode <> 0 Then
                     MsgBox(PRFrmMain.IniLng(4) + CStr(errorCode) + vbCrLf + PRFrmMain.IniLng(5) + vbCrLf + PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
                     PRFrmMain.Enabled = True
@@ -168,27 +168,27 @@ Partial Public Class BiLevel
                 ChangeProgressComment(prChkVal)
                 errorCode = DeviceModel.getInstance.PortCommunication.ReadData(&H61S, Bound + 1) 'get device parameter
                 If errorCode <> 0 Then
-                    ' From here dummy is the error flag: a failed read shows one message and skips
+                    ' From here checkFailed is the error flag: a failed read shows one message and skips
                     ' the comparison below.
-                    If Not dummy Then
-                        Dim str1(4) As String
-                        str1(0) = PRFrmMain.IniLng(4)
-                        str1(1) = "1070" + vbCrLf
-                        str1(2) = PRFrmMain.IniLng(5)
-                        str1(3) = vbCrLf
-                        str1(4) = PRFrmMain.IniLng(39)
-                        MsgBox(str1(0) + str1(1) + str1(2) + str1(3) + str1(4), MsgBoxStyle.Exclamation, ProgName)
+                    If Not checkFailed Then
+                        Dim messageParts(4) As String
+                        messageParts(0) = PRFrmMain.IniLng(4)
+                        messageParts(1) = "1070" + vbCrLf
+                        messageParts(2) = PRFrmMain.IniLng(5)
+                        messageParts(3) = vbCrLf
+                        messageParts(4) = PRFrmMain.IniLng(39)
+                        MsgBox(messageParts(0) + messageParts(1) + messageParts(2) + messageParts(3) + messageParts(4), MsgBoxStyle.Exclamation, ProgName)
                     End If
-                    dummy = True
+                    checkFailed = True
                 End If
 
-                If dummy = False Then
+                If checkFailed = False Then
                     DeviceParameterData = DeviceModel.getInstance.PortCommunication.Data
                     WriteDeviceParameters(0, DeviceModel.getInstance.PortCommunication.Data)
                     ' A failed plausibility check only warns; the comparison still runs.
                     If PlausibilityPara() = False Then
-                        Dim strArray2() As String = {PRFrmMain.IniLng(4), "1060" + vbCrLf, PRFrmMain.IniLng(34), vbCrLf, PRFrmMain.IniLng(35)}
-                        MsgBox(strArray2(0) + strArray2(1) + strArray2(2) + strArray2(3) + strArray2(4), MsgBoxStyle.Exclamation, ProgName)
+                        Dim messageParts() As String = {PRFrmMain.IniLng(4), "1060" + vbCrLf, PRFrmMain.IniLng(34), vbCrLf, PRFrmMain.IniLng(35)}
+                        MsgBox(messageParts(0) + messageParts(1) + messageParts(2) + messageParts(3) + messageParts(4), MsgBoxStyle.Exclamation, ProgName)
                     End If
 
                     For n = 0 To UBound(PrValue)
@@ -201,26 +201,26 @@ Partial Public Class BiLevel
                                 DevicePara(n).Changed = 0
                             ElseIf n = ParaNames.IntroText Then
                                 If InStr(DevicePara(n).Value, "SydaRia", CompareMethod.Text) = 0 Then
-                                    dummy = True
+                                    checkFailed = True
                                     DevicePara(n).Changed = 1
                                 Else
                                     DevicePara(n).Changed = 0
                                 End If
                             Else
-                                dummy = True
+                                checkFailed = True
                                 DevicePara(n).Changed = 1
                             End If
                         End If
                     Next
 
                     ' One message covers all mismatches; entries that differ stay marked Changed.
-                    If dummy Then
-                        Dim strArray4() As String = {PRFrmMain.IniLng(4), "1080" + vbCrLf, PRFrmMain.IniLng(5), vbCrLf, PRFrmMain.IniLng(39)}
-                        MsgBox(strArray4(0) + strArray4(1) + strArray4(2) + strArray4(3) + strArray4(4), MsgBoxStyle.Exclamation, ProgName)
+                    If checkFailed Then
+                        Dim messageParts() As String = {PRFrmMain.IniLng(4), "1080" + vbCrLf, PRFrmMain.IniLng(5), vbCrLf, PRFrmMain.IniLng(39)}
+                        MsgBox(messageParts(0) + messageParts(1) + messageParts(2) + messageParts(3) + messageParts(4), MsgBoxStyle.Exclamation, ProgName)
                     End If
                     PRFrmMain.updateCurrentDeviceData(serial, modeChange)
                 End If
-                dummy = False
+                checkFailed = False
                 ' Views are refreshed whether or not the read-back succeeded.
                 prDeviceHandle.WriteValuesOfView(prFrmPatient)
                 prDeviceHandle.WriteValuesOfView(prFrmSettings)
@@ -232,14 +232,14 @@ Partial Public Class BiLevel
             prFrmEndcheck.Activate()
             ' Also reached after read or verify failures; False is returned only for no option, a
             ' write error or an exception.
-            ff = True
+            completed = True
 
         Catch ex As Exception
             log.Error("error in Method DoEndcheck", ex)
             PRFrmMain.Enabled = True
             prFrmEndcheck.Enabled = True
         End Try
-        Return ff
+        Return completed
     End Function
 
 

@@ -11,12 +11,12 @@ Partial Public Class BiLevel
 
   Public Overridable Function SendSerialNumber()
     Dim ISerial As Long
-    Dim IHelp, II As Long
-    Dim Help As String
-    Dim error_Renamed, FirstSend As Boolean
+    Dim writeResult, II As Long
+    Dim serialRest As String
+    Dim serialNumberChanged, modeChanged As Boolean
     Try
-      error_Renamed = True
-      FirstSend = False
+      serialNumberChanged = True
+      modeChanged = False
       Deklarationen.PRFrmMain.Enabled = False
       System.Windows.Forms.Application.DoEvents()
       ' ParaSend is initialised and filled here first. The serial bytes are written afterwards, so
@@ -30,13 +30,13 @@ Partial Public Class BiLevel
 
         ' Write serial number to device
         II = 40
-        Help = Device.DevicePara(ISerial).Value
+        serialRest = Device.DevicePara(ISerial).Value
         ' Serial characters fill ParaSend positions 40 to 47. Text beyond 8 characters is dropped
         ' and shorter text is padded with spaces, e.g. "AB12" becomes 65,66,49,50,32,32,32,32.
         Do While II < 48
-          If Len(Help) > 0 Then
-            Deklarationen.ParaSend(II) = Asc(Left(Help, 1))
-            Help = Mid(Help, 2)
+          If Len(serialRest) > 0 Then
+            Deklarationen.ParaSend(II) = Asc(Left(serialRest, 1))
+            serialRest = Mid(serialRest, 2)
           Else
             Deklarationen.ParaSend(II) = 32 ' Asc(" ")
           End If
@@ -46,11 +46,11 @@ Partial Public Class BiLevel
       ' The flag is cleared whether or not the serial number was changed.
       Device.DevicePara(ISerial).Changed = 0
       ' reset changed flag for serial number
-      IHelp = devicelog.DeviceModel.getInstance().PortCommunication.WriteData(65, Deklarationen.ParaSend)
+      writeResult = devicelog.DeviceModel.getInstance().PortCommunication.WriteData(65, Deklarationen.ParaSend)
       ' A non-zero result is a write error. The form is re-enabled and the view refresh and the
       ' TherapyData reset are skipped.
-      If IHelp <> 0 Then
-        MsgBox(Deklarationen.PRFrmMain.IniLng(4) & CStr(IHelp) + vbCrLf + Deklarationen.PRFrmMain.IniLng(5) + vbCrLf +
+      If writeResult <> 0 Then
+        MsgBox(Deklarationen.PRFrmMain.IniLng(4) & CStr(writeResult) + vbCrLf + Deklarationen.PRFrmMain.IniLng(5) + vbCrLf +
                Deklarationen.PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
         Deklarationen.PRFrmMain.Enabled = True
         Exit Function
@@ -66,7 +66,7 @@ Partial Public Class BiLevel
       ' redraw patient data in header
       prDeviceHandle.WriteValuesofView(prFrmPatient)
 
-      Deklarationen.PRFrmMain.updateCurrentDeviceData(error_Renamed, FirstSend)
+      Deklarationen.PRFrmMain.updateCurrentDeviceData(serialNumberChanged, modeChanged)
     Catch ex As Exception
       log.Error("error in Method SendSerialNumber", ex)
     End Try
