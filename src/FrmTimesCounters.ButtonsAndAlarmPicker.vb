@@ -189,9 +189,9 @@ Partial Public Class FrmTimesCounters
                         End If
                     Else
                         ' dann müsste jetzt noch angeboten werden, eine Verbindung herzustellen...
-                        Dim str1 As String = getResourceString(PRFrmMain.IniLng, 7, "You are offline.")
-                        Dim str2 As String = getResourceString(PRFrmMain.IniLng, 25, "Do you want to search for a device?")
-                        If MsgBox(str1 & Environment.NewLine & str2, CType(MsgBoxStyle.Question + MsgBoxStyle.YesNo, MsgBoxStyle), ProgName) = MsgBoxResult.Yes Then PRFrmMain.MnuASearch_Click(sender, e)
+                        Dim offlineText As String = getResourceString(PRFrmMain.IniLng, 7, "You are offline.")
+                        Dim searchQuestion As String = getResourceString(PRFrmMain.IniLng, 25, "Do you want to search for a device?")
+                        If MsgBox(offlineText & Environment.NewLine & searchQuestion, CType(MsgBoxStyle.Question + MsgBoxStyle.YesNo, MsgBoxStyle), ProgName) = MsgBoxResult.Yes Then PRFrmMain.MnuASearch_Click(sender, e)
                     End If
                 End With
             End If
@@ -247,9 +247,9 @@ Partial Public Class FrmTimesCounters
                         End If
                     Else
                         ' dann müsste jetzt noch angeboten werden, eine Verbindung herzustellen...
-                        Dim str1 As String = getResourceString(PRFrmMain.IniLng, 7, "You are offline.")
-                        Dim str2 As String = getResourceString(PRFrmMain.IniLng, 25, "Do you want to search for a device?")
-                        If MsgBox(str1 & Environment.NewLine & str2, CType(MsgBoxStyle.Question + MsgBoxStyle.YesNo, MsgBoxStyle), ProgName) = MsgBoxResult.Yes Then PRFrmMain.MnuASearch_Click(sender, e)
+                        Dim offlineText As String = getResourceString(PRFrmMain.IniLng, 7, "You are offline.")
+                        Dim searchQuestion As String = getResourceString(PRFrmMain.IniLng, 25, "Do you want to search for a device?")
+                        If MsgBox(offlineText & Environment.NewLine & searchQuestion, CType(MsgBoxStyle.Question + MsgBoxStyle.YesNo, MsgBoxStyle), ProgName) = MsgBoxResult.Yes Then PRFrmMain.MnuASearch_Click(sender, e)
                     End If
                 End With
             End If
@@ -294,9 +294,9 @@ Partial Public Class FrmTimesCounters
                         End If
                     Else
                         ' dann müsste jetzt noch angeboten werden, eine Verbindung herzustellen...
-                        Dim str1 As String = getResourceString(PRFrmMain.IniLng, 7, "You are offline.")
-                        Dim str2 As String = getResourceString(PRFrmMain.IniLng, 25, "Do you want to search for a device?")
-                        If MsgBox(str1 & Environment.NewLine & str2, CType(MsgBoxStyle.Question + MsgBoxStyle.YesNo, MsgBoxStyle), ProgName) = MsgBoxResult.Yes Then PRFrmMain.MnuASearch_Click(sender, e)
+                        Dim offlineText As String = getResourceString(PRFrmMain.IniLng, 7, "You are offline.")
+                        Dim searchQuestion As String = getResourceString(PRFrmMain.IniLng, 25, "Do you want to search for a device?")
+                        If MsgBox(offlineText & Environment.NewLine & searchQuestion, CType(MsgBoxStyle.Question + MsgBoxStyle.YesNo, MsgBoxStyle), ProgName) = MsgBoxResult.Yes Then PRFrmMain.MnuASearch_Click(sender, e)
                     End If
                 End With
             End If
