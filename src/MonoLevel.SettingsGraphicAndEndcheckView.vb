@@ -153,7 +153,7 @@ Partial Public Class MonoLevel
                                 .GraPnlGraphic.DrawString(.LblTest.Text, FormFont, Brush, PointX - .LblTest.Width / 2, PointY)
                             ElseIf i = 10 Then
                                 ' Atemzugzeit 0
-                                .LblTest.Text = CStr(0)
+                                .LblTest.Text = "0"
                                 Brush.Color = Color.Black
                                 .GraPnlGraphic.DrawString(.LblTest.Text, FormFont, Brush, PointX - .LblTest.Width / 2, PointY)
                             End If

@@ -85,13 +85,13 @@ Partial Public Class MonoLevel
                 prFrmTimesCounters.LblIBlowerRValue.Text = CStr(DeleteValue) & " h"
             End If
             ' Red means the stored standby real-time counter is not zero.
-            If (CLng(DeleteValue) * prDeviceHandle.DevicePara(ParaNames.StandByRealTime).Convert) <> prDeviceHandle.DevicePara(ParaNames.StandByRealTime).Saved Then
+            If (DeleteValue * prDeviceHandle.DevicePara(ParaNames.StandByRealTime).Convert) <> prDeviceHandle.DevicePara(ParaNames.StandByRealTime).Saved Then
                 prFrmTimesCounters.LblIStandbyValue.ForeColor = ColorTranslator.FromOle(COLOR_RED)
             Else
                 prFrmTimesCounters.LblIStandbyValue.ForeColor = System.Drawing.Color.Black
             End If
 
-            If (CLng(DeleteValue) * prDeviceHandle.DevicePara(ParaNames.BlowerRealTime).Convert) <> prDeviceHandle.DevicePara(ParaNames.BlowerRealTime).Saved Then
+            If (DeleteValue * prDeviceHandle.DevicePara(ParaNames.BlowerRealTime).Convert) <> prDeviceHandle.DevicePara(ParaNames.BlowerRealTime).Saved Then
                 prFrmTimesCounters.LblIBlowerRValue.ForeColor = ColorTranslator.FromOle(COLOR_RED)
             Else
                 prFrmTimesCounters.LblIBlowerRValue.ForeColor = System.Drawing.Color.Black

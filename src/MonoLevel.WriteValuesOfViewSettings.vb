@@ -360,13 +360,13 @@ Partial Public Class MonoLevel
                 ' given the same value and flagged as changed.
                 saveParaChanges(ParaNames.AutoState, System.Convert.ToInt64(1))
                 'added 20090306 nur bei acapella(Szenarienerweiterung)
-                DevicePara(ParaNames.BlowerState).Value = CInt(1)
-                DevicePara(ParaNames.BlowerState).Changed = CInt(1)
+                DevicePara(ParaNames.BlowerState).Value = 1
+                DevicePara(ParaNames.BlowerState).Changed = 1
             Else
                 saveParaChanges(ParaNames.AutoState, System.Convert.ToInt64(0))
                 'added 20090306 nur bei acapella(Szenarienerweiterung)
-                DevicePara(ParaNames.BlowerState).Value = CInt(0)
-                DevicePara(ParaNames.BlowerState).Changed = CInt(1)
+                DevicePara(ParaNames.BlowerState).Value = 0
+                DevicePara(ParaNames.BlowerState).Changed = 1
             End If
             ' ParaSend has to be filled by these two calls before WriteData sends it.
             IniParaSend(79)
@@ -383,13 +383,13 @@ Partial Public Class MonoLevel
             If activateAutomatic Then
                 ' Only after a successful write do Value and Saved take the requested state and
                 ' Changed get cleared. This makes the local copy match the device.
-                DevicePara(ParaNames.AutoState).Value = CInt(1)
-                DevicePara(ParaNames.AutoState).Saved = CInt(1)
+                DevicePara(ParaNames.AutoState).Value = 1
+                DevicePara(ParaNames.AutoState).Saved = 1
             Else
-                DevicePara(ParaNames.AutoState).Value = CInt(0)
-                DevicePara(ParaNames.AutoState).Saved = CInt(0)
+                DevicePara(ParaNames.AutoState).Value = 0
+                DevicePara(ParaNames.AutoState).Saved = 0
             End If
-            DevicePara(ParaNames.AutoState).Changed = CInt(0)
+            DevicePara(ParaNames.AutoState).Changed = 0
             Return True
         Catch ex As Exception
             ' After an exception is logged, the function returns the default False.
