@@ -271,7 +271,7 @@ Partial Public Class AutoCPAP
                                                    x - FrmSettings.LblTest.Width / 2, y)
 
                         ElseIf i = 10 Then
-                            FrmSettings.LblTest.Text = CStr(0)
+                            FrmSettings.LblTest.Text = "0"
                             Brush.Color = Color.Black
                             FrmSettings.GraPnlGraphic.DrawString(FrmSettings.LblTest.Text, Font, Brush, _
                                                    x - FrmSettings.LblTest.Width / 2, y)

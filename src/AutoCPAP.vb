@@ -844,7 +844,7 @@ Partial Public Class AutoCPAP
                 ' A device reporting SoftwareVersion 1.3 gets no PnlSCounter. Without a current
                 ' device the panel stays visible.
                 If devicelog.DeviceModel.getInstance().CurrentDevice IsNot Nothing Then
-                    If devicelog.DeviceModel.getInstance().CurrentDevice.SoftwareVersion = Convert.ToSingle(1.3) Then Frm.PnlSCounter.Visible = False
+                    If devicelog.DeviceModel.getInstance().CurrentDevice.SoftwareVersion = 1.3F Then Frm.PnlSCounter.Visible = False
                 End If
                 Frm.PnlInternal.Visible = True
                 Frm.PnlSNSerivce.Visible = True
@@ -1114,7 +1114,7 @@ Partial Public Class AutoCPAP
             Else
                 Frm.PnlSCounter.Visible = True
                 If devicelog.DeviceModel.getInstance().CurrentDevice IsNot Nothing Then
-                    If devicelog.DeviceModel.getInstance().CurrentDevice.SoftwareVersion = Convert.ToSingle(1.3) Then Frm.PnlSCounter.Visible = False
+                    If devicelog.DeviceModel.getInstance().CurrentDevice.SoftwareVersion = 1.3F Then Frm.PnlSCounter.Visible = False
                 End If
                 Frm.PnlInternal.Visible = True
                 Frm.PnlSNSerivce.Visible = False
