@@ -95,7 +95,7 @@ Partial Public Class Printer
                             .Add(Printsession.PrintDeviceParameters.DruckschwelleEin)
 
                             'bei neuerer Software sind die Prexura und die Viva gleich, das Druckschwelle aus wird HIER nur Point und S20 benötigt
-                            If currentDevice.SoftwareVersion < System.Convert.ToSingle(2) Then
+                            If currentDevice.SoftwareVersion < 2 Then
                                 .Add(Printsession.PrintDeviceParameters.DruckschwelleAus)
                             End If
 
@@ -104,7 +104,7 @@ Partial Public Class Printer
                             .Add(Printsession.PrintDeviceParameters.Alarmverzoegerung)
 
                             'bei neuerer Software sind die Prexura und die VivaS20 gleich, das Druckdifferenz wird HIER nur Point und S20 benötigt
-                            If currentDevice.SoftwareVersion < System.Convert.ToSingle(2) Then
+                            If currentDevice.SoftwareVersion < 2 Then
                                 .Add(Printsession.PrintDeviceParameters.Druckdifferenz)
                             End If
                             .Add(Printsession.PrintDeviceParameters.Menueart)
@@ -236,7 +236,7 @@ Partial Public Class Printer
                                 ' The threshold is converted to Single so the comparison stays
                                 ' in single precision. A Single 1.77 widened to Double is
                                 ' about 1.76999998 and would fall below a Double 1.77.
-                                If currentDevice.SoftwareVersion >= System.Convert.ToSingle(1.77) Then
+                                If currentDevice.SoftwareVersion >= 1.77F Then
                                     .Add(Printsession.PrintDeviceParameters.Maskentyp)
                                 End If
                             End If
@@ -246,13 +246,13 @@ Partial Public Class Printer
                             ' evaluated, and the flag is read again from DeviceModel rather
                             ' than from currentDevice. Example: a non-CI device on 2.13 prints
                             ' Atemstatus but not AnzeigeEffizienzdaten.
-                            If currentDevice.SoftwareVersion >= System.Convert.ToSingle(2.13) And Not DeviceModel.getInstance.CurrentDevice.IsCIProtocoll Then
+                            If currentDevice.SoftwareVersion >= 2.13F And Not DeviceModel.getInstance.CurrentDevice.IsCIProtocoll Then
                                 .Add(Printsession.PrintDeviceParameters.Atemstatus)
                             End If
 
                             ' This starts at 2.14, one step above Atemstatus, with the same CI
                             ' protocol exclusion.
-                            If currentDevice.SoftwareVersion >= System.Convert.ToSingle(2.14) And Not DeviceModel.getInstance.CurrentDevice.IsCIProtocoll Then
+                            If currentDevice.SoftwareVersion >= 2.14F And Not DeviceModel.getInstance.CurrentDevice.IsCIProtocoll Then
                                 .Add(Printsession.PrintDeviceParameters.AnzeigeEffizienzdaten)
                             End If
 

@@ -320,7 +320,7 @@ Partial Public Class Printer
           Next
           ' Half a unit is added to the key found. Example: a limit of 7 prints as 7.5, in the
           ' current culture's number format.
-          limit += Convert.ToSingle(0.5)
+          limit += 0.5F
           ' Resource 96 is used when present, else the English fallback. Translated strings must
           ' keep the ??A, ??C and ??D placeholders, because only these are replaced.
           text = ResourceTools.getResourceString(Deklarationen.PRFrmMain.StatLng, 96, "??A % of Time Therapy Pressure was below ??C ??D.")
@@ -348,7 +348,7 @@ Partial Public Class Printer
           ' 95 at key 0. In both cases the entry is still added, as an empty string, so the key
           ' always exists for the report.
           If limit <> 0.0F Then
-            limit += Convert.ToSingle(0.5)
+            limit += 0.5F
             ' Same placeholder rule as resource 96: ??A, ??C and ??D must survive translation.
             text = ResourceTools.getResourceString(Deklarationen.PRFrmMain.StatLng, 97, "??A % of Events occurred at a Therapy Pressure of less than ??C ??D.")
             percent = 95

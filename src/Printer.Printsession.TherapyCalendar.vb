@@ -193,7 +193,7 @@ Partial Public Class Printer
                         curTherapyDay = CType(o, TherapyDay)
                         curComplianceDay = Nothing
                         currentDate = curTherapyDay.Start
-                        dayText = CType(curTherapyDay.Start, DateTime).ToString("dd.MM.yyyy")
+                        dayText = curTherapyDay.Start.ToString("dd.MM.yyyy")
                         ' A usage under one day is added to DateTime.MinValue only to format it.
                         ' For example, 7 h 35 min prints as "07:35 h". One day or more is written
                         ' as "24:00 h" because "HH" would wrap to "00".
@@ -208,7 +208,7 @@ Partial Public Class Printer
                         curComplianceDay = CType(o, ComplianceDay)
                         curTherapyDay = Nothing
                         currentDate = curComplianceDay.Start
-                        dayText = CType(curComplianceDay.Start, DateTime).ToString("dd.MM.yyyy")
+                        dayText = curComplianceDay.Start.ToString("dd.MM.yyyy")
                         If curComplianceDay.Duration.Days < 1 Then
                             Dim durationDate As DateTime = DateTime.MinValue
                             durationDate = durationDate.Add(curComplianceDay.Duration)

@@ -222,7 +222,7 @@ Partial Public Class Printer
                         Dim singleString As New ArrayList
                         Dim smallerString As String = ""
                         For index As Integer = 0 To completLine.Length - 1
-                            If completLine.Chars(index) <> Convert.ToChar(" ") Then
+                            If completLine.Chars(index) <> " "c Then
                                 smallerString += completLine.Chars(index)
                             Else
                                 smallerString += " "

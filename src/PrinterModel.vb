@@ -166,7 +166,7 @@ Partial Public Class Printer
                         If _
                         ObdeRa.devicelog.DeviceModel.getInstance().CurrentDevice.DataSource.ID = _
                         devicedef.DeviceGroupId.CPAP And _
-                        ObdeRa.devicelog.DeviceModel.getInstance().CurrentDevice.SoftwareVersion >= Convert.ToSingle(2.14) Then
+                        ObdeRa.devicelog.DeviceModel.getInstance().CurrentDevice.SoftwareVersion >= 2.14F Then
 
                             ' After this, inpany1Event is 23 - 1 - 16 = 6 documents and
                             ' inpany2Event is 11 - 1 - 4 = 6. Both are left with Patientdata,
