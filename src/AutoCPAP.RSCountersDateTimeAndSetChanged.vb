@@ -31,12 +31,12 @@ Partial Public Class AutoCPAP
 
             ' Mode 2 fills the text boxes and mode 1 fills the labels with an " h" suffix. Any
             ' other mode updates neither display but still colours and saves.
-            If ServiceMode = 2 Then
+            If ServiceMode = ServiceModes.PHTController Then
 
                 prFrmTimesCounters.TxtSStandby.Text = CStr(i)
                 prFrmTimesCounters.TxtSBlowerR.Text = CStr(i)
 
-            ElseIf ServiceMode = 1 Then
+            ElseIf ServiceMode = ServiceModes.CONTROLLER Then
 
                 prFrmTimesCounters.LblSStandbyValue.Text = CStr(i) & " h"
                 prFrmTimesCounters.LblSBlowerRValue.Text = CStr(i) & " h"

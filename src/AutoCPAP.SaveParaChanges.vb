@@ -237,7 +237,7 @@ Partial Public Class AutoCPAP
             ' of the family's write paths, FilterCycle and BlowerCycle only from ServiceMode 1 on
             ' (WriteServiceParaSend): they are not reset, so the check does not cover them.
             For i = 0 To UBound(Device.DevicePara)
-                If Device.DevicePara(i).Factory And i <> ParaNames.LCD And (ServiceMode >= 1 Or (i <> ParaNames.FilterCycle And i <> ParaNames.BlowerCycle)) Then
+                If Device.DevicePara(i).Factory And i <> ParaNames.LCD And (ServiceMode >= ServiceModes.CONTROLLER Or (i <> ParaNames.FilterCycle And i <> ParaNames.BlowerCycle)) Then
                     Device.DevicePara(i).Changed = ParaChangedState.Changed
                     Device.DevicePara(i).Value = Device.DevicePara(i).Def
                 End If

@@ -413,7 +413,7 @@ Partial Public Class AutoCPAP
 
             ' In service mode 2 an editable text box shows raw minutes. Otherwise a label shows
             ' hours in the form "0.0 h".
-            If Deklarationen.ServiceMode = 2 Then
+            If Deklarationen.ServiceMode = ServiceModes.PHTController Then
                 prFrmTimesCounters.TxtFilterAge.Text = CStr(TimeMinutes)
             Else
                 prFrmTimesCounters.LblFilterAgeValue.Text = Format(TimeMinutes, "0.0") & " h"
@@ -458,7 +458,7 @@ Partial Public Class AutoCPAP
 
             TimeMinutes = 0
 
-            If Deklarationen.ServiceMode = 2 Then
+            If Deklarationen.ServiceMode = ServiceModes.PHTController Then
                 prFrmTimesCounters.TxtStandby.Text = CStr(TimeMinutes)
             Else
                 prFrmTimesCounters.LblStandbyValue.Text = Format(TimeMinutes, "0.0") & " h"
@@ -499,7 +499,7 @@ Partial Public Class AutoCPAP
 
             TimeMinutes = 0
 
-            If Deklarationen.ServiceMode = 2 Then
+            If Deklarationen.ServiceMode = ServiceModes.PHTController Then
                 prFrmTimesCounters.TxtBlowerR.Text = CStr(TimeMinutes)
             Else
                 prFrmTimesCounters.LblBlowerRValue.Text = Format(TimeMinutes, "0.0") & " h"
@@ -538,7 +538,7 @@ Partial Public Class AutoCPAP
 
             TimeMinutes = 0
 
-            If Deklarationen.ServiceMode = 2 Then
+            If Deklarationen.ServiceMode = ServiceModes.PHTController Then
                 prFrmTimesCounters.TxtTherapy.Text = CStr(TimeMinutes)
             Else
                 prFrmTimesCounters.LblTherapyValue.Text = Format(TimeMinutes, "0.0") & " h"

@@ -136,7 +136,7 @@ Partial Public Class AutoCPAP
             ' Selection reverses the list formula: index = (Value - Min) / VStep. For example,
             ' Value 150 with Min 0 and VStep 50 selects item 3. CInt rounds a value between steps
             ' to the nearest item.
-            If ServiceMode = 0 Then
+            If ServiceMode = ServiceModes.NONE Then
                 ' Cycle lengths are shown in whole hours ("0"), while elapsed counters use one
                 ' decimal ("0.0").
                 Frm.LblFilterDValue.Text = Format(DevicePara(ParaNames.FilterCycle).Value / DevicePara(ParaNames.FilterCycle).Convert, "0") & " h"
@@ -145,12 +145,12 @@ Partial Public Class AutoCPAP
             'writing blower cycle
             Frm.CboBlowerD.SelectedIndex = CInt((DevicePara(ParaNames.BlowerCycle).Value - DevicePara(ParaNames.BlowerCycle).Min) / DevicePara(ParaNames.BlowerCycle).VStep)
             Frm.CboBlowerD.ForeColor = Color.Black
-            If ServiceMode = 0 Then
+            If ServiceMode = ServiceModes.NONE Then
                 Frm.LblBlowerDValue.Text = Format(DevicePara(ParaNames.BlowerCycle).Value / DevicePara(ParaNames.BlowerCycle).Convert, "0") & " h"
                 Frm.LblBlowerDValue.ForeColor = Color.Black
             End If
             'write "Filter Age"
-            If ServiceMode = 2 Then
+            If ServiceMode = ServiceModes.PHTController Then
                 ' Mode 2 puts the bare number, without " h", into an editable text box. All other
                 ' modes show it with the unit in a label.
                 Frm.TxtFilterAge.Text = Format(DevicePara(ParaNames.FilterTime).Value / DevicePara(ParaNames.FilterTime).Convert, "0.0")
@@ -160,39 +160,39 @@ Partial Public Class AutoCPAP
                 Frm.LblFilterAgeValue.ForeColor = Color.Black
             End If
             'write "Uptime"
-            If ServiceMode = 0 Then
+            If ServiceMode = ServiceModes.NONE Then
                 With Frm.LblStandbyValue
                     .Text = Format(DevicePara(ParaNames.StandByTime).Value / DevicePara(ParaNames.StandByTime).Convert, "0.0") & " h"
                     .ForeColor = Color.Black
                 End With
-            ElseIf ServiceMode = 1 Then
+            ElseIf ServiceMode = ServiceModes.CONTROLLER Then
                 Frm.LblStandbyValue.Text = Format(DevicePara(ParaNames.StandByTime).Value / DevicePara(ParaNames.StandByTime).Convert, "0.0") & " h"
                 Frm.LblStandbyValue.ForeColor = Color.Black
-            ElseIf ServiceMode = 2 Then
+            ElseIf ServiceMode = ServiceModes.PHTController Then
                 With Frm.TxtStandby
                     .Text = Format(DevicePara(ParaNames.StandByTime).Value / DevicePara(ParaNames.StandByTime).Convert, "0.0")
                     .ForeColor = Color.Black
                 End With
             End If
             'write "Therapy Time"
-            If ServiceMode = 0 Then
+            If ServiceMode = ServiceModes.NONE Then
                 Frm.LblBlowerRValue.Text = Format(DevicePara(ParaNames.BlowerTime).Value / DevicePara(ParaNames.BlowerTime).Convert, "0.0") & " h"
                 Frm.LblBlowerRValue.ForeColor = Color.Black
-            ElseIf ServiceMode = 1 Then
+            ElseIf ServiceMode = ServiceModes.CONTROLLER Then
                 Frm.LblBlowerRValue.Text = Format(DevicePara(ParaNames.BlowerTime).Value / DevicePara(ParaNames.BlowerTime).Convert, "0.0") & " h"
                 Frm.LblBlowerRValue.ForeColor = Color.Black
-            ElseIf ServiceMode = 2 Then
+            ElseIf ServiceMode = ServiceModes.PHTController Then
                 Frm.TxtBlowerR.Text = Format(DevicePara(ParaNames.BlowerTime).Value / DevicePara(ParaNames.BlowerTime).Convert, "0.0")
                 Frm.TxtBlowerR.ForeColor = Color.Black
             End If
             'write "Treatment Time"
-            If ServiceMode = 0 Then
+            If ServiceMode = ServiceModes.NONE Then
                 Frm.LblTherapyValue.Text = Format(DevicePara(ParaNames.TherapyTime).Value / DevicePara(ParaNames.TherapyTime).Convert, "0.0") & " h"
                 Frm.LblTherapyValue.ForeColor = Color.Black
-            ElseIf ServiceMode = 1 Then
+            ElseIf ServiceMode = ServiceModes.CONTROLLER Then
                 Frm.LblTherapyValue.Text = Format(DevicePara(ParaNames.TherapyTime).Value / DevicePara(ParaNames.TherapyTime).Convert, "0.0") & " h"
                 Frm.LblTherapyValue.ForeColor = Color.Black
-            ElseIf ServiceMode = 2 Then
+            ElseIf ServiceMode = ServiceModes.PHTController Then
                 Frm.TxtTherapy.Text = Format(DevicePara(ParaNames.TherapyTime).Value / DevicePara(ParaNames.TherapyTime).Convert, "0.0")
                 Frm.TxtTherapy.ForeColor = Color.Black
             End If
@@ -216,7 +216,7 @@ Partial Public Class AutoCPAP
             Frm.CboSlumber.ForeColor = Color.Black
             If Frm.ChkActiveAlarm.Checked Then Frm.CboSlumber.Enabled = True Else Frm.CboSlumber.Enabled = False
             'write data for Expert
-            If ServiceMode = 1 Then
+            If ServiceMode = ServiceModes.CONTROLLER Then
                 Frm.LblSStandbyValue.Text = Format(DevicePara(ParaNames.StandByServiceTime).Value / DevicePara(ParaNames.StandByServiceTime).Convert, "0.0") & " h"
                 Frm.LblSStandbyValue.ForeColor = Color.Black
                 Frm.LblSBlowerRValue.Text = Format(DevicePara(ParaNames.BlowerServiceTime).Value / DevicePara(ParaNames.BlowerServiceTime).Convert, "0.0") & " h"
@@ -262,7 +262,7 @@ Partial Public Class AutoCPAP
                 Frm.TxtController.ForeColor = Color.Black
             End If
             'write serial numbers - expert
-            If ServiceMode = 1 Then
+            If ServiceMode = ServiceModes.CONTROLLER Then
                 'serialnumber
                 Dim myString As String
                 Dim isvalid As Boolean = False
