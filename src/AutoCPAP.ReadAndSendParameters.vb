@@ -13,38 +13,38 @@ Partial Public Class AutoCPAP
     ''' returns the result reached so far.
     ''' </summary>
     Public Function PlausibilityPara() As Boolean
-        Dim MapiLastError As Boolean
-        Dim MiMitte As Boolean
-        Dim MuParaLop As Long
+        Dim allPlausible As Boolean
+        Dim valueCorrected As Boolean
+        Dim paraIndex As Long
         Try
-            MapiLastError = True
-            MiMitte = False
+            allPlausible = True
+            valueCorrected = False
             ' Each integer parameter is limited to Min..Max and rounded down to a multiple of
             ' VStep counted from Min. Example: Value 47 with Min 0 and VStep 5 gives Teiler 9,
             ' so Value becomes 45.
-            For MuParaLop = 0 To UBound(DevicePara)
-                If DevicePara(MuParaLop).DataTyp = DataTypes.Int Then
-                    If DevicePara(MuParaLop).Value < DevicePara(MuParaLop).Min Then
-                        DevicePara(MuParaLop).Value = DevicePara(MuParaLop).Min
-                        MiMitte = True
+            For paraIndex = 0 To UBound(DevicePara)
+                If DevicePara(paraIndex).DataTyp = DataTypes.Int Then
+                    If DevicePara(paraIndex).Value < DevicePara(paraIndex).Min Then
+                        DevicePara(paraIndex).Value = DevicePara(paraIndex).Min
+                        valueCorrected = True
                     End If
-                    If DevicePara(MuParaLop).Value > DevicePara(MuParaLop).Max Then
-                        DevicePara(MuParaLop).Value = DevicePara(MuParaLop).Max
-                        MiMitte = True
+                    If DevicePara(paraIndex).Value > DevicePara(paraIndex).Max Then
+                        DevicePara(paraIndex).Value = DevicePara(paraIndex).Max
+                        valueCorrected = True
                     End If
-                    If (DevicePara(MuParaLop).Value - DevicePara(MuParaLop).Min) Mod DevicePara(MuParaLop).VStep <> 0 Then
+                    If (DevicePara(paraIndex).Value - DevicePara(paraIndex).Min) Mod DevicePara(paraIndex).VStep <> 0 Then
                         Dim Teiler As Long
-                        Teiler = (DevicePara(MuParaLop).Value - DevicePara(MuParaLop).Min) \ DevicePara(MuParaLop).VStep
-                        DevicePara(MuParaLop).Value = DevicePara(MuParaLop).Min + DevicePara(MuParaLop).VStep * Teiler
-                        MiMitte = True
+                        Teiler = (DevicePara(paraIndex).Value - DevicePara(paraIndex).Min) \ DevicePara(paraIndex).VStep
+                        DevicePara(paraIndex).Value = DevicePara(paraIndex).Min + DevicePara(paraIndex).VStep * Teiler
+                        valueCorrected = True
                     End If
 
                     ' Stepping the counter back re-checks the same parameter, so a corrected
                     ' value passes Min, Max and VStep once more.
-                    If MiMitte = True Then
-                        MuParaLop = MuParaLop - 1
-                        MapiLastError = False
-                        MiMitte = False
+                    If valueCorrected = True Then
+                        paraIndex = paraIndex - 1
+                        allPlausible = False
+                        valueCorrected = False
                     End If
                 End If
             Next
@@ -53,49 +53,49 @@ Partial Public Class AutoCPAP
             Select Case DevicePara(ParaNames.StartPress).Value
             Case Is < DevicePara(ParaNames.MinPress).Value
                 DevicePara(ParaNames.MinPress).Value = DevicePara(ParaNames.StartPress).Value
-                MapiLastError = False
+                allPlausible = False
             Case Is > DevicePara(ParaNames.MaxPress).Value
                 DevicePara(ParaNames.MaxPress).Value = DevicePara(ParaNames.StartPress).Value
-                MapiLastError = False
+                allPlausible = False
             Case Is < DevicePara(ParaNames.SoftPressAPAP).Value
                 DevicePara(ParaNames.SoftPressAPAP).Value = DevicePara(ParaNames.StartPress).Value
-                MapiLastError = False
+                allPlausible = False
             End Select
             ' This runs after the StartPress adjustment, so MinPress never ends above MaxPress.
             If DevicePara(ParaNames.MinPress).Value > DevicePara(ParaNames.MaxPress).Value Then
                 DevicePara(ParaNames.MinPress).Value = DevicePara(ParaNames.MaxPress).Value
-                MapiLastError = False
+                allPlausible = False
             End If
 
             If DevicePara(ParaNames.SoftPressCPAP).Value > DevicePara(ParaNames.PressCPAP).Value Then
                 DevicePara(ParaNames.SoftPressCPAP).Value = DevicePara(ParaNames.PressCPAP).Value
-                MapiLastError = False
+                allPlausible = False
             End If
 
             ' These parameters are only checked for software version 1.7 or newer.
             If PrSWVersion >= 1.7F Then
                 If DevicePara(ParaNames.SoftPressFlex).Value > DevicePara(ParaNames.PressFlex).Value Then
                     DevicePara(ParaNames.SoftPressFlex).Value = DevicePara(ParaNames.PressFlex).Value
-                    MapiLastError = False
+                    allPlausible = False
                 End If
 
                 ' AutoPress is lowered to AutoPress2 when it is higher, so AutoPress never ends
                 ' above AutoPress2.
                 If DevicePara(ParaNames.AutoPress).Value > DevicePara(ParaNames.AutoPress2).Value Then
                     DevicePara(ParaNames.AutoPress).Value = DevicePara(ParaNames.AutoPress2).Value
-                    MapiLastError = False
+                    allPlausible = False
                 End If
 
                 If DevicePara(ParaNames.AutoPress2).Value < DevicePara(ParaNames.AutoPress).Value Then
                     DevicePara(ParaNames.AutoPress2).Value = DevicePara(ParaNames.AutoPress).Value
-                    MapiLastError = False
+                    allPlausible = False
                 End If
             End If
         Catch ex As Exception
             If Debugvar Then ErrorMessage("PlausibilityPara, " & ex.ToString, "AutoTREND.vb")
 
         End Try
-        PlausibilityPara = MapiLastError
+        PlausibilityPara = allPlausible
     End Function
 
     Public Overridable Function DefStructPara()
