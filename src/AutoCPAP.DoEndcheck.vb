@@ -85,7 +85,7 @@ Partial Public Class AutoCPAP
 					' the check below does not cover it.
 					For Index = 0 To UBound(DevicePara)
 						If DevicePara(Index).Factory And Index <> ParaNames.LCD Then
-							DevicePara(Index).Changed = 1
+							DevicePara(Index).Changed = ParaChangedState.Changed
 							DevicePara(Index).Value = DevicePara(Index).Def
 						End If
 					Next
@@ -101,46 +101,46 @@ Partial Public Class AutoCPAP
 				' restored to Saved with Changed = 0, so they are not rewritten.
 				If prFrmEndcheck.EndcheckOptions(2) Then
 					DevicePara(ParaNames.FilterTime).Value = 0
-					DevicePara(ParaNames.FilterTime).Changed = 1
+					DevicePara(ParaNames.FilterTime).Changed = ParaChangedState.Changed
 					DevicePara(ParaNames.StandByTime).Value = 0
-					DevicePara(ParaNames.StandByTime).Changed = 1
+					DevicePara(ParaNames.StandByTime).Changed = ParaChangedState.Changed
 					DevicePara(ParaNames.BlowerTime).Value = 0
-					DevicePara(ParaNames.BlowerTime).Changed = 1
+					DevicePara(ParaNames.BlowerTime).Changed = ParaChangedState.Changed
 					DevicePara(ParaNames.TherapyTime).Value = 0
-					DevicePara(ParaNames.TherapyTime).Changed = 1
+					DevicePara(ParaNames.TherapyTime).Changed = ParaChangedState.Changed
 					DevicePara(ParaNames.BlowerServiceTime).Value = 0
-					DevicePara(ParaNames.BlowerServiceTime).Changed = 1
+					DevicePara(ParaNames.BlowerServiceTime).Changed = ParaChangedState.Changed
 					DevicePara(ParaNames.StandByServiceTime).Value = 0
-					DevicePara(ParaNames.StandByServiceTime).Changed = 1
+					DevicePara(ParaNames.StandByServiceTime).Changed = ParaChangedState.Changed
 				Else
 					DevicePara(ParaNames.FilterTime).Value = DevicePara(ParaNames.FilterTime).Saved
-					DevicePara(ParaNames.FilterTime).Changed = 0
+					DevicePara(ParaNames.FilterTime).Changed = ParaChangedState.NotChanged
 					DevicePara(ParaNames.StandByTime).Value = DevicePara(ParaNames.StandByTime).Saved
-					DevicePara(ParaNames.StandByTime).Changed = 0
+					DevicePara(ParaNames.StandByTime).Changed = ParaChangedState.NotChanged
 					DevicePara(ParaNames.BlowerTime).Value = DevicePara(ParaNames.BlowerTime).Saved
-					DevicePara(ParaNames.BlowerTime).Changed = 0
+					DevicePara(ParaNames.BlowerTime).Changed = ParaChangedState.NotChanged
 					DevicePara(ParaNames.TherapyTime).Value = DevicePara(ParaNames.TherapyTime).Saved
-					DevicePara(ParaNames.TherapyTime).Changed = 0
+					DevicePara(ParaNames.TherapyTime).Changed = ParaChangedState.NotChanged
 					DevicePara(ParaNames.BlowerServiceTime).Value = DevicePara(ParaNames.BlowerServiceTime).Saved
-					DevicePara(ParaNames.BlowerServiceTime).Changed = 0
+					DevicePara(ParaNames.BlowerServiceTime).Changed = ParaChangedState.NotChanged
 					DevicePara(ParaNames.StandByServiceTime).Value = DevicePara(ParaNames.StandByServiceTime).Saved
-					DevicePara(ParaNames.StandByServiceTime).Changed = 0
+					DevicePara(ParaNames.StandByServiceTime).Changed = ParaChangedState.NotChanged
 				End If
 
 				If prFrmEndcheck.EndcheckOptions(3) Then
-					DevicePara(ParaNames.Language).Changed = 1
+					DevicePara(ParaNames.Language).Changed = ParaChangedState.Changed
 					DevicePara(ParaNames.Language).Value = prFrmEndcheck.SavedLanguageIndex
 				End If
 
 				' The serial number and intro text keep their saved values unless options 4 and 5
 				' are ticked.
 				If Not prFrmEndcheck.EndcheckOptions(4) Then
-					DevicePara(ParaNames.SerialNumber).Changed = 0
+					DevicePara(ParaNames.SerialNumber).Changed = ParaChangedState.NotChanged
 					DevicePara(ParaNames.SerialNumber).Value = DevicePara(ParaNames.SerialNumber).Saved
 				End If
 
 				If Not prFrmEndcheck.EndcheckOptions(5) Then
-					DevicePara(ParaNames.IntroText).Changed = 0
+					DevicePara(ParaNames.IntroText).Changed = ParaChangedState.NotChanged
 					DevicePara(ParaNames.IntroText).Value = DevicePara(ParaNames.IntroText).Saved
 				End If
 
@@ -206,14 +206,14 @@ Partial Public Class AutoCPAP
 					' Only parameters flagged as changed are verified. SN and CPAPMode become True
 					' only when the serial number or mode was written and read back equal.
 					For Index = 0 To UBound(EndcheckValues)
-						If DevicePara(Index).Changed = 1 Then
+						If DevicePara(Index).Changed = ParaChangedState.Changed Then
 							If DevicePara(Index).Value = EndcheckValues(Index) Then
 								If Index = ParaNames.SerialNumber Then SN = True
 								If Index = ParaNames.Mode Then CPAPMode = True
-								DevicePara(Index).Changed = 0
+								DevicePara(Index).Changed = ParaChangedState.NotChanged
 							Else
 								retcode = True
-								DevicePara(Index).Changed = 1
+								DevicePara(Index).Changed = ParaChangedState.Changed
 							End If
 						End If
 					Next
@@ -244,7 +244,7 @@ Partial Public Class AutoCPAP
 					For Index = 0 To UBound(PatientPara)
 						PatientPara(Index).Value = PatientPara(Index).Def
 						PatientPara(Index).Saved = PatientPara(Index).Def
-						PatientPara(Index).Changed = 1
+						PatientPara(Index).Changed = ParaChangedState.Changed
 					Next
 					IniPatientSend()
 					WritePatientSend()
@@ -328,12 +328,12 @@ Partial Public Class AutoCPAP
 					End If
 
 					For Index = 0 To UBound(PatientPara)
-						If PatientPara(Index).Changed = 1 Then
+						If PatientPara(Index).Changed = ParaChangedState.Changed Then
 							If PatientPara(Index).Value = PatientPara(Index).Saved Then
-								PatientPara(Index).Changed = 0
+								PatientPara(Index).Changed = ParaChangedState.NotChanged
 							Else
 								retcode = True
-								PatientPara(Index).Changed = 1
+								PatientPara(Index).Changed = ParaChangedState.Changed
 							End If
 						End If
 					Next

@@ -97,7 +97,7 @@ Partial Public Class AutoCPAP
             IsAllChangesSaved = True
 
             For i = 0 To UBound(PatientPara) 'Auswertung ob Patientendaten geändert
-                If PatientPara(i).Changed = 1 Then
+                If PatientPara(i).Changed = ParaChangedState.Changed Then
                     ' From 1.502 on, a changed patient value counts as patient data. Below that it
                     ' counts as an unaccepted parameter change and gets its own prompt further
                     ' down.
@@ -116,7 +116,7 @@ Partial Public Class AutoCPAP
             End If
 
             For i = 0 To UBound(DevicePara) 'Auswertung ob Para geändert
-                If DevicePara(i).Changed = 1 Then
+                If DevicePara(i).Changed = ParaChangedState.Changed Then
                     ' Indices 19–23, 27–34, 39–46 and MenuTypeChangeBlocked are sent with the
                     ' service parameters. Every other changed index goes with the normal
                     ' parameters.

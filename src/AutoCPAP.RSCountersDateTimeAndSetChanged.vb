@@ -87,12 +87,12 @@ Partial Public Class AutoCPAP
 
         Try
             'Bediener wird gefragt, ob wirklich ein StandBy gefahren werden soll
-            If DevicePara(ParaNames.TimeSecond).Changed = 1 Or _
-               DevicePara(ParaNames.TimeMinute).Changed = 1 Or _
-               DevicePara(ParaNames.TimeHour).Changed = 1 Or _
-               DevicePara(ParaNames.DateDay).Changed = 1 Or _
-               DevicePara(ParaNames.DateMonth).Changed = 1 Or _
-               DevicePara(ParaNames.DateYear).Changed = 1 Then
+            If DevicePara(ParaNames.TimeSecond).Changed = ParaChangedState.Changed Or _
+               DevicePara(ParaNames.TimeMinute).Changed = ParaChangedState.Changed Or _
+               DevicePara(ParaNames.TimeHour).Changed = ParaChangedState.Changed Or _
+               DevicePara(ParaNames.DateDay).Changed = ParaChangedState.Changed Or _
+               DevicePara(ParaNames.DateMonth).Changed = ParaChangedState.Changed Or _
+               DevicePara(ParaNames.DateYear).Changed = ParaChangedState.Changed Then
                 redoubleFlag = True
             End If
 
@@ -144,7 +144,7 @@ Partial Public Class AutoCPAP
                     ' just written to the device.
                     DevicePara(ParaNames.AutoState).Saved = 1
                     DevicePara(ParaNames.AutoState).Value = 1
-                    DevicePara(ParaNames.AutoState).Changed = 0
+                    DevicePara(ParaNames.AutoState).Changed = ParaChangedState.NotChanged
                 End If
             End If
             ' ret holds only the result of the last WriteData call. When no write ran (nothing

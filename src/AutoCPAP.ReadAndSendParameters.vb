@@ -229,7 +229,7 @@ Partial Public Class AutoCPAP
             End If
             Call prDeviceHandle.SendParameters(False, True)
 
-            DevicePara(ParaNames.SerialNumber).Changed = 0
+            DevicePara(ParaNames.SerialNumber).Changed = ParaChangedState.NotChanged
             prDeviceHandle.WriteValuesofView(prFrmPatient)
             prDeviceHandle.WriteValuesofView(prFrmSettings)
             prDeviceHandle.WriteValuesofView(prFrmTimesCounters)
@@ -319,21 +319,21 @@ Partial Public Class AutoCPAP
                 For i = 0 To UBound(LastParameterData)
                     ' Only parameters marked as changed and belonging to the block just sent are
                     ' checked: 0 for settings, 1 for service.
-                    If DevicePara(i).Changed = 1 And DevicePara(i).Form = SendBlock Then
+                    If DevicePara(i).Changed = ParaChangedState.Changed And DevicePara(i).Form = SendBlock Then
                         ' TimeSecond is cleared without comparing it.
                         If i <> ParaNames.TimeSecond Then
                             If DevicePara(i).Value = LastParameterData(i) Then
                                 If i = ParaNames.SerialNumber Then SerialNumberChanged = True
                                 If i = ParaNames.Mode Then ModeChanged = True
-                                DevicePara(i).Changed = 0
+                                DevicePara(i).Changed = ParaChangedState.NotChanged
                             Else
                                 ' Changed stays 1 on a mismatch, so the parameter is still flagged
                                 ' as unsent.
                                 SendError = True
-                                DevicePara(i).Changed = 1
+                                DevicePara(i).Changed = ParaChangedState.Changed
                             End If
                         Else
-                            DevicePara(i).Changed = 0
+                            DevicePara(i).Changed = ParaChangedState.NotChanged
                         End If
                     End If
                 Next i
