@@ -34,7 +34,7 @@ Partial Public Class MonoLevel
 
                 If DevicePara(i).Factory Then
 
-                    DevicePara(i).Changed = 1
+                    DevicePara(i).Changed = ParaChangedState.Changed
 
                     DevicePara(i).Value = DevicePara(i).Def
 
@@ -99,7 +99,7 @@ Partial Public Class MonoLevel
 
             For i = 0 To UBound(DevicePara)
 
-                If DevicePara(i).Changed = 1 And i <> ParaNames.FilterTime And i <> ParaNames.FilterTime And i <> ParaNames.TxtOffset Then
+                If DevicePara(i).Changed = ParaChangedState.Changed And i <> ParaNames.FilterTime And i <> ParaNames.FilterTime And i <> ParaNames.TxtOffset Then
 
                     If DevicePara(i).Value = DevicePara(i).Def Then
 
@@ -109,13 +109,13 @@ Partial Public Class MonoLevel
 
                         If i = ParaNames.Mode Then ParameterFilter = True
 
-                        DevicePara(i).Changed = 0
+                        DevicePara(i).Changed = ParaChangedState.NotChanged
 
                     Else
 
                         Messagebox = 1
 
-                        DevicePara(i).Changed = 1
+                        DevicePara(i).Changed = ParaChangedState.Changed
 
                     End If
 

@@ -37,7 +37,7 @@ Partial Public Class MonoLevel
 
             For i = 0 To UBound(PatientPara)
 
-                If PatientPara(i).Changed = 1 Then
+                If PatientPara(i).Changed = ParaChangedState.Changed Then
 
                     Patient = True
 
@@ -57,7 +57,7 @@ Partial Public Class MonoLevel
                 ' prompt.
                 If Not i = ParaNames.BlowerState Then
 
-                    If DevicePara(i).Changed = 1 Then
+                    If DevicePara(i).Changed = ParaChangedState.Changed Then
 
                         Select Case i
 
@@ -211,9 +211,9 @@ Partial Public Class MonoLevel
 
         Try
 
-            If DevicePara(ParaNames.TimeMinute).Changed = 1 Or DevicePara(ParaNames.TimeHour).Changed = 1 Or
-               DevicePara(ParaNames.DateDay).Changed = 1 Or DevicePara(ParaNames.DateMonth).Changed = 1 Or
-               DevicePara(ParaNames.DateYear).Changed = 1 Then
+            If DevicePara(ParaNames.TimeMinute).Changed = ParaChangedState.Changed Or DevicePara(ParaNames.TimeHour).Changed = ParaChangedState.Changed Or
+               DevicePara(ParaNames.DateDay).Changed = ParaChangedState.Changed Or DevicePara(ParaNames.DateMonth).Changed = ParaChangedState.Changed Or
+               DevicePara(ParaNames.DateYear).Changed = ParaChangedState.Changed Then
 
                 DateTimeChanged = True
 
@@ -366,7 +366,7 @@ Partial Public Class MonoLevel
 
             End If
 
-            DevicePara(i).Changed = 0
+            DevicePara(i).Changed = ParaChangedState.NotChanged
 
             ' A nonzero result is an error code, and it is shown in the message.
             OpenComError = devicelog.DeviceModel.getInstance.PortCommunication.WriteData(65, ParaSend)

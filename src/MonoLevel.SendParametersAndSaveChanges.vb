@@ -200,7 +200,7 @@ Partial Public Class MonoLevel
             ' send, 1 for the times and counters send.
             For lIndex = 0 To UBound(bTest)
 
-                If DevicePara(lIndex).Changed = 1 And
+                If DevicePara(lIndex).Changed = ParaChangedState.Changed And
                 DevicePara(lIndex).Form = Mask Then
 
                     ' txtOffset muss später gewandelt werden
@@ -216,7 +216,7 @@ Partial Public Class MonoLevel
                         End If
                         ' A confirmed edit clears its flag; serial number and mode also tell the
                         ' main form to refresh its current device data.
-                        DevicePara(lIndex).Changed = 0
+                        DevicePara(lIndex).Changed = ParaChangedState.NotChanged
                     Else
                         If lIndex = ParaNames.IntroText Then
 
@@ -226,17 +226,17 @@ Partial Public Class MonoLevel
 
                                 If InStr(DevicePara(lIndex).Value, "SydaRia", CompareMethod.Text) = 0 Then
                                     ok = True
-                                    DevicePara(lIndex).Changed = 1
+                                    DevicePara(lIndex).Changed = ParaChangedState.Changed
                                 Else
-                                    DevicePara(lIndex).Changed = 0
+                                    DevicePara(lIndex).Changed = ParaChangedState.NotChanged
                                 End If
 
                             Else
-                                DevicePara(lIndex).Changed = 0
+                                DevicePara(lIndex).Changed = ParaChangedState.NotChanged
                             End If
                         Else
                             ok = True
-                            DevicePara(lIndex).Changed = 1
+                            DevicePara(lIndex).Changed = ParaChangedState.Changed
                         End If
                     End If
 
@@ -315,9 +315,9 @@ Partial Public Class MonoLevel
                      ParaNames.PressureExsp
 
                     If DevicePara(ParaIndex).Min + SelectedIndex * DevicePara(ParaIndex).VStep = DevicePara(ParaIndex).Saved Then
-                        DevicePara(ParaIndex).Changed = 0
+                        DevicePara(ParaIndex).Changed = ParaChangedState.NotChanged
                     Else
-                        DevicePara(ParaIndex).Changed = 1
+                        DevicePara(ParaIndex).Changed = ParaChangedState.Changed
                     End If
                     ' A list index maps onto the value range. Example: Min 4, VStep 2, index 3
                     ' gives 10.
@@ -333,9 +333,9 @@ Partial Public Class MonoLevel
 
                     ' For these entries the list index is the stored value itself.
                     If SelectedIndex <> DevicePara(ParaIndex).Saved Then
-                        DevicePara(ParaIndex).Changed = 1
+                        DevicePara(ParaIndex).Changed = ParaChangedState.Changed
                     Else
-                        DevicePara(ParaIndex).Changed = 0
+                        DevicePara(ParaIndex).Changed = ParaChangedState.NotChanged
                     End If
                     DevicePara(ParaIndex).Value = SelectedIndex
 
@@ -382,9 +382,9 @@ Partial Public Class MonoLevel
                      ParaNames.BlowerCycle
 
                     If DevicePara(ParaIndex).Saved = lValue Then
-                        DevicePara(ParaIndex).Changed = 0
+                        DevicePara(ParaIndex).Changed = ParaChangedState.NotChanged
                     Else
-                        DevicePara(ParaIndex).Changed = 1
+                        DevicePara(ParaIndex).Changed = ParaChangedState.Changed
                     End If
                     DevicePara(ParaIndex).Value = lValue
 
@@ -399,9 +399,9 @@ Partial Public Class MonoLevel
                 Case 6, 8, 9, 10, 11
 
                     If PatientPara(ParaIndex - 256).Saved = lValue Then
-                        PatientPara(ParaIndex - 256).Changed = 0
+                        PatientPara(ParaIndex - 256).Changed = ParaChangedState.NotChanged
                     Else
-                        PatientPara(ParaIndex - 256).Changed = 1
+                        PatientPara(ParaIndex - 256).Changed = ParaChangedState.Changed
                     End If
                     PatientPara(ParaIndex - 256).Value = lValue
             End Select
@@ -432,25 +432,25 @@ Partial Public Class MonoLevel
                 Case ParaNames.SerialNumber, ParaNames.PinCode
                     ' The comparison ignores surrounding spaces, but the untrimmed text is stored.
                     If Trim(DevicePara(ParaIndex).Saved) = Trim(sValue) Then
-                        DevicePara(ParaIndex).Changed = 0
+                        DevicePara(ParaIndex).Changed = ParaChangedState.NotChanged
                     Else
-                        DevicePara(ParaIndex).Changed = 1
+                        DevicePara(ParaIndex).Changed = ParaChangedState.Changed
                     End If
                     DevicePara(ParaIndex).Value = sValue
 
                 Case ParaNames.IntroText
                     ' The intro text comparison ignores case and surrounding spaces.
                     If StrComp(Trim(DevicePara(ParaIndex).Saved), Trim(sValue), CompareMethod.Text) = 0 Then
-                        DevicePara(ParaIndex).Changed = 0
+                        DevicePara(ParaIndex).Changed = ParaChangedState.NotChanged
                     Else
 
                         cBefore = Left(DevicePara(ParaIndex).Saved, 1)
                         cAfter = Left(Trim(sValue), 1)
 
                         If cBefore = "" And cAfter = "" Then
-                            DevicePara(ParaIndex).Changed = 0
+                            DevicePara(ParaIndex).Changed = ParaChangedState.NotChanged
                         Else
-                            DevicePara(ParaIndex).Changed = 1
+                            DevicePara(ParaIndex).Changed = ParaChangedState.Changed
                         End If
                     End If
 
@@ -465,9 +465,9 @@ Partial Public Class MonoLevel
                 Case 0, 1, 2, 3, 4, 5, 12, 13, 14, 15
 
                     If PatientPara(ParaIndex - 256).Saved = sValue Then
-                        PatientPara(ParaIndex - 256).Changed = 0
+                        PatientPara(ParaIndex - 256).Changed = ParaChangedState.NotChanged
                     Else
-                        PatientPara(ParaIndex - 256).Changed = 1
+                        PatientPara(ParaIndex - 256).Changed = ParaChangedState.Changed
                     End If
                     PatientPara(ParaIndex - 256).Value = sValue
 
@@ -499,9 +499,9 @@ Partial Public Class MonoLevel
                     ' 65536.
                     lSaveValue = (dValue.Day) + (dValue.Month * 256) + (dValue.Year * 65536)
                     If PatientPara(ParaIndex - 256).Saved = lSaveValue Then
-                        PatientPara(ParaIndex - 256).Changed = 0
+                        PatientPara(ParaIndex - 256).Changed = ParaChangedState.NotChanged
                     Else
-                        PatientPara(ParaIndex - 256).Changed = 1
+                        PatientPara(ParaIndex - 256).Changed = ParaChangedState.Changed
                     End If
                     PatientPara(ParaIndex - 256).Value = lSaveValue
 

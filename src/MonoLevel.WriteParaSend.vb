@@ -16,19 +16,19 @@ Partial Public Class MonoLevel
 
             Dim PBOld As Integer
 
-            If DevicePara(ParaNames.AutoState).Changed = 1 Then
+            If DevicePara(ParaNames.AutoState).Changed = ParaChangedState.Changed Then
                 PBOld = ParaSend(0) And 1
                 ParaSend(0) = ParaSend(0) - PBOld Or 1 * DevicePara(ParaNames.AutoState).Value
             End If
-            If DevicePara(ParaNames.MaskAlarmState).Changed = 1 Then
+            If DevicePara(ParaNames.MaskAlarmState).Changed = ParaChangedState.Changed Then
                 PBOld = ParaSend(0) And 2
                 ParaSend(0) = ParaSend(0) - PBOld Or 2 * (1 - DevicePara(ParaNames.MaskAlarmState).Value)
             End If
-            If DevicePara(ParaNames.LCD).Changed = 1 Then
+            If DevicePara(ParaNames.LCD).Changed = ParaChangedState.Changed Then
                 PBOld = ParaSend(0) And 4
                 ParaSend(0) = ParaSend(0) - PBOld Or 4 * DevicePara(ParaNames.LCD).Value
             End If
-            If DevicePara(ParaNames.BlowerState).Changed = 1 Then
+            If DevicePara(ParaNames.BlowerState).Changed = ParaChangedState.Changed Then
                 PBOld = ParaSend(0) And 16
                 ParaSend(0) = ParaSend(0) - PBOld Or MasterMode.TURBINE_STATUS_ON * DevicePara(ParaNames.BlowerState).Value
             Else
@@ -43,53 +43,53 @@ Partial Public Class MonoLevel
                 End If
 
             End If
-            If DevicePara(ParaNames.SoftStartState).Changed = 1 Then
+            If DevicePara(ParaNames.SoftStartState).Changed = ParaChangedState.Changed Then
                 PBOld = ParaSend(0) And 32
                 ParaSend(0) = ParaSend(0) - PBOld Or 32 * DevicePara(ParaNames.SoftStartState).Value
             End If
-            If DevicePara(ParaNames.DisplayAccuracy).Changed = 1 Then
+            If DevicePara(ParaNames.DisplayAccuracy).Changed = ParaChangedState.Changed Then
                 PBOld = ParaSend(0) And 64
                 ParaSend(0) = ParaSend(0) - PBOld Or 64 * DevicePara(ParaNames.DisplayAccuracy).Value
             End If
-            If DevicePara(ParaNames.HeatingState).Changed = 1 Then
+            If DevicePara(ParaNames.HeatingState).Changed = ParaChangedState.Changed Then
                 PBOld = ParaSend(0) And 128
                 ParaSend(0) = ParaSend(0) - PBOld Or 128 * DevicePara(ParaNames.HeatingState).Value
             End If
-            If DevicePara(ParaNames.PressureInsp).Changed = 1 Then
+            If DevicePara(ParaNames.PressureInsp).Changed = ParaChangedState.Changed Then
                 ParaSend(1) = DevicePara(ParaNames.PressureInsp).Value
             End If
-            If DevicePara(ParaNames.SoftStartTime).Changed = 1 Then
+            If DevicePara(ParaNames.SoftStartTime).Changed = ParaChangedState.Changed Then
                 ParaSend(2) = DevicePara(ParaNames.SoftStartTime).Value
             End If
-            If DevicePara(ParaNames.MaskTestTime).Changed = 1 Then
+            If DevicePara(ParaNames.MaskTestTime).Changed = ParaChangedState.Changed Then
                 ParaSend(3) = DevicePara(ParaNames.MaskTestTime).Value
             End If
-            If DevicePara(ParaNames.MaskAlarmTime).Changed = 1 Then
+            If DevicePara(ParaNames.MaskAlarmTime).Changed = ParaChangedState.Changed Then
                 ParaSend(4) = DevicePara(ParaNames.MaskAlarmTime).Value * 2
             End If
-            If DevicePara(ParaNames.BlockGate).Changed = 1 Then
+            If DevicePara(ParaNames.BlockGate).Changed = ParaChangedState.Changed Then
                 ParaSend(5) = DevicePara(ParaNames.BlockGate).Value
             End If
-            If DevicePara(ParaNames.PressureExsp).Changed = 1 Then
+            If DevicePara(ParaNames.PressureExsp).Changed = ParaChangedState.Changed Then
                 ParaSend(6) = DevicePara(ParaNames.PressureExsp).Value
             End If
-            If DevicePara(ParaNames.SlopeExsp).Changed = 1 Then
+            If DevicePara(ParaNames.SlopeExsp).Changed = ParaChangedState.Changed Then
                 PBOld = ParaSend(7) And 15
                 ParaSend(7) = ParaSend(7) - PBOld Or 15 * DevicePara(ParaNames.SlopeExsp).Value
             End If
-            If DevicePara(ParaNames.BlockTMode).Changed = 1 Then
+            If DevicePara(ParaNames.BlockTMode).Changed = ParaChangedState.Changed Then
                 PBOld = ParaSend(7) And 16
                 ParaSend(7) = ParaSend(7) - PBOld Or 16 * DevicePara(ParaNames.BlockTMode).Value
             End If
-            If DevicePara(ParaNames.MenuType).Changed = 1 Then
+            If DevicePara(ParaNames.MenuType).Changed = ParaChangedState.Changed Then
                 PBOld = ParaSend(7) And 32
                 ParaSend(7) = ParaSend(7) - PBOld Or 32 * DevicePara(ParaNames.MenuType).Value
             End If
-            If DevicePara(ParaNames.MenuScroll).Changed = 1 Then
+            If DevicePara(ParaNames.MenuScroll).Changed = ParaChangedState.Changed Then
                 PBOld = ParaSend(7) And 64
                 ParaSend(7) = ParaSend(7) - PBOld Or 64 * DevicePara(ParaNames.MenuScroll).Value
             End If
-            If DevicePara(ParaNames.Language).Changed = 1 Then
+            If DevicePara(ParaNames.Language).Changed = ParaChangedState.Changed Then
                 If (DevicePara(ParaNames.Language).Value = 1) Then
                     ParaSend(8) = 248
                 Else
@@ -97,31 +97,31 @@ Partial Public Class MonoLevel
                 End If
                 ParaSend(9) = ParaSend(9)
             End If
-            If DevicePara(ParaNames.Frequency).Changed = 1 Then
+            If DevicePara(ParaNames.Frequency).Changed = ParaChangedState.Changed Then
                 ParaSend(21) = DevicePara(ParaNames.Frequency).Value
             End If
-            If DevicePara(ParaNames.InspirationPerCent).Changed = 1 Then
+            If DevicePara(ParaNames.InspirationPerCent).Changed = ParaChangedState.Changed Then
                 ParaSend(22) = DevicePara(ParaNames.InspirationPerCent).Value
             End If
-            If DevicePara(ParaNames.MaskAlarmPress).Changed = 1 Or DevicePara(ParaNames.MaskAlarmState).Changed = 1 Then
+            If DevicePara(ParaNames.MaskAlarmPress).Changed = ParaChangedState.Changed Or DevicePara(ParaNames.MaskAlarmState).Changed = ParaChangedState.Changed Then
                 If DevicePara(ParaNames.MaskAlarmState).Value = 0 Then
                     ParaSend(23) = 0
                 Else
                     ParaSend(23) = DevicePara(ParaNames.MaskAlarmPress).Value
                 End If
             End If
-            If DevicePara(ParaNames.Trigger).Changed = 1 Then
+            If DevicePara(ParaNames.Trigger).Changed = ParaChangedState.Changed Then
                 ParaSend(25) = DevicePara(ParaNames.Trigger).Value
             End If
-            If DevicePara(ParaNames.DelayTime).Changed = 1 Then
+            If DevicePara(ParaNames.DelayTime).Changed = ParaChangedState.Changed Then
                 ParaSend(28) = DevicePara(ParaNames.DelayTime).Value
             End If
-            If DevicePara(ParaNames.SlopeInsp).Changed = 1 Then
+            If DevicePara(ParaNames.SlopeInsp).Changed = ParaChangedState.Changed Then
                 PBOld = ParaSend(35) And 15
                 ParaSend(35) = ParaSend(35) - PBOld Or 15 * DevicePara(ParaNames.SlopeInsp).Value
             End If
 
-            If DevicePara(ParaNames.Mode).Changed = 1 Then
+            If DevicePara(ParaNames.Mode).Changed = ParaChangedState.Changed Then
                 PBOld = ParaSend(35) And 96
                 If DevicePara(ParaNames.Mode).Value = DeviceMode.BIPAPS.Value Then
                     ParaSend(35) = ParaSend(35) - PBOld
@@ -133,7 +133,7 @@ Partial Public Class MonoLevel
                     ParaSend(35) = ParaSend(35) - PBOld Or 64
                 End If
             End If
-            If DevicePara(ParaNames.PinCode).Changed = 1 Then
+            If DevicePara(ParaNames.PinCode).Changed = ParaChangedState.Changed Then
                 Dim Pin As String = CStr(DevicePara(ParaNames.PinCode).Value)
                 ParaSend(36) = Asc(Mid(Pin, 1, 1))
                 ParaSend(37) = Asc(Mid(Pin, 2, 1))
@@ -141,7 +141,7 @@ Partial Public Class MonoLevel
                 ParaSend(39) = Asc(Mid(Pin, 4, 1))
             End If
             saveCIParameter(ParaNames.MenuTypeChangeBlocked, ParaSend) ' V4.07.2
-            If DevicePara(ParaNames.IntroText).Changed = 1 Then
+            If DevicePara(ParaNames.IntroText).Changed = ParaChangedState.Changed Then
                 Dim Hit As Integer = InStr(CStr(DevicePara(ParaNames.IntroText).Value), "SydaRia",  _
                                     CompareMethod.Text)
                 If (Hit > 0) Then
@@ -191,10 +191,10 @@ Partial Public Class MonoLevel
 
             PatDataSave = True
             For KK = 0 To UBound(PatientPara)
-                If PatientPara(KK).Changed = 1 Then
+                If PatientPara(KK).Changed = ParaChangedState.Changed Then
                     PatientPara(KK).Saved = PatientPara(KK).Value
                     PatDataSave = False
-                    PatientPara(KK).Changed = 0
+                    PatientPara(KK).Changed = ParaChangedState.NotChanged
                 End If
             Next
             WriteValuesOfView(prFrmPatient)
@@ -215,7 +215,7 @@ Partial Public Class MonoLevel
 
             For KK = 0 To UBound(DevicePara)
                 If DevicePara(KK).Factory Then
-                    DevicePara(KK).Changed = 1
+                    DevicePara(KK).Changed = ParaChangedState.Changed
                     DevicePara(KK).Value = DevicePara(KK).Def
                 End If
             Next KK
@@ -257,17 +257,17 @@ Partial Public Class MonoLevel
             End If
 
             For KK = 0 To UBound(DevicePara)
-                If (DevicePara(KK).Changed = 1 And DevicePara(KK).Factory And _
+                If (DevicePara(KK).Changed = ParaChangedState.Changed And DevicePara(KK).Factory And _
                         KK <> ParaNames.FilterTime And KK <> ParaNames.txtOffset) Then
                     If DevicePara(KK).Value = DevicePara(KK).Def Then
-                        DevicePara(KK).Changed = 0
+                        DevicePara(KK).Changed = ParaChangedState.NotChanged
                     Else
                         Werror = True
-                        DevicePara(KK).Changed = 1
+                        DevicePara(KK).Changed = ParaChangedState.Changed
                     End If
                 End If
             Next KK
-            DevicePara(ParaNames.txtOffset).Changed = 0 ' Offset ist nur ein Hilfsparameter
+            DevicePara(ParaNames.txtOffset).Changed = ParaChangedState.NotChanged ' Offset ist nur ein Hilfsparameter
             If Werror Then
                 MsgBox(PRFrmMain.IniLng(4) + "1080" + vbCrLf + PRFrmMain.IniLng(5) + vbCrLf + _
                 PRFrmMain.IniLng(39), vbExclamation, ProgName) '27247

@@ -23,31 +23,31 @@ Partial Public Class MonoLevel
             For j = 0 To UBound(ParaSend)
                 ParaSend(j) = DeviceParameterData(j + 16)
             Next j
-            If (DevicePara(ParaNames.AlarmClockState).Changed = 1) Then
+            If (DevicePara(ParaNames.AlarmClockState).Changed = ParaChangedState.Changed) Then
                 ' Clears bit value 8, then ORs 8 * Value. Value must be 0 or 1, or other bits get
                 ' set.
                 iBit = ParaSend(0) And 8
                 ParaSend(0) = CByte((ParaSend(0) - iBit) Or (8 * DevicePara(ParaNames.AlarmClockState).Value))
             End If
-            If (DevicePara(ParaNames.BlowerState).Changed = 1) Then
+            If (DevicePara(ParaNames.BlowerState).Changed = ParaChangedState.Changed) Then
                 iBit = ParaSend(0) And 16
                 ParaSend(0) = CByte((ParaSend(0) - iBit) Or (devicelog.MasterMode.TURBINE_STATUS_ON * DevicePara(ParaNames.BlowerState).Value))
             End If
 
-            If (DevicePara(ParaNames.AlarmClockHour).Changed = 1) Then
+            If (DevicePara(ParaNames.AlarmClockHour).Changed = ParaChangedState.Changed) Then
                 ' Val("&H" & v) reads the decimal digits as hex, giving BCD: hour 23 becomes &H23
                 ' = 35.
                 ParaSend(10) = CByte(Val("&H" & DevicePara(ParaNames.AlarmClockHour).Value))
             End If
 
-            If (DevicePara(ParaNames.AlarmClockMinute).Changed = 1) Then
+            If (DevicePara(ParaNames.AlarmClockMinute).Changed = ParaChangedState.Changed) Then
                 ParaSend(11) = CByte(Val("&H" & DevicePara(ParaNames.AlarmClockMinute).Value))
             End If
 
-            If (DevicePara(ParaNames.AlarmClockSlumber).Changed = 1) Then
+            If (DevicePara(ParaNames.AlarmClockSlumber).Changed = ParaChangedState.Changed) Then
                 ParaSend(24) = CByte(DevicePara(ParaNames.AlarmClockSlumber).Value)
             End If
-            If (DevicePara(ParaNames.TimeMinute).Changed = 1) Or (DevicePara(ParaNames.TimeHour).Changed = 1) Or (DevicePara(ParaNames.DateDay).Changed = 1) Or (DevicePara(ParaNames.DateMonth).Changed = 1) Or (DevicePara(ParaNames.DateYear).Changed = 1) Then
+            If (DevicePara(ParaNames.TimeMinute).Changed = ParaChangedState.Changed) Or (DevicePara(ParaNames.TimeHour).Changed = ParaChangedState.Changed) Or (DevicePara(ParaNames.DateDay).Changed = ParaChangedState.Changed) Or (DevicePara(ParaNames.DateMonth).Changed = ParaChangedState.Changed) Or (DevicePara(ParaNames.DateYear).Changed = ParaChangedState.Changed) Then
                 ParaSend(16) = CByte(Val("&H" & DevicePara(ParaNames.TimeMinute).Value))
                 ParaSend(15) = CByte(Val("&H" & DevicePara(ParaNames.TimeHour).Value))
                 ParaSend(17) = CByte(DevicePara(ParaNames.WeekDay).Value)
@@ -69,13 +69,13 @@ Partial Public Class MonoLevel
             Call saveCIParameter(ParaNames.MenuTypeChangeBlocked, ParaSend)
             If ServiceMode >= 1 Then
                 iBit = ParaNames.FilterTime
-                If (DevicePara(iBit).Changed = 1) Or (DevicePara(ParaNames.BlowerTime).Changed = 1) Or (DevicePara(ParaNames.StandByTime).Changed = 1) Or (DevicePara(ParaNames.TherapyTime).Changed = 1) Then
+                If (DevicePara(iBit).Changed = ParaChangedState.Changed) Or (DevicePara(ParaNames.BlowerTime).Changed = ParaChangedState.Changed) Or (DevicePara(ParaNames.StandByTime).Changed = ParaChangedState.Changed) Or (DevicePara(ParaNames.TherapyTime).Changed = ParaChangedState.Changed) Then
                     ' Adding 64 assumes that bit is still clear. A result above 255 makes CByte
                     ' throw, and the remaining fields are not written.
                     ParaSend(12) = CByte(ParaSend(12) + 64) 'positive flankentrigger
                 End If
                 iBit = ParaNames.BlowerCycle
-                If (DevicePara(iBit).Changed = 1) Then
+                If (DevicePara(iBit).Changed = ParaChangedState.Changed) Then
                     ' Capped so the count fits two bytes. The high byte goes at 31 and the low
                     ' byte at 32: 1000 -> 3, 232.
                     If (DevicePara(iBit).Value > 65535) Then DevicePara(iBit).Value = 65535
@@ -85,14 +85,14 @@ Partial Public Class MonoLevel
                 End If
 
                 iBit = ParaNames.FilterCycle
-                If (DevicePara(iBit).Changed = 1) Then
+                If (DevicePara(iBit).Changed = ParaChangedState.Changed) Then
                     ParaSend(30) = DevicePara(iBit).Value Mod 256
                     iBitNeu = DevicePara(iBit).Value \ 256
                     ParaSend(29) = iBitNeu Mod 256
                 End If
 
                 iBit = ParaNames.StandByCycle
-                If (DevicePara(iBit).Changed = 1) Then
+                If (DevicePara(iBit).Changed = ParaChangedState.Changed) Then
                     ParaSend(34) = DevicePara(iBit).Value Mod 256
                     iBitNeu = DevicePara(iBit).Value \ 256
                     ParaSend(33) = iBitNeu Mod 256
@@ -120,11 +120,11 @@ Partial Public Class MonoLevel
                 ' In mode 2 the serial number is written even when its panel is hidden.
                 If ServiceMode = 2 Then
                     iBit = ParaNames.StandByRealTime
-                    If (DevicePara(iBit).Changed = 1) Then
+                    If (DevicePara(iBit).Changed = ParaChangedState.Changed) Then
                         ParaSend(12) = CByte(ParaSend(12) + 128) 'negative flankentrigger
                     End If
                     iBit = ParaNames.SerialNumber
-                    If (DevicePara(iBit).Changed = 1) Then
+                    If (DevicePara(iBit).Changed = ParaChangedState.Changed) Then
                         UbTmp = 40
                         sTmp = DevicePara(iBit).Value
                         Do While UbTmp < 48

@@ -361,12 +361,12 @@ Partial Public Class MonoLevel
                 saveParaChanges(ParaNames.AutoState, System.Convert.ToInt64(1))
                 'added 20090306 nur bei acapella(Szenarienerweiterung)
                 DevicePara(ParaNames.BlowerState).Value = 1
-                DevicePara(ParaNames.BlowerState).Changed = 1
+                DevicePara(ParaNames.BlowerState).Changed = ParaChangedState.Changed
             Else
                 saveParaChanges(ParaNames.AutoState, System.Convert.ToInt64(0))
                 'added 20090306 nur bei acapella(Szenarienerweiterung)
                 DevicePara(ParaNames.BlowerState).Value = 0
-                DevicePara(ParaNames.BlowerState).Changed = 1
+                DevicePara(ParaNames.BlowerState).Changed = ParaChangedState.Changed
             End If
             ' ParaSend has to be filled by these two calls before WriteData sends it.
             IniParaSend(79)
@@ -389,7 +389,7 @@ Partial Public Class MonoLevel
                 DevicePara(ParaNames.AutoState).Value = 0
                 DevicePara(ParaNames.AutoState).Saved = 0
             End If
-            DevicePara(ParaNames.AutoState).Changed = 0
+            DevicePara(ParaNames.AutoState).Changed = ParaChangedState.NotChanged
             Return True
         Catch ex As Exception
             ' After an exception is logged, the function returns the default False.
