@@ -24,7 +24,6 @@ Partial Public Class FrmMain
     ''' <summary>
     ''' Set Changed flag in Para to no, since Devicedata is completely new
     ''' </summary>
-    ''' <remarks>Add for CR66</remarks>
     Private Sub setParasToUnchanged()
         ' A failure on DevicePara skips the PatientPara reset too, because both loops share one
         ' Try. An empty array gives UBound -1, so its loop does not run.
@@ -81,7 +80,7 @@ Partial Public Class FrmMain
                 Dim CurrentDevice As Device = CType(ClassObject, Device)
                 AddHandler CurrentDevice.ChangeView, AddressOf ChangeFrameSelectionByEnum
             End If
-            'Bug 288400 Trendfile not updated under some condition
+            'Trendfile not updated under some condition
             'therapy has been open, parameters have been changed online and uploaded to device, then therapy have been closed,there is no paracheck icon displayed in GUI,but alarmlist still contain date and time that informs us of paramter check and because of this we see parameter check icon that is actually not correct
             If (Not prFrmParameterPopup Is Nothing) Then
                 ' Each call adds another VisibleChanged handler to the same popup.
@@ -185,7 +184,7 @@ Partial Public Class FrmMain
                      devicedef.AcceptedDevices.VIVA2.ID, _
                      devicedef.AcceptedDevices.PRISMA2.ID, _
                      devicedef.AcceptedDevices.MELODY2.ID
-                    ' Bug 286892 - Delete Entry combo box in Alarms  and Patieneinstellungen
+                    ' Delete Entry combo box in Alarms  and Patieneinstellungen
                     ListOfViews.Remove(MainViews.AlertParameterChanges)
                     ListOfViews.Remove(MainViews.TherapyStatistics)
                 Case devicedef.AcceptedDevices.VECTORETIAUTO.ID, _
