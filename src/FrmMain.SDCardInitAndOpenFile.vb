@@ -299,19 +299,19 @@ Partial Public Class FrmMain
                      AcceptedDevices.PRUEFENPOINT2.ID, AcceptedDevices.POINT2ST20.ID, _
                      AcceptedDevices.ATMOVITALST20.ID, AcceptedDevices.ATMOVITALS20.ID, _
                      AcceptedDevices.POINT2S20.ID, AcceptedDevices.POINT2ST25.ID, AcceptedDevices.ATMOVITALST25.ID
-                    tmpBytes = BitConverter.GetBytes(Convert.ToInt32(8179))
+                    tmpBytes = BitConverter.GetBytes(8179)
                 Case AcceptedDevices.ATMOVITALAUTOCPAP.ID, AcceptedDevices.ATMOVITALCPAP.ID
                     'M.3 für  Atemmaske Atmovital=240: definiert in ParaCreat, oder bei Wechsel zwischen atmovital und atmost
-                    tmpBytes = BitConverter.GetBytes(Convert.ToInt32(10))
+                    tmpBytes = BitConverter.GetBytes(10)
                 Case AcceptedDevices.ATMOIVORYAUTO.ID, AcceptedDevices.ATMOIVORYFLEX.ID, _
                      AcceptedDevices.ATMOIVORYS20.ID, AcceptedDevices.ATMOIVORYST20.ID, AcceptedDevices.ATMOIVORYST30.ID
 
                     'bei Mod V wird M3-Wert an dieser Stelle im Para-array nicht benötigt
-                    tmpBytes = BitConverter.GetBytes(Convert.ToInt32(2))
+                    tmpBytes = BitConverter.GetBytes(2)
                 Case Else
                     'Default-value for Absolute CanalResistor, if acceptedDevice is undefined
                     'M.3 für Atemmaskegrösse - Atmost=7923: definiert in ParaCreat
-                    tmpBytes = BitConverter.GetBytes(Convert.ToInt32(7923))
+                    tmpBytes = BitConverter.GetBytes(7923)
             End Select
             If Not tmpBytes Is Nothing Then
                 'Also after difining a default, the 16 bit read value for M3 is written into the ParaSend array

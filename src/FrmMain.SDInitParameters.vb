@@ -43,11 +43,11 @@ Partial Public Class FrmMain
                          devicedef.AcceptedDevices.ATMOVITALS20.ID
                         ' The int is written as 4 bytes to indexes 153 to 156, low byte first on
                         ' little-endian machines. For example, 8179 becomes F3 1F 00 00.
-                        snChunk = BitConverter.GetBytes(Convert.ToInt32(8179)) 'Default OK
+                        snChunk = BitConverter.GetBytes(8179) 'Default OK
                     Case Else
                         ' 7923 becomes F3 1E 00 00. Any device ID not listed above gets this
                         ' value.
-                        snChunk = BitConverter.GetBytes(Convert.ToInt32(7923)) 'Default Offset 2
+                        snChunk = BitConverter.GetBytes(7923) 'Default Offset 2
                 End Select
                 If snChunk IsNot Nothing Then
                     snChunk.CopyTo(CurDeviceParametersFromSD, 153)

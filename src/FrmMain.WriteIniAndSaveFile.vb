@@ -627,7 +627,7 @@ Partial Public Class FrmMain
             If infodata(0) <> 3 Then
                 ' The first three bytes become 5, 0, 0, the low bytes of an Int32 in
                 ' little-endian order.
-                Dim tmpBytes As Byte() = BitConverter.GetBytes(Convert.ToInt32(5))
+                Dim tmpBytes As Byte() = BitConverter.GetBytes(5)
                 Array.Copy(tmpBytes, infodata, 3)
             End If
             ' CType of the string "0" to Byte yields the number 0, not the character code 48.
