@@ -27,7 +27,7 @@ Partial Public Class FrmMain
     ''' </summary>
     Private Sub OpenFileFromAPath(ByVal path As String)
 
-        Dim retorcsa As Boolean = False
+        Dim fileLoaded As Boolean = False
 
         Try
             RaiseEvent RaiseProgressBar()
@@ -42,14 +42,14 @@ Partial Public Class FrmMain
 
                     RaiseEvent RaiseProgressBar()
 
-                    Dim retorcsa1 As Boolean
+                    Dim presetFileOpened As Boolean
                     Dim lDeviceFileData As New DeviceFileData
-                    retorcsa1 = lDeviceFileData.OpenNewFilePatientData(path)
-                    If (retorcsa1) Then
+                    presetFileOpened = lDeviceFileData.OpenNewFilePatientData(path)
+                    If (presetFileOpened) Then
                         RaiseEvent RaiseProgressBar()
 
-                        retorcsa = GetPresetData(lDeviceFileData)
-                        If (retorcsa) Then
+                        fileLoaded = GetPresetData(lDeviceFileData)
+                        If (fileLoaded) Then
                             ChangeFrameSelectionByEnum(selectedView)
 
                             RaiseEvent RaiseProgressBar()
@@ -78,9 +78,9 @@ Partial Public Class FrmMain
                         filechecksumcorrect = m_deviceFileData.IsFileChecksumCorrect(path)
                         If (filechecksumcorrect) Then
 
-                            Dim retorNewFile As Boolean
-                            retorNewFile = m_deviceFileData.OpenNewFilePatientData(path)
-                            If (retorNewFile) Then
+                            Dim newFileOpened As Boolean
+                            newFileOpened = m_deviceFileData.OpenNewFilePatientData(path)
+                            If (newFileOpened) Then
 
                                 RaiseEvent RaiseProgressBar()
 
@@ -122,8 +122,8 @@ Partial Public Class FrmMain
                 Else
 
 
-                    retorcsa = OpenCswFile(path)
-                    If (retorcsa) Then
+                    fileLoaded = OpenCswFile(path)
+                    If (fileLoaded) Then
                         RaiseEvent RaiseProgressBar()
 
                         Dim oldCswData As Boolean
@@ -169,9 +169,9 @@ Partial Public Class FrmMain
                     System.IO.Directory.Delete(destPath, True)
                 End If
                 System.IO.Directory.CreateDirectory(destPath)
-                Dim retorccsa As Boolean
-                retorccsa = m_deviceFileData.OpenSDArchiveInformation(path, destPath)
-                If (retorccsa) Then
+                Dim archiveOpened As Boolean
+                archiveOpened = m_deviceFileData.OpenSDArchiveInformation(path, destPath)
+                If (archiveOpened) Then
 
                     RaiseEvent RaiseProgressBar()
 
