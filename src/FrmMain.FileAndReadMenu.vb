@@ -382,8 +382,7 @@ Partial Public Class FrmMain
                     ' A failed parameter read ends the whole session. GoOfflineAndClose closes the
                     ' port, so no disengage happens on this path.
                     If prDeviceHandle.ReadParameters() = False Then
-                        Dim strTemp12 As String = getResourceString(IniLng, 115, "The device parameters could not be read.")
-                        MsgBox(strTemp12, MsgBoxStyle.Exclamation, ProgName)
+                        MsgBox(getResourceString(IniLng, 115, "The device parameters could not be read."), MsgBoxStyle.Exclamation, ProgName)
                         log.ErrorFormat("Error: parameter reading failed in method: readParametersFromDevice ")
 
                         GoOfflineAndClose()
