@@ -134,7 +134,7 @@ Partial Public Class FrmStatisticProtocol
             LblBottomPressureBorder.Text = ResourceTools.getResourceString(PRFrmMain.StatLng, 4, "Min. Pressure")
             ' This text comes from DeviceLng.
             LblPressureRising.Text = ResourceTools.getResourceString(PRFrmMain.DeviceLng, 4, "Pressure Steepness")
-            LblBorderForEvents.Text = ResourceTools.getResourceString(PRFrmMain.StatLng, 7, "Lower Event Threshold")
+            LblBorderForEvents.Text = ResourceTools.getResourceString(PRFrmMain.StatLng, StatResourcesIndex.THRESHOLD, "Lower Event Threshold")
             LblStartPressureText.Text = ResourceTools.getResourceString(PRFrmMain.StatLng, 3, "Start Pressure")
 
             LblTopPressureBorder.Text = ResourceTools.getResourceString(PRFrmMain.StatLng, 5, " Max. Pressure")
@@ -155,8 +155,8 @@ Partial Public Class FrmStatisticProtocol
             LblTableOxigen.Text = ResourceTools.getResourceString(PRFrmMain.DataLng, 33, "Oxygen")
             LblTablePulse.Text = ResourceTools.getResourceString(PRFrmMain.DataLng, 34, "Pulse")
             '****************************************************************************************
-            Lbl90percentUnderSomePressure.Text = ResourceTools.getResourceString(PRFrmMain.StatLng, 96, "??A % of Time Therapy Pressure was below ??C ??D.")
-            Lbl90percentOfEventUnderSomePRessure.Text = ResourceTools.getResourceString(PRFrmMain.StatLng, 97, "??A % of Events occurred at a Therapy Pressure of less than ??C ??D.")
+            Lbl90percentUnderSomePressure.Text = ResourceTools.getResourceString(PRFrmMain.StatLng, StatResourcesIndex.PERCENT_OF_TIME_WAS_BELOW_THERAPY_PRESSURE_OF, "??A % of Time Therapy Pressure was below ??C ??D.")
+            Lbl90percentOfEventUnderSomePRessure.Text = ResourceTools.getResourceString(PRFrmMain.StatLng, StatResourcesIndex.PERCENT_OF_EVENTS_OCCURRED_AT_A_THERAPY_PRESSURE_OF_LESS_THAN, "??A % of Events occurred at a Therapy Pressure of less than ??C ??D.")
 
             ' hPa stays the unit when there are no device parameters or the device has no
             ' pressure-unit parameter (-1).
