@@ -13,7 +13,7 @@ Partial Public Class FrmPatient
 
         Dim j As Integer
         Dim upperIndex As Integer
-        Dim XY As Integer
+        Dim enteredValue As Integer
 
         Try
             ' If PatientPara is Nothing, UBound throws before the result is set, and the handler
@@ -96,32 +96,32 @@ Partial Public Class FrmPatient
                 ElseIf prDeviceHandle.PatientPara(j).Name = "Weight" Then
                     If TxtWeight.Text <> "" Then
                         If RBtnKg.Checked Then
-                            XY = CType(Single.Parse(TxtWeight.Text) * prDeviceHandle.PatientPara(j).Convert, Integer)
+                            enteredValue = CType(Single.Parse(TxtWeight.Text) * prDeviceHandle.PatientPara(j).Convert, Integer)
                         ElseIf RBtnLb.Checked Then
                             ' 0.45359237 is the exact number of kilograms in one pound. For
                             ' example, 150 lb × 0.45359237 = 68.04 kg, and with Convert = 10 this
                             ' gives 680.4, rounded to 680.
-                            XY = CType(Math.Round(Single.Parse(TxtWeight.Text) * 0.45359237 * prDeviceHandle.PatientPara(j).Convert), Integer)
+                            enteredValue = CType(Math.Round(Single.Parse(TxtWeight.Text) * 0.45359237 * prDeviceHandle.PatientPara(j).Convert), Integer)
                         End If
-                    Else : XY = 0 : End If
-                    If XY < prDeviceHandle.PatientPara(j).Min _
-                    Or XY > prDeviceHandle.PatientPara(j).Max Then
+                    Else : enteredValue = 0 : End If
+                    If enteredValue < prDeviceHandle.PatientPara(j).Min _
+                    Or enteredValue > prDeviceHandle.PatientPara(j).Max Then
                         PatientPlausibility_Check = False : Exit Function
                     End If
 
                 ElseIf prDeviceHandle.PatientPara(j).Name = "Height" Then
                     If TxtHeight.Text <> "" Then
                         If RBtnCm.Checked Then
-                            XY = CType(Integer.Parse(TxtHeight.Text) * prDeviceHandle.PatientPara(j).Convert, Integer)
+                            enteredValue = CType(Integer.Parse(TxtHeight.Text) * prDeviceHandle.PatientPara(j).Convert, Integer)
                         ElseIf RBtnIn.Checked Then
                             ' Inches are converted to centimetres before Convert is applied. For
                             ' example, 70 in × 2.54 = 177.8 cm, which rounds to 178 when Convert =
                             ' 1. The text is parsed as Integer, so a decimal entry throws.
-                            XY = CType(Math.Round((Integer.Parse(TxtHeight.Text) * 2.54) * prDeviceHandle.PatientPara(j).Convert), Integer)
+                            enteredValue = CType(Math.Round((Integer.Parse(TxtHeight.Text) * 2.54) * prDeviceHandle.PatientPara(j).Convert), Integer)
                         End If
-                    Else : XY = 0 : End If
-                    If XY < prDeviceHandle.PatientPara(j).Min _
-                    Or XY > prDeviceHandle.PatientPara(j).Max Then
+                    Else : enteredValue = 0 : End If
+                    If enteredValue < prDeviceHandle.PatientPara(j).Min _
+                    Or enteredValue > prDeviceHandle.PatientPara(j).Max Then
                         PatientPlausibility_Check = False : Exit Function
                     End If
 
@@ -129,19 +129,19 @@ Partial Public Class FrmPatient
                     ' TxtMax holds the systolic value. An empty entry counts as 0, as it does for
                     ' diastolic.
                     If TxtMax.Text <> "" Then
-                        XY = CType(Integer.Parse(TxtMax.Text) * prDeviceHandle.PatientPara(j).Convert, Integer)
-                    Else : XY = 0 : End If
-                    If XY < prDeviceHandle.PatientPara(j).Min _
-                    Or XY > prDeviceHandle.PatientPara(j).Max Then
+                        enteredValue = CType(Integer.Parse(TxtMax.Text) * prDeviceHandle.PatientPara(j).Convert, Integer)
+                    Else : enteredValue = 0 : End If
+                    If enteredValue < prDeviceHandle.PatientPara(j).Min _
+                    Or enteredValue > prDeviceHandle.PatientPara(j).Max Then
                         PatientPlausibility_Check = False : Exit Function
                     End If
 
                 ElseIf prDeviceHandle.PatientPara(j).Name = "BPdias" Then
                     If TxtMin.Text <> "" Then
-                        XY = CType(Integer.Parse(TxtMin.Text) * prDeviceHandle.PatientPara(j).Convert, Integer)
-                    Else : XY = 0 : End If
-                    If XY < prDeviceHandle.PatientPara(j).Min _
-                    Or XY > prDeviceHandle.PatientPara(j).Max Then
+                        enteredValue = CType(Integer.Parse(TxtMin.Text) * prDeviceHandle.PatientPara(j).Convert, Integer)
+                    Else : enteredValue = 0 : End If
+                    If enteredValue < prDeviceHandle.PatientPara(j).Min _
+                    Or enteredValue > prDeviceHandle.PatientPara(j).Max Then
                         PatientPlausibility_Check = False : Exit Function
                     End If
 
