@@ -162,7 +162,7 @@ Partial Public Class FrmTherapyInformations
             ' half a line height to centre it on the bar.
             Dim topY As Single = upperDiagramPosition.Y + 8
             Dim leftX As Single = getDiagramLeftXPos()
-            Dim heightX As Single = getDiagramWidth()
+            Dim diagramWidth As Single = getDiagramWidth()
 
             If m_definition.HasBarView(barViewData) Then
                 grafic = Graphics.FromImage(m_imageBuffer)
@@ -178,8 +178,8 @@ Partial Public Class FrmTherapyInformations
                 textBrush.Color = ColorTranslator.FromOle(FrmTherapyCalendar.COLOR_NIGHTLINES_BACKGROUND)
                 ' The same brush was recoloured to the background after the label was drawn, so
                 ' the label has to be drawn first.
-                grafic.FillRectangle(textBrush, leftX, upperDiagramPosition.Y, heightX, 16)
-                paintTimeLines(grafic, New Size(CInt(heightX), 16), upperDiagramPosition)
+                grafic.FillRectangle(textBrush, leftX, upperDiagramPosition.Y, diagramWidth, 16)
+                paintTimeLines(grafic, New Size(CInt(diagramWidth), 16), upperDiagramPosition)
 
             End If
 
