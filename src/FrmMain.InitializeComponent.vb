@@ -398,7 +398,7 @@ Partial Public Class FrmMain
         '
         Me.LblDeviceName.AutoSize = True
         Me.LblDeviceName.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, CType((System.Drawing.FontStyle.Bold Or System.Drawing.FontStyle.Italic), System.Drawing.FontStyle), System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.LblDeviceName.ForeColor = System.Drawing.Color.FromArgb(CONST_GRENZE, 111, 108)
+        Me.LblDeviceName.ForeColor = System.Drawing.Color.FromArgb(113, 111, 108)
         Me.LblDeviceName.Location = New System.Drawing.Point(292, 10)
         Me.LblDeviceName.Name = "LblDeviceName"
         Me.LblDeviceName.Size = New System.Drawing.Size(109, 20)
@@ -411,11 +411,11 @@ Partial Public Class FrmMain
         Me.LblActualView.AutoSize = True
         Me.LblActualView.Dock = System.Windows.Forms.DockStyle.Left
         Me.LblActualView.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.LblActualView.ForeColor = System.Drawing.Color.FromArgb(CONST_GRENZE, 111, 108)
+        Me.LblActualView.ForeColor = System.Drawing.Color.FromArgb(113, 111, 108)
         Me.LblActualView.Location = New System.Drawing.Point(3, 3)
         Me.LblActualView.Name = "LblActualView"
         Me.LblActualView.Padding = New System.Windows.Forms.Padding(7)
-        Me.LblActualView.Size = New System.Drawing.Size(CONST_COMPLIANCE, 34)
+        Me.LblActualView.Size = New System.Drawing.Size(112, 34)
         Me.LblActualView.TabIndex = 4
         Me.LblActualView.Text = "ActualView"
         Me.LblActualView.Visible = False
@@ -527,7 +527,7 @@ Partial Public Class FrmMain
         Me.PicCalendarView.BackColor = System.Drawing.SystemColors.Control
         Me.PicCalendarView.BackgroundImage = CType(resources.GetObject("PicCalendarView.BackgroundImage"), System.Drawing.Image)
         Me.PicCalendarView.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Center
-        Me.PicCalendarView.Location = New System.Drawing.Point(44, CONST_GERAETEDATEN)
+        Me.PicCalendarView.Location = New System.Drawing.Point(44, 102)
         Me.PicCalendarView.Name = "PicCalendarView"
         Me.PicCalendarView.Size = New System.Drawing.Size(40, 40)
         Me.PicCalendarView.TabIndex = 63

@@ -365,7 +365,7 @@ Partial Public Class FrmMain
 
             ' The serial block occupies ParaSend bytes 113 to 144. A serial over 16 bytes is
             ' logged and leaves the block blank.
-            SerienNr.CopyTo(ParaSend, CONST_GRENZE)
+            SerienNr.CopyTo(ParaSend, 113)
 
             Return ParaSend
 
