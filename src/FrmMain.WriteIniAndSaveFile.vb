@@ -332,7 +332,7 @@ Partial Public Class FrmMain
         Dim Checksum As Byte
         Dim FileHandle As FileStream
         Dim FileWriter As BinaryWriter
-        Dim str As Int16
+        Dim ival As Int16
         Dim i As Integer
 
         Dim CalculatedCheckSum As Integer
@@ -549,19 +549,19 @@ Partial Public Class FrmMain
             ' CType to Int16 throws outside -32768 to 32767. BinaryWriter writes the two bytes
             ' low byte first, as the reader expects, and the value is summed whole, as on
             ' reading.
-            str = CType(FrmParaLocation.X, Int16)
-            CalculatedCheckSum = CalculatedCheckSum + str
-            FileWriter.Write(str)
-            str = CType(FrmParaLocation.Y, Int16)
-            CalculatedCheckSum = CalculatedCheckSum + str
-            FileWriter.Write(str)
+            ival = CType(FrmParaLocation.X, Int16)
+            CalculatedCheckSum = CalculatedCheckSum + ival
+            FileWriter.Write(ival)
+            ival = CType(FrmParaLocation.Y, Int16)
+            CalculatedCheckSum = CalculatedCheckSum + ival
+            FileWriter.Write(ival)
 
-            str = CType(FrmParaSize.Width, Int16)
-            CalculatedCheckSum = CalculatedCheckSum + str
-            FileWriter.Write(str)
-            str = CType(FrmParaSize.Height, Int16)
-            CalculatedCheckSum = CalculatedCheckSum + str
-            FileWriter.Write(str)
+            ival = CType(FrmParaSize.Width, Int16)
+            CalculatedCheckSum = CalculatedCheckSum + ival
+            FileWriter.Write(ival)
+            ival = CType(FrmParaSize.Height, Int16)
+            CalculatedCheckSum = CalculatedCheckSum + ival
+            FileWriter.Write(ival)
 
             ' Set checksum
             '-------------------------------------
