@@ -77,8 +77,9 @@ Public MustInherit Class Device
 
     ''' <summary>
     ''' Service levels, compared with Deklarationen.ServiceMode (0 user, 1 service, 2 internal).
-    ''' Numbers of the twin code with numeric levels: AutoCPAP.vb NONE/CONTROLLER/PHTController as
-    ''' PointCPAP.2.vb 0/1/2, MELODY2.2.vb Factory/Service/Manufacturer as Viva2.2.vb 0/1/2.
+    ''' Names of the same numbers in the twin code: AutoCPAP.vb NONE/CONTROLLER/PHTController as
+    ''' PointCPAP.DesignViewTimesCounters.vb Intro/Extern/Internal, MELODY2.DesignViewTimesCounters.vb
+    ''' and Viva2.TimesCountersView.vb Factory/Service/Manufacturer.
     ''' VetT2 has its own levels (VetT2.ServiceModes).
     ''' </summary>
     Public Enum ServiceModes

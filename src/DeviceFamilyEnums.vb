@@ -128,7 +128,7 @@ Partial Public Class PointCPAP
     End Enum
 
     ''' <summary>
-    ''' Service level, compared with Deklarationen.ServiceMode (same layout as Viva2.2 with 0, 1, 2).
+    ''' Service level, compared with Deklarationen.ServiceMode (0, 1, 2 as in Viva2.TimesCountersView).
     ''' </summary>
     Public Enum Mode
         Intro = 0
@@ -150,7 +150,7 @@ Partial Public Class PointS20
     End Enum
 
     ''' <summary>
-    ''' Service level, compared with Deklarationen.ServiceMode (twin: PointCPAP.16 with 0, 1, 2).
+    ''' Service level, compared with Deklarationen.ServiceMode (twin: PointCPAP.TimesCountersViewValues with 0, 1, 2).
     ''' </summary>
     Public Enum Configurations
         EndUserOptions = 0
@@ -159,7 +159,7 @@ Partial Public Class PointS20
     End Enum
 
     ''' <summary>
-    ''' Service level, compared with Deklarationen.ServiceMode (twin: PointCPAP.16, filter age
+    ''' Service level, compared with Deklarationen.ServiceMode (twin: PointCPAP.TimesCountersViewValues, filter age
     ''' editable in mode 2).
     ''' </summary>
     Public Enum ServiceLevels
@@ -213,7 +213,7 @@ Partial Public Class VetT2
     End Enum
 
     ''' <summary>
-    ''' Service levels of the times and counters view (twin: VetT2.8, filter age editable in mode 2,
+    ''' Service levels of the times and counters view (twin: VetT2.WriteValuesOfViewTimesCounters, filter age editable in mode 2,
     ''' and in mode 1 for the listed models).
     ''' </summary>
     Public Enum e_ServiceMode

@@ -90,7 +90,7 @@ Partial Public Class FlexTREND1700
         Return 0
     End Function
 
-    ' The 2604-byte patient record is the VetT2 family's as well (VetT2.23.vb): its code is held
+    ' The 2604-byte patient record is the VetT2 family's as well (VetT2.PatientRecord.vb): its code is held
     ' once, in the shared members below.
     Public Overrides Sub WritePatientData(ByVal ChangeSavedValues As Boolean, ByVal PatientRawData As Byte())
         WritePatientRecord(ChangeSavedValues, PatientRawData)

@@ -334,7 +334,6 @@ Public Class FrmEndcheck
             LngIndex = GetDeviceBigType()
             If LngIndex = 0 Or LngIndex = 3 Or LngIndex = 4 Or LngIndex = 9 Or LngIndex = 5 _
              Or LngIndex = 6 Or LngIndex = 7 Or LngIndex = 11 Or LngIndex = 12 Or LngIndex = 13 Or LngIndex = 14 Or LngIndex = 15 Then
-                'ver-5886 - Character decoding issue
                 I = 0
                 ' Builds Info as the first 16 characters of the saved serial, padded with spaces.
                 ' Saved "AB12" gives "AB12" plus 12 spaces, and a longer saved serial is cut to

@@ -3,7 +3,7 @@ Imports ObdeRa.devicecom
 Imports ObdeRa.devicelog
 
 ' The end check of the VetT2 family: FrmEndcheck.BtnSend_Click calls prDeviceHandle.DoEndcheck,
-' which the family did not hold. It follows the end check of the AutoCPAP family (AutoCPAP.12),
+' which the family did not hold. It follows the end check of the AutoCPAP family (AutoCPAP.DoEndcheck),
 ' whose dialog layout, turbine switch-off and parameter send (VetT2.Endcheck.vb) this family shares.
 Partial Public Class VetT2
     Inherits Device

@@ -177,7 +177,7 @@ Public Class ReadDeviceTests
     <Test, Order(6)>
     Public Sub AlertsViewIsOfferedOnlyForSdDataOfVetT2From214()
         Assume.That(CurrentDevice(), [Is].Not.Null)
-        ' An AUTOTREND read online has no alerts and parameter changes (FrmMain.16).
+        ' An AUTOTREND read online has no alerts and parameter changes (FrmMain.EventRegistrationAndLeftPanel).
         Assert.That(frm.MnuViews.MenuItems.Contains(frm.MnuAlertsNEvents), [Is].False)
     End Sub
 

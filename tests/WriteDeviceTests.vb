@@ -427,7 +427,7 @@ Public Class WriteDeviceTests
     End Sub
 
     ''' <summary>
-    ''' Issue 28: the Device Settings view shows the rows of the VetT2 family that the popup lacks
+    ''' The Device Settings view shows the rows of the VetT2 family that the popup lacks
     ''' with the device's values; a heating level, brightness and soft start pressure chosen there
     ''' reach the device and their rows are black again after Send; the Device Settings page (its
     ''' texts as Printer.Printsession takes them from the view) has a value in every row.
@@ -470,7 +470,7 @@ Public Class WriteDeviceTests
     End Sub
 
     ''' <summary>
-    ''' Issue 34 on a MONOLEVEL (the CI family MonoLevel, a third stand-in): the Device Settings view
+    ''' On a MONOLEVEL (the CI family MonoLevel, a third stand-in): the Device Settings view
     ''' shows the rows the family fills, with Send and Reset; a pressure, soft start time and mask
     ''' test time chosen there reach the device without a message.
     ''' </summary>
