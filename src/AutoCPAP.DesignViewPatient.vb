@@ -80,7 +80,7 @@ Partial Public Class AutoCPAP
             Frm.TxtPatID.Left = 0.37 * BoxWidth
             Frm.TxtPatID.Top = (BoxHeight - Frm.TxtPatID.Height) / 2
             Frm.TxtPatID.ForeColor = Color.Black
-            Frm.TxtPatID.Text = CStr(PatientPara(0).Value)
+            Frm.TxtPatID.Text = CStr(PatientPara(PatientNames.ID).Value)
 
             'LName
             BoxTop = BoxTop + BoxHeight + Border
@@ -99,7 +99,7 @@ Partial Public Class AutoCPAP
             Frm.TxtLName.Left = 0.37 * BoxWidth
             Frm.TxtLName.Top = (BoxHeight - Frm.TxtLName.Height) / 2
             Frm.TxtLName.ForeColor = Color.Black
-            Frm.TxtLName.Text = CStr(PatientPara(1).Value)
+            Frm.TxtLName.Text = CStr(PatientPara(PatientNames.LastName).Value)
 
             'FName
             BoxTop = BoxTop + BoxHeight + Border
@@ -118,7 +118,7 @@ Partial Public Class AutoCPAP
             Frm.TxtFName.Left = 0.37 * BoxWidth
             Frm.TxtFName.Top = (BoxHeight - Frm.TxtFName.Height) / 2
             Frm.TxtFName.ForeColor = Color.Black
-            Frm.TxtFName.Text = CStr(PatientPara(2).Value)
+            Frm.TxtFName.Text = CStr(PatientPara(PatientNames.FirstName).Value)
 
             'Sex
             BoxTop = BoxTop + BoxHeight + Border
@@ -148,9 +148,9 @@ Partial Public Class AutoCPAP
             Frm.RBtnMale.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
             Frm.RBtnFemale.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
             ' Sex is coded 1 for male and 2 for female; any other value clears both buttons.
-            If PatientPara(6).Value = 1 Then
+            If PatientPara(PatientNames.Sex).Value = 1 Then
                 Frm.RBtnMale.Checked = True
-            ElseIf PatientPara(6).Value = 2 Then
+            ElseIf PatientPara(PatientNames.Sex).Value = 2 Then
                 Frm.RBtnFemale.Checked = True
             Else
                 Frm.RBtnMale.Checked = False
@@ -178,11 +178,11 @@ Partial Public Class AutoCPAP
             ' started. The pressure bar block further down reads the flag and would be skipped or
             ' rebuilt if it were left flipped.
             Frm.IsInitialized = Not Frm.IsInitialized   'Change the display format if neccessary
-            If PatientPara(7).Value <> 0 Then
+            If PatientPara(PatientNames.Birthday).Value <> 0 Then
                 ' Birthday is packed as year * 65536 + month * 256 + day, so 1970-05-12 is stored
                 ' as 129107212. It is shown in the current culture's short date format. A stored 0
                 ' means no date and leaves the box empty.
-                Frm.TxtBirthday.Text = DateSerial(CInt(PatientPara(7).Value \ 65536), CInt((PatientPara(7).Value \ 256) And 255), CInt(PatientPara(7).Value And 255)).ToShortDateString
+                Frm.TxtBirthday.Text = DateSerial(CInt(PatientPara(PatientNames.Birthday).Value \ 65536), CInt((PatientPara(PatientNames.Birthday).Value \ 256) And 255), CInt(PatientPara(PatientNames.Birthday).Value And 255)).ToShortDateString
             Else
                 Frm.TxtBirthday.Text = ""
             End If
@@ -205,7 +205,7 @@ Partial Public Class AutoCPAP
             Frm.TxtStreet.Left = 0.37 * BoxWidth
             Frm.TxtStreet.Top = (BoxHeight - Frm.TxtStreet.Height) / 2
             Frm.TxtStreet.ForeColor = Color.Black
-            Frm.TxtStreet.Text = CStr(PatientPara(3).Value)
+            Frm.TxtStreet.Text = CStr(PatientPara(PatientNames.Street).Value)
 
             'City
             BoxTop = BoxTop + BoxHeight + Border
@@ -224,7 +224,7 @@ Partial Public Class AutoCPAP
             Frm.TxtCity.Left = 0.37 * Frm.PnlCity.Width
             Frm.TxtCity.Top = (BoxHeight - Frm.TxtCity.Height) / 2
             Frm.TxtCity.ForeColor = Color.Black
-            Frm.TxtCity.Text = CStr(PatientPara(4).Value)
+            Frm.TxtCity.Text = CStr(PatientPara(PatientNames.City).Value)
 
             'Zipcode
             BoxTop = BoxTop + BoxHeight + Border
@@ -243,7 +243,7 @@ Partial Public Class AutoCPAP
             Frm.TxtZipCode.Left = 0.37 * BoxWidth
             Frm.TxtZipCode.Top = (BoxHeight - Frm.TxtZipCode.Height) / 2
             Frm.TxtZipCode.ForeColor = Color.Black
-            Frm.TxtZipCode.Text = CStr(PatientPara(5).Value)
+            Frm.TxtZipCode.Text = CStr(PatientPara(PatientNames.Zip).Value)
 
             'Phone
             BoxTop = BoxTop + BoxHeight + Border
@@ -262,7 +262,7 @@ Partial Public Class AutoCPAP
             Frm.TxtPhone.Left = 0.37 * BoxWidth
             Frm.TxtPhone.Top = (BoxHeight - Frm.TxtPhone.Height) / 2
             Frm.TxtPhone.ForeColor = Color.Black
-            Frm.TxtPhone.Text = CStr(PatientPara(12).Value)
+            Frm.TxtPhone.Text = CStr(PatientPara(PatientNames.Phone).Value)
 
             'Weight
             BoxTop = Frm.PnlPatID.Top            'Position measured from the Top
@@ -354,26 +354,26 @@ Partial Public Class AutoCPAP
                 Frm.LblHeightUnit.Text = "in"
             End If
 
-            If PatientPara(8).Value <> 0 Then
+            If PatientPara(PatientNames.Weight).Value <> 0 Then
                 If UnitWeight = 1 Then
                     ' The stored weight is divided by Convert and shown with one decimal. In lb it
                     ' is first multiplied by 2.204623, so 75.0 becomes 165.3.
-                    Frm.TxtWeight.Text = Format((2.204623 * PatientPara(8).Value) / PatientPara(8).Convert, "0.0")
+                    Frm.TxtWeight.Text = Format((2.204623 * PatientPara(PatientNames.Weight).Value) / PatientPara(PatientNames.Weight).Convert, "0.0")
                 Else
-                    Frm.TxtWeight.Text = Format(PatientPara(8).Value / PatientPara(8).Convert, "0.0")
+                    Frm.TxtWeight.Text = Format(PatientPara(PatientNames.Weight).Value / PatientPara(PatientNames.Weight).Convert, "0.0")
                 End If
             Else
                 Frm.TxtWeight.Text = ""
             End If
 
-            If PatientPara(9).Value <> 0 Then
+            If PatientPara(PatientNames.Height).Value <> 0 Then
                 If UnitHeight = 1 Then
                     ' In inches the stored value is multiplied by 0.393701 and rounded half to
                     ' even to a whole number, so 180 gives 70.87 and shows 71. In cm the stored
                     ' value is shown as is, without Convert.
-                    Frm.TxtHeight.Text = Math.Round(PatientPara(9).Value * 0.393701, 0)
+                    Frm.TxtHeight.Text = Math.Round(PatientPara(PatientNames.Height).Value * 0.393701, 0)
                 Else
-                    Frm.TxtHeight.Text = CStr(PatientPara(9).Value)
+                    Frm.TxtHeight.Text = CStr(PatientPara(PatientNames.Height).Value)
                 End If
             Else
                 Frm.TxtHeight.Text = ""
@@ -418,8 +418,8 @@ Partial Public Class AutoCPAP
             Frm.TxtMin.Left = 0.8 * Frm.PnlBP.Width
             Frm.TxtMin.Top = (BoxHeight - Frm.TxtMin.Height) / 2
             Frm.TxtMin.ForeColor = Color.Black
-            If PatientPara(11).Value <> 0 Then
-                Frm.TxtMin.Text = CStr(PatientPara(11).Value)
+            If PatientPara(PatientNames.BPdias).Value <> 0 Then
+                Frm.TxtMin.Text = CStr(PatientPara(PatientNames.BPdias).Value)
             Else
                 Frm.TxtMin.Text = ""
             End If
@@ -433,8 +433,8 @@ Partial Public Class AutoCPAP
             Frm.TxtMax.Left = 0.6 * Frm.PnlBP.Width
             Frm.TxtMax.Top = (BoxHeight - Frm.TxtMax.Height) / 2
             Frm.TxtMax.ForeColor = Color.Black
-            If PatientPara(10).Value <> 0 Then
-                Frm.TxtMax.Text = CStr(PatientPara(10).Value)
+            If PatientPara(PatientNames.BPsys).Value <> 0 Then
+                Frm.TxtMax.Text = CStr(PatientPara(PatientNames.BPsys).Value)
             Else
                 Frm.TxtMax.Text = ""
             End If
@@ -442,11 +442,11 @@ Partial Public Class AutoCPAP
             'BMI
             If Frm.TxtWeight.Text <> "" And Frm.TxtHeight.Text <> "" Then
                 ' Guards the division below against a zero height.
-                If PatientPara(9).Value <> 0 Then
+                If PatientPara(PatientNames.Height).Value <> 0 Then
                     Dim Weight As Single
                     Dim Height As Single
-                    Weight = CSng(PatientPara(8).Value / PatientPara(8).Convert)
-                    Height = CSng(PatientPara(9).Value / PatientPara(9).Convert)
+                    Weight = CSng(PatientPara(PatientNames.Weight).Value / PatientPara(PatientNames.Weight).Convert)
+                    Height = CSng(PatientPara(PatientNames.Height).Value / PatientPara(PatientNames.Height).Convert)
                     ' For example, if the stored values divided by Convert give 75 and 1.8, BMI is
                     ' 75 / 3.24 = 23.1.
                     Frm.LblBMIValue.Text = Format(Weight / Math.Pow(Height, 2), "0.0")
@@ -470,7 +470,7 @@ Partial Public Class AutoCPAP
             Frm.TxtInsurance.Left = 0.37 * BoxWidth
             Frm.TxtInsurance.Top = (BoxHeight - Frm.TxtInsurance.Height) / 2
             Frm.TxtInsurance.ForeColor = Color.Black
-            Frm.TxtInsurance.Text = CStr(PatientPara(13).Value)
+            Frm.TxtInsurance.Text = CStr(PatientPara(PatientNames.Insurance).Value)
 
             'GP
             BoxTop = BoxTop + BoxHeight + Border
@@ -489,7 +489,7 @@ Partial Public Class AutoCPAP
             Frm.TxtGP.Left = 0.37 * BoxWidth
             Frm.TxtGP.Top = (BoxHeight - Frm.TxtGP.Height) / 2
             Frm.TxtGP.ForeColor = Color.Black
-            Frm.TxtGP.Text = CStr(PatientPara(14).Value)
+            Frm.TxtGP.Text = CStr(PatientPara(PatientNames.Physician).Value)
 
             'Comment
             BoxTop = BoxTop + BoxHeight + Border
@@ -502,7 +502,7 @@ Partial Public Class AutoCPAP
             Frm.LblComment.Left = BoxLeft + Frm.LblPatient.Left
             Frm.LblComment.Top = BoxTop + (0.02 * Frm.PnlPatient.Height)
             Frm.TxtComment.ForeColor = Color.Black
-            Frm.TxtComment.Text = CStr(PatientPara(15).Value)
+            Frm.TxtComment.Text = CStr(PatientPara(PatientNames.Comment).Value)
 
             BoxTop = BoxTop + BoxHeight + Border
             ' The comment box is as tall as three rows and the two borders between them.

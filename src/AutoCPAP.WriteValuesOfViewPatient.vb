@@ -21,19 +21,19 @@ Partial Public Class AutoCPAP
         Try
 
             'Patient Tab
-            Frm.TxtPatID.Text = PatientPara(0).Value
+            Frm.TxtPatID.Text = PatientPara(PatientNames.ID).Value
             Frm.TxtPatID.ForeColor = System.Drawing.Color.Black
 
-            Frm.TxtLName.Text = PatientPara(1).Value
+            Frm.TxtLName.Text = PatientPara(PatientNames.LastName).Value
             Frm.TxtLName.ForeColor = System.Drawing.Color.Black
 
-            Frm.TxtFName.Text = PatientPara(2).Value
+            Frm.TxtFName.Text = PatientPara(PatientNames.FirstName).Value
             Frm.TxtFName.ForeColor = System.Drawing.Color.Black
 
             ' Code 1 means male and 2 means female. Any other code clears both buttons.
-            If PatientPara(6).Value = 1 Then
+            If PatientPara(PatientNames.Sex).Value = 1 Then
                 Frm.RBtnMale.Checked = True
-            ElseIf PatientPara(6).Value = 2 Then
+            ElseIf PatientPara(PatientNames.Sex).Value = 2 Then
                 Frm.RBtnFemale.Checked = True
             Else
                 Frm.RBtnMale.Checked = False
@@ -46,28 +46,28 @@ Partial Public Class AutoCPAP
             ' afterwards. Its value ends unchanged, but any handler that runs during the change
             ' sees the opposite value.
             Frm.IsInitialized = (Not Frm.IsInitialized)
-            If (PatientPara(7).Value <> 0) Then
+            If (PatientPara(PatientNames.Birthday).Value <> 0) Then
                 ' The birthday is packed as year * 65536 + month * 256 + day, so 14 Mar 2000 is
                 ' stored as 131072782. Zero means no birthday and leaves the box empty.
-                Frm.TxtBirthday.Text = DateSerial(PatientPara(7).Value \ 65536, _
-                                                (PatientPara(7).Value \ 256) And 255, _
-                                                PatientPara(7).Value And 255).ToShortDateString()
+                Frm.TxtBirthday.Text = DateSerial(PatientPara(PatientNames.Birthday).Value \ 65536, _
+                                                (PatientPara(PatientNames.Birthday).Value \ 256) And 255, _
+                                                PatientPara(PatientNames.Birthday).Value And 255).ToShortDateString()
             Else
                 Frm.TxtBirthday.Text = ""
             End If
             Frm.TxtBirthday.ForeColor = System.Drawing.Color.Black
             Frm.IsInitialized = (Not Frm.IsInitialized)
 
-            Frm.TxtStreet.Text = PatientPara(3).Value
+            Frm.TxtStreet.Text = PatientPara(PatientNames.Street).Value
             Frm.TxtStreet.ForeColor = System.Drawing.Color.Black
 
-            Frm.TxtCity.Text = PatientPara(4).Value
+            Frm.TxtCity.Text = PatientPara(PatientNames.City).Value
             Frm.TxtCity.ForeColor = System.Drawing.Color.Black
 
-            Frm.TxtZipCode.Text = PatientPara(5).Value
+            Frm.TxtZipCode.Text = PatientPara(PatientNames.Zip).Value
             Frm.TxtZipCode.ForeColor = System.Drawing.Color.Black
 
-            Frm.TxtPhone.Text = PatientPara(12).Value
+            Frm.TxtPhone.Text = PatientPara(PatientNames.Phone).Value
             Frm.TxtPhone.ForeColor = System.Drawing.Color.Black
 
             If (Deklarationen.UnitWeight = 0) Then
@@ -88,26 +88,26 @@ Partial Public Class AutoCPAP
                 Frm.RBtnIn.Checked = True
                 Frm.LblHeightUnit.Text = "in"
             End If
-            If (PatientPara(8).Value <> 0) Then
+            If (PatientPara(PatientNames.Weight).Value <> 0) Then
                 If (Deklarationen.UnitWeight = 1) Then
                     ' The stored weight divided by Convert is in kilograms. For example, Value 800
                     ' with Convert 10 is 80 kg, which shows as "176.4" lb.
-                    Frm.TxtWeight.Text = Format(2.204623 * PatientPara(8).Value / PatientPara(8).Convert, "0.0")
+                    Frm.TxtWeight.Text = Format(2.204623 * PatientPara(PatientNames.Weight).Value / PatientPara(PatientNames.Weight).Convert, "0.0")
                 Else
-                    Frm.TxtWeight.Text = Format((PatientPara(8).Value / PatientPara(8).Convert), "0.0")
+                    Frm.TxtWeight.Text = Format((PatientPara(PatientNames.Weight).Value / PatientPara(PatientNames.Weight).Convert), "0.0")
                 End If
             Else
                 Frm.TxtWeight.Text = ""
             End If
             Frm.TxtWeight.ForeColor = System.Drawing.Color.Black
 
-            If (PatientPara(9).Value <> 0) Then
+            If (PatientPara(PatientNames.Height).Value <> 0) Then
                 If (Deklarationen.UnitHeight = 1) Then
                     ' The stored height is shown directly as centimetres, or rounded to whole
                     ' inches, so 180 becomes "71".
-                    Frm.TxtHeight.Text = System.Math.Round(PatientPara(9).Value * 0.393701, 0)
+                    Frm.TxtHeight.Text = System.Math.Round(PatientPara(PatientNames.Height).Value * 0.393701, 0)
                 Else
-                    Frm.TxtHeight.Text = PatientPara(9).Value
+                    Frm.TxtHeight.Text = PatientPara(PatientNames.Height).Value
                 End If
             Else
                 Frm.TxtHeight.Text = ""
@@ -115,14 +115,14 @@ Partial Public Class AutoCPAP
             Frm.TxtHeight.ForeColor = System.Drawing.Color.Black
 
             ' A stored zero shows as an empty box.
-            If (PatientPara(11).Value <> 0) Then
-                Frm.TxtMin.Text = PatientPara(11).Value
+            If (PatientPara(PatientNames.BPdias).Value <> 0) Then
+                Frm.TxtMin.Text = PatientPara(PatientNames.BPdias).Value
             Else
                 Frm.TxtMin.Text = ""
             End If
             Frm.TxtMin.ForeColor = System.Drawing.Color.Black
-            If (PatientPara(10).Value <> 0) Then
-                Frm.TxtMax.Text = PatientPara(10).Value
+            If (PatientPara(PatientNames.BPsys).Value <> 0) Then
+                Frm.TxtMax.Text = PatientPara(PatientNames.BPsys).Value
             Else
                 Frm.TxtMax.Text = ""
             End If
@@ -132,9 +132,9 @@ Partial Public Class AutoCPAP
             If (Frm.TxtWeight.Text <> "") And (Frm.TxtHeight.Text <> "") Then
                 ' BMI needs both boxes filled. The nonzero height check also prevents a division
                 ' by zero.
-                If (PatientPara(9).Value <> 0) Then
-                    Weight = PatientPara(8).Value / PatientPara(8).Convert
-                    Height = PatientPara(9).Value / PatientPara(9).Convert
+                If (PatientPara(PatientNames.Height).Value <> 0) Then
+                    Weight = PatientPara(PatientNames.Weight).Value / PatientPara(PatientNames.Weight).Convert
+                    Height = PatientPara(PatientNames.Height).Value / PatientPara(PatientNames.Height).Convert
 
                     Height = Height / 100
 
@@ -146,13 +146,13 @@ Partial Public Class AutoCPAP
                 End If
             End If
 
-            Frm.TxtInsurance.Text = PatientPara(13).Value
+            Frm.TxtInsurance.Text = PatientPara(PatientNames.Insurance).Value
             Frm.TxtInsurance.ForeColor = System.Drawing.Color.Black
 
-            Frm.TxtGP.Text = PatientPara(14).Value
+            Frm.TxtGP.Text = PatientPara(PatientNames.Physician).Value
             Frm.TxtGP.ForeColor = System.Drawing.Color.Black
 
-            Frm.TxtComment.Text = PatientPara(15).Value
+            Frm.TxtComment.Text = PatientPara(PatientNames.Comment).Value
             Frm.TxtComment.ForeColor = System.Drawing.Color.Black
 
             'Device Tab

@@ -449,53 +449,53 @@ Public Class AutoTREND1502
                     ' A code unit of 0 is skipped wherever it occurs rather than ending the text.
                     ' Zero padding therefore disappears, and a zero inside the text would join its
                     ' neighbours.
-                    If Tmp <> 0 Then PatientPara(0).Saved = PatientPara(0).Saved & ChrW(Tmp)
+                    If Tmp <> 0 Then PatientPara(PatientNames.ID).Saved = PatientPara(PatientNames.ID).Saved & ChrW(Tmp)
                     Pos = Pos + 2
                 Next i
-                PatientPara(0).Saved = RTrim(PatientPara(0).Saved)
+                PatientPara(PatientNames.ID).Saved = RTrim(PatientPara(PatientNames.ID).Saved)
 
                 Pos = 64
                 For i = 0 To 31
                     Tmp = ParaData(Pos) + ParaData(Pos + 1) * 256
-                    If Tmp <> 0 Then PatientPara(1).Saved = PatientPara(1).Saved & ChrW(Tmp)
+                    If Tmp <> 0 Then PatientPara(PatientNames.LastName).Saved = PatientPara(PatientNames.LastName).Saved & ChrW(Tmp)
                     Pos = Pos + 2
                 Next i
-                PatientPara(1).Saved = RTrim(PatientPara(1).Saved)
+                PatientPara(PatientNames.LastName).Saved = RTrim(PatientPara(PatientNames.LastName).Saved)
 
                 Pos = 128
                 For i = 0 To 31
                     Tmp = ParaData(Pos) + ParaData(Pos + 1) * 256
-                    If Tmp <> 0 Then PatientPara(2).Saved = PatientPara(2).Saved & ChrW(Tmp)
+                    If Tmp <> 0 Then PatientPara(PatientNames.FirstName).Saved = PatientPara(PatientNames.FirstName).Saved & ChrW(Tmp)
                     Pos = Pos + 2
                 Next i
-                PatientPara(2).Saved = RTrim(PatientPara(2).Saved)
+                PatientPara(PatientNames.FirstName).Saved = RTrim(PatientPara(PatientNames.FirstName).Saved)
 
                 Pos = 192
                 For i = 0 To 31
                     Tmp = ParaData(Pos) + ParaData(Pos + 1) * 256
-                    If Tmp <> 0 Then PatientPara(3).Saved = PatientPara(3).Saved & ChrW(Tmp)
+                    If Tmp <> 0 Then PatientPara(PatientNames.Street).Saved = PatientPara(PatientNames.Street).Saved & ChrW(Tmp)
                     Pos = Pos + 2
                 Next i
-                PatientPara(3).Saved = RTrim(PatientPara(3).Saved)
+                PatientPara(PatientNames.Street).Saved = RTrim(PatientPara(PatientNames.Street).Saved)
 
                 Pos = 256
                 For i = 0 To 31
                     Tmp = ParaData(Pos) + ParaData(Pos + 1) * 256
-                    If Tmp <> 0 Then PatientPara(4).Saved = PatientPara(4).Saved & ChrW(Tmp)
+                    If Tmp <> 0 Then PatientPara(PatientNames.City).Saved = PatientPara(PatientNames.City).Saved & ChrW(Tmp)
                     Pos = Pos + 2
                 Next i
-                PatientPara(4).Saved = RTrim(PatientPara(4).Saved)
+                PatientPara(PatientNames.City).Saved = RTrim(PatientPara(PatientNames.City).Saved)
 
                 Pos = 320
                 For i = 0 To 15
                     Tmp = ParaData(Pos) + ParaData(Pos + 1) * 256
-                    If Tmp <> 0 Then PatientPara(5).Saved = PatientPara(5).Saved & ChrW(Tmp)
+                    If Tmp <> 0 Then PatientPara(PatientNames.Zip).Saved = PatientPara(PatientNames.Zip).Saved & ChrW(Tmp)
                     Pos = Pos + 2
                 Next i
-                PatientPara(5).Saved = RTrim(PatientPara(5).Saved)
+                PatientPara(PatientNames.Zip).Saved = RTrim(PatientPara(PatientNames.Zip).Saved)
 
                 Pos = 352
-                PatientPara(6).Saved = CLng(ParaData(Pos))
+                PatientPara(PatientNames.Sex).Saved = CLng(ParaData(Pos))
 
                 Pos = 353
                 Tmp = ParaData(Pos)
@@ -506,56 +506,56 @@ Public Class AutoTREND1502
                 ' and day byte 2 gives 131072258. RefreshPatientData and WritePatientSend unpack
                 ' the same layout.
                 If Tmp = 0 And Tmp1 = 0 And Time = 0 Then
-                    PatientPara(7).Saved = 0
+                    PatientPara(PatientNames.Birthday).Saved = 0
                 Else
-                    PatientPara(7).Saved = Time * &H10000 + Tmp1 * &H100 + Tmp
+                    PatientPara(PatientNames.Birthday).Saved = Time * &H10000 + Tmp1 * &H100 + Tmp
                 End If
 
                 Pos = 357
-                PatientPara(8).Saved = ParaData(Pos) + ParaData(Pos + 1) * 256
+                PatientPara(PatientNames.Weight).Saved = ParaData(Pos) + ParaData(Pos + 1) * 256
 
                 Pos = 359
-                PatientPara(9).Saved = ParaData(Pos)
+                PatientPara(PatientNames.Height).Saved = ParaData(Pos)
 
                 Pos = 360
                 Tmp = ParaData(Pos) + ParaData(Pos + 1) * 256
-                PatientPara(10).Saved = Tmp
+                PatientPara(PatientNames.BPsys).Saved = Tmp
 
                 Pos = 362
                 Tmp = ParaData(Pos) + ParaData(Pos + 1) * 256
-                PatientPara(11).Saved = Tmp
+                PatientPara(PatientNames.BPdias).Saved = Tmp
 
                 Pos = 364
                 For i = 0 To 31
                     Tmp = ParaData(Pos) + ParaData(Pos + 1) * 256
-                    If Tmp <> 0 Then PatientPara(12).Saved = PatientPara(12).Saved & ChrW(Tmp)
+                    If Tmp <> 0 Then PatientPara(PatientNames.Phone).Saved = PatientPara(PatientNames.Phone).Saved & ChrW(Tmp)
                     Pos = Pos + 2
                 Next i
-                PatientPara(12).Saved = RTrim(PatientPara(12).Saved)
+                PatientPara(PatientNames.Phone).Saved = RTrim(PatientPara(PatientNames.Phone).Saved)
 
                 Pos = 428
                 For i = 0 To 31
                     Tmp = ParaData(Pos) + ParaData(Pos + 1) * 256
-                    If Tmp <> 0 Then PatientPara(13).Saved = PatientPara(13).Saved & ChrW(Tmp)
+                    If Tmp <> 0 Then PatientPara(PatientNames.Insurance).Saved = PatientPara(PatientNames.Insurance).Saved & ChrW(Tmp)
                     Pos = Pos + 2
                 Next i
-                PatientPara(13).Saved = RTrim(PatientPara(13).Saved)
+                PatientPara(PatientNames.Insurance).Saved = RTrim(PatientPara(PatientNames.Insurance).Saved)
 
                 Pos = 492
                 For i = 0 To 31
                     Tmp = ParaData(Pos) + ParaData(Pos + 1) * 256
-                    If Tmp <> 0 Then PatientPara(14).Saved = PatientPara(14).Saved & ChrW(Tmp)
+                    If Tmp <> 0 Then PatientPara(PatientNames.Physician).Saved = PatientPara(PatientNames.Physician).Saved & ChrW(Tmp)
                     Pos = Pos + 2
                 Next i
-                PatientPara(14).Saved = RTrim(PatientPara(14).Saved)
+                PatientPara(PatientNames.Physician).Saved = RTrim(PatientPara(PatientNames.Physician).Saved)
 
                 Pos = 556
                 For i = 0 To 1023
                     Tmp = ParaData(Pos) + ParaData(Pos + 1) * 256
-                    If Tmp <> 0 Then PatientPara(15).Saved = PatientPara(15).Saved & ChrW(Tmp)
+                    If Tmp <> 0 Then PatientPara(PatientNames.Comment).Saved = PatientPara(PatientNames.Comment).Saved & ChrW(Tmp)
                     Pos = Pos + 2
                 Next i
-                PatientPara(15).Saved = RTrim(PatientPara(15).Saved)
+                PatientPara(PatientNames.Comment).Saved = RTrim(PatientPara(PatientNames.Comment).Saved)
             Else
                 For i = 0 To UBound(PatientPara)
                     PatientPara(i).Value = PatientPara(i).Saved
@@ -1084,17 +1084,17 @@ Public Class AutoTREND1502
             ' The RTrim calls matter for the read-back check in SendPatientData. WritePatientData
             ' trims Saved, so a Value with trailing blanks would never compare equal and would be
             ' reported as a failed write.
-            PatientPara(0).Value = RTrim(PatientPara(0).Value)
-            PatientPara(1).Value = RTrim(PatientPara(1).Value)
-            PatientPara(2).Value = RTrim(PatientPara(2).Value)
-            PatientPara(3).Value = RTrim(PatientPara(3).Value)
-            PatientPara(4).Value = RTrim(PatientPara(4).Value)
-            PatientPara(5).Value = RTrim(PatientPara(5).Value)
+            PatientPara(PatientNames.ID).Value = RTrim(PatientPara(PatientNames.ID).Value)
+            PatientPara(PatientNames.LastName).Value = RTrim(PatientPara(PatientNames.LastName).Value)
+            PatientPara(PatientNames.FirstName).Value = RTrim(PatientPara(PatientNames.FirstName).Value)
+            PatientPara(PatientNames.Street).Value = RTrim(PatientPara(PatientNames.Street).Value)
+            PatientPara(PatientNames.City).Value = RTrim(PatientPara(PatientNames.City).Value)
+            PatientPara(PatientNames.Zip).Value = RTrim(PatientPara(PatientNames.Zip).Value)
 
-            PatientPara(12).Value = RTrim(PatientPara(12).Value)
-            PatientPara(13).Value = RTrim(PatientPara(13).Value)
-            PatientPara(14).Value = RTrim(PatientPara(14).Value)
-            PatientPara(15).Value = RTrim(PatientPara(15).Value)
+            PatientPara(PatientNames.Phone).Value = RTrim(PatientPara(PatientNames.Phone).Value)
+            PatientPara(PatientNames.Insurance).Value = RTrim(PatientPara(PatientNames.Insurance).Value)
+            PatientPara(PatientNames.Physician).Value = RTrim(PatientPara(PatientNames.Physician).Value)
+            PatientPara(PatientNames.Comment).Value = RTrim(PatientPara(PatientNames.Comment).Value)
 
             ' Text must fit its field: 32 characters, 16 for field 5 and 1024 for field 15. Longer
             ' text would be written into the following field's bytes.
@@ -1686,10 +1686,10 @@ Public Class AutoTREND1502
                 .TxtComment.Text = CStr(PatientPara(i).Value)
 
                 If .TxtWeight.Text <> "" And .TxtHeight.Text <> "" Then
-                    If PatientPara(9).Value <> 0 Then
+                    If PatientPara(PatientNames.Height).Value <> 0 Then
 
-                        BMIValueW = PatientPara(8).Value / PatientPara(8).Convert
-                        BMIValueH = PatientPara(9).Value
+                        BMIValueW = PatientPara(PatientNames.Weight).Value / PatientPara(PatientNames.Weight).Convert
+                        BMIValueH = PatientPara(PatientNames.Height).Value
 
                         If .RBtnLb.Checked = True Then
                             BMIValueW = BMIValueW * 0.45359237

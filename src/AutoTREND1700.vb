@@ -499,64 +499,64 @@ Public Class AutoTREND1700
                     ' A zero code unit is skipped wherever it appears, not only at the end. RTrim
                     ' then removes trailing spaces, so both kinds of padding are dropped.
                     Wert = PaData(j) + PaData(j + 1) * 256
-                    If Wert <> 0 Then Device.PatientPara(0).Saved = Device.PatientPara(0).Saved & ChrW(Wert)
+                    If Wert <> 0 Then Device.PatientPara(PatientNames.ID).Saved = Device.PatientPara(PatientNames.ID).Saved & ChrW(Wert)
                     j = j + 2
                     k = k + 1
                 Loop Until k > 31
-                Device.PatientPara(0).Saved = RTrim(Device.PatientPara(0).Saved)
+                Device.PatientPara(PatientNames.ID).Saved = RTrim(Device.PatientPara(PatientNames.ID).Saved)
 
                 j = 64
                 k = 0
                 Do
                     Wert = PaData(j) + PaData(j + 1) * 256
-                    If Wert <> 0 Then Device.PatientPara(1).Saved = Device.PatientPara(1).Saved & ChrW(Wert)
+                    If Wert <> 0 Then Device.PatientPara(PatientNames.LastName).Saved = Device.PatientPara(PatientNames.LastName).Saved & ChrW(Wert)
                     j = j + 2
                     k = k + 1
                 Loop Until k > 31
-                Device.PatientPara(1).Saved = RTrim(Device.PatientPara(1).Saved)
+                Device.PatientPara(PatientNames.LastName).Saved = RTrim(Device.PatientPara(PatientNames.LastName).Saved)
 
                 j = 128
                 k = 0
                 Do
                     Wert = PaData(j) + PaData(j + 1) * 256
-                    If Wert <> 0 Then Device.PatientPara(2).Saved = Device.PatientPara(2).Saved & ChrW(Wert)
+                    If Wert <> 0 Then Device.PatientPara(PatientNames.FirstName).Saved = Device.PatientPara(PatientNames.FirstName).Saved & ChrW(Wert)
                     j = j + 2
                     k = k + 1
                 Loop Until k > 31
-                Device.PatientPara(2).Saved = RTrim(Device.PatientPara(2).Saved)
+                Device.PatientPara(PatientNames.FirstName).Saved = RTrim(Device.PatientPara(PatientNames.FirstName).Saved)
 
                 j = 192
                 k = 0
                 Do
                     Wert = PaData(j) + PaData(j + 1) * 256
-                    If Wert <> 0 Then Device.PatientPara(3).Saved = Device.PatientPara(3).Saved & ChrW(Wert)
+                    If Wert <> 0 Then Device.PatientPara(PatientNames.Street).Saved = Device.PatientPara(PatientNames.Street).Saved & ChrW(Wert)
                     j = j + 2
                     k = k + 1
                 Loop Until k > 31
-                Device.PatientPara(3).Saved = RTrim(Device.PatientPara(3).Saved)
+                Device.PatientPara(PatientNames.Street).Saved = RTrim(Device.PatientPara(PatientNames.Street).Saved)
 
                 j = 256
                 k = 0
                 Do
                     Wert = PaData(j) + PaData(j + 1) * 256
-                    If Wert <> 0 Then Device.PatientPara(4).Saved = Device.PatientPara(4).Saved & ChrW(Wert)
+                    If Wert <> 0 Then Device.PatientPara(PatientNames.City).Saved = Device.PatientPara(PatientNames.City).Saved & ChrW(Wert)
                     j = j + 2
                     k = k + 1
                 Loop Until k > 31
-                Device.PatientPara(4).Saved = RTrim(Device.PatientPara(4).Saved)
+                Device.PatientPara(PatientNames.City).Saved = RTrim(Device.PatientPara(PatientNames.City).Saved)
 
                 j = 320
                 k = 0
                 Do
                     Wert = PaData(j) + PaData(j + 1) * 256
-                    If Wert <> 0 Then Device.PatientPara(5).Saved = Device.PatientPara(5).Saved & ChrW(Wert)
+                    If Wert <> 0 Then Device.PatientPara(PatientNames.Zip).Saved = Device.PatientPara(PatientNames.Zip).Saved & ChrW(Wert)
                     j = j + 2
                     k = k + 1
                 Loop Until k > 15
-                Device.PatientPara(5).Saved = RTrim(Device.PatientPara(5).Saved)
+                Device.PatientPara(PatientNames.Zip).Saved = RTrim(Device.PatientPara(PatientNames.Zip).Saved)
 
                 j = 352
-                Device.PatientPara(6).Saved = PaData(j)
+                Device.PatientPara(PatientNames.Sex).Saved = PaData(j)
 
                 ' Entry 7 is built from a low byte at 353, a middle byte at 354 and a 16-bit high
                 ' part at 355..356. The value is high * 65536 + middle * 256 + low, so bytes 1, 2,
@@ -568,65 +568,65 @@ Public Class AutoTREND1700
                 b2 = PaData(j + 1)
                 b3 = PaData(j + 2) + PaData(j + 3) * 256
                 If b1 = 0 And b2 = 0 And b3 = 0 Then
-                    Device.PatientPara(7).Saved = 0
+                    Device.PatientPara(PatientNames.Birthday).Saved = 0
                 Else
-                    Device.PatientPara(7).Saved = (b3 * 65536) + (b2 * 256) + b1
+                    Device.PatientPara(PatientNames.Birthday).Saved = (b3 * 65536) + (b2 * 256) + b1
                 End If
 
                 j = 357
                 ' Entries 8, 10 and 11 are 16-bit little-endian; entries 6 and 9 are single bytes.
-                Device.PatientPara(8).Saved = PaData(j) + PaData(j + 1) * 256
+                Device.PatientPara(PatientNames.Weight).Saved = PaData(j) + PaData(j + 1) * 256
 
                 j = 359
-                Device.PatientPara(9).Saved = PaData(j)
+                Device.PatientPara(PatientNames.Height).Saved = PaData(j)
 
                 j = 360
                 Wert = PaData(j) + PaData(j + 1) * 256
-                Device.PatientPara(10).Saved = Wert
+                Device.PatientPara(PatientNames.BPsys).Saved = Wert
 
                 j = 362
                 Wert = PaData(j) + PaData(j + 1) * 256
-                Device.PatientPara(11).Saved = Wert
+                Device.PatientPara(PatientNames.BPdias).Saved = Wert
 
                 j = 364
                 k = 0
                 Do
                     Wert = PaData(j) + PaData(j + 1) * 256
-                    If Wert <> 0 Then Device.PatientPara(12).Saved = Device.PatientPara(12).Saved & ChrW(Wert)
+                    If Wert <> 0 Then Device.PatientPara(PatientNames.Phone).Saved = Device.PatientPara(PatientNames.Phone).Saved & ChrW(Wert)
                     j = j + 2
                     k = k + 1
                 Loop Until k > 31
-                Device.PatientPara(12).Saved = RTrim(Device.PatientPara(12).Saved)
+                Device.PatientPara(PatientNames.Phone).Saved = RTrim(Device.PatientPara(PatientNames.Phone).Saved)
 
                 j = 428
                 k = 0
                 Do
                     Wert = PaData(j) + PaData(j + 1) * 256
-                    If Wert <> 0 Then Device.PatientPara(13).Saved = Device.PatientPara(13).Saved & ChrW(Wert)
+                    If Wert <> 0 Then Device.PatientPara(PatientNames.Insurance).Saved = Device.PatientPara(PatientNames.Insurance).Saved & ChrW(Wert)
                     j = j + 2
                     k = k + 1
                 Loop Until k > 31
-                Device.PatientPara(13).Saved = RTrim(Device.PatientPara(13).Saved)
+                Device.PatientPara(PatientNames.Insurance).Saved = RTrim(Device.PatientPara(PatientNames.Insurance).Saved)
 
                 j = 492
                 k = 0
                 Do
                     Wert = PaData(j) + PaData(j + 1) * 256
-                    If Wert <> 0 Then Device.PatientPara(14).Saved = Device.PatientPara(14).Saved & ChrW(Wert)
+                    If Wert <> 0 Then Device.PatientPara(PatientNames.Physician).Saved = Device.PatientPara(PatientNames.Physician).Saved & ChrW(Wert)
                     j = j + 2
                     k = k + 1
                 Loop Until k > 31
-                Device.PatientPara(14).Saved = RTrim(Device.PatientPara(14).Saved)
+                Device.PatientPara(PatientNames.Physician).Saved = RTrim(Device.PatientPara(PatientNames.Physician).Saved)
 
                 j = 556
                 k = 0
                 Do
                     Wert = PaData(j) + PaData(j + 1) * 256
-                    If Wert <> 0 Then Device.PatientPara(15).Saved = Device.PatientPara(15).Saved & ChrW(Wert)
+                    If Wert <> 0 Then Device.PatientPara(PatientNames.Comment).Saved = Device.PatientPara(PatientNames.Comment).Saved & ChrW(Wert)
                     j = j + 2
                     k = k + 1
                 Loop Until k > 1023
-                Device.PatientPara(15).Saved = RTrim(Device.PatientPara(15).Saved)
+                Device.PatientPara(PatientNames.Comment).Saved = RTrim(Device.PatientPara(PatientNames.Comment).Saved)
 
             Else
                 ' Only Saved is copied to Value; the Changed flags are left as they are.
@@ -1168,16 +1168,16 @@ Public Class AutoTREND1700
             Dim l, pos As Long
             Dim s As String
 
-            Device.PatientPara(0).Value = RTrim(Device.PatientPara(0).Value)
-            Device.PatientPara(1).Value = RTrim(Device.PatientPara(1).Value)
-            Device.PatientPara(2).Value = RTrim(Device.PatientPara(2).Value)
-            Device.PatientPara(3).Value = RTrim(Device.PatientPara(3).Value)
-            Device.PatientPara(4).Value = RTrim(Device.PatientPara(4).Value)
-            Device.PatientPara(5).Value = RTrim(Device.PatientPara(5).Value)
-            Device.PatientPara(12).Value = RTrim(Device.PatientPara(12).Value)
-            Device.PatientPara(13).Value = RTrim(Device.PatientPara(13).Value)
-            Device.PatientPara(14).Value = RTrim(Device.PatientPara(14).Value)
-            Device.PatientPara(15).Value = RTrim(Device.PatientPara(15).Value)
+            Device.PatientPara(PatientNames.ID).Value = RTrim(Device.PatientPara(PatientNames.ID).Value)
+            Device.PatientPara(PatientNames.LastName).Value = RTrim(Device.PatientPara(PatientNames.LastName).Value)
+            Device.PatientPara(PatientNames.FirstName).Value = RTrim(Device.PatientPara(PatientNames.FirstName).Value)
+            Device.PatientPara(PatientNames.Street).Value = RTrim(Device.PatientPara(PatientNames.Street).Value)
+            Device.PatientPara(PatientNames.City).Value = RTrim(Device.PatientPara(PatientNames.City).Value)
+            Device.PatientPara(PatientNames.Zip).Value = RTrim(Device.PatientPara(PatientNames.Zip).Value)
+            Device.PatientPara(PatientNames.Phone).Value = RTrim(Device.PatientPara(PatientNames.Phone).Value)
+            Device.PatientPara(PatientNames.Insurance).Value = RTrim(Device.PatientPara(PatientNames.Insurance).Value)
+            Device.PatientPara(PatientNames.Physician).Value = RTrim(Device.PatientPara(PatientNames.Physician).Value)
+            Device.PatientPara(PatientNames.Comment).Value = RTrim(Device.PatientPara(PatientNames.Comment).Value)
 
             'Alle Parameter mit Changed=1 Uebertragen
             '******************************************************************************************************
@@ -1779,9 +1779,9 @@ Public Class AutoTREND1700
                 'BMI: Körpergewicht/(Körpergrösse(M))^2
                 If .TxtWeight.Text <> "" And .TxtHeight.Text <> "" Then
                     Dim gewicht As Single, groesse As Single
-                    If Device.PatientPara(9).Value <> 0 Then
-                        gewicht = Device.PatientPara(8).Value / Device.PatientPara(8).Convert
-                        groesse = Device.PatientPara(9).Value
+                    If Device.PatientPara(PatientNames.Height).Value <> 0 Then
+                        gewicht = Device.PatientPara(PatientNames.Weight).Value / Device.PatientPara(PatientNames.Weight).Convert
+                        groesse = Device.PatientPara(PatientNames.Height).Value
                         If .RBtnLb.Checked = True Then
                             gewicht = (gewicht * 0.45359237)
                         End If

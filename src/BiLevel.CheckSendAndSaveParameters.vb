@@ -378,7 +378,7 @@ Partial Public Class BiLevel
 
             End Select
         Else
-            ' For example, index 259 refers to PatientPara(3).
+            ' For example, index 259 refers to PatientPara(PatientNames.Street).
             ParaIndex -= 256 'Standpara
             Select Case ParaIndex
                 Case StandParaNames.PatIDUpper, _

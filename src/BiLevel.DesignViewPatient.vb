@@ -96,7 +96,7 @@ Partial Public Class BiLevel
             Frm.TxtPatID.Top = (PatBarH - Frm.TxtPatID.Height) / 2
             Frm.TxtPatID.ForeColor = Color.Black
 
-            Frm.TxtPatID.Text = PatientPara(0).Value
+            Frm.TxtPatID.Text = PatientPara(PatientNames.ID).Value
 
             ' LastName
             PatientbarH += PatBarH + LblHigh
@@ -119,7 +119,7 @@ Partial Public Class BiLevel
             Frm.TxtLName.Top = (PatBarH - Frm.TxtLName.Height) / 2
             Frm.TxtLName.ForeColor = Color.Black
 
-            Frm.TxtLName.Text = PatientPara(1).Value
+            Frm.TxtLName.Text = PatientPara(PatientNames.LastName).Value
 
             ' Firstname
             PatientbarH += PatBarH + LblHigh
@@ -142,7 +142,7 @@ Partial Public Class BiLevel
             Frm.TxtFName.Top = (PatBarH - Frm.TxtFName.Height) / 2
             Frm.TxtFName.ForeColor = Color.Black
 
-            Frm.TxtFName.Text = PatientPara(2).Value
+            Frm.TxtFName.Text = PatientPara(PatientNames.FirstName).Value
 
 
             ' Sex
@@ -179,9 +179,9 @@ Partial Public Class BiLevel
 
             ' Code 1 checks Male and code 2 checks Female. Any other code clears both buttons
             ' instead of keeping an earlier choice.
-            If PatientPara(6).Value = 1 Then
+            If PatientPara(PatientNames.Sex).Value = 1 Then
                 Frm.RBtnMale.Checked = True
-            ElseIf PatientPara(6).Value = 2 Then
+            ElseIf PatientPara(PatientNames.Sex).Value = 2 Then
                 Frm.RBtnFemale.Checked = True
             Else
                 Frm.RBtnMale.Checked = False
@@ -209,13 +209,13 @@ Partial Public Class BiLevel
             Frm.TxtBirthday.Top = (PatBarH - Frm.TxtBirthday.Height) / 2
             Frm.TxtBirthday.ForeColor = Color.Black
 
-            If PatientPara(7).Value <> 0 Then
+            If PatientPara(PatientNames.Birthday).Value <> 0 Then
                 ' The birthday is packed into one integer: year above bit 16, month in bits 8 to
                 ' 15, day in the low byte. Zero means no birthday, and the textbox is then left as
                 ' it is.
-                Frm.TxtBirthday.Text = DateSerial(PatientPara(7).Value \ &H10000,
-                                (PatientPara(7).Value \ &H100) And &HFF,
-                                PatientPara(7).Value And &HFF)
+                Frm.TxtBirthday.Text = DateSerial(PatientPara(PatientNames.Birthday).Value \ &H10000,
+                                (PatientPara(PatientNames.Birthday).Value \ &H100) And &HFF,
+                                PatientPara(PatientNames.Birthday).Value And &HFF)
             End If
 
             ' Street
@@ -239,7 +239,7 @@ Partial Public Class BiLevel
             Frm.TxtStreet.Top = (PatBarH - Frm.TxtStreet.Height) / 2
             Frm.TxtStreet.ForeColor = Color.Black
 
-            Frm.TxtStreet.Text = PatientPara(3).Value
+            Frm.TxtStreet.Text = PatientPara(PatientNames.Street).Value
 
 
             ' City
@@ -263,7 +263,7 @@ Partial Public Class BiLevel
             Frm.TxtCity.Top = (PatBarH - Frm.TxtCity.Height) / 2
             Frm.TxtCity.ForeColor = Color.Black
 
-            Frm.TxtCity.Text = PatientPara(4).Value
+            Frm.TxtCity.Text = PatientPara(PatientNames.City).Value
 
 
             ' ZipCode
@@ -287,7 +287,7 @@ Partial Public Class BiLevel
             Frm.TxtZipCode.Top = (PatBarH - Frm.TxtZipCode.Height) / 2
             Frm.TxtZipCode.ForeColor = Color.Black
 
-            Frm.TxtZipCode.Text = PatientPara(5).Value
+            Frm.TxtZipCode.Text = PatientPara(PatientNames.Zip).Value
 
             ' Phone
             PatientbarH += PatBarH + LblHigh
@@ -310,7 +310,7 @@ Partial Public Class BiLevel
             Frm.TxtPhone.Top = (PatBarH - Frm.TxtPhone.Height) / 2
             Frm.TxtPhone.ForeColor = Color.Black
 
-            Frm.TxtPhone.Text = PatientPara(12).Value
+            Frm.TxtPhone.Text = PatientPara(PatientNames.Phone).Value
 
 
             ' #############################################################################
@@ -407,21 +407,21 @@ Partial Public Class BiLevel
 
             ' A stored weight of zero means not entered, and the textbox keeps its text. 2.204623
             ' is the kilogram-to-pound factor, so 80 kg shows as 176.4 lb.
-            If PatientPara(8).Value <> 0 Then
+            If PatientPara(PatientNames.Weight).Value <> 0 Then
                 If UnitWeight = 1 Then
-                    Frm.TxtWeight.Text = Format((2.204623 * PatientPara(8).Value) / (PatientPara(8).Convert), "0.0")
+                    Frm.TxtWeight.Text = Format((2.204623 * PatientPara(PatientNames.Weight).Value) / (PatientPara(PatientNames.Weight).Convert), "0.0")
                 Else
-                    Frm.TxtWeight.Text = Format((PatientPara(8).Value) / (PatientPara(8).Convert), "0.0")
+                    Frm.TxtWeight.Text = Format((PatientPara(PatientNames.Weight).Value) / (PatientPara(PatientNames.Weight).Convert), "0.0")
                 End If
             End If
 
-            If PatientPara(9).Value <> 0 Then
+            If PatientPara(PatientNames.Height).Value <> 0 Then
                 If UnitHeight = 1 Then
                     ' Height is shown in cm as stored, without dividing by Convert. For inches it
                     ' is multiplied by 0.393701 and rounded to a whole number, so 180 becomes 71.
-                    Frm.TxtHeight.Text = Math.Round((PatientPara(9).Value * 0.393701), 0)
+                    Frm.TxtHeight.Text = Math.Round((PatientPara(PatientNames.Height).Value * 0.393701), 0)
                 Else
-                    Frm.TxtHeight.Text = (PatientPara(9).Value)
+                    Frm.TxtHeight.Text = (PatientPara(PatientNames.Height).Value)
                 End If
             End If
 
@@ -465,8 +465,8 @@ Partial Public Class BiLevel
             Frm.TxtMin.Left = 0.8 * Frm.PnlBP.Width
             Frm.TxtMin.Top = (PatBarH - Frm.TxtMin.Height) / 2
             Frm.TxtMin.ForeColor = Color.Black
-            If PatientPara(11).Value <> 0 Then
-                Frm.TxtMin.Text = PatientPara(11).Value
+            If PatientPara(PatientNames.BPdias).Value <> 0 Then
+                Frm.TxtMin.Text = PatientPara(PatientNames.BPdias).Value
             End If
 
 
@@ -484,8 +484,8 @@ Partial Public Class BiLevel
             Frm.TxtMax.Left = 0.6 * Frm.PnlBP.Width
             Frm.TxtMax.Top = (PatBarH - Frm.TxtMax.Height) / 2
             Frm.TxtMax.ForeColor = Color.Black
-            If PatientPara(10).Value <> 0 Then
-                Frm.TxtMax.Text = PatientPara(10).Value
+            If PatientPara(PatientNames.BPsys).Value <> 0 Then
+                Frm.TxtMax.Text = PatientPara(PatientNames.BPsys).Value
             End If
 
             ' BMI needs both fields filled. The separate check on the stored height keeps the
@@ -494,12 +494,12 @@ Partial Public Class BiLevel
                 Dim Weight As Single
                 Dim BodyHeight As Single
 
-                If PatientPara(9).Value <> 0 Then
+                If PatientPara(PatientNames.Height).Value <> 0 Then
                     ' BMI uses the stored values divided by their Convert factors, not the
                     ' displayed lb or in figures, so the unit buttons do not change it. Example:
                     ' 80 and 1.8 give 80 / 1.8^2 = 24.7.
-                    Weight = (PatientPara(8).Value / PatientPara(8).Convert)
-                    BodyHeight = PatientPara(9).Value / PatientPara(9).Convert
+                    Weight = (PatientPara(PatientNames.Weight).Value / PatientPara(PatientNames.Weight).Convert)
+                    BodyHeight = PatientPara(PatientNames.Height).Value / PatientPara(PatientNames.Height).Convert
                     Frm.LblBMIValue.Text = Format((Weight / BodyHeight ^ 2), "0.0")
                 End If
             End If
@@ -525,7 +525,7 @@ Partial Public Class BiLevel
             Frm.TxtInsurance.Top = (PatBarH - Frm.TxtInsurance.Height) / 2
             Frm.TxtInsurance.ForeColor = Color.Black
 
-            Frm.TxtInsurance.Text = PatientPara(13).Value
+            Frm.TxtInsurance.Text = PatientPara(PatientNames.Insurance).Value
 
             ' General physician
             PatientbarH += PatBarH + LblHigh
@@ -548,7 +548,7 @@ Partial Public Class BiLevel
             Frm.TxtGP.Top = (PatBarH - Frm.TxtGP.Height) / 2
             Frm.TxtGP.ForeColor = Color.Black
 
-            Frm.TxtGP.Text = PatientPara(14).Value
+            Frm.TxtGP.Text = PatientPara(PatientNames.Physician).Value
 
             ' Comment
             PatientbarH += PatBarH + LblHigh
@@ -561,7 +561,7 @@ Partial Public Class BiLevel
             Frm.LblComment.Top = PatientbarH + 0.02 * Frm.PnlPatient.Height
 
             Frm.TxtComment.ForeColor = Color.Black
-            Frm.TxtComment.Text = PatientPara(15).Value
+            Frm.TxtComment.Text = PatientPara(PatientNames.Comment).Value
             PatientbarH += PatBarH + LblHigh
             ' The comment box is three rows tall, including the two gaps between them, so it lines
             ' up with the rows it replaces.

@@ -77,16 +77,16 @@ Partial Public Class BiLevel
     Dim Height As Single
     Dim Weight As Single
     Try
-      Frm.TxtPatID.Text = Device.PatientPara(0).Value
+      Frm.TxtPatID.Text = Device.PatientPara(PatientNames.ID).Value
       Frm.TxtPatID.ForeColor = System.Drawing.Color.Black
-      Frm.TxtLName.Text = Device.PatientPara(1).Value
+      Frm.TxtLName.Text = Device.PatientPara(PatientNames.LastName).Value
       Frm.TxtLName.ForeColor = System.Drawing.Color.Black
-      Frm.TxtFName.Text = Device.PatientPara(2).Value
+      Frm.TxtFName.Text = Device.PatientPara(PatientNames.FirstName).Value
       Frm.TxtFName.ForeColor = System.Drawing.Color.Black
       ' If the value is neither sex, both buttons are cleared.
-      If Device.PatientPara(6).Value = Sex.Male Then
+      If Device.PatientPara(PatientNames.Sex).Value = Sex.Male Then
         Frm.RBtnMale.Checked = True
-      ElseIf Device.PatientPara(6).Value = Sex.Female Then
+      ElseIf Device.PatientPara(PatientNames.Sex).Value = Sex.Female Then
         Frm.RBtnFemale.Checked = True
       Else
         Frm.RBtnMale.Checked = False
@@ -99,15 +99,15 @@ Partial Public Class BiLevel
       Frm.IsInitialized = Not Frm.IsInitialized
       ' Zero means no value is stored, so the field is left blank. Weight, height, min and max
       ' follow the same rule.
-      If Device.PatientPara(7).Value <> 0 Then
+      If Device.PatientPara(PatientNames.Birthday).Value <> 0 Then
         With Frm.TxtBirthday
 
           ' Birthday is packed as year * 65536 + month * 256 + day, e.g. 2000-03-15 is stored as
           ' 131072783.
           DateValue = DateSerial( _
-                                  Device.PatientPara(7).Value \ 65536, _
-                                  (Device.PatientPara(7).Value \ 256) And 255, _
-                                  Device.PatientPara(7).Value And 255 _
+                                  Device.PatientPara(PatientNames.Birthday).Value \ 65536, _
+                                  (Device.PatientPara(PatientNames.Birthday).Value \ 256) And 255, _
+                                  Device.PatientPara(PatientNames.Birthday).Value And 255 _
                                 )
           .Text = DateValue.ToShortDateString()
         End With
@@ -116,13 +116,13 @@ Partial Public Class BiLevel
       End If
       Frm.TxtBirthday.ForeColor = System.Drawing.Color.Black
       Frm.IsInitialized = Not Frm.IsInitialized
-      Frm.TxtStreet.Text = Device.PatientPara(3).Value
+      Frm.TxtStreet.Text = Device.PatientPara(PatientNames.Street).Value
       Frm.TxtStreet.ForeColor = System.Drawing.Color.Black
-      Frm.TxtCity.Text = Device.PatientPara(4).Value
+      Frm.TxtCity.Text = Device.PatientPara(PatientNames.City).Value
       Frm.TxtCity.ForeColor = System.Drawing.Color.Black
-      Frm.TxtZipCode.Text = Device.PatientPara(5).Value
+      Frm.TxtZipCode.Text = Device.PatientPara(PatientNames.Zip).Value
       Frm.TxtZipCode.ForeColor = System.Drawing.Color.Black
-      Frm.TxtPhone.Text = Device.PatientPara(12).Value
+      Frm.TxtPhone.Text = Device.PatientPara(PatientNames.Phone).Value
       Frm.TxtPhone.ForeColor = System.Drawing.Color.Black
       ' Unit.none selects the metric buttons and labels. Any other value shows the imperial ones.
       If Deklarationen.UnitWeight = Unit.none Then
@@ -143,37 +143,37 @@ Partial Public Class BiLevel
         Frm.RBtnIn.Checked = True
         Frm.LblHeightUnit.Text = "in"
       End If
-      If Device.PatientPara(8).Value <> 0 Then
+      If Device.PatientPara(PatientNames.Weight).Value <> 0 Then
         If Deklarationen.UnitWeight = Unit.imp Then
           ' Value / Convert is kg. Example: with Convert 10, a raw value of 700 is 70.0 kg, shown
           ' as 154.3 lb.
-          Frm.TxtWeight.Text = Format((2.204623 * Device.PatientPara(8).Value) / Device.PatientPara(8).Convert, "0.0")
+          Frm.TxtWeight.Text = Format((2.204623 * Device.PatientPara(PatientNames.Weight).Value) / Device.PatientPara(PatientNames.Weight).Convert, "0.0")
         Else
-          Frm.TxtWeight.Text = Format(Device.PatientPara(8).Value / Device.PatientPara(8).Convert, "0.0")
+          Frm.TxtWeight.Text = Format(Device.PatientPara(PatientNames.Weight).Value / Device.PatientPara(PatientNames.Weight).Convert, "0.0")
         End If
       Else
         Frm.TxtWeight.Text = ""
       End If
       Frm.TxtWeight.ForeColor = System.Drawing.Color.Black
-      If Device.PatientPara(9).Value <> 0 Then
+      If Device.PatientPara(PatientNames.Height).Value <> 0 Then
         If Deklarationen.UnitHeight = Unit.imp Then
           ' cm to whole inches, e.g. 175 cm gives 68.9, shown as 69.
-          Frm.TxtHeight.Text = Math.Round(Device.PatientPara(9).Value * 0.393701, 0)
+          Frm.TxtHeight.Text = Math.Round(Device.PatientPara(PatientNames.Height).Value * 0.393701, 0)
         Else
-          Frm.TxtHeight.Text = Device.PatientPara(9).Value
+          Frm.TxtHeight.Text = Device.PatientPara(PatientNames.Height).Value
         End If
       Else
         Frm.TxtHeight.Text = ""
       End If
       Frm.TxtHeight.ForeColor = System.Drawing.Color.Black
-      If Device.PatientPara(11).Value <> 0 Then
-        Frm.TxtMin.Text = Device.PatientPara(11).Value
+      If Device.PatientPara(PatientNames.BPdias).Value <> 0 Then
+        Frm.TxtMin.Text = Device.PatientPara(PatientNames.BPdias).Value
       Else
         Frm.TxtMin.Text = ""
       End If
       Frm.TxtMin.ForeColor = System.Drawing.Color.Black
-      If Device.PatientPara(10).Value <> 0 Then
-        Frm.TxtMax.Text = Device.PatientPara(10).Value
+      If Device.PatientPara(PatientNames.BPsys).Value <> 0 Then
+        Frm.TxtMax.Text = Device.PatientPara(PatientNames.BPsys).Value
       Else
         Frm.TxtMax.Text = ""
       End If
@@ -182,10 +182,10 @@ Partial Public Class BiLevel
       If (Frm.TxtWeight.Text <> "") And (Frm.TxtHeight.Text <> "") Then
         ' A zero height would make the BMI division by zero, so BMI is only shown when a height is
         ' stored.
-        If Device.PatientPara(9).Value <> 0 Then
+        If Device.PatientPara(PatientNames.Height).Value <> 0 Then
           ' stored values are metric (kg, cm)
-          Weight = Device.PatientPara(8).Value / Device.PatientPara(8).Convert
-          Height = Device.PatientPara(9).Value / Device.PatientPara(9).Convert
+          Weight = Device.PatientPara(PatientNames.Weight).Value / Device.PatientPara(PatientNames.Weight).Convert
+          Height = Device.PatientPara(PatientNames.Height).Value / Device.PatientPara(PatientNames.Height).Convert
           Height = Height / 100
           Frm.LblBMIValue.Visible = True
           ' BMI always uses the stored metric values, whatever the display unit. Example: 70 kg
@@ -193,11 +193,11 @@ Partial Public Class BiLevel
           Frm.LblBMIValue.Text = Format(Weight / Height ^ 2, "0.0")
         End If
       End If
-      Frm.TxtInsurance.Text = Device.PatientPara(13).Value
+      Frm.TxtInsurance.Text = Device.PatientPara(PatientNames.Insurance).Value
       Frm.TxtInsurance.ForeColor = System.Drawing.Color.Black
-      Frm.TxtGP.Text = Device.PatientPara(14).Value
+      Frm.TxtGP.Text = Device.PatientPara(PatientNames.Physician).Value
       Frm.TxtGP.ForeColor = System.Drawing.Color.Black
-      Frm.TxtComment.Text = Device.PatientPara(15).Value
+      Frm.TxtComment.Text = Device.PatientPara(PatientNames.Comment).Value
       Frm.TxtComment.ForeColor = System.Drawing.Color.Black
 
       Frm.LblModeValue.Text = getModeLabel()

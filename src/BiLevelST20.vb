@@ -93,7 +93,7 @@ Public Class BiLevelST20
             Frm.TxtPatID.Left = 0.37 * PicW
             Frm.TxtPatID.Top = (PicY - Frm.TxtPatID.Height) / 2
             Frm.TxtPatID.ForeColor = Color.Black
-            Frm.TxtPatID.Text = Device.PatientPara(0).Value
+            Frm.TxtPatID.Text = Device.PatientPara(PatientNames.ID).Value
 
             'Family Name
             StepY += PicY + ALL2
@@ -114,7 +114,7 @@ Public Class BiLevelST20
             Frm.TxtLName.Left = 0.37 * PicW
             Frm.TxtLName.Top = (PicY - Frm.TxtLName.Height) / 2
             Frm.TxtLName.ForeColor = Color.Black
-            Frm.TxtLName.Text = Device.PatientPara(1).Value
+            Frm.TxtLName.Text = Device.PatientPara(PatientNames.LastName).Value
 
             StepY += PicY + ALL2
             'First Name
@@ -135,7 +135,7 @@ Public Class BiLevelST20
             Frm.TxtFName.Left = 0.37 * PicW
             Frm.TxtFName.Top = (PicY - Frm.TxtFName.Height) / 2
             Frm.TxtFName.ForeColor = Color.Black
-            Frm.TxtFName.Text = Device.PatientPara(2).Value
+            Frm.TxtFName.Text = Device.PatientPara(PatientNames.FirstName).Value
 
             'Sex
             StepY += PicY + ALL2
@@ -170,9 +170,9 @@ Public Class BiLevelST20
 
 
             ' 1 selects male and 2 selects female; any other value clears both.
-            If (Device.PatientPara(6).Value = 1) Then
+            If (Device.PatientPara(PatientNames.Sex).Value = 1) Then
                 Frm.RBtnMale.Checked = True
-            ElseIf (Device.PatientPara(6).Value = 2) Then
+            ElseIf (Device.PatientPara(PatientNames.Sex).Value = 2) Then
                 Frm.RBtnFemale.Checked = True
             Else
                 Frm.RBtnMale.Checked = False
@@ -199,11 +199,11 @@ Public Class BiLevelST20
             Frm.TxtBirthday.Top = (PicY - Frm.TxtBirthday.Height) / 2
             Frm.TxtBirthday.ForeColor = Color.Black
 
-            If (Device.PatientPara(7).Value <> 0) Then
+            If (Device.PatientPara(PatientNames.Birthday).Value <> 0) Then
                 ' The date is packed with the year above bit 16, the month in bits 8 to 15 and the
                 ' day in bits 0 to 7. A zero value means not set, and the box keeps its current
                 ' text.
-                Frm.TxtBirthday.Text = DateSerial(Device.PatientPara(7).Value \ &H10000, (Device.PatientPara(7).Value \ &H100) And &HFF, Device.PatientPara(7).Value And &HFF)
+                Frm.TxtBirthday.Text = DateSerial(Device.PatientPara(PatientNames.Birthday).Value \ &H10000, (Device.PatientPara(PatientNames.Birthday).Value \ &H100) And &HFF, Device.PatientPara(PatientNames.Birthday).Value And &HFF)
             End If
 
             'Street
@@ -225,7 +225,7 @@ Public Class BiLevelST20
             Frm.TxtStreet.Left = 0.37 * PicW
             Frm.TxtStreet.Top = (PicY - Frm.TxtStreet.Height) / 2
             Frm.TxtStreet.ForeColor = Color.Black
-            Frm.TxtStreet.Text = Device.PatientPara(3).Value
+            Frm.TxtStreet.Text = Device.PatientPara(PatientNames.Street).Value
 
             'City
             StepY += PicY + ALL2
@@ -246,7 +246,7 @@ Public Class BiLevelST20
             Frm.TxtCity.Left = 0.37 * Frm.PnlCity.Width
             Frm.TxtCity.Top = (PicY - Frm.TxtCity.Height) / 2
             Frm.TxtCity.ForeColor = Color.Black
-            Frm.TxtCity.Text = Device.PatientPara(4).Value
+            Frm.TxtCity.Text = Device.PatientPara(PatientNames.City).Value
 
             'Zip Code
             StepY += PicY + ALL2
@@ -267,7 +267,7 @@ Public Class BiLevelST20
             Frm.TxtZipCode.Left = 0.37 * PicW
             Frm.TxtZipCode.Top = (PicY - Frm.TxtZipCode.Height) / 2
             Frm.TxtZipCode.ForeColor = Color.Black
-            Frm.TxtZipCode.Text = Device.PatientPara(5).Value
+            Frm.TxtZipCode.Text = Device.PatientPara(PatientNames.Zip).Value
 
             'Phone
             StepY += PicY + ALL2
@@ -288,7 +288,7 @@ Public Class BiLevelST20
             Frm.TxtPhone.Left = 0.37 * PicW
             Frm.TxtPhone.Top = (PicY - Frm.TxtPhone.Height) / 2
             Frm.TxtPhone.ForeColor = Color.Black
-            Frm.TxtPhone.Text = Device.PatientPara(12).Value
+            Frm.TxtPhone.Text = Device.PatientPara(PatientNames.Phone).Value
 
             ' The right column restarts at the top of the first row so both columns line up.
             StepY = Frm.PnlPatID.Top
@@ -392,23 +392,23 @@ Public Class BiLevelST20
                 Frm.LblHeightUnit.Text = "in"
             End If
 
-            If Device.PatientPara(8).Value <> 0 Then
+            If Device.PatientPara(PatientNames.Weight).Value <> 0 Then
                 If UnitWeight = 1 Then
                     ' The stored weight is metric, and 2.204623 converts kg to lb for display
                     ' only. A Value/Convert of 80 shows as 176.4.
-                    Frm.TxtWeight.Text = Format(2.204623 * Device.PatientPara(8).Value / Device.PatientPara(8).Convert, "0.0")
+                    Frm.TxtWeight.Text = Format(2.204623 * Device.PatientPara(PatientNames.Weight).Value / Device.PatientPara(PatientNames.Weight).Convert, "0.0")
                 Else
-                    Frm.TxtWeight.Text = Format(Device.PatientPara(8).Value / Device.PatientPara(8).Convert, "0.0")
+                    Frm.TxtWeight.Text = Format(Device.PatientPara(PatientNames.Weight).Value / Device.PatientPara(PatientNames.Weight).Convert, "0.0")
                 End If
             End If
-            If Device.PatientPara(9).Value <> 0 Then
+            If Device.PatientPara(PatientNames.Height).Value <> 0 Then
 
                 If UnitHeight = 1 Then
                     ' 0.393701 converts cm to inches, rounded to whole inches, so 180 shows as 71.
                     ' The metric branch shows the stored value as it is.
-                    Frm.TxtHeight.Text = Math.Round(Device.PatientPara(9).Value * 0.393701, 0)
+                    Frm.TxtHeight.Text = Math.Round(Device.PatientPara(PatientNames.Height).Value * 0.393701, 0)
                 Else
-                    Frm.TxtHeight.Text = Device.PatientPara(9).Value
+                    Frm.TxtHeight.Text = Device.PatientPara(PatientNames.Height).Value
                 End If
             End If
             StepY += PicY + ALL2
@@ -450,8 +450,8 @@ Public Class BiLevelST20
             Frm.TxtMin.Top = (PicY - Frm.TxtMin.Height) / 2
             Frm.TxtMin.ForeColor = Color.Black
 
-            If Device.PatientPara(11).Value <> 0 Then
-                Frm.TxtMin.Text = Device.PatientPara(11).Value
+            If Device.PatientPara(PatientNames.BPdias).Value <> 0 Then
+                Frm.TxtMin.Text = Device.PatientPara(PatientNames.BPdias).Value
             End If
 
             Frm.LblSlash.AutoSize = True
@@ -466,19 +466,19 @@ Public Class BiLevelST20
             Frm.TxtMax.Top = (PicY - Frm.TxtMax.Height) / 2
             Frm.TxtMax.ForeColor = Color.Black
 
-            If Device.PatientPara(10).Value <> 0 Then
-                Frm.TxtMax.Text = Device.PatientPara(10).Value
+            If Device.PatientPara(PatientNames.BPsys).Value <> 0 Then
+                Frm.TxtMax.Text = Device.PatientPara(PatientNames.BPsys).Value
             End If
             If Frm.TxtWeight.Text <> "" And Frm.TxtHeight.Text <> "" Then
-                If Device.PatientPara(9).Value <> 0 Then
+                If Device.PatientPara(PatientNames.Height).Value <> 0 Then
                     Dim Height As Single
                     Dim Weight As Single
                     ' BMI uses the stored values divided by their Convert factors, not the text
                     ' boxes, so the lb/in display choice does not affect it. Example: weight 80
                     ' and height 1.8 give 80 / 3.24 = 24.7. The check above keeps a zero height
                     ' out of the divisor.
-                    Weight = Device.PatientPara(8).Value / Device.PatientPara(8).Convert
-                    Height = Device.PatientPara(9).Value / Device.PatientPara(9).Convert
+                    Weight = Device.PatientPara(PatientNames.Weight).Value / Device.PatientPara(PatientNames.Weight).Convert
+                    Height = Device.PatientPara(PatientNames.Height).Value / Device.PatientPara(PatientNames.Height).Convert
                     Frm.LblBMIValue.Text = Format(Weight / (Height ^ 2), "0.0")
                 End If
             End If
@@ -500,7 +500,7 @@ Public Class BiLevelST20
             Frm.TxtInsurance.Left = 0.37 * PicW
             Frm.TxtInsurance.Top = (PicY - Frm.TxtInsurance.Height) / 2
             Frm.TxtInsurance.ForeColor = Color.Black
-            Frm.TxtInsurance.Text = Device.PatientPara(13).Value
+            Frm.TxtInsurance.Text = Device.PatientPara(PatientNames.Insurance).Value
 
             StepY += PicY + ALL2
             Frm.PnlGP.Left = PicX
@@ -520,7 +520,7 @@ Public Class BiLevelST20
             Frm.TxtGP.Left = 0.37 * PicW
             Frm.TxtGP.Top = (PicY - Frm.TxtGP.Height) / 2
             Frm.TxtGP.ForeColor = Color.Black
-            Frm.TxtGP.Text = Device.PatientPara(14).Value
+            Frm.TxtGP.Text = Device.PatientPara(PatientNames.Physician).Value
 
             'Comment
             StepY += PicY + ALL2
@@ -531,7 +531,7 @@ Public Class BiLevelST20
             Frm.LblComment.Left = PicX + Frm.LblPatient.Left
             Frm.LblComment.Top = StepY + 0.02 * Frm.PnlPatient.Height
             Frm.TxtComment.ForeColor = Color.Black
-            Frm.TxtComment.Text = Device.PatientPara(15).Value
+            Frm.TxtComment.Text = Device.PatientPara(PatientNames.Comment).Value
 
 
             StepY += PicY + ALL2

@@ -89,7 +89,7 @@ Public Class BiLevelST25
             Frm.TxtPatID.Left = 0.37 * panelWidth
             Frm.TxtPatID.Top = (panelHeight - Frm.TxtPatID.Height) / 2
             Frm.TxtPatID.ForeColor = Color.Black
-            Frm.TxtPatID.Text = Device.PatientPara(0).Value
+            Frm.TxtPatID.Text = Device.PatientPara(PatientNames.ID).Value
 
             panelYPos = panelYPos + panelHeight + panelYSpace
             'write LName
@@ -108,7 +108,7 @@ Public Class BiLevelST25
             Frm.TxtLName.Left = 0.37 * panelWidth
             Frm.TxtLName.Top = (panelHeight - Frm.TxtLName.Height) / 2
             Frm.TxtLName.ForeColor = Color.Black
-            Frm.TxtLName.Text = Device.PatientPara(1).Value
+            Frm.TxtLName.Text = Device.PatientPara(PatientNames.LastName).Value
 
             panelYPos = panelYPos + panelHeight + panelYSpace
             'write FName
@@ -127,7 +127,7 @@ Public Class BiLevelST25
             Frm.TxtFName.Left = 0.37 * panelWidth
             Frm.TxtFName.Top = (panelHeight - Frm.TxtFName.Height) / 2
             Frm.TxtFName.ForeColor = Color.Black
-            Frm.TxtFName.Text = Device.PatientPara(2).Value
+            Frm.TxtFName.Text = Device.PatientPara(PatientNames.FirstName).Value
             panelYPos = panelYPos + panelHeight + panelYSpace
 
             'write Sex
@@ -157,9 +157,9 @@ Public Class BiLevelST25
             Frm.RBtnFemale.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
             ' Sex code 1 is male and 2 is female. Any other value, including 0, clears both
             ' buttons.
-            If Device.PatientPara(6).Value = 1 Then
+            If Device.PatientPara(PatientNames.Sex).Value = 1 Then
                 Frm.RBtnMale.Checked = True
-            ElseIf Device.PatientPara(6).Value = 2 Then
+            ElseIf Device.PatientPara(PatientNames.Sex).Value = 2 Then
                 Frm.RBtnFemale.Checked = True
             Else
                 Frm.RBtnMale.Checked = False
@@ -184,11 +184,11 @@ Public Class BiLevelST25
             Frm.TxtBirthday.Top = (panelHeight - Frm.TxtBirthday.Height) / 2
             Frm.TxtBirthday.ForeColor = Color.Black
             ' A stored 0 means no birthday, and the box is left as it was.
-            If Device.PatientPara(7).Value <> 0 Then
+            If Device.PatientPara(PatientNames.Birthday).Value <> 0 Then
                 ' The birthday is packed as year * &H10000 + month * &H100 + day, and integer
                 ' division and masking take it apart. DateSerial rolls an out-of-range month
                 ' or day over into the next month or year instead of failing.
-                Frm.TxtBirthday.Text = DateSerial(Device.PatientPara(7).Value \ &H10000, (Device.PatientPara(7).Value \ &H100) And &HFF, Device.PatientPara(7).Value And &HFF)
+                Frm.TxtBirthday.Text = DateSerial(Device.PatientPara(PatientNames.Birthday).Value \ &H10000, (Device.PatientPara(PatientNames.Birthday).Value \ &H100) And &HFF, Device.PatientPara(PatientNames.Birthday).Value And &HFF)
             End If
             panelYPos = panelYPos + panelHeight + panelYSpace
 
@@ -208,7 +208,7 @@ Public Class BiLevelST25
             Frm.TxtStreet.Left = 0.37 * panelWidth
             Frm.TxtStreet.Top = (panelHeight - Frm.TxtStreet.Height) / 2
             Frm.TxtStreet.ForeColor = Color.Black
-            Frm.TxtStreet.Text = Device.PatientPara(3).Value
+            Frm.TxtStreet.Text = Device.PatientPara(PatientNames.Street).Value
             panelYPos = panelYPos + panelHeight + panelYSpace
 
             'write City
@@ -227,7 +227,7 @@ Public Class BiLevelST25
             Frm.TxtCity.Left = 0.37 * Frm.PnlCity.Width
             Frm.TxtCity.Top = (panelHeight - Frm.TxtCity.Height) / 2
             Frm.TxtCity.ForeColor = Color.Black
-            Frm.TxtCity.Text = Device.PatientPara(4).Value
+            Frm.TxtCity.Text = Device.PatientPara(PatientNames.City).Value
             panelYPos = panelYPos + panelHeight + panelYSpace
             'write ZipCode
             Frm.PnlZipCode.Left = panelXPos
@@ -245,7 +245,7 @@ Public Class BiLevelST25
             Frm.TxtZipCode.Left = 0.37 * panelWidth
             Frm.TxtZipCode.Top = (panelHeight - Frm.TxtZipCode.Height) / 2
             Frm.TxtZipCode.ForeColor = Color.Black
-            Frm.TxtZipCode.Text = Device.PatientPara(5).Value
+            Frm.TxtZipCode.Text = Device.PatientPara(PatientNames.Zip).Value
             panelYPos = panelYPos + panelHeight + panelYSpace
             'write Phone
             Frm.PnlPhone.Left = panelXPos
@@ -263,7 +263,7 @@ Public Class BiLevelST25
             Frm.TxtPhone.Left = 0.37 * panelWidth
             Frm.TxtPhone.Top = (panelHeight - Frm.TxtPhone.Height) / 2
             Frm.TxtPhone.ForeColor = Color.Black
-            Frm.TxtPhone.Text = Device.PatientPara(12).Value
+            Frm.TxtPhone.Text = Device.PatientPara(PatientNames.Phone).Value
             ' The right column starts again at the first row's top.
             panelYPos = Frm.PnlPatID.Top
 
@@ -357,22 +357,22 @@ Public Class BiLevelST25
             ' Weight is stored scaled by Convert, and a 0 leaves the box untouched. The lb
             ' branch multiplies by 2.204623 lb per kg. Example: Value 725 with Convert 10
             ' shows 72.5 kg or 159.8 lb.
-            If Device.PatientPara(8).Value <> 0 Then
+            If Device.PatientPara(PatientNames.Weight).Value <> 0 Then
                 If UnitWeight = 1 Then
-                    Frm.TxtWeight.Text = Format((2.204623 * Device.PatientPara(8).Value) / Device.PatientPara(8).Convert, "0.0")
+                    Frm.TxtWeight.Text = Format((2.204623 * Device.PatientPara(PatientNames.Weight).Value) / Device.PatientPara(PatientNames.Weight).Convert, "0.0")
                 Else
-                    Frm.TxtWeight.Text = Format(Device.PatientPara(8).Value / Device.PatientPara(8).Convert, "0.0")
+                    Frm.TxtWeight.Text = Format(Device.PatientPara(PatientNames.Weight).Value / Device.PatientPara(PatientNames.Weight).Convert, "0.0")
                 End If
             End If
 
-            If Device.PatientPara(9).Value <> 0 Then
+            If Device.PatientPara(PatientNames.Height).Value <> 0 Then
                 If UnitHeight = 1 Then
                     ' Height is stored in cm, and 0.393701 turns it into inches. Math.Round(…,
                     ' 0) rounds halves to the nearest even number. Example: 180 cm shows 71 in
                     ' (70.87).
-                    Frm.TxtHeight.Text = Math.Round(Device.PatientPara(9).Value * 0.393701, 0)
+                    Frm.TxtHeight.Text = Math.Round(Device.PatientPara(PatientNames.Height).Value * 0.393701, 0)
                 Else
-                    Frm.TxtHeight.Text = Device.PatientPara(9).Value
+                    Frm.TxtHeight.Text = Device.PatientPara(PatientNames.Height).Value
                 End If
             End If
             panelYPos = panelYPos + panelHeight + panelYSpace
@@ -413,8 +413,8 @@ Public Class BiLevelST25
             Frm.TxtMin.Left = 0.8 * Frm.PnlBP.Width
             Frm.TxtMin.Top = (panelHeight - Frm.TxtMin.Height) / 2
             Frm.TxtMin.ForeColor = Color.Black
-            If Device.PatientPara(11).Value <> 0 Then
-                Frm.TxtMin.Text = Device.PatientPara(11).Value
+            If Device.PatientPara(PatientNames.BPdias).Value <> 0 Then
+                Frm.TxtMin.Text = Device.PatientPara(PatientNames.BPdias).Value
             End If
             Frm.LblSlash.AutoSize = True
             Frm.LblSlash.Text = "/"
@@ -426,17 +426,17 @@ Public Class BiLevelST25
             Frm.TxtMax.Left = 0.6 * Frm.PnlBP.Width
             Frm.TxtMax.Top = (panelHeight - Frm.TxtMax.Height) / 2
             Frm.TxtMax.ForeColor = Color.Black
-            If Device.PatientPara(10).Value <> 0 Then
-                Frm.TxtMax.Text = Device.PatientPara(10).Value
+            If Device.PatientPara(PatientNames.BPsys).Value <> 0 Then
+                Frm.TxtMax.Text = Device.PatientPara(PatientNames.BPsys).Value
             End If
             ' BMI is worked out from the stored values, not from the text boxes, so the lb/in
             ' choice does not change it. It needs both boxes filled and a non-zero height;
             ' otherwise the label keeps its previous text. Example: 725 / 10 = 72.5 and, with
             ' Convert 100, 180 / 100 = 1.8 give 72.5 / 3.24 = 22.4.
             If Frm.TxtWeight.Text <> "" And Frm.TxtHeight.Text <> "" Then
-                If Device.PatientPara(9).Value <> 0 Then
-                    Dim weight As Single = Device.PatientPara(8).Value / Device.PatientPara(8).Convert
-                    Dim patientHeight As Single = Device.PatientPara(9).Value / Device.PatientPara(9).Convert
+                If Device.PatientPara(PatientNames.Height).Value <> 0 Then
+                    Dim weight As Single = Device.PatientPara(PatientNames.Weight).Value / Device.PatientPara(PatientNames.Weight).Convert
+                    Dim patientHeight As Single = Device.PatientPara(PatientNames.Height).Value / Device.PatientPara(PatientNames.Height).Convert
                     Frm.LblBMIValue.Text = Format(weight / (patientHeight ^ 2), "0.0")
                 End If
             End If
@@ -457,7 +457,7 @@ Public Class BiLevelST25
             Frm.TxtInsurance.Left = 0.37 * panelWidth
             Frm.TxtInsurance.Top = (panelHeight - Frm.TxtInsurance.Height) / 2
             Frm.TxtInsurance.ForeColor = Color.Black
-            Frm.TxtInsurance.Text = Device.PatientPara(13).Value
+            Frm.TxtInsurance.Text = Device.PatientPara(PatientNames.Insurance).Value
             panelYPos = panelYPos + panelHeight + panelYSpace
             'write GP
             Frm.PnlGP.Left = panelXPos
@@ -475,7 +475,7 @@ Public Class BiLevelST25
             Frm.TxtGP.Left = 0.37 * panelWidth
             Frm.TxtGP.Top = (panelHeight - Frm.TxtGP.Height) / 2
             Frm.TxtGP.ForeColor = Color.Black
-            Frm.TxtGP.Text = Device.PatientPara(14).Value
+            Frm.TxtGP.Text = Device.PatientPara(PatientNames.Physician).Value
             panelYPos = panelYPos + panelHeight + panelYSpace
 
             'write heading comment
@@ -487,7 +487,7 @@ Public Class BiLevelST25
             Frm.LblComment.Top = panelYPos + 0.02 * Frm.PnlPatient.Height
             'write comment
             Frm.TxtComment.ForeColor = Color.Black
-            Frm.TxtComment.Text = Device.PatientPara(15).Value
+            Frm.TxtComment.Text = Device.PatientPara(PatientNames.Comment).Value
             panelYPos = panelYPos + panelHeight + panelYSpace
             ' The comment box spans three rows plus the two gaps between them.
             Frm.TxtComment.Height = 3 * panelHeight + 2 * panelYSpace

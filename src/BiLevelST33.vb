@@ -94,7 +94,7 @@ Public Class BiLevelST33
             Frm.TxtPatID.Left = CInt(0.37 * PnlWidth)
             Frm.TxtPatID.Top = CInt((PnlHeight - Frm.TxtPatID.Height) / 2)
             Frm.TxtPatID.ForeColor = Color.Black
-            Frm.TxtPatID.Text = PatientPara(0).Value
+            Frm.TxtPatID.Text = PatientPara(PatientNames.ID).Value
 
             ' Last name
             Y = Y + PnlHeight + T
@@ -113,7 +113,7 @@ Public Class BiLevelST33
             Frm.TxtLName.Left = CInt(0.37 * PnlWidth)
             Frm.TxtLName.Top = CInt((PnlHeight - Frm.TxtLName.Height) / 2)
             Frm.TxtLName.ForeColor = Color.Black
-            Frm.TxtLName.Text = PatientPara(1).Value
+            Frm.TxtLName.Text = PatientPara(PatientNames.LastName).Value
 
             ' First name
             Y = Y + PnlHeight + T
@@ -132,7 +132,7 @@ Public Class BiLevelST33
             Frm.TxtFName.Left = CInt(0.37 * PnlWidth)
             Frm.TxtFName.Top = CInt((PnlHeight - Frm.TxtFName.Height) / 2)
             Frm.TxtFName.ForeColor = Color.Black
-            Frm.TxtFName.Text = PatientPara(2).Value
+            Frm.TxtFName.Text = PatientPara(PatientNames.FirstName).Value
 
             ' Sex
             Y = Y + PnlHeight + T
@@ -161,9 +161,9 @@ Public Class BiLevelST33
             Frm.RBtnMale.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
             Frm.RBtnFemale.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
             ' Sex code 1 checks male and 2 checks female. Any other value leaves both unchecked.
-            If PatientPara(6).Value = 1 Then
+            If PatientPara(PatientNames.Sex).Value = 1 Then
                 Frm.RBtnMale.Checked = True
-            ElseIf PatientPara(6).Value = 2 Then
+            ElseIf PatientPara(PatientNames.Sex).Value = 2 Then
                 Frm.RBtnFemale.Checked = True
             Else
                 Frm.RBtnMale.Checked = False
@@ -188,12 +188,12 @@ Public Class BiLevelST33
             Frm.TxtBirthday.Top = CInt((PnlHeight - Frm.TxtBirthday.Height) / 2)
             Frm.TxtBirthday.ForeColor = Color.Black
             ' A zero birthday leaves the text box untouched.
-            If PatientPara(7).Value <> 0 Then
+            If PatientPara(PatientNames.Birthday).Value <> 0 Then
                 ' The birthday is packed into one integer: the year sits above bit 16, the month
                 ' in bits 8 to 15 and the day in the low byte. For example, 15 March 1970 is
                 ' stored as 1970*65536 + 3*256 + 15 = 129106703. A stored 0 means no date, and the
                 ' box then keeps whatever text it already had.
-                Frm.TxtBirthday.Text = DateSerial(PatientPara(7).Value \ 65536, (PatientPara(7).Value \ 256) And 255, (PatientPara(7).Value) And 255)
+                Frm.TxtBirthday.Text = DateSerial(PatientPara(PatientNames.Birthday).Value \ 65536, (PatientPara(PatientNames.Birthday).Value \ 256) And 255, (PatientPara(PatientNames.Birthday).Value) And 255)
             End If
 
             ' Street
@@ -213,7 +213,7 @@ Public Class BiLevelST33
             Frm.TxtStreet.Left = CInt(0.37 * PnlWidth)
             Frm.TxtStreet.Top = CInt((PnlHeight - Frm.TxtStreet.Height) / 2)
             Frm.TxtStreet.ForeColor = Color.Black
-            Frm.TxtStreet.Text = PatientPara(3).Value
+            Frm.TxtStreet.Text = PatientPara(PatientNames.Street).Value
 
             ' City
             Y = Y + PnlHeight + T
@@ -232,7 +232,7 @@ Public Class BiLevelST33
             Frm.TxtCity.Left = CInt(0.37 * Frm.PnlCity.Width)
             Frm.TxtCity.Top = CInt((PnlHeight - Frm.TxtCity.Height) / 2)
             Frm.TxtCity.ForeColor = Color.Black
-            Frm.TxtCity.Text = PatientPara(4).Value
+            Frm.TxtCity.Text = PatientPara(PatientNames.City).Value
 
             ' Zip
             Y = Y + PnlHeight + T
@@ -251,7 +251,7 @@ Public Class BiLevelST33
             Frm.TxtZipCode.Left = CInt(0.37 * PnlWidth)
             Frm.TxtZipCode.Top = CInt((PnlHeight - Frm.TxtZipCode.Height) / 2)
             Frm.TxtZipCode.ForeColor = Color.Black
-            Frm.TxtZipCode.Text = PatientPara(5).Value
+            Frm.TxtZipCode.Text = PatientPara(PatientNames.Zip).Value
 
             ' Phone
             Y = Y + PnlHeight + T
@@ -270,7 +270,7 @@ Public Class BiLevelST33
             Frm.TxtPhone.Left = CInt(0.37 * PnlWidth)
             Frm.TxtPhone.Top = CInt((PnlHeight - Frm.TxtPhone.Height) / 2)
             Frm.TxtPhone.ForeColor = Color.Black
-            Frm.TxtPhone.Text = PatientPara(12).Value
+            Frm.TxtPhone.Text = PatientPara(PatientNames.Phone).Value
 
 
             ' ********************************************** Kolumne 2 *******************************
@@ -364,23 +364,23 @@ Public Class BiLevelST33
                 Frm.LblHeightUnit.Text = "in"
             End If
 
-            If PatientPara(8).Value <> 0 Then
+            If PatientPara(PatientNames.Weight).Value <> 0 Then
                 If UnitWeight = 1 Then
                     ' The weight is stored scaled by Convert and in kilograms. The pound view
                     ' multiplies by 2.204623. Example with Convert 10: Value 750 is 75.0 kg, shown
                     ' as 165.3 lb.
-                    Frm.TxtWeight.Text = Format((2.204623 * PatientPara(8).Value) / PatientPara(8).Convert, "0.0")
+                    Frm.TxtWeight.Text = Format((2.204623 * PatientPara(PatientNames.Weight).Value) / PatientPara(PatientNames.Weight).Convert, "0.0")
                 Else
-                    Frm.TxtWeight.Text = Format(PatientPara(8).Value / PatientPara(8).Convert, "0.0")
+                    Frm.TxtWeight.Text = Format(PatientPara(PatientNames.Weight).Value / PatientPara(PatientNames.Weight).Convert, "0.0")
                 End If
             End If
-            If PatientPara(9).Value <> 0 Then
+            If PatientPara(PatientNames.Height).Value <> 0 Then
                 If UnitHeight = 1 Then
                     ' The height is stored as whole centimetres. Inches are rounded to whole
                     ' numbers, so 180 cm shows as 71.
-                    Frm.TxtHeight.Text = Math.Round(PatientPara(9).Value * 0.393701, 0)
+                    Frm.TxtHeight.Text = Math.Round(PatientPara(PatientNames.Height).Value * 0.393701, 0)
                 Else
-                    Frm.TxtHeight.Text = PatientPara(9).Value
+                    Frm.TxtHeight.Text = PatientPara(PatientNames.Height).Value
                 End If
             End If
 
@@ -420,8 +420,8 @@ Public Class BiLevelST33
             Frm.TxtMin.Left = CInt(0.8 * Frm.PnlBP.Width)
             Frm.TxtMin.Top = CInt((PnlHeight - Frm.TxtMin.Height) / 2)
             Frm.TxtMin.ForeColor = Color.Black
-            If PatientPara(11).Value <> 0 Then
-                Frm.TxtMin.Text = PatientPara(11).Value
+            If PatientPara(PatientNames.BPdias).Value <> 0 Then
+                Frm.TxtMin.Text = PatientPara(PatientNames.BPdias).Value
             End If
             Frm.LblSlash.AutoSize = True
             Frm.LblSlash.Text = "/"
@@ -435,8 +435,8 @@ Public Class BiLevelST33
             Frm.TxtMax.Left = CInt(0.6 * Frm.PnlBP.Width)
             Frm.TxtMax.Top = CInt((PnlHeight - Frm.TxtMax.Height) / 2)
             Frm.TxtMax.ForeColor = Color.Black
-            If PatientPara(10).Value <> 0 Then
-                Frm.TxtMax.Text = PatientPara(10).Value
+            If PatientPara(PatientNames.BPsys).Value <> 0 Then
+                Frm.TxtMax.Text = PatientPara(PatientNames.BPsys).Value
             End If
 
             ' BMI is computed from the stored values, not the text boxes, so the kg/lb and cm/in
@@ -444,11 +444,11 @@ Public Class BiLevelST33
             ' 1.80 m give 75 / 3.24 = 23.1. A zero height is skipped, which keeps the division
             ' away from zero.
             If Frm.TxtWeight.Text <> "" And Frm.TxtHeight.Text <> "" Then
-                If PatientPara(9).Value <> 0 Then
+                If PatientPara(PatientNames.Height).Value <> 0 Then
                     Dim Weight As Single
                     Dim Height As Single
-                    Weight = PatientPara(8).Value / PatientPara(8).Convert
-                    Height = PatientPara(9).Value / PatientPara(9).Convert
+                    Weight = PatientPara(PatientNames.Weight).Value / PatientPara(PatientNames.Weight).Convert
+                    Height = PatientPara(PatientNames.Height).Value / PatientPara(PatientNames.Height).Convert
                     Frm.LblBMIValue.Text = Format(Weight / (Height ^ 2), "0.0")
                 End If
             End If
@@ -470,7 +470,7 @@ Public Class BiLevelST33
             Frm.TxtInsurance.Left = CInt(0.37 * PnlWidth)
             Frm.TxtInsurance.Top = CInt((PnlHeight - Frm.TxtInsurance.Height) / 2)
             Frm.TxtInsurance.ForeColor = Color.Black
-            Frm.TxtInsurance.Text = PatientPara(13).Value
+            Frm.TxtInsurance.Text = PatientPara(PatientNames.Insurance).Value
 
             ' GP
             Y = Y + PnlHeight + T
@@ -489,7 +489,7 @@ Public Class BiLevelST33
             Frm.TxtGP.Left = CInt(0.37 * PnlWidth)
             Frm.TxtGP.Top = CInt((PnlHeight - Frm.TxtGP.Height) / 2)
             Frm.TxtGP.ForeColor = Color.Black
-            Frm.TxtGP.Text = PatientPara(14).Value
+            Frm.TxtGP.Text = PatientPara(PatientNames.Physician).Value
 
             ' Comment
             Y = Y + PnlHeight + T
@@ -500,7 +500,7 @@ Public Class BiLevelST33
             Frm.LblComment.Left = CInt(X + Frm.LblPatient.Left)
             Frm.LblComment.Top = CInt(Y + 0.02 * Frm.PnlPatient.Height)
             Frm.TxtComment.ForeColor = Color.Black
-            Frm.TxtComment.Text = PatientPara(15).Value
+            Frm.TxtComment.Text = PatientPara(PatientNames.Comment).Value
             Y = Y + PnlHeight + T
             ' The comment box spans three row heights plus the two gaps between them, so its
             ' bottom lines up with three stacked rows.

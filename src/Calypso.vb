@@ -903,7 +903,7 @@ Public Class Calypso
             .Left = 0.37 * LW
             .Top = (LH - Frm.TxtPatID.Height) / 2
             .ForeColor = Color.Black
-            .Text = PatientPara(0).Value
+            .Text = PatientPara(PatientNames.ID).Value
          End With
 
          'LName
@@ -931,7 +931,7 @@ Public Class Calypso
             .Left = 0.37 * LW
             .Top = (LH - Frm.TxtLName.Height) / 2
             .ForeColor = Color.Black
-            .Text = PatientPara(1).Value
+            .Text = PatientPara(PatientNames.LastName).Value
          End With
 
 
@@ -960,7 +960,7 @@ Public Class Calypso
             .Left = 0.37 * LW
             .Top = (LH - Frm.TxtFName.Height) / 2
             .ForeColor = Color.Black
-            .Text = PatientPara(2).Value
+            .Text = PatientPara(PatientNames.FirstName).Value
          End With
 
          'Sex
@@ -1005,12 +1005,12 @@ Public Class Calypso
          Frm.RBtnFemale.Text = PRFrmMain.PatLng(17)
 
 
-         ' PatientPara(6) holds 1 for male and 2 for female. Any other value leaves both
+         ' PatientPara(PatientNames.Sex) holds 1 for male and 2 for female. Any other value leaves both
          ' buttons unchecked.
-         If PatientPara(6).Value = 1 Then
+         If PatientPara(PatientNames.Sex).Value = 1 Then
 
             Frm.RBtnMale.Checked = True
-         ElseIf PatientPara(6).Value = 2 Then
+         ElseIf PatientPara(PatientNames.Sex).Value = 2 Then
 
             Frm.RBtnFemale.Checked = True
          Else
@@ -1046,8 +1046,8 @@ Public Class Calypso
             .ForeColor = Color.Black
             ' The birthday is packed as year * 65536 + month * 256 + day. Zero means not set
             ' and leaves the box as it is.
-            If PatientPara(7).Value <> 0 Then
-               .Text = DateSerial((PatientPara(7).Value \ 65536), ((PatientPara(7).Value \ 256) And 255), (PatientPara(7).Value And 255))
+            If PatientPara(PatientNames.Birthday).Value <> 0 Then
+               .Text = DateSerial((PatientPara(PatientNames.Birthday).Value \ 65536), ((PatientPara(PatientNames.Birthday).Value \ 256) And 255), (PatientPara(PatientNames.Birthday).Value And 255))
             End If
          End With
 
@@ -1075,7 +1075,7 @@ Public Class Calypso
             .Left = 0.37 * LW
             .Top = (LH - Frm.TxtStreet.Height) / 2
             .ForeColor = Color.Black
-            .Text = PatientPara(3).Value
+            .Text = PatientPara(PatientNames.Street).Value
          End With
 
 
@@ -1104,7 +1104,7 @@ Public Class Calypso
             .Left = 0.37 * Frm.PnlCity.Width
             .Top = (LH - Frm.TxtCity.Height) / 2
             .ForeColor = Color.Black
-            .Text = PatientPara(4).Value
+            .Text = PatientPara(PatientNames.City).Value
          End With
 
          'Zip Code
@@ -1133,7 +1133,7 @@ Public Class Calypso
             .Top = (LH - Frm.TxtZipCode.Height) / 2
             .ForeColor = Color.Black
 
-            .Text = PatientPara(5).Value
+            .Text = PatientPara(PatientNames.Zip).Value
          End With
 
          'Phone
@@ -1161,7 +1161,7 @@ Public Class Calypso
             .Top = (LH - Frm.TxtPhone.Height) / 2
             .ForeColor = Color.Black
 
-            .Text = PatientPara(12).Value
+            .Text = PatientPara(PatientNames.Phone).Value
          End With
 #End Region
 
@@ -1294,19 +1294,19 @@ Public Class Calypso
          ' Weight and height are stored in metric units and converted only for display: kg
          ' times 2.204623 for lb, height times 0.393701 rounded for inches. Zero means not
          ' entered and leaves the box unchanged.
-         If PatientPara(8).Value <> 0 Then
+         If PatientPara(PatientNames.Weight).Value <> 0 Then
             If UnitWeight = 1 Then
-               Frm.TxtWeight.Text = Format(2.204623 * PatientPara(8).Value / PatientPara(8).Convert, "0.0")
+               Frm.TxtWeight.Text = Format(2.204623 * PatientPara(PatientNames.Weight).Value / PatientPara(PatientNames.Weight).Convert, "0.0")
             Else
-               Frm.TxtWeight.Text = Format(PatientPara(8).Value / PatientPara(8).Convert, "0.0")
+               Frm.TxtWeight.Text = Format(PatientPara(PatientNames.Weight).Value / PatientPara(PatientNames.Weight).Convert, "0.0")
             End If
          End If
 
-         If PatientPara(9).Value <> 0 Then
+         If PatientPara(PatientNames.Height).Value <> 0 Then
             If UnitHeight = 1 Then
-               Frm.TxtHeight.Text = Math.Round(PatientPara(9).Value * 0.393701, 0)
+               Frm.TxtHeight.Text = Math.Round(PatientPara(PatientNames.Height).Value * 0.393701, 0)
             Else
-               Frm.TxtHeight.Text = PatientPara(9).Value
+               Frm.TxtHeight.Text = PatientPara(PatientNames.Height).Value
             End If
 
          End If
@@ -1364,8 +1364,8 @@ Public Class Calypso
             .Left = 0.8 * Frm.PnlBP.Width
             .Top = (LH - Frm.TxtMin.Height) / 2
             .ForeColor = Color.Black
-            If PatientPara(11).Value <> 0 Then
-               .Text = PatientPara(11).Value
+            If PatientPara(PatientNames.BPdias).Value <> 0 Then
+               .Text = PatientPara(PatientNames.BPdias).Value
             End If
          End With
 
@@ -1385,17 +1385,17 @@ Public Class Calypso
             .Left = 0.6 * Frm.PnlBP.Width
             .Top = (LH - Frm.TxtMax.Height) / 2
             .ForeColor = Color.Black
-            If PatientPara(10).Value <> 0 Then
-               .Text = PatientPara(10).Value
+            If PatientPara(PatientNames.BPsys).Value <> 0 Then
+               .Text = PatientPara(PatientNames.BPsys).Value
             End If
          End With
 
          'BMI Calculation:
          If Frm.TxtWeight.Text <> "" And Frm.TxtHeight.Text <> "" Then
-            If PatientPara(9).Value <> 0 Then
+            If PatientPara(PatientNames.Height).Value <> 0 Then
 
-               Dim kg As Single = PatientPara(8).Value / PatientPara(8).Convert
-               Dim m As Single = PatientPara(9).Value / PatientPara(9).Convert
+               Dim kg As Single = PatientPara(PatientNames.Weight).Value / PatientPara(PatientNames.Weight).Convert
+               Dim m As Single = PatientPara(PatientNames.Height).Value / PatientPara(PatientNames.Height).Convert
                Frm.LblBMIValue.Text = Format(kg / (m ^ 2), "0.0")
             End If
          End If
@@ -1424,7 +1424,7 @@ Public Class Calypso
             .Left = 0.37 * LW
             .Top = (LH - Frm.TxtInsurance.Height) / 2
             .ForeColor = Color.Black
-            .Text = PatientPara(13).Value
+            .Text = PatientPara(PatientNames.Insurance).Value
          End With
 
          'GP
@@ -1452,7 +1452,7 @@ Public Class Calypso
             .Left = 0.37 * LW
             .Top = (LH - Frm.TxtGP.Height) / 2
             .ForeColor = Color.Black
-            .Text = PatientPara(14).Value
+            .Text = PatientPara(PatientNames.Physician).Value
          End With
 #End Region
 
@@ -1473,7 +1473,7 @@ Public Class Calypso
 
          With Frm.TxtComment                         'Comment Text box in PnlPatient
             .ForeColor = Color.Black
-            .Text = PatientPara(15).Value
+            .Text = PatientPara(PatientNames.Comment).Value
          End With
          Top = Top + LH + pnHDist
          With Frm.TxtComment

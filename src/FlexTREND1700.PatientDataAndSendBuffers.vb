@@ -134,51 +134,51 @@ Partial Public Class FlexTREND1700
                     ' Text is stored as 16-bit little-endian characters, 32 characters (64 bytes)
                     ' per field. Zero characters are skipped rather than ending the text.
                     Bytetemp3 = PatientData(Bytec) + PatientData(Bytec + 1) * 256
-                    If Not Bytetemp3 = 0 Then PatientPara(0).Saved = PatientPara(0).Saved & ChrW(Bytetemp3)
+                    If Not Bytetemp3 = 0 Then PatientPara(PatientNames.ID).Saved = PatientPara(PatientNames.ID).Saved & ChrW(Bytetemp3)
                     Bytec = Bytec + 2
                 Next
                 ' RTrim removes only trailing spaces. The zero characters were already dropped.
-                PatientPara(0).Saved = RTrim(PatientPara(0).Saved)
+                PatientPara(PatientNames.ID).Saved = RTrim(PatientPara(PatientNames.ID).Saved)
                 Bytec = 64
                 For Bytez = 0 To 31
                     Bytetemp3 = PatientData(Bytec) + PatientData(Bytec + 1) * 256
-                    If Not Bytetemp3 = 0 Then PatientPara(1).Saved = PatientPara(1).Saved & ChrW(Bytetemp3)
+                    If Not Bytetemp3 = 0 Then PatientPara(PatientNames.LastName).Saved = PatientPara(PatientNames.LastName).Saved & ChrW(Bytetemp3)
                     Bytec = Bytec + 2
                 Next
-                PatientPara(1).Saved = RTrim(PatientPara(1).Saved)
+                PatientPara(PatientNames.LastName).Saved = RTrim(PatientPara(PatientNames.LastName).Saved)
                 Bytec = 128
                 For Bytez = 0 To 31
                     Bytetemp3 = PatientData(Bytec) + PatientData(Bytec + 1) * 256
-                    If Not Bytetemp3 = 0 Then PatientPara(2).Saved = PatientPara(2).Saved & ChrW(Bytetemp3)
+                    If Not Bytetemp3 = 0 Then PatientPara(PatientNames.FirstName).Saved = PatientPara(PatientNames.FirstName).Saved & ChrW(Bytetemp3)
                     Bytec = Bytec + 2
                 Next
-                PatientPara(2).Saved = RTrim(PatientPara(2).Saved)
+                PatientPara(PatientNames.FirstName).Saved = RTrim(PatientPara(PatientNames.FirstName).Saved)
                 Bytec = 192
                 For Bytez = 0 To 31
                     Bytetemp3 = PatientData(Bytec) + PatientData(Bytec + 1) * 256
-                    If Not Bytetemp3 = 0 Then PatientPara(3).Saved = PatientPara(3).Saved & ChrW(Bytetemp3)
+                    If Not Bytetemp3 = 0 Then PatientPara(PatientNames.Street).Saved = PatientPara(PatientNames.Street).Saved & ChrW(Bytetemp3)
                     Bytec = Bytec + 2
                 Next
-                PatientPara(3).Saved = RTrim(PatientPara(3).Saved)
+                PatientPara(PatientNames.Street).Saved = RTrim(PatientPara(PatientNames.Street).Saved)
 
                 Bytec = 256
                 For Bytez = 0 To 31
                     Bytetemp3 = PatientData(Bytec) + PatientData(Bytec + 1) * 256
-                    If Not Bytetemp3 = 0 Then PatientPara(4).Saved = PatientPara(4).Saved & ChrW(Bytetemp3)
+                    If Not Bytetemp3 = 0 Then PatientPara(PatientNames.City).Saved = PatientPara(PatientNames.City).Saved & ChrW(Bytetemp3)
                     Bytec = Bytec + 2
                 Next
-                PatientPara(4).Saved = RTrim(PatientPara(4).Saved)
+                PatientPara(PatientNames.City).Saved = RTrim(PatientPara(PatientNames.City).Saved)
                 Bytec = 320
                 ' This field holds only 16 characters, bytes 320 to 351.
                 For Bytez = 0 To 15
                     Bytetemp3 = PatientData(Bytec) + PatientData(Bytec + 1) * 256
-                    If Not Bytetemp3 = 0 Then PatientPara(5).Saved = PatientPara(5).Saved & ChrW(Bytetemp3)
+                    If Not Bytetemp3 = 0 Then PatientPara(PatientNames.Zip).Saved = PatientPara(PatientNames.Zip).Saved & ChrW(Bytetemp3)
                     Bytec = Bytec + 2
                 Next
-                PatientPara(5).Saved = RTrim(PatientPara(5).Saved)
+                PatientPara(PatientNames.Zip).Saved = RTrim(PatientPara(PatientNames.Zip).Saved)
                 'Patientenart
                 Bytec = 352
-                PatientPara(6).Saved = CLng(PatientData(Bytec))
+                PatientPara(PatientNames.Sex).Saved = CLng(PatientData(Bytec))
                 'Geburtsdatum
                 Bytec = 353
                 Bytetemp0 = PatientData(Bytec)
@@ -187,59 +187,59 @@ Partial Public Class FlexTREND1700
                 ' All four bytes at zero give 0. Otherwise bytes 1, 2 and word 3 give 3 * 65536 +
                 ' 2 * 256 + 1 = 197121.
                 If Bytetemp0 = 0 And Bytetemp1 = 0 And Bytetemp2 = 0 Then
-                    PatientPara(7).Saved = 0
+                    PatientPara(PatientNames.Birthday).Saved = 0
                 Else
-                    PatientPara(7).Saved = Bytetemp2 * CLng(65536) + Bytetemp1 * 256 + Bytetemp0
+                    PatientPara(PatientNames.Birthday).Saved = Bytetemp2 * CLng(65536) + Bytetemp1 * 256 + Bytetemp0
                 End If
                 'ID
                 Bytec = 357
-                PatientPara(8).Saved = PatientData(Bytec) + PatientData(Bytec + 1) * 256
+                PatientPara(PatientNames.Weight).Saved = PatientData(Bytec) + PatientData(Bytec + 1) * 256
                 'Geschlecht
                 Bytec = 359
-                PatientPara(9).Saved = PatientData(Bytec)
+                PatientPara(PatientNames.Height).Saved = PatientData(Bytec)
 
                 'Größe
                 Bytec = 360
                 BCounter = PatientData(Bytec) + PatientData(Bytec + 1) * 256
-                PatientPara(10).Saved = BCounter
+                PatientPara(PatientNames.BPsys).Saved = BCounter
                 'Gewicht
                 Bytec = 362
                 BCounter = PatientData(Bytec) + PatientData(Bytec + 1) * 256
-                PatientPara(11).Saved = BCounter
+                PatientPara(PatientNames.BPdias).Saved = BCounter
 
                 'Adresse
                 Bytec = 364
                 For Bytez = 0 To 31
                     BCounter = PatientData(Bytec) + PatientData(Bytec + 1) * 256
-                    If Not BCounter = 0 Then PatientPara(12).Saved = PatientPara(12).Saved & ChrW(BCounter)
+                    If Not BCounter = 0 Then PatientPara(PatientNames.Phone).Saved = PatientPara(PatientNames.Phone).Saved & ChrW(BCounter)
                     Bytec = Bytec + 2
                 Next
-                PatientPara(12).Saved = RTrim(PatientPara(12).Saved)
+                PatientPara(PatientNames.Phone).Saved = RTrim(PatientPara(PatientNames.Phone).Saved)
                 Bytec = 428
                 For Bytez = 0 To 31
                     BCounter = PatientData(Bytec) + PatientData(Bytec + 1) * 256
-                    If Not BCounter = 0 Then PatientPara(13).Saved = PatientPara(13).Saved & ChrW(BCounter)
+                    If Not BCounter = 0 Then PatientPara(PatientNames.Insurance).Saved = PatientPara(PatientNames.Insurance).Saved & ChrW(BCounter)
                     Bytec = Bytec + 2
                 Next
-                PatientPara(13).Saved = RTrim(PatientPara(13).Saved)
+                PatientPara(PatientNames.Insurance).Saved = RTrim(PatientPara(PatientNames.Insurance).Saved)
                 'ID-Daten
                 Bytec = 492
                 For Bytez = 0 To 31
                     BCounter = PatientData(Bytec) + PatientData(Bytec + 1) * 256
-                    If Not BCounter = 0 Then PatientPara(14).Saved = PatientPara(14).Saved & ChrW(BCounter)
+                    If Not BCounter = 0 Then PatientPara(PatientNames.Physician).Saved = PatientPara(PatientNames.Physician).Saved & ChrW(BCounter)
                     Bytec = Bytec + 2
                 Next
-                PatientPara(14).Saved = RTrim(PatientPara(14).Saved)
+                PatientPara(PatientNames.Physician).Saved = RTrim(PatientPara(PatientNames.Physician).Saved)
                 'Bezeichnung
                 Bytec = 556
                 ' 1024 characters from byte 556 end at byte 2603, the last index checked in
                 ' ReadPatientData.
                 For Bytez = 0 To 1023
                     BCounter = PatientData(Bytec) + PatientData(Bytec + 1) * 256
-                    If Not BCounter = 0 Then PatientPara(15).Saved = PatientPara(15).Saved & ChrW(BCounter)
+                    If Not BCounter = 0 Then PatientPara(PatientNames.Comment).Saved = PatientPara(PatientNames.Comment).Saved & ChrW(BCounter)
                     Bytec = Bytec + 2
                 Next
-                PatientPara(15).Saved = RTrim(PatientPara(15).Saved)
+                PatientPara(PatientNames.Comment).Saved = RTrim(PatientPara(PatientNames.Comment).Saved)
 
             Else
                 ' Kopieren der Daten aus .Saved nach .Value

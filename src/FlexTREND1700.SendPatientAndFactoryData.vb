@@ -262,9 +262,9 @@ Partial Public Class FlexTREND1700
                 ' m and is squared to 3.0625.
                 If .TxtWeight.Text <> "" And .TxtHeight.Text <> "" Then
                     ' The height check keeps the BMI division from dividing by zero.
-                    If PatientPara(9).Value <> 0 Then
-                        BMIGewicht = PatientPara(8).Value / PatientPara(8).Convert
-                        BMIHoehe = PatientPara(9).Value
+                    If PatientPara(PatientNames.Height).Value <> 0 Then
+                        BMIGewicht = PatientPara(PatientNames.Weight).Value / PatientPara(PatientNames.Weight).Convert
+                        BMIHoehe = PatientPara(PatientNames.Height).Value
                         If .RBtnLb.Checked Then
                             BMIGewicht = BMIGewicht * 0.45359237
                         End If

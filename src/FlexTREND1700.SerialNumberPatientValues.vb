@@ -61,18 +61,18 @@ Inherits Device
             Dim PanelGap As Integer
 
             With Frm
-                .TxtPatID.Text = CStr(Device.PatientPara(0).Value)
+                .TxtPatID.Text = CStr(Device.PatientPara(PatientNames.ID).Value)
                 .TxtPatID.ForeColor = Color.Black
-                .TxtLName.Text = CStr(Device.PatientPara(1).Value)
+                .TxtLName.Text = CStr(Device.PatientPara(PatientNames.LastName).Value)
                 .TxtLName.ForeColor = Color.Black
-                .TxtFName.Text = CStr(Device.PatientPara(2).Value)
+                .TxtFName.Text = CStr(Device.PatientPara(PatientNames.FirstName).Value)
                 .TxtFName.ForeColor = Color.Black
 
 
                 ' A value of 1 is male and 2 is female. Any other value clears both buttons.
-                If Device.PatientPara(6).Value = 1 Then
+                If Device.PatientPara(PatientNames.Sex).Value = 1 Then
                     .RBtnMale.Checked = True
-                ElseIf Device.PatientPara(6).Value = 2 Then
+                ElseIf Device.PatientPara(PatientNames.Sex).Value = 2 Then
                     .RBtnFemale.Checked = True
                 Else
                     .RBtnMale.Checked = False
@@ -85,10 +85,10 @@ Inherits Device
                 ' IsInitialized is flipped here and flipped back after the birthday is set, so it
                 ' ends at its previous value.
                 .IsInitialized = Not .IsInitialized
-                If Device.PatientPara(7).Value <> 0 Then
+                If Device.PatientPara(PatientNames.Birthday).Value <> 0 Then
                     ' The date is packed as year * 65536 + month * 256 + day. For example,
                     ' 1980-05-17 is 129762577.
-                    .TxtBirthday.Text = DateSerial(CInt(Device.PatientPara(7).Value \ &H10000), CInt((Device.PatientPara(7).Value \ &H100) And &HFF), CInt(Device.PatientPara(7).Value And &HFF)).ToShortDateString
+                    .TxtBirthday.Text = DateSerial(CInt(Device.PatientPara(PatientNames.Birthday).Value \ &H10000), CInt((Device.PatientPara(PatientNames.Birthday).Value \ &H100) And &HFF), CInt(Device.PatientPara(PatientNames.Birthday).Value And &HFF)).ToShortDateString
                 Else
                     .TxtBirthday.Text = ""
                 End If
@@ -96,13 +96,13 @@ Inherits Device
                 ' This restores IsInitialized to its value before the birthday was set.
                 .IsInitialized = Not .IsInitialized
 
-                .TxtStreet.Text = CStr(Device.PatientPara(3).Value)
+                .TxtStreet.Text = CStr(Device.PatientPara(PatientNames.Street).Value)
                 .TxtStreet.ForeColor = Color.Black
-                .TxtCity.Text = CStr(Device.PatientPara(4).Value)
+                .TxtCity.Text = CStr(Device.PatientPara(PatientNames.City).Value)
                 .TxtCity.ForeColor = Color.Black
-                .TxtZipCode.Text = CStr(Device.PatientPara(5).Value)
+                .TxtZipCode.Text = CStr(Device.PatientPara(PatientNames.Zip).Value)
                 .TxtZipCode.ForeColor = Color.Black
-                .TxtPhone.Text = CStr(Device.PatientPara(12).Value)
+                .TxtPhone.Text = CStr(Device.PatientPara(PatientNames.Phone).Value)
                 .TxtPhone.ForeColor = Color.Black
 
                 If UnitWeight = 0 Then
@@ -125,12 +125,12 @@ Inherits Device
                     .LblHeightUnit.Text = "in"
                 End If
 
-                If Device.PatientPara(8).Value <> 0 Then
+                If Device.PatientPara(PatientNames.Weight).Value <> 0 Then
                     If UnitWeight = 1 Then
                         ' The stored weight is kg scaled by Convert, and 2.204623 lb equals 1 kg.
-                        .TxtWeight.Text = Format((2.204623 * Device.PatientPara(8).Value) / Device.PatientPara(8).Convert, "0.0")
+                        .TxtWeight.Text = Format((2.204623 * Device.PatientPara(PatientNames.Weight).Value) / Device.PatientPara(PatientNames.Weight).Convert, "0.0")
                     Else
-                        .TxtWeight.Text = Format(Device.PatientPara(8).Value / Device.PatientPara(8).Convert, "0.0")
+                        .TxtWeight.Text = Format(Device.PatientPara(PatientNames.Weight).Value / Device.PatientPara(PatientNames.Weight).Convert, "0.0")
                     End If
                 Else
                     .TxtWeight.Text = ""
@@ -138,28 +138,28 @@ Inherits Device
 
                 .TxtWeight.ForeColor = Color.Black
 
-                If Device.PatientPara(9).Value <> 0 Then
+                If Device.PatientPara(PatientNames.Height).Value <> 0 Then
                     If UnitHeight = 1 Then
                         ' The stored height is in cm. 0.393701 in equals 1 cm, and the result is
                         ' rounded to a whole inch, so 180 cm shows as 71.
-                        .TxtHeight.Text = Math.Round(Device.PatientPara(9).Value * 0.393701, 0)
+                        .TxtHeight.Text = Math.Round(Device.PatientPara(PatientNames.Height).Value * 0.393701, 0)
                     Else
-                        .TxtHeight.Text = CStr(Device.PatientPara(9).Value)
+                        .TxtHeight.Text = CStr(Device.PatientPara(PatientNames.Height).Value)
                     End If
                 Else
                     .TxtHeight.Text = ""
                 End If
                 .TxtHeight.ForeColor = Color.Black
 
-                If Device.PatientPara(11).Value <> 0 Then
-                    .TxtMin.Text = CStr(Device.PatientPara(11).Value)
+                If Device.PatientPara(PatientNames.BPdias).Value <> 0 Then
+                    .TxtMin.Text = CStr(Device.PatientPara(PatientNames.BPdias).Value)
                 Else
                     .TxtMin.Text = ""
                 End If
                 .TxtMin.ForeColor = Color.Black
 
-                If Device.PatientPara(10).Value <> 0 Then
-                    .TxtMax.Text = CStr(Device.PatientPara(10).Value)
+                If Device.PatientPara(PatientNames.BPsys).Value <> 0 Then
+                    .TxtMax.Text = CStr(Device.PatientPara(PatientNames.BPsys).Value)
                 Else
                     .TxtMax.Text = ""
                 End If
@@ -170,9 +170,9 @@ Inherits Device
                     .LblBMIValue.Text = ""
                     .LblBMIValue.Visible = False
                     If .TxtWeight.Text <> "" And .TxtHeight.Text <> "" Then
-                    If Device.PatientPara(9).Value <> 0 Then
-                        Weight = Device.PatientPara(8).Value / Device.PatientPara(8).Convert
-                        Height = Device.PatientPara(9).Value / Device.PatientPara(9).Convert
+                    If Device.PatientPara(PatientNames.Height).Value <> 0 Then
+                        Weight = Device.PatientPara(PatientNames.Weight).Value / Device.PatientPara(PatientNames.Weight).Convert
+                        Height = Device.PatientPara(PatientNames.Height).Value / Device.PatientPara(PatientNames.Height).Convert
 
                         'stored values are always kg and cm
                         Height = Height / 100
@@ -182,11 +182,11 @@ Inherits Device
                     End If
                 End If
 
-                    .TxtInsurance.Text = CStr(Device.PatientPara(13).Value)
+                    .TxtInsurance.Text = CStr(Device.PatientPara(PatientNames.Insurance).Value)
                     .TxtInsurance.ForeColor = Color.Black
-                    .TxtGP.Text = CStr(Device.PatientPara(14).Value)
+                    .TxtGP.Text = CStr(Device.PatientPara(PatientNames.Physician).Value)
                     .TxtGP.ForeColor = Color.Black
-                    .TxtComment.Text = CStr(Device.PatientPara(15).Value)
+                    .TxtComment.Text = CStr(Device.PatientPara(PatientNames.Comment).Value)
                     .TxtComment.ForeColor = Color.Black
 
 

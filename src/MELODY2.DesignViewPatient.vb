@@ -94,7 +94,7 @@ Partial Public Class MELODY2
             Frm.TxtPatID.Top = CInt((LblHigh - Frm.TxtPatID.Height) / 2)
             Frm.TxtPatID.ForeColor = Color.Black
 
-            Frm.TxtPatID.Text = PatientPara(0).Value
+            Frm.TxtPatID.Text = PatientPara(PatientNames.ID).Value
 
             'last name
             Top += LblHigh + PnlHigh
@@ -120,7 +120,7 @@ Partial Public Class MELODY2
             Frm.TxtLName.Top = CInt((LblHigh - Frm.TxtLName.Height) / 2)
             Frm.TxtLName.ForeColor = Color.Black
 
-            Frm.TxtLName.Text = PatientPara(1).Value
+            Frm.TxtLName.Text = PatientPara(PatientNames.LastName).Value
 
             'first name
             Top += LblHigh + PnlHigh
@@ -146,7 +146,7 @@ Partial Public Class MELODY2
             Frm.TxtFName.Top = CInt((LblHigh - Frm.TxtFName.Height) / 2)
             Frm.TxtFName.ForeColor = Color.Black
 
-            Frm.TxtFName.Text = PatientPara(2).Value
+            Frm.TxtFName.Text = PatientPara(PatientNames.FirstName).Value
 
             'Sex
             Top += LblHigh + PnlHigh
@@ -182,9 +182,9 @@ Partial Public Class MELODY2
             Frm.RBtnFemale.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
 
             ' 1 is male and 2 female; any other value clears both buttons.
-            If PatientPara(6).Value = 1 Then
+            If PatientPara(PatientNames.Sex).Value = 1 Then
                 Frm.RBtnMale.Checked = True
-            ElseIf PatientPara(6).Value = 2 Then
+            ElseIf PatientPara(PatientNames.Sex).Value = 2 Then
                 Frm.RBtnFemale.Checked = True
             Else
                 Frm.RBtnMale.Checked = False
@@ -219,11 +219,11 @@ Partial Public Class MELODY2
             ' the text change sees the opposite value. The pressure bar check further down relies
             ' on the restored value.
             Frm.IsInitialized = Not Frm.IsInitialized
-            If PatientPara(7).Value <> 0 Then
-                ' PatientPara(7) packs the birth date as year * 65536 + month * 256 + day, so 12
+            If PatientPara(PatientNames.Birthday).Value <> 0 Then
+                ' PatientPara(PatientNames.Birthday) packs the birth date as year * 65536 + month * 256 + day, so 12
                 ' May 1970 is 1970 * 65536 + 5 * 256 + 12 = 129107212. Zero means no date and
                 ' leaves the box empty.
-                DateBirthday = DateSerial(PatientPara(7).Value \ 65536, (PatientPara(7).Value \ 256) And 255, PatientPara(7).Value And 255)
+                DateBirthday = DateSerial(PatientPara(PatientNames.Birthday).Value \ 65536, (PatientPara(PatientNames.Birthday).Value \ 256) And 255, PatientPara(PatientNames.Birthday).Value And 255)
                 Frm.TxtBirthday.Text = DateBirthday.ToShortDateString
             Else
                 Frm.TxtBirthday.Text = ""
@@ -255,7 +255,7 @@ Partial Public Class MELODY2
             Frm.TxtStreet.Top = CInt((LblHigh - Frm.TxtStreet.Height) / 2)
             Frm.TxtStreet.ForeColor = Color.Black
 
-            Frm.TxtStreet.Text = PatientPara(3).Value
+            Frm.TxtStreet.Text = PatientPara(PatientNames.Street).Value
 
             'City
             Top += LblHigh + PnlHigh
@@ -283,7 +283,7 @@ Partial Public Class MELODY2
             Frm.TxtCity.Top = CInt((LblHigh - Frm.TxtCity.Height) / 2)
             Frm.TxtCity.ForeColor = Color.Black
 
-            Frm.TxtCity.Text = PatientPara(4).Value
+            Frm.TxtCity.Text = PatientPara(PatientNames.City).Value
 
             'ZipCode
             Top += LblHigh + PnlHigh
@@ -309,7 +309,7 @@ Partial Public Class MELODY2
             Frm.TxtZipCode.Top = CInt((LblHigh - Frm.TxtZipCode.Height) / 2)
             Frm.TxtZipCode.ForeColor = Color.Black
 
-            Frm.TxtZipCode.Text = PatientPara(5).Value
+            Frm.TxtZipCode.Text = PatientPara(PatientNames.Zip).Value
 
             'Phone
             Top += LblHigh + PnlHigh
@@ -336,7 +336,7 @@ Partial Public Class MELODY2
             Frm.TxtPhone.ForeColor = Color.Black
 
 
-            Frm.TxtPhone.Text = PatientPara(12).Value
+            Frm.TxtPhone.Text = PatientPara(PatientNames.Phone).Value
             ' The right column restarts at the height of the first row.
             Top = Frm.PnlPatID.Top
 
@@ -446,24 +446,24 @@ Partial Public Class MELODY2
 
 
             'Setzen des Gewichts in der TextBox anhand der Einheit kg oder lb
-            If PatientPara(8).Value <> 0 Then
+            If PatientPara(PatientNames.Weight).Value <> 0 Then
                 If UnitWeight = 1 Then
-                    Frm.TxtWeight.Text = Strings.Format(2.204623 * PatientPara(8).Value / PatientPara(8).Convert, "0.0")
+                    Frm.TxtWeight.Text = Strings.Format(2.204623 * PatientPara(PatientNames.Weight).Value / PatientPara(PatientNames.Weight).Convert, "0.0")
                 Else
-                    Frm.TxtWeight.Text = Strings.Format(PatientPara(8).Value / PatientPara(8).Convert, "0.0")
+                    Frm.TxtWeight.Text = Strings.Format(PatientPara(PatientNames.Weight).Value / PatientPara(PatientNames.Weight).Convert, "0.0")
                 End If
             Else
                 Frm.TxtWeight.Text = ""
             End If
 
             'Setzen der Größe in der TextBox anhand der Einheit cm oder in
-            If PatientPara(9).Value <> 0 Then
+            If PatientPara(PatientNames.Height).Value <> 0 Then
                 ' The stored height is shown unchanged in cm. In inches it is rounded to whole
                 ' inches, so 180 gives 70.87 and shows as 71.
                 If UnitHeight = 1 Then    'inch
-                    Frm.TxtHeight.Text = Round(PatientPara(9).Value * 0.393701, 0)
+                    Frm.TxtHeight.Text = Round(PatientPara(PatientNames.Height).Value * 0.393701, 0)
                 Else
-                    Frm.TxtHeight.Text = PatientPara(9).Value
+                    Frm.TxtHeight.Text = PatientPara(PatientNames.Height).Value
                 End If
             Else
                 Frm.TxtHeight.Text = ""
@@ -514,8 +514,8 @@ Partial Public Class MELODY2
 
             ' A zero blood pressure value shows as empty. TxtMax is placed left of the slash and
             ' TxtMin right of it, so the pair reads max / min.
-            If PatientPara(11).Value <> 0 Then
-                Frm.TxtMin.Text = PatientPara(11).Value
+            If PatientPara(PatientNames.BPdias).Value <> 0 Then
+                Frm.TxtMin.Text = PatientPara(PatientNames.BPdias).Value
             Else
                 Frm.TxtMin.Text = ""
             End If
@@ -533,8 +533,8 @@ Partial Public Class MELODY2
             Frm.TxtMax.Top = CInt((LblHigh - Frm.TxtMax.Height) / 2)
             Frm.TxtMax.ForeColor = Color.Black
 
-            If PatientPara(10).Value <> 0 Then
-                Frm.TxtMax.Text = PatientPara(10).Value
+            If PatientPara(PatientNames.BPsys).Value <> 0 Then
+                Frm.TxtMax.Text = PatientPara(PatientNames.BPsys).Value
             Else
                 Frm.TxtMax.Text = ""
             End If
@@ -547,11 +547,11 @@ Partial Public Class MELODY2
                 Dim BMI As Single
                 Dim SizeBMI As Single
 
-                If PatientPara(9).Value <> 0 Then
-                    BMI = PatientPara(8).Value / PatientPara(8).Convert
-                    SizeBMI = PatientPara(9).Value / PatientPara(9).Convert
+                If PatientPara(PatientNames.Height).Value <> 0 Then
+                    BMI = PatientPara(PatientNames.Weight).Value / PatientPara(PatientNames.Weight).Convert
+                    SizeBMI = PatientPara(PatientNames.Height).Value / PatientPara(PatientNames.Height).Convert
 
-                    ' PatientPara(8) is stored in kg and PatientPara(9) in cm, whatever unit is shown.
+                    ' PatientPara(PatientNames.Weight) is stored in kg and PatientPara(PatientNames.Height) in cm, whatever unit is shown.
                     SizeBMI = SizeBMI / 100
                     Frm.LblBMIValue.Visible = True
 
@@ -584,7 +584,7 @@ Partial Public Class MELODY2
             Frm.TxtInsurance.Top = CInt((LblHigh - Frm.TxtInsurance.Height) / 2)
             Frm.TxtInsurance.ForeColor = Color.Black
 
-            Frm.TxtInsurance.Text = PatientPara(13).Value
+            Frm.TxtInsurance.Text = PatientPara(PatientNames.Insurance).Value
 
             'GP
             Top = Top + LblHigh + PnlHigh
@@ -609,7 +609,7 @@ Partial Public Class MELODY2
             Frm.TxtGP.Left = CInt(0.37 * LblWidth)
             Frm.TxtGP.Top = CInt((LblHigh - Frm.TxtGP.Height) / 2)
             Frm.TxtGP.ForeColor = Color.Black
-            Frm.TxtGP.Text = PatientPara(14).Value
+            Frm.TxtGP.Text = PatientPara(PatientNames.Physician).Value
 
             Top = Top + LblHigh + PnlHigh
 
@@ -621,7 +621,7 @@ Partial Public Class MELODY2
             Frm.LblComment.Left = CInt(Left + Frm.LblPatient.Left)
             Frm.LblComment.Top = CInt(Top + 0.02 * Frm.PnlPatient.Height)
             Frm.TxtComment.ForeColor = Color.Black
-            Frm.TxtComment.Text = PatientPara(15).Value
+            Frm.TxtComment.Text = PatientPara(PatientNames.Comment).Value
 
             'CommentTextbox
             Top = Top + LblHigh + PnlHigh

@@ -33,118 +33,118 @@ Partial Public Class MELODY2
                     ' rather than ending the string, so padding anywhere in the field is dropped.
                     ' RTrim then removes trailing spaces.
                     tmp1 = buf(pos) + buf(pos + 1) * 256
-                    If tmp1 <> 0 Then PatientPara(0).Saved &= ChrW(tmp1)
+                    If tmp1 <> 0 Then PatientPara(PatientNames.ID).Saved &= ChrW(tmp1)
                     pos += 2
                 Next j
-                PatientPara(0).Saved = RTrim(PatientPara(0).Saved)
+                PatientPara(PatientNames.ID).Saved = RTrim(PatientPara(PatientNames.ID).Saved)
                 ' ------------------------------------------------------------------------
                 ' Dilution string (max length 32) .
                 pos = 64
                 For j = 0 To 31
                     tmp1 = buf(pos) + buf(pos + 1) * 256
-                    If tmp1 <> 0 Then PatientPara(1).Saved &= ChrW(tmp1)
+                    If tmp1 <> 0 Then PatientPara(PatientNames.LastName).Saved &= ChrW(tmp1)
                     pos += 2
                 Next j
-                PatientPara(1).Saved = RTrim(PatientPara(1).Saved)
+                PatientPara(PatientNames.LastName).Saved = RTrim(PatientPara(PatientNames.LastName).Saved)
                 ' ------------------------------------------------------------------------
                 'Autocal string (max length 32). Not used
                 pos = 128
                 For j = 0 To 31
                     tmp1 = buf(pos) + buf(pos + 1) * 256
-                    If tmp1 <> 0 Then PatientPara(2).Saved &= ChrW(tmp1)
+                    If tmp1 <> 0 Then PatientPara(PatientNames.FirstName).Saved &= ChrW(tmp1)
                     pos += 2
                 Next j
-                PatientPara(2).Saved = RTrim(PatientPara(2).Saved)
+                PatientPara(PatientNames.FirstName).Saved = RTrim(PatientPara(PatientNames.FirstName).Saved)
                 ' ------------------------------------------------------------------------
                 'private 1 string (max length 32)
                 pos = 192
                 For j = 0 To 31
                     tmp1 = buf(pos) + buf(pos + 1) * 256
-                    If tmp1 <> 0 Then PatientPara(3).Saved &= ChrW(tmp1)
+                    If tmp1 <> 0 Then PatientPara(PatientNames.Street).Saved &= ChrW(tmp1)
                     pos += 2
                 Next j
-                PatientPara(3).Saved = RTrim(PatientPara(3).Saved)
+                PatientPara(PatientNames.Street).Saved = RTrim(PatientPara(PatientNames.Street).Saved)
                 ' ------------------------------------------------------------------------
                 'private 2 string (max length 32)
                 pos = 256
                 For j = 0 To 31
                     tmp1 = buf(pos) + buf(pos + 1) * 256
-                    If tmp1 <> 0 Then PatientPara(4).Saved &= ChrW(tmp1)
+                    If tmp1 <> 0 Then PatientPara(PatientNames.City).Saved &= ChrW(tmp1)
                     pos += 2
                 Next j
-                PatientPara(4).Saved = RTrim(PatientPara(4).Saved)
+                PatientPara(PatientNames.City).Saved = RTrim(PatientPara(PatientNames.City).Saved)
                 ' ------------------------------------------------------------------------
                 ' Treatment-mode string (max length 16).
                 pos = 320
                 For j = 0 To 15
                     tmp1 = buf(pos) + buf(pos + 1) * 256
-                    If tmp1 <> 0 Then PatientPara(5).Saved &= ChrW(tmp1)
+                    If tmp1 <> 0 Then PatientPara(PatientNames.Zip).Saved &= ChrW(tmp1)
                     pos += 2
                 Next j
-                PatientPara(5).Saved = RTrim(PatientPara(5).Saved)
+                PatientPara(PatientNames.Zip).Saved = RTrim(PatientPara(PatientNames.Zip).Saved)
                 ' ------------------------------------------------------------------------
                 ' heparin control 0=Plus 1=Minus 2=Off
                 pos = 352
                 ' A single byte read as a number: 0=Plus, 1=Minus, 2=Off.
-                PatientPara(6).Saved = CLng(buf(pos))
+                PatientPara(PatientNames.Sex).Saved = CLng(buf(pos))
                 ' ------------------------------------------------------------------------
                 ' Unique reference number (std. p4-6)
                 pos = 353
                 tmp1 = buf(pos) : tmp2 = buf(pos + 1) : tmp3 = buf(pos + 2) + buf(pos + 3) * 256
                 If tmp1 = &H0 And tmp2 = &H0 And tmp3 = &H0 Then
-                    PatientPara(7).Saved = 0
+                    PatientPara(PatientNames.Birthday).Saved = 0
                 Else
                     ' Four bytes, least significant first: bytes 01 02 03 00 give 3*65536 + 2*256
                     ' + 1 = 197121. All-zero bytes store 0.
-                    PatientPara(7).Saved = tmp3 * 65536 + tmp2 * 256 + tmp1
+                    PatientPara(PatientNames.Birthday).Saved = tmp3 * 65536 + tmp2 * 256 + tmp1
                 End If
                 ' ------------------------------------------------------------------------
                 ' A internal note posted at the MONITOR introduction (standard p7-10).
                 pos = 357
                 ' A 16-bit value, low byte first, in the range 0 to 65535.
-                PatientPara(8).Saved = buf(pos) + buf(pos + 1) * 256
+                PatientPara(PatientNames.Weight).Saved = buf(pos) + buf(pos + 1) * 256
                 ' ------------------------------------------------------------------------
                 ' The who is attending the setup (standard p12-14).
                 pos = 359
                 ' One byte, 0 to 255.
-                PatientPara(9).Saved = buf(pos)
+                PatientPara(PatientNames.Height).Saved = buf(pos)
                 ' ------------------------------------------------------------------------
                 ' The default value for mass unit (standard p15-16).
                 pos = 360
                 tmp1 = buf(pos) + buf(pos + 1) * 256
-                PatientPara(10).Saved = tmp1
+                PatientPara(PatientNames.BPsys).Saved = tmp1
                 ' ------------------------------------------------------------------------
                 ' The default value for volume unit (standard p17-18).
                 pos = 362
                 tmp1 = buf(pos) + buf(pos + 1) * 256
-                PatientPara(11).Saved = tmp1
+                PatientPara(PatientNames.BPdias).Saved = tmp1
                 ' ------------------------------------------------------------------------
                 'Pre-Filter-lot-number (max length 32).
                 pos = 364
                 For j = 0 To 31
                     tmp1 = buf(pos) + buf(pos + 1) * 256
-                    If tmp1 <> 0 Then PatientPara(12).Saved &= ChrW(tmp1)
+                    If tmp1 <> 0 Then PatientPara(PatientNames.Phone).Saved &= ChrW(tmp1)
                     pos += 2
                 Next j
-                PatientPara(12).Saved = RTrim(PatientPara(12).Saved)
+                PatientPara(PatientNames.Phone).Saved = RTrim(PatientPara(PatientNames.Phone).Saved)
                 ' ------------------------------------------------------------------------
                 ' The bicarbonate-bag-lot-number string (max length 32).
                 pos = 428
                 For j = 0 To 31
                     tmp1 = buf(pos) + buf(pos + 1) * 256
-                    If tmp1 <> 0 Then PatientPara(13).Saved &= ChrW(tmp1)
+                    If tmp1 <> 0 Then PatientPara(PatientNames.Insurance).Saved &= ChrW(tmp1)
                     pos += 2
                 Next j
-                PatientPara(13).Saved = RTrim(PatientPara(13).Saved)
+                PatientPara(PatientNames.Insurance).Saved = RTrim(PatientPara(PatientNames.Insurance).Saved)
                 ' ------------------------------------------------------------------------
                 ' Anticoagulant string (max length 32).
                 pos = 492
                 For j = 0 To 31
                     tmp1 = buf(pos) + buf(pos + 1) * 256
-                    If tmp1 <> 0 Then PatientPara(14).Saved &= ChrW(tmp1)
+                    If tmp1 <> 0 Then PatientPara(PatientNames.Physician).Saved &= ChrW(tmp1)
                     pos += 2
                 Next j
-                PatientPara(14).Saved = RTrim(PatientPara(14).Saved)
+                PatientPara(PatientNames.Physician).Saved = RTrim(PatientPara(PatientNames.Physician).Saved)
                 ' ------------------------------------------------------------------------
                 ' Dialyzer string (max length 1024).
                 pos = 556
@@ -154,10 +154,10 @@ Partial Public Class MELODY2
                 ' values.
                 For j = 0 To 1023
                     tmp1 = buf(pos) + buf(pos + 1) * 256
-                    If tmp1 <> 0 Then PatientPara(15).Saved &= ChrW(tmp1)
+                    If tmp1 <> 0 Then PatientPara(PatientNames.Comment).Saved &= ChrW(tmp1)
                     pos += 2
                 Next j
-                PatientPara(15).Saved = RTrim(PatientPara(15).Saved)
+                PatientPara(PatientNames.Comment).Saved = RTrim(PatientPara(PatientNames.Comment).Saved)
             Else
                 For i As Long = 0 To UBound(PatientPara)
                     PatientPara(i).Value = PatientPara(i).Saved

@@ -36,17 +36,17 @@ Partial Public Class MELODY2
 		Try
 			' Trailing spaces are trimmed first so the unused tail of each text field is sent as
 			' zeros, not spaces.
-			PatientPara(0).Value = RTrim(PatientPara(0).Value)
-			PatientPara(1).Value = RTrim(PatientPara(1).Value)
-			PatientPara(2).Value = RTrim(PatientPara(2).Value)
-			PatientPara(3).Value = RTrim(PatientPara(3).Value)
-			PatientPara(4).Value = RTrim(PatientPara(4).Value)
-			PatientPara(5).Value = RTrim(PatientPara(5).Value)
-			PatientPara(12).Value = RTrim(PatientPara(12).Value)
-			PatientPara(13).Value = RTrim(PatientPara(13).Value)
+			PatientPara(PatientNames.ID).Value = RTrim(PatientPara(PatientNames.ID).Value)
+			PatientPara(PatientNames.LastName).Value = RTrim(PatientPara(PatientNames.LastName).Value)
+			PatientPara(PatientNames.FirstName).Value = RTrim(PatientPara(PatientNames.FirstName).Value)
+			PatientPara(PatientNames.Street).Value = RTrim(PatientPara(PatientNames.Street).Value)
+			PatientPara(PatientNames.City).Value = RTrim(PatientPara(PatientNames.City).Value)
+			PatientPara(PatientNames.Zip).Value = RTrim(PatientPara(PatientNames.Zip).Value)
+			PatientPara(PatientNames.Phone).Value = RTrim(PatientPara(PatientNames.Phone).Value)
+			PatientPara(PatientNames.Insurance).Value = RTrim(PatientPara(PatientNames.Insurance).Value)
 			
-			PatientPara(14).Value = RTrim(PatientPara(14).Value)
-			PatientPara(15).Value = RTrim(PatientPara(15).Value)
+			PatientPara(PatientNames.Physician).Value = RTrim(PatientPara(PatientNames.Physician).Value)
+			PatientPara(PatientNames.Comment).Value = RTrim(PatientPara(PatientNames.Comment).Value)
 			
 			Offset = 0
 			

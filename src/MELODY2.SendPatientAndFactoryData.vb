@@ -326,10 +326,10 @@ Partial Public Class MELODY2
                 .TxtComment.Text = PatientPara(CounterParameter).Value
                 'Calculate BMI
                 If Not .TxtWeight.Text = "" And Not .TxtHeight.Text = "" Then
-                    If PatientPara(9).Value <> 0 Then 'PatientPara(9) is Height
+                    If PatientPara(PatientNames.Height).Value <> 0 Then 'PatientPara(PatientNames.Height) is Height
                         'PatientHeight is not zero
-                        Weight = PatientPara(8).Value / PatientPara(8).Convert  'PatientPara(8) is Weight
-                        Height = PatientPara(9).Value  'PatientPara(9) is Height
+                        Weight = PatientPara(PatientNames.Weight).Value / PatientPara(PatientNames.Weight).Convert  'PatientPara(PatientNames.Weight) is Weight
+                        Height = PatientPara(PatientNames.Height).Value  'PatientPara(PatientNames.Height) is Height
                         If .RBtnLb.Checked = True Then
                             ' The factor 0.45359237 converts pounds to kilograms.
                             Weight = Weight * 0.45359237

@@ -51,18 +51,18 @@ Partial Public Class MELODY2
         Try
             With Frm
                 ' Patient ID
-                .TxtPatID.Text = CStr(PatientPara(0).Value)
+                .TxtPatID.Text = CStr(PatientPara(PatientNames.ID).Value)
                 .TxtPatID.ForeColor = Color.Black
                 ' Patient name
-                .TxtLName.Text = CStr(PatientPara(1).Value)
+                .TxtLName.Text = CStr(PatientPara(PatientNames.LastName).Value)
                 .TxtLName.ForeColor = Color.Black
                 ' Patient first name
-                .TxtFName.Text = CStr(PatientPara(2).Value)
+                .TxtFName.Text = CStr(PatientPara(PatientNames.FirstName).Value)
                 .TxtFName.ForeColor = Color.Black
                 ' Patient sex
-                If PatientPara(6).Value = 1 Then
+                If PatientPara(PatientNames.Sex).Value = 1 Then
                     .RBtnMale.Checked = True
-                ElseIf PatientPara(6).Value = 2 Then
+                ElseIf PatientPara(PatientNames.Sex).Value = 2 Then
                     .RBtnFemale.Checked = True
                 Else
                     .RBtnMale.Checked = False
@@ -72,26 +72,26 @@ Partial Public Class MELODY2
                 .RBtnFemale.ForeColor = Color.Black
                 ' Birthday
                 .IsInitialized = Not .IsInitialized
-                If PatientPara(7).Value <> 0 Then
+                If PatientPara(PatientNames.Birthday).Value <> 0 Then
                     ' The birthday is packed as year * 65536 + month * 256 + day. For example,
                     ' 129762577 is 17 May 1980, and 0 means no birthday.
-                    .TxtBirthday.Text = DateSerial(CInt(PatientPara(7).Value \ 65536), CInt((PatientPara(7).Value \ 256) And &HFF), CInt(PatientPara(7).Value And &HFF)).ToShortDateString
+                    .TxtBirthday.Text = DateSerial(CInt(PatientPara(PatientNames.Birthday).Value \ 65536), CInt((PatientPara(PatientNames.Birthday).Value \ 256) And &HFF), CInt(PatientPara(PatientNames.Birthday).Value And &HFF)).ToShortDateString
                 Else
                     .TxtBirthday.Text = ""
                 End If
                 .TxtBirthday.ForeColor = Color.Black
                 .IsInitialized = Not .IsInitialized
                 ' Street
-                .TxtStreet.Text = CStr(PatientPara(3).Value)
+                .TxtStreet.Text = CStr(PatientPara(PatientNames.Street).Value)
                 .TxtStreet.ForeColor = Color.Black
                 ' City
-                .TxtCity.Text = CStr(PatientPara(4).Value)
+                .TxtCity.Text = CStr(PatientPara(PatientNames.City).Value)
                 .TxtCity.ForeColor = Color.Black
                 ' ZipCode
-                .TxtZipCode.Text = CStr(PatientPara(5).Value)
+                .TxtZipCode.Text = CStr(PatientPara(PatientNames.Zip).Value)
                 .TxtZipCode.ForeColor = Color.Black
                 ' Patient Phone Number
-                .TxtPhone.Text = CStr(PatientPara(12).Value)
+                .TxtPhone.Text = CStr(PatientPara(PatientNames.Phone).Value)
                 .TxtPhone.ForeColor = Color.Black
                 ' Unit
                 If Deklarationen.UnitWeight = 0 Then
@@ -114,14 +114,14 @@ Partial Public Class MELODY2
                     .LblHeightUnit.Text = "in"
                 End If
                 ' Weight
-                If PatientPara(8).Value <> 0 Then
+                If PatientPara(PatientNames.Weight).Value <> 0 Then
                     If Deklarationen.UnitWeight = 1 Then
                         ' Value / Convert gives kilograms, and 2.204623 converts kilograms to
                         ' pounds. For example, Value 750 with Convert 10 shows 75.0 kg or 165.3
                         ' lb.
-                        .TxtWeight.Text = Format((2.204623 * PatientPara(8).Value) / PatientPara(8).Convert, "0.0")
+                        .TxtWeight.Text = Format((2.204623 * PatientPara(PatientNames.Weight).Value) / PatientPara(PatientNames.Weight).Convert, "0.0")
                     Else
-                        .TxtWeight.Text = Format((PatientPara(8).Value) / PatientPara(8).Convert, "0.0")
+                        .TxtWeight.Text = Format((PatientPara(PatientNames.Weight).Value) / PatientPara(PatientNames.Weight).Convert, "0.0")
                     End If
                 Else
                     .TxtWeight.Text = ""
@@ -129,13 +129,13 @@ Partial Public Class MELODY2
 
                 .TxtWeight.ForeColor = Color.Black
                 ' Height
-                If PatientPara(9).Value <> 0 Then
+                If PatientPara(PatientNames.Height).Value <> 0 Then
                     If Deklarationen.UnitHeight = 1 Then
                         ' Height is stored in centimetres and shown in whole inches. For example,
                         ' 180 cm becomes 70.87, which shows as 71 in.
-                        .TxtHeight.Text = Math.Round(PatientPara(9).Value * 0.393701, 0)
+                        .TxtHeight.Text = Math.Round(PatientPara(PatientNames.Height).Value * 0.393701, 0)
                     Else
-                        .TxtHeight.Text = CStr(PatientPara(9).Value)
+                        .TxtHeight.Text = CStr(PatientPara(PatientNames.Height).Value)
                     End If
                 Else
                     .TxtHeight.Text = ""
@@ -143,14 +143,14 @@ Partial Public Class MELODY2
                 .TxtHeight.ForeColor = Color.Black
                 ' A stored value of 0 leaves the field empty instead of showing "0". This also
                 ' applies to the weight and height fields above.
-                If PatientPara(11).Value <> 0 Then
-                    .TxtMin.Text = CStr(PatientPara(11).Value)
+                If PatientPara(PatientNames.BPdias).Value <> 0 Then
+                    .TxtMin.Text = CStr(PatientPara(PatientNames.BPdias).Value)
                 Else
                     .TxtMin.Text = ""
                 End If
                 .TxtMin.ForeColor = Color.Black
-                If PatientPara(10).Value <> 0 Then
-                    .TxtMax.Text = CStr(PatientPara(10).Value)
+                If PatientPara(PatientNames.BPsys).Value <> 0 Then
+                    .TxtMax.Text = CStr(PatientPara(PatientNames.BPsys).Value)
                 Else
                     .TxtMax.Text = ""
                 End If
@@ -158,22 +158,22 @@ Partial Public Class MELODY2
                 ' BMI
                 .LblBMIValue.Text = ""
                 If .TxtWeight.Text <> "" And .TxtHeight.Text <> "" Then
-                    If PatientPara(9).Value <> 0 Then
-                        PSVWeight = PatientPara(8).Value / PatientPara(8).Convert
-                        PSVHeight = PatientPara(9).Value / PatientPara(9).Convert
+                    If PatientPara(PatientNames.Height).Value <> 0 Then
+                        PSVWeight = PatientPara(PatientNames.Weight).Value / PatientPara(PatientNames.Weight).Convert
+                        PSVHeight = PatientPara(PatientNames.Height).Value / PatientPara(PatientNames.Height).Convert
                         PSVHeight = PSVHeight / 100
                         .LblBMIValue.Visible = True
                         .LblBMIValue.Text = Format(PSVWeight / (PSVHeight ^ 2), "0.0")
                     End If
                 End If
                 ' Patient Insurance
-                .TxtInsurance.Text = CStr(PatientPara(13).Value)
+                .TxtInsurance.Text = CStr(PatientPara(PatientNames.Insurance).Value)
                 .TxtInsurance.ForeColor = Color.Black
                 ' Patient GP
-                .TxtGP.Text = CStr(PatientPara(14).Value)
+                .TxtGP.Text = CStr(PatientPara(PatientNames.Physician).Value)
                 .TxtGP.ForeColor = Color.Black
                 ' Patient Comment
-                .TxtComment.Text = CStr(PatientPara(15).Value)
+                .TxtComment.Text = CStr(PatientPara(PatientNames.Comment).Value)
                 .TxtComment.ForeColor = Color.Black
                 ' Device Mode
                 StepHeight = .PnlStartPressure.Top - .PnlMode.Top - .PnlMode.Height

@@ -103,7 +103,7 @@ Partial Public Class MonoLevel
             Frm.TxtPatID.ForeColor = Color.Black
             ' PatientPara indices used here: 0 ID, 1 last name, 2 first name, 3 street, 4 city, 5
             ' zip code, 12 phone, 13 insurance, 14 physician, 15 comment.
-            Frm.TxtPatID.Text = Device.PatientPara(0).Value
+            Frm.TxtPatID.Text = Device.PatientPara(PatientNames.ID).Value
 
             'LName
             PnlTop = PnlTop + PnlHeight + PnlSpace
@@ -124,7 +124,7 @@ Partial Public Class MonoLevel
             Frm.TxtLName.Left = 0.37 * PnlWidth
             Frm.TxtLName.Top = (PnlHeight - Frm.TxtLName.Height) / 2
             Frm.TxtLName.ForeColor = Color.Black
-            Frm.TxtLName.Text = Device.PatientPara(1).Value
+            Frm.TxtLName.Text = Device.PatientPara(PatientNames.LastName).Value
 
             'FName
             PnlTop = PnlTop + PnlHeight + PnlSpace
@@ -145,7 +145,7 @@ Partial Public Class MonoLevel
             Frm.TxtFName.Left = 0.37 * PnlWidth
             Frm.TxtFName.Top = (PnlHeight - Frm.TxtFName.Height) / 2
             Frm.TxtFName.ForeColor = Color.Black
-            Frm.TxtFName.Text = Device.PatientPara(2).Value
+            Frm.TxtFName.Text = Device.PatientPara(PatientNames.FirstName).Value
 
             'Sex
             PnlTop = PnlTop + PnlHeight + PnlSpace
@@ -177,9 +177,9 @@ Partial Public Class MonoLevel
             Frm.RBtnMale.BackColor = ColorTranslator.FromOle(Deklarationen.COLOR_PANEL)
             Frm.RBtnFemale.BackColor = ColorTranslator.FromOle(Deklarationen.COLOR_PANEL)
 
-            ' PatientPara(6) holds the sex: 1 checks male, 2 checks female, and anything else
+            ' PatientPara(PatientNames.Sex) holds the sex: 1 checks male, 2 checks female, and anything else
             ' leaves both unchecked.
-            Select Case Device.PatientPara(6).Value
+            Select Case Device.PatientPara(PatientNames.Sex).Value
                 Case 1
                     Frm.RBtnMale.Checked = True
                 Case 2
@@ -208,13 +208,13 @@ Partial Public Class MonoLevel
             Frm.TxtBirthday.Left = 0.37 * PnlWidth
             Frm.TxtBirthday.Top = (PnlHeight - Frm.TxtBirthday.Height) / 2
             Frm.TxtBirthday.ForeColor = Color.Black
-            If Device.PatientPara(7).Value <> 0 Then
+            If Device.PatientPara(PatientNames.Birthday).Value <> 0 Then
                 ' The birthday is packed as year × 65536 + month × 256 + day. For example,
                 ' 131073297 is 2000 × 65536 + 5 × 256 + 17, which gives 17 May 2000. A value of 0
                 ' means no date and leaves the box empty.
-                Frm.TxtBirthday.Text = DateSerial(Year:=Device.PatientPara(7).Value \ 65536, _
-                                                                     Month:=(Device.PatientPara(7).Value \ 256) And 255, _
-                                                                     Day:=Device.PatientPara(7).Value And 255)
+                Frm.TxtBirthday.Text = DateSerial(Year:=Device.PatientPara(PatientNames.Birthday).Value \ 65536, _
+                                                                     Month:=(Device.PatientPara(PatientNames.Birthday).Value \ 256) And 255, _
+                                                                     Day:=Device.PatientPara(PatientNames.Birthday).Value And 255)
             End If
 
             'Street
@@ -236,7 +236,7 @@ Partial Public Class MonoLevel
             Frm.TxtStreet.Left = 0.37 * PnlWidth
             Frm.TxtStreet.Top = (PnlHeight - Frm.TxtStreet.Height) / 2
             Frm.TxtStreet.ForeColor = Color.Black
-            Frm.TxtStreet.Text = Device.PatientPara(3).Value
+            Frm.TxtStreet.Text = Device.PatientPara(PatientNames.Street).Value
 
             'City
             PnlTop = PnlTop + PnlHeight + PnlSpace
@@ -257,7 +257,7 @@ Partial Public Class MonoLevel
             Frm.TxtCity.Left = 0.37 * Frm.PnlCity.Width
             Frm.TxtCity.Top = (PnlHeight - Frm.TxtCity.Height) / 2
             Frm.TxtCity.ForeColor = Color.Black
-            Frm.TxtCity.Text = Device.PatientPara(4).Value
+            Frm.TxtCity.Text = Device.PatientPara(PatientNames.City).Value
 
             'ZipCode
             PnlTop = PnlTop + PnlHeight + PnlSpace
@@ -278,7 +278,7 @@ Partial Public Class MonoLevel
             Frm.TxtZipCode.Left = 0.37 * PnlWidth
             Frm.TxtZipCode.Top = (PnlHeight - Frm.TxtZipCode.Height) / 2
             Frm.TxtZipCode.ForeColor = Color.Black
-            Frm.TxtZipCode.Text = Device.PatientPara(5).Value
+            Frm.TxtZipCode.Text = Device.PatientPara(PatientNames.Zip).Value
 
             'Telephone
             PnlTop = PnlTop + PnlHeight + PnlSpace
@@ -299,7 +299,7 @@ Partial Public Class MonoLevel
             Frm.TxtPhone.Left = 0.37 * PnlWidth
             Frm.TxtPhone.Top = (PnlHeight - Frm.TxtPhone.Height) / 2
             Frm.TxtPhone.ForeColor = Color.Black
-            Frm.TxtPhone.Text = Device.PatientPara(12).Value
+            Frm.TxtPhone.Text = Device.PatientPara(PatientNames.Phone).Value
 
             '******************************************  2. Column **************************************************************************************************
             PnlTop = Frm.PnlPatID.Top
@@ -403,23 +403,23 @@ Partial Public Class MonoLevel
                 Frm.LblHeightUnit.Text = "in"
             End If
 
-            If Device.PatientPara(8).Value <> 0 Then
+            If Device.PatientPara(PatientNames.Weight).Value <> 0 Then
                 If UnitWeight = 1 Then
                     ' Value / Convert is the weight in kg, and 2.204623 converts it to pounds.
                     ' Value 725 with Convert 10 gives 72.5 kg, shown as 159.8.
-                    Frm.TxtWeight.Text = Format((2.204623 * Device.PatientPara(8).Value) / Device.PatientPara(8).Convert, "0.0")
+                    Frm.TxtWeight.Text = Format((2.204623 * Device.PatientPara(PatientNames.Weight).Value) / Device.PatientPara(PatientNames.Weight).Convert, "0.0")
                 Else
-                    Frm.TxtWeight.Text = Format((Device.PatientPara(8).Value) / Device.PatientPara(8).Convert, "0.0")
+                    Frm.TxtWeight.Text = Format((Device.PatientPara(PatientNames.Weight).Value) / Device.PatientPara(PatientNames.Weight).Convert, "0.0")
                 End If
             End If
-            If Device.PatientPara(9).Value <> 0 Then
+            If Device.PatientPara(PatientNames.Height).Value <> 0 Then
                 If UnitHeight = 1 Then
                     ' 0.393701 converts cm to inches, rounded to whole inches: 180 gives 70.87,
                     ' shown as 71.
-                    Frm.TxtHeight.Text = Math.Round(Device.PatientPara(9).Value * 0.393701, 0)
+                    Frm.TxtHeight.Text = Math.Round(Device.PatientPara(PatientNames.Height).Value * 0.393701, 0)
                 Else
                     ' The displayed height is the raw Value, while the BMI divides it by Convert.
-                    Frm.TxtHeight.Text = Device.PatientPara(9).Value
+                    Frm.TxtHeight.Text = Device.PatientPara(PatientNames.Height).Value
                 End If
             End If
 
@@ -463,8 +463,8 @@ Partial Public Class MonoLevel
             Frm.TxtMin.Top = (PnlHeight - Frm.TxtMin.Height) / 2
             Frm.TxtMin.ForeColor = Color.Black
 
-            If Device.PatientPara(11).Value <> 0 Then
-                Frm.TxtMin.Text = Device.PatientPara(11).Value
+            If Device.PatientPara(PatientNames.BPdias).Value <> 0 Then
+                Frm.TxtMin.Text = Device.PatientPara(PatientNames.BPdias).Value
             End If
 
             Frm.LblSlash.AutoSize = True
@@ -475,14 +475,14 @@ Partial Public Class MonoLevel
 
             Frm.TxtMax.Height = PnlHeight * 0.9
             Frm.TxtMax.Width = Frm.PnlBP.Width * 0.15
-            ' The left box is TxtMax from PatientPara(10), then "/", then TxtMin from
-            ' PatientPara(11). A value of 0 leaves its box empty.
+            ' The left box is TxtMax from PatientPara(PatientNames.BPsys), then "/", then TxtMin from
+            ' PatientPara(PatientNames.BPdias). A value of 0 leaves its box empty.
             Frm.TxtMax.Left = 0.6 * Frm.PnlBP.Width
             Frm.TxtMax.Top = (PnlHeight - Frm.TxtMax.Height) / 2
             Frm.TxtMax.ForeColor = Color.Black
 
-            If Device.PatientPara(10).Value <> 0 Then
-                Frm.TxtMax.Text = Device.PatientPara(10).Value
+            If Device.PatientPara(PatientNames.BPsys).Value <> 0 Then
+                Frm.TxtMax.Text = Device.PatientPara(PatientNames.BPsys).Value
             End If
 
             ' The BMI is computed from the stored parameters, not from the text boxes, so it does
@@ -490,11 +490,11 @@ Partial Public Class MonoLevel
             ' to be present: weight 0 leaves TxtWeight empty and skips this block. The height
             ' check prevents division by zero.
             If (Frm.TxtWeight.Text <> "") And (Frm.TxtHeight.Text <> "") Then
-                If Device.PatientPara(9).Value <> 0 Then
+                If Device.PatientPara(PatientNames.Height).Value <> 0 Then
                     Dim weight, height As Single
 
-                    weight = CType(Device.PatientPara(8).Value / Device.PatientPara(8).Convert, Single)
-                    height = CType(Device.PatientPara(9).Value / Device.PatientPara(9).Convert, Single)
+                    weight = CType(Device.PatientPara(PatientNames.Weight).Value / Device.PatientPara(PatientNames.Weight).Convert, Single)
+                    height = CType(Device.PatientPara(PatientNames.Height).Value / Device.PatientPara(PatientNames.Height).Convert, Single)
 
                     ' Weight divided by height squared, both after dividing by their Convert
                     ' factors.
@@ -521,7 +521,7 @@ Partial Public Class MonoLevel
             Frm.TxtInsurance.Left = 0.37 * PnlWidth
             Frm.TxtInsurance.Top = (PnlHeight - Frm.TxtInsurance.Height) / 2
             Frm.TxtInsurance.ForeColor = Color.Black
-            Frm.TxtInsurance.Text = Device.PatientPara(13).Value
+            Frm.TxtInsurance.Text = Device.PatientPara(PatientNames.Insurance).Value
 
             'General Physician
             PnlTop = PnlTop + PnlHeight + PnlSpace
@@ -542,7 +542,7 @@ Partial Public Class MonoLevel
             Frm.TxtGP.Left = 0.37 * PnlWidth
             Frm.TxtGP.Top = (PnlHeight - Frm.TxtGP.Height) / 2
             Frm.TxtGP.ForeColor = Color.Black
-            Frm.TxtGP.Text = Device.PatientPara(14).Value
+            Frm.TxtGP.Text = Device.PatientPara(PatientNames.Physician).Value
 
             'Comment
             PnlTop = PnlTop + PnlHeight + PnlSpace
@@ -554,7 +554,7 @@ Partial Public Class MonoLevel
             Frm.LblComment.Top = PnlTop + 0.02 * Frm.PnlPatient.Height
 
             Frm.TxtComment.ForeColor = Color.Black
-            Frm.TxtComment.Text = Device.PatientPara(15).Value
+            Frm.TxtComment.Text = Device.PatientPara(PatientNames.Comment).Value
 
             ' Reset + Accept-Button
             PnlTop = PnlTop + PnlHeight + PnlSpace

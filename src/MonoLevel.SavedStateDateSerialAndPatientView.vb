@@ -413,26 +413,26 @@ Partial Public Class MonoLevel
 
         Try
 
-            Frm.TxtPatID.Text = PatientPara(0).Value
+            Frm.TxtPatID.Text = PatientPara(PatientNames.ID).Value
 
             Frm.TxtPatID.ForeColor = System.Drawing.Color.Black
 
-            Frm.TxtLName.Text = PatientPara(1).Value
+            Frm.TxtLName.Text = PatientPara(PatientNames.LastName).Value
 
             Frm.TxtLName.ForeColor = System.Drawing.Color.Black
 
-            Frm.TxtFName.Text = PatientPara(2).Value
+            Frm.TxtFName.Text = PatientPara(PatientNames.FirstName).Value
 
             Frm.TxtFName.ForeColor = System.Drawing.Color.Black
 
             ' A value of 1 means male and 2 means female. Any other value clears both buttons.
-            If PatientPara(6).Value = 1 Then
+            If PatientPara(PatientNames.Sex).Value = 1 Then
 
                 Frm.RBtnMale.Checked = True
 
             Else
 
-                If PatientPara(6).Value = 2 Then
+                If PatientPara(PatientNames.Sex).Value = 2 Then
 
                     Frm.RBtnFemale.Checked = True
 
@@ -455,12 +455,12 @@ Partial Public Class MonoLevel
 
             ' ----------------------------------------------------------
 
-            If Not PatientPara(7).Value = 0 Then
+            If Not PatientPara(PatientNames.Birthday).Value = 0 Then
 
                 ' The birthday is packed with the year above bit 16, the month in bits 8 to 15 and
                 ' the day in the low byte. Zero means no birthday.
-                Frm.TxtBirthday.Text = DateSerial(PatientPara(7).Value \ 65536,
-                                           (PatientPara(7).Value \ 256) And &HFF, PatientPara(7).Value And &HFF).ToShortDateString()
+                Frm.TxtBirthday.Text = DateSerial(PatientPara(PatientNames.Birthday).Value \ 65536,
+                                           (PatientPara(PatientNames.Birthday).Value \ 256) And &HFF, PatientPara(PatientNames.Birthday).Value And &HFF).ToShortDateString()
 
             Else
 
@@ -472,19 +472,19 @@ Partial Public Class MonoLevel
 
             Frm.IsInitialized = Not Frm.IsInitialized
 
-            Frm.TxtStreet.Text = PatientPara(3).Value
+            Frm.TxtStreet.Text = PatientPara(PatientNames.Street).Value
 
             Frm.TxtStreet.ForeColor = System.Drawing.Color.Black
 
-            Frm.TxtCity.Text = PatientPara(4).Value
+            Frm.TxtCity.Text = PatientPara(PatientNames.City).Value
 
             Frm.TxtCity.ForeColor = System.Drawing.Color.Black
 
-            Frm.TxtZipCode.Text = PatientPara(5).Value
+            Frm.TxtZipCode.Text = PatientPara(PatientNames.Zip).Value
 
             Frm.TxtZipCode.ForeColor = System.Drawing.Color.Black
 
-            Frm.TxtPhone.Text = PatientPara(12).Value
+            Frm.TxtPhone.Text = PatientPara(PatientNames.Phone).Value
 
             Frm.TxtPhone.ForeColor = System.Drawing.Color.Black
 
@@ -519,17 +519,17 @@ Partial Public Class MonoLevel
 
             End If
 
-            If Not PatientPara(8).Value = 0 Then
+            If Not PatientPara(PatientNames.Weight).Value = 0 Then
 
                 If UnitWeight = 1 Then
 
                     ' Weight is stored as Value / Convert in kg. Value 750 with Convert 10 gives
                     ' 75.0 kg, shown as 165.3 lb.
-                    Frm.TxtWeight.Text = Format(2.204623 * PatientPara(8).Value / PatientPara(8).Convert, "0.0")
+                    Frm.TxtWeight.Text = Format(2.204623 * PatientPara(PatientNames.Weight).Value / PatientPara(PatientNames.Weight).Convert, "0.0")
 
                 Else
 
-                    Frm.TxtWeight.Text = Format(PatientPara(8).Value / PatientPara(8).Convert, "0.0")
+                    Frm.TxtWeight.Text = Format(PatientPara(PatientNames.Weight).Value / PatientPara(PatientNames.Weight).Convert, "0.0")
 
                 End If
 
@@ -541,17 +541,17 @@ Partial Public Class MonoLevel
 
             Frm.TxtWeight.ForeColor = System.Drawing.Color.Black
 
-            If Not PatientPara(9).Value = 0 Then
+            If Not PatientPara(PatientNames.Height).Value = 0 Then
 
                 If UnitHeight = 1 Then
 
                     ' Height is shown in cm as the raw value. For inches it is rounded to whole
                     ' units, so 180 becomes 71.
-                    Frm.TxtHeight.Text = Math.Round(PatientPara(9).Value * 0.393701, 0)
+                    Frm.TxtHeight.Text = Math.Round(PatientPara(PatientNames.Height).Value * 0.393701, 0)
 
                 Else
 
-                    Frm.TxtHeight.Text = PatientPara(9).Value
+                    Frm.TxtHeight.Text = PatientPara(PatientNames.Height).Value
 
                 End If
 
@@ -563,9 +563,9 @@ Partial Public Class MonoLevel
 
             Frm.TxtHeight.ForeColor = System.Drawing.Color.Black
 
-            If Not PatientPara(11).Value = 0 Then
+            If Not PatientPara(PatientNames.BPdias).Value = 0 Then
 
-                Frm.TxtMin.Text = PatientPara(11).Value
+                Frm.TxtMin.Text = PatientPara(PatientNames.BPdias).Value
 
             Else
 
@@ -575,9 +575,9 @@ Partial Public Class MonoLevel
 
             Frm.TxtMin.ForeColor = System.Drawing.Color.Black
 
-            If Not PatientPara(10).Value = 0 Then
+            If Not PatientPara(PatientNames.BPsys).Value = 0 Then
 
-                Frm.TxtMax.Text = PatientPara(10).Value
+                Frm.TxtMax.Text = PatientPara(PatientNames.BPsys).Value
 
             Else
 
@@ -590,13 +590,13 @@ Partial Public Class MonoLevel
             Frm.LblBMIValue.Text = ""
             If Not (Frm.TxtWeight.Text = "") And Not (Frm.TxtHeight.Text = "") Then
 
-                If Not PatientPara(9).Value = 0 Then
+                If Not PatientPara(PatientNames.Height).Value = 0 Then
 
-                    Help1 = PatientPara(8).Value / PatientPara(8).Convert
+                    Help1 = PatientPara(PatientNames.Weight).Value / PatientPara(PatientNames.Weight).Convert
 
-                    Help2 = PatientPara(9).Value / PatientPara(9).Convert
+                    Help2 = PatientPara(PatientNames.Height).Value / PatientPara(PatientNames.Height).Convert
 
-                    ' PatientPara(8) is stored in kg and PatientPara(9) in cm, whatever unit is shown.
+                    ' PatientPara(PatientNames.Weight) is stored in kg and PatientPara(PatientNames.Height) in cm, whatever unit is shown.
                     Help2 /= 100.0!
 
                     Frm.LblBMIValue.Visible = True
@@ -608,15 +608,15 @@ Partial Public Class MonoLevel
 
             End If
 
-            Frm.TxtInsurance.Text = PatientPara(13).Value
+            Frm.TxtInsurance.Text = PatientPara(PatientNames.Insurance).Value
 
             Frm.TxtInsurance.ForeColor = System.Drawing.Color.Black
 
-            Frm.TxtGP.Text = PatientPara(14).Value
+            Frm.TxtGP.Text = PatientPara(PatientNames.Physician).Value
 
             Frm.TxtGP.ForeColor = System.Drawing.Color.Black
 
-            Frm.TxtComment.Text = PatientPara(15).Value
+            Frm.TxtComment.Text = PatientPara(PatientNames.Comment).Value
 
             Frm.TxtComment.ForeColor = System.Drawing.Color.Black
 

@@ -317,9 +317,9 @@ Partial Public Class PRISMA2 : Inherits BiLevel
             If (Deklarationen.prFrmPatient.TxtWeight.Text <> "") And (Deklarationen.prFrmPatient.TxtHeight.Text <> "") Then
 
                 ' This guard keeps the height divisor from being zero.
-                If Device.PatientPara(9).Value <> 0 Then
-                    BMI = Device.PatientPara(8).Value / Device.PatientPara(8).Convert
-                    Convert = Device.PatientPara(9).Value
+                If Device.PatientPara(PatientNames.Height).Value <> 0 Then
+                    BMI = Device.PatientPara(PatientNames.Weight).Value / Device.PatientPara(PatientNames.Weight).Convert
+                    Convert = Device.PatientPara(PatientNames.Height).Value
 
                     If Deklarationen.prFrmPatient.RBtnLb.Checked Then
                         ' 0.45359237 is the exact kilograms per pound. Heights are turned into

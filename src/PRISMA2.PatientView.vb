@@ -112,7 +112,7 @@ Partial Public Class PRISMA2
             Frm.TxtPatID.Left = StandardWidth * 0.37
             Frm.TxtPatID.Top = (StandardHeight - Frm.TxtPatID.Height) / 2
             Frm.TxtPatID.ForeColor = Color.Black
-            Frm.TxtPatID.Text = PatientPara(0).Value
+            Frm.TxtPatID.Text = PatientPara(PatientNames.ID).Value
 
             'Nachname
             'Position
@@ -138,7 +138,7 @@ Partial Public Class PRISMA2
             Frm.TxtLName.Left = StandardWidth * 0.37
             Frm.TxtLName.Top = (StandardHeight - Frm.TxtLName.Height) / 2
             Frm.TxtLName.ForeColor = Color.Black
-            Frm.TxtLName.Text = PatientPara(1).Value
+            Frm.TxtLName.Text = PatientPara(PatientNames.LastName).Value
 
             '-------------------------------------------------------------------------
             'First Name
@@ -165,7 +165,7 @@ Partial Public Class PRISMA2
             Frm.TxtFName.Left = StandardWidth * 0.37
             Frm.TxtFName.Top = (StandardHeight - Frm.TxtFName.Height) / 2
             Frm.TxtFName.ForeColor = Color.Black
-            Frm.TxtFName.Text = PatientPara(2).Value
+            Frm.TxtFName.Text = PatientPara(PatientNames.FirstName).Value
 
             '-------------------------------------------------------------------------
             'Sex
@@ -208,9 +208,9 @@ Partial Public Class PRISMA2
 
             ' Sex code 1 checks male and 2 checks female. Any other value clears both buttons so
             ' neither is preselected.
-            If PatientPara(6).Value = 1 Then
+            If PatientPara(PatientNames.Sex).Value = 1 Then
                 Frm.RBtnMale.Checked = True
-            ElseIf PatientPara(6).Value = 2 Then
+            ElseIf PatientPara(PatientNames.Sex).Value = 2 Then
                 Frm.RBtnFemale.Checked = True
             Else
                 Frm.RBtnMale.Checked = False
@@ -242,15 +242,15 @@ Partial Public Class PRISMA2
             Frm.TxtBirthday.Top = (StandardHeight - Frm.TxtBirthday.Height) / 2
             Frm.TxtBirthday.ForeColor = Color.Black
             Frm.IsInitialized = Not Frm.IsInitialized
-            If PatientPara(7).Value <> 0 Then
+            If PatientPara(PatientNames.Birthday).Value <> 0 Then
                 ' The birthday is packed into one integer: the year is at 65536 and above, the
                 ' month is in the next byte and the day is in the low byte. For example,
                 ' 2000-03-15 is stored as 2000*65536 + 3*256 + 15 = 131072783. A value of 0 means
                 ' no birthday and shows an empty box.
                 bstDateTime = DateSerial( _
-                    PatientPara(7).Value \ 65536, _
-                    (PatientPara(7).Value \ 256) And 255, _
-                    PatientPara(7).Value And 255)
+                    PatientPara(PatientNames.Birthday).Value \ 65536, _
+                    (PatientPara(PatientNames.Birthday).Value \ 256) And 255, _
+                    PatientPara(PatientNames.Birthday).Value And 255)
                 Frm.TxtBirthday.Text = (bstDateTime.ToShortDateString)
             Else
                 Frm.TxtBirthday.Text = ""
@@ -281,7 +281,7 @@ Partial Public Class PRISMA2
             Frm.TxtStreet.Left = StandardWidth * 0.37
             Frm.TxtStreet.Top = (StandardHeight - Frm.TxtStreet.Height) / 2
             Frm.TxtStreet.ForeColor = Color.Black
-            Frm.TxtStreet.Text = PatientPara(3).Value
+            Frm.TxtStreet.Text = PatientPara(PatientNames.Street).Value
 
             '-------------------------------------------------------------------------
             'Town
@@ -310,7 +310,7 @@ Partial Public Class PRISMA2
             Frm.TxtCity.Left = Frm.PnlCity.Width * 0.37
             Frm.TxtCity.Top = (StandardHeight - Frm.TxtCity.Height) / 2
             Frm.TxtCity.ForeColor = Color.Black
-            Frm.TxtCity.Text = PatientPara(4).Value
+            Frm.TxtCity.Text = PatientPara(PatientNames.City).Value
 
             '-------------------------------------------------------------------------
             'Zip Code
@@ -337,7 +337,7 @@ Partial Public Class PRISMA2
             Frm.TxtZipCode.Left = StandardWidth * 0.37
             Frm.TxtZipCode.Top = (StandardHeight - Frm.TxtZipCode.Height) / 2
             Frm.TxtZipCode.ForeColor = Color.Black
-            Frm.TxtZipCode.Text = PatientPara(5).Value
+            Frm.TxtZipCode.Text = PatientPara(PatientNames.Zip).Value
 
             '-------------------------------------------------------------------------
             'Phone
@@ -364,7 +364,7 @@ Partial Public Class PRISMA2
             Frm.TxtPhone.Left = StandardWidth * 0.37
             Frm.TxtPhone.Top = (StandardHeight - Frm.TxtPhone.Height) / 2
             Frm.TxtPhone.ForeColor = Color.Black
-            Frm.TxtPhone.Text = PatientPara(12).Value
+            Frm.TxtPhone.Text = PatientPara(PatientNames.Phone).Value
 
             '-------------------------------------------------------------------------
             'Second column
@@ -483,28 +483,28 @@ Partial Public Class PRISMA2
                 Frm.LblHeightUnit.Text = "in"
             End If
 
-            If PatientPara(8).Value <> 0 Then
+            If PatientPara(PatientNames.Weight).Value <> 0 Then
                 'Weight as kg
                 If UnitWeight = 1 Then
                     ' The stored weight divided by Convert is kg, and 2.204623 converts it to lb.
                     ' For example, Value 800 with Convert 10 is 80.0 kg or 176.4 lb. A weight of 0
                     ' means not entered and leaves the box empty.
-                    Frm.TxtWeight.Text = Format((2.204623 * PatientPara(8).Value) / PatientPara(8).Convert, "0.0")
+                    Frm.TxtWeight.Text = Format((2.204623 * PatientPara(PatientNames.Weight).Value) / PatientPara(PatientNames.Weight).Convert, "0.0")
                 Else
-                    Frm.TxtWeight.Text = Format(PatientPara(8).Value / PatientPara(8).Convert, "0.0")
+                    Frm.TxtWeight.Text = Format(PatientPara(PatientNames.Weight).Value / PatientPara(PatientNames.Weight).Convert, "0.0")
                 End If
             Else
                 Frm.TxtWeight.Text = ""
             End If
 
-            If PatientPara(9).Value <> 0 Then
+            If PatientPara(PatientNames.Height).Value <> 0 Then
                 'Height as cm
                 If UnitHeight = 1 Then
                     ' The stored height is shown as cm without dividing by Convert. Inches use
                     ' 0.393701 per cm rounded to a whole number, so 180 cm shows as 71.
-                    Frm.TxtHeight.Text = Math.Round(PatientPara(9).Value * 0.393701, 0)
+                    Frm.TxtHeight.Text = Math.Round(PatientPara(PatientNames.Height).Value * 0.393701, 0)
                 Else
-                    Frm.TxtHeight.Text = PatientPara(9).Value
+                    Frm.TxtHeight.Text = PatientPara(PatientNames.Height).Value
                 End If
             Else
                 Frm.TxtHeight.Text = ""
@@ -557,8 +557,8 @@ Partial Public Class PRISMA2
             Frm.TxtMin.Top = (StandardHeight - Frm.TxtMin.Height) / 2
             Frm.TxtMin.ForeColor = Color.Black
             ' A blood pressure value of 0 means not entered and leaves the box empty.
-            If PatientPara(11).Value <> 0 Then
-                Frm.TxtMin.Text = PatientPara(11).Value
+            If PatientPara(PatientNames.BPdias).Value <> 0 Then
+                Frm.TxtMin.Text = PatientPara(PatientNames.BPdias).Value
             Else
                 Frm.TxtMin.Text = ""
             End If
@@ -571,13 +571,13 @@ Partial Public Class PRISMA2
             Frm.LblSlash.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
             Frm.TxtMax.Height = StandardHeight * 0.9
             Frm.TxtMax.Width = Frm.PnlBP.Width * 0.15
-            ' PatientPara(10) is shown left of the slash, from 60% to 75% of the panel width.
-            ' PatientPara(11) is shown right of it, from 80% to 95%.
+            ' PatientPara(PatientNames.BPsys) is shown left of the slash, from 60% to 75% of the panel width.
+            ' PatientPara(PatientNames.BPdias) is shown right of it, from 80% to 95%.
             Frm.TxtMax.Left = Frm.PnlBP.Width * 0.6
             Frm.TxtMax.Top = (StandardHeight - Frm.TxtMax.Height) / 2
             Frm.TxtMax.ForeColor = Color.Black
-            If PatientPara(10).Value <> 0 Then
-                Frm.TxtMax.Text = PatientPara(10).Value
+            If PatientPara(PatientNames.BPsys).Value <> 0 Then
+                Frm.TxtMax.Text = PatientPara(PatientNames.BPsys).Value
             Else
                 Frm.TxtMax.Text = ""
             End If
@@ -585,9 +585,9 @@ Partial Public Class PRISMA2
             If (Frm.TxtWeight.Text <> "") And (Frm.TxtHeight.Text <> "") Then
                 ' Without this zero check the height squared would be 0 and the division would
                 ' fail.
-                If PatientPara(9).Value <> 0 Then
-                    Weight = (PatientPara(8).Value / PatientPara(8).Convert)
-                    Height = ((PatientPara(9).Value / PatientPara(9).Convert) / 100)
+                If PatientPara(PatientNames.Height).Value <> 0 Then
+                    Weight = (PatientPara(PatientNames.Weight).Value / PatientPara(PatientNames.Weight).Convert)
+                    Height = ((PatientPara(PatientNames.Height).Value / PatientPara(PatientNames.Height).Convert) / 100)
                     Frm.LblBMIValue.Text = Format(((Weight) / (Height ^ 2)), "0.0")
                 End If
             Else
@@ -619,7 +619,7 @@ Partial Public Class PRISMA2
             Frm.TxtInsurance.Left = StandardWidth * 0.37
             Frm.TxtInsurance.Top = (StandardHeight - Frm.TxtInsurance.Height) / 2
             Frm.TxtInsurance.ForeColor = Color.Black
-            Frm.TxtInsurance.Text = PatientPara(13).Value
+            Frm.TxtInsurance.Text = PatientPara(PatientNames.Insurance).Value
 
             '-------------------------------------------------------------------------
             'General Practice
@@ -646,7 +646,7 @@ Partial Public Class PRISMA2
             Frm.TxtGP.Left = StandardWidth * 0.37
             Frm.TxtGP.Top = (StandardHeight - Frm.TxtGP.Height) / 2
             Frm.TxtGP.ForeColor = Color.Black
-            Frm.TxtGP.Text = PatientPara(14).Value
+            Frm.TxtGP.Text = PatientPara(PatientNames.Physician).Value
 
             '-------------------------------------------------------------------------
             'Comments
@@ -662,7 +662,7 @@ Partial Public Class PRISMA2
             Frm.LblComment.Left = StandardLeft + Frm.LblPatient.Left
             Frm.LblComment.Top = StandardSpacing + Frm.PnlPatient.Height * 0.02
             Frm.TxtComment.ForeColor = Color.Black
-            Frm.TxtComment.Text = PatientPara(15).Value
+            Frm.TxtComment.Text = PatientPara(PatientNames.Comment).Value
             'New Line
             StandardSpacing = StandardSpacing + StandardHeight + StandardTop
             'Size (new line)

@@ -39,15 +39,15 @@ Partial Public Class PRISMA2
     Public Overridable Overloads Function WriteValuesOfView(ByVal Frm As FrmPatient)
         Try
             Dim ScreenTop, ScreenStartTop As Integer
-            Frm.TxtPatID.Text = Device.PatientPara(0).Value
+            Frm.TxtPatID.Text = Device.PatientPara(PatientNames.ID).Value
             Frm.TxtPatID.ForeColor = Color.Black
-            Frm.TxtLName.Text = Device.PatientPara(1).Value
+            Frm.TxtLName.Text = Device.PatientPara(PatientNames.LastName).Value
             Frm.TxtLName.ForeColor = Color.Black
-            Frm.TxtFName.Text = Device.PatientPara(2).Value
+            Frm.TxtFName.Text = Device.PatientPara(PatientNames.FirstName).Value
             Frm.TxtFName.ForeColor = Color.Black
-            If Device.PatientPara(6).Value = 1 Then
+            If Device.PatientPara(PatientNames.Sex).Value = 1 Then
                 Frm.RBtnMale.Checked = True
-            ElseIf Device.PatientPara(6).Value = 2 Then
+            ElseIf Device.PatientPara(PatientNames.Sex).Value = 2 Then
                 Frm.RBtnFemale.Checked = True
             Else
                 Frm.RBtnMale.Checked = False
@@ -58,24 +58,24 @@ Partial Public Class PRISMA2
             ' IsInitialized is inverted here and inverted back after the birthday is written, so
             ' its net value does not change.
             Frm.IsInitialized = Not Frm.IsInitialized
-            If Device.PatientPara(7).Value <> 0 Then
+            If Device.PatientPara(PatientNames.Birthday).Value <> 0 Then
                 Dim temp As Date
                 ' The birth date is packed as year * 65536 + month * 256 + day. Example: 12 May
                 ' 1970 is 1970 * 65536 + 5 * 256 + 12 = 129107212. A value of zero means no date.
-                temp = DateSerial(Device.PatientPara(7).Value \ 65536, (Device.PatientPara(7).Value \ 256) And 255, (Device.PatientPara(7).Value) And 255)
+                temp = DateSerial(Device.PatientPara(PatientNames.Birthday).Value \ 65536, (Device.PatientPara(PatientNames.Birthday).Value \ 256) And 255, (Device.PatientPara(PatientNames.Birthday).Value) And 255)
                 Frm.TxtBirthday.Text = temp.ToShortDateString
             Else
                 Frm.TxtBirthday.Text = ""
             End If
             Frm.TxtBirthday.ForeColor = Color.Black
             Frm.IsInitialized = Not Frm.IsInitialized
-            Frm.TxtStreet.Text = Device.PatientPara(3).Value
+            Frm.TxtStreet.Text = Device.PatientPara(PatientNames.Street).Value
             Frm.TxtStreet.ForeColor = Color.Black
-            Frm.TxtCity.Text = Device.PatientPara(4).Value
+            Frm.TxtCity.Text = Device.PatientPara(PatientNames.City).Value
             Frm.TxtCity.ForeColor = Color.Black
-            Frm.TxtZipCode.Text = Device.PatientPara(5).Value
+            Frm.TxtZipCode.Text = Device.PatientPara(PatientNames.Zip).Value
             Frm.TxtZipCode.ForeColor = Color.Black
-            Frm.TxtPhone.Text = Device.PatientPara(12).Value
+            Frm.TxtPhone.Text = Device.PatientPara(PatientNames.Phone).Value
             Frm.TxtPhone.ForeColor = Color.Black
             If Deklarationen.UnitWeight = 0 Then
                 Frm.RBtnKg.Checked = True
@@ -95,39 +95,39 @@ Partial Public Class PRISMA2
                 Frm.RBtnIn.Checked = True
                 Frm.LblHeightUnit.Text = "in"
             End If
-            If Device.PatientPara(8).Value <> 0 Then
+            If Device.PatientPara(PatientNames.Weight).Value <> 0 Then
                 If Deklarationen.UnitWeight = 1 Then
                     ' Value / Convert is kilograms, and 2.204623 converts kilograms to pounds.
                     ' Example: Value 750, Convert 10 gives 75.0 kg, shown as 165.3 lb.
-                    Frm.TxtWeight.Text = Format(((2.204623 * Device.PatientPara(8).Value) / Device.PatientPara(8).Convert), "0.0")
+                    Frm.TxtWeight.Text = Format(((2.204623 * Device.PatientPara(PatientNames.Weight).Value) / Device.PatientPara(PatientNames.Weight).Convert), "0.0")
                 Else
-                    Frm.TxtWeight.Text = Format(((Device.PatientPara(8).Value) / Device.PatientPara(8).Convert), "0.0")
+                    Frm.TxtWeight.Text = Format(((Device.PatientPara(PatientNames.Weight).Value) / Device.PatientPara(PatientNames.Weight).Convert), "0.0")
                 End If
             Else
                 Frm.TxtWeight.Text = ""
             End If
             Frm.TxtWeight.ForeColor = Color.Black
 
-            If Device.PatientPara(9).Value <> 0 Then
+            If Device.PatientPara(PatientNames.Height).Value <> 0 Then
                 If Deklarationen.UnitHeight = 1 Then
                     ' A factor of 0.393701 converts centimetres to inches, rounded to whole
                     ' inches. Example: 180 cm is shown as 71 in.
-                    Frm.TxtHeight.Text = Math.Round(Device.PatientPara(9).Value * 0.393701, 0)
+                    Frm.TxtHeight.Text = Math.Round(Device.PatientPara(PatientNames.Height).Value * 0.393701, 0)
                 Else
-                    Frm.TxtHeight.Text = Device.PatientPara(9).Value
+                    Frm.TxtHeight.Text = Device.PatientPara(PatientNames.Height).Value
                 End If
             Else
                 Frm.TxtHeight.Text = ""
             End If
             Frm.TxtHeight.ForeColor = Color.Black
-            If Device.PatientPara(11).Value <> 0 Then
-                Frm.TxtMin.Text = Device.PatientPara(11).Value
+            If Device.PatientPara(PatientNames.BPdias).Value <> 0 Then
+                Frm.TxtMin.Text = Device.PatientPara(PatientNames.BPdias).Value
             Else
                 Frm.TxtMin.Text = ""
             End If
             Frm.TxtMin.ForeColor = Color.Black
-            If Device.PatientPara(10).Value <> 0 Then
-                Frm.TxtMax.Text = Device.PatientPara(10).Value
+            If Device.PatientPara(PatientNames.BPsys).Value <> 0 Then
+                Frm.TxtMax.Text = Device.PatientPara(PatientNames.BPsys).Value
             Else
                 Frm.TxtMax.Text = ""
             End If
@@ -137,10 +137,10 @@ Partial Public Class PRISMA2
             ' prevents division by zero.
             Frm.LblBMIValue.Text = ""
             If (Frm.TxtWeight.Text <> "") And (Frm.TxtHeight.Text <> "") Then
-                If Device.PatientPara(9).Value <> 0 Then
+                If Device.PatientPara(PatientNames.Height).Value <> 0 Then
                     Dim BMIWeight, BMIHeight As Single
-                    BMIWeight = (Device.PatientPara(8).Value) / Device.PatientPara(8).Convert
-                    BMIHeight = (Device.PatientPara(9).Value) / Device.PatientPara(9).Convert
+                    BMIWeight = (Device.PatientPara(PatientNames.Weight).Value) / Device.PatientPara(PatientNames.Weight).Convert
+                    BMIHeight = (Device.PatientPara(PatientNames.Height).Value) / Device.PatientPara(PatientNames.Height).Convert
 
                     ' stored values are kg and cm, whatever unit is displayed
                     BMIHeight = BMIHeight / 100
@@ -148,11 +148,11 @@ Partial Public Class PRISMA2
                     Frm.LblBMIValue.Text = Format(BMIWeight / (BMIHeight ^ 2), "0.0")
                 End If
             End If
-            Frm.TxtInsurance.Text = Device.PatientPara(13).Value
+            Frm.TxtInsurance.Text = Device.PatientPara(PatientNames.Insurance).Value
             Frm.TxtInsurance.ForeColor = Color.Black
-            Frm.TxtGP.Text = Device.PatientPara(14).Value
+            Frm.TxtGP.Text = Device.PatientPara(PatientNames.Physician).Value
             Frm.TxtGP.ForeColor = Color.Black
-            Frm.TxtComment.Text = Device.PatientPara(15).Value
+            Frm.TxtComment.Text = Device.PatientPara(PatientNames.Comment).Value
             Frm.TxtComment.ForeColor = Color.Black
             ' ScreenTop is the gap between the mode panel and the start pressure panel. It is
             ' reused as spacing when stacking the later panels.

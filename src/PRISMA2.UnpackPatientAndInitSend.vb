@@ -38,115 +38,115 @@ Partial Public Class PRISMA2
                     WORD = Para(k) + Para(k + 1) * 256
                     ' Zero characters are skipped rather than ending the text, so characters after
                     ' a zero are still appended.
-                    If WORD <> 0 Then Device.PatientPara(0).Saved = Device.PatientPara(0).Saved & ChrW(WORD)
+                    If WORD <> 0 Then Device.PatientPara(PatientNames.ID).Saved = Device.PatientPara(PatientNames.ID).Saved & ChrW(WORD)
                     k = k + 2
                 Next i
                 ' RTrim strips only trailing spaces.
-                Device.PatientPara(0).Saved = RTrim(Device.PatientPara(0).Saved)
+                Device.PatientPara(PatientNames.ID).Saved = RTrim(Device.PatientPara(PatientNames.ID).Saved)
                 'PatientenVorname
                 k = 64
                 For i = 0 To 31
                     WORD = Para(k) + Para(k + 1) * 256
-                    If WORD <> 0 Then Device.PatientPara(1).Saved = Device.PatientPara(1).Saved & ChrW(WORD)
+                    If WORD <> 0 Then Device.PatientPara(PatientNames.LastName).Saved = Device.PatientPara(PatientNames.LastName).Saved & ChrW(WORD)
                     k = k + 2
                 Next i
-                Device.PatientPara(1).Saved = RTrim(Device.PatientPara(1).Saved)
+                Device.PatientPara(PatientNames.LastName).Saved = RTrim(Device.PatientPara(PatientNames.LastName).Saved)
                 'PatientenID
                 k = 128
                 For i = 0 To 31
                     WORD = Para(k) + Para(k + 1) * 256
-                    If WORD <> 0 Then Device.PatientPara(2).Saved = Device.PatientPara(2).Saved & ChrW(WORD)
+                    If WORD <> 0 Then Device.PatientPara(PatientNames.FirstName).Saved = Device.PatientPara(PatientNames.FirstName).Saved & ChrW(WORD)
                     k = k + 2
                 Next i
-                Device.PatientPara(2).Saved = RTrim(Device.PatientPara(2).Saved)
+                Device.PatientPara(PatientNames.FirstName).Saved = RTrim(Device.PatientPara(PatientNames.FirstName).Saved)
                 'PatientenAbteilung
                 k = 192
                 For i = 0 To 31
                     WORD = Para(k) + Para(k + 1) * 256
-                    If WORD <> 0 Then Device.PatientPara(3).Saved = Device.PatientPara(3).Saved & ChrW(WORD)
+                    If WORD <> 0 Then Device.PatientPara(PatientNames.Street).Saved = Device.PatientPara(PatientNames.Street).Saved & ChrW(WORD)
                     k = k + 2
                 Next i
-                Device.PatientPara(3).Saved = RTrim(Device.PatientPara(3).Saved)
+                Device.PatientPara(PatientNames.Street).Saved = RTrim(Device.PatientPara(PatientNames.Street).Saved)
                 'PatientenBettPlatz
                 k = 256
                 For i = 0 To 31
                     WORD = Para(k) + Para(k + 1) * 256
-                    If WORD <> 0 Then Device.PatientPara(4).Saved = Device.PatientPara(4).Saved & ChrW(WORD)
+                    If WORD <> 0 Then Device.PatientPara(PatientNames.City).Saved = Device.PatientPara(PatientNames.City).Saved & ChrW(WORD)
                     k = k + 2
                 Next i
-                Device.PatientPara(4).Saved = RTrim(Device.PatientPara(4).Saved)
+                Device.PatientPara(PatientNames.City).Saved = RTrim(Device.PatientPara(PatientNames.City).Saved)
                 'Geburtstag
                 k = 320
                 For i = 0 To 15
                     WORD = Para(k) + Para(k + 1) * 256
-                    If WORD <> 0 Then Device.PatientPara(5).Saved = Device.PatientPara(5).Saved & ChrW(WORD)
+                    If WORD <> 0 Then Device.PatientPara(PatientNames.Zip).Saved = Device.PatientPara(PatientNames.Zip).Saved & ChrW(WORD)
                     k = k + 2
                 Next i
-                Device.PatientPara(5).Saved = RTrim(Device.PatientPara(5).Saved)
+                Device.PatientPara(PatientNames.Zip).Saved = RTrim(Device.PatientPara(PatientNames.Zip).Saved)
                 'PatientenGeschlecht
                 k = 352
                 ' The sex field is the single byte at 352, between the birthday (320 to 351) and
                 ' the height (353 to 356).
-                Device.PatientPara(6).Saved = CLng(Para(k))
+                Device.PatientPara(PatientNames.Sex).Saved = CLng(Para(k))
                 'Koerpergroesse
                 k = 353
                 ' The height is three parts: two single bytes and a 16-bit word. For bytes 10 02
                 ' 01 00 (hex) the result is 1*65536 + 2*256 + 16 = 66064.
                 BYTE_L = Para(k) : BYTE_H = Para(k + 1) : BYTE_HIGH = Para(k + 2) + Para(k + 3) * 256
                 If BYTE_L = 0 And BYTE_H = 0 And BYTE_HIGH = 0 Then
-                    Device.PatientPara(7).Saved = 0
+                    Device.PatientPara(PatientNames.Birthday).Saved = 0
                 Else
-                    Device.PatientPara(7).Saved = BYTE_HIGH * 65536 + BYTE_H * 256 + BYTE_L
+                    Device.PatientPara(PatientNames.Birthday).Saved = BYTE_HIGH * 65536 + BYTE_H * 256 + BYTE_L
                 End If
                 'Frequenz
                 k = 357
                 ' The word at 357 to 358 is followed by the single category byte at 359.
-                Device.PatientPara(8).Saved = Para(k) + Para(k + 1) * 256
+                Device.PatientPara(PatientNames.Weight).Saved = Para(k) + Para(k + 1) * 256
                 'Kategorie
                 k = 359
-                Device.PatientPara(9).Saved = Para(k)
+                Device.PatientPara(PatientNames.Height).Saved = Para(k)
                 'minimaler Atemwegsdruck Pmin
                 k = 360
                 WORD = Para(k) + Para(k + 1) * 256
-                Device.PatientPara(10).Saved = WORD
+                Device.PatientPara(PatientNames.BPsys).Saved = WORD
                 'maximaler Atemwegsdruck Pmax
                 k = 362
                 WORD = Para(k) + Para(k + 1) * 256
-                Device.PatientPara(11).Saved = WORD
+                Device.PatientPara(PatientNames.BPdias).Saved = WORD
                 'RM-Identification
                 k = 364
                 For i = 0 To 31
                     WORD = Para(k) + Para(k + 1) * 256
-                    If WORD <> 0 Then Device.PatientPara(12).Saved = Device.PatientPara(12).Saved & ChrW(WORD)
+                    If WORD <> 0 Then Device.PatientPara(PatientNames.Phone).Saved = Device.PatientPara(PatientNames.Phone).Saved & ChrW(WORD)
                     k = k + 2
                 Next i
-                Device.PatientPara(12).Saved = RTrim(Device.PatientPara(12).Saved)
+                Device.PatientPara(PatientNames.Phone).Saved = RTrim(Device.PatientPara(PatientNames.Phone).Saved)
                 'RM-Batch
                 k = 428
                 For i = 0 To 31
                     WORD = Para(k) + Para(k + 1) * 256
-                    If WORD <> 0 Then Device.PatientPara(13).Saved = Device.PatientPara(13).Saved & ChrW(WORD)
+                    If WORD <> 0 Then Device.PatientPara(PatientNames.Insurance).Saved = Device.PatientPara(PatientNames.Insurance).Saved & ChrW(WORD)
                     k = k + 2
                 Next i
-                Device.PatientPara(13).Saved = RTrim(Device.PatientPara(13).Saved)
+                Device.PatientPara(PatientNames.Insurance).Saved = RTrim(Device.PatientPara(PatientNames.Insurance).Saved)
                 'c-dyn Identification
                 k = 492
                 For i = 0 To 31
                     WORD = Para(k) + Para(k + 1) * 256
-                    If WORD <> 0 Then Device.PatientPara(14).Saved = Device.PatientPara(14).Saved & ChrW(WORD)
+                    If WORD <> 0 Then Device.PatientPara(PatientNames.Physician).Saved = Device.PatientPara(PatientNames.Physician).Saved & ChrW(WORD)
                     k = k + 2
                 Next i
-                Device.PatientPara(14).Saved = RTrim(Device.PatientPara(14).Saved)
+                Device.PatientPara(PatientNames.Physician).Saved = RTrim(Device.PatientPara(PatientNames.Physician).Saved)
                 'Comments
                 k = 556
                 ' The comments field has 1024 characters, which makes it the last and longest
                 ' block of the record.
                 For i = 0 To 1023
                     WORD = Para(k) + Para(k + 1) * 256
-                    If WORD <> 0 Then Device.PatientPara(15).Saved = Device.PatientPara(15).Saved & ChrW(WORD)
+                    If WORD <> 0 Then Device.PatientPara(PatientNames.Comment).Saved = Device.PatientPara(PatientNames.Comment).Saved & ChrW(WORD)
                     k = k + 2
                 Next i
-                Device.PatientPara(15).Saved = RTrim(Device.PatientPara(15).Saved)
+                Device.PatientPara(PatientNames.Comment).Saved = RTrim(Device.PatientPara(PatientNames.Comment).Saved)
             Else
                 For j = 0 To UBound(Device.PatientPara)
                     Device.PatientPara(j).Value = Device.PatientPara(j).Saved

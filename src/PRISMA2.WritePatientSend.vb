@@ -32,16 +32,16 @@ Partial Public Class PRISMA2
 		Try
 			'Patientendaten übernehmen
 
-			Device.PatientPara(0).Value = RTrim(Device.PatientPara(0).Value)
-			Device.PatientPara(1).Value = RTrim(Device.PatientPara(1).Value)
-			Device.PatientPara(2).Value = RTrim(Device.PatientPara(2).Value)
-			Device.PatientPara(3).Value = RTrim(Device.PatientPara(3).Value)
-			Device.PatientPara(4).Value = RTrim(Device.PatientPara(4).Value)
-			Device.PatientPara(5).Value = RTrim(Device.PatientPara(5).Value)
-			Device.PatientPara(12).Value = RTrim(Device.PatientPara(12).Value) 'Zusatzname1
-			Device.PatientPara(13).Value = RTrim(Device.PatientPara(13).Value) 'Zusatzname2
-			Device.PatientPara(14).Value = RTrim(Device.PatientPara(14).Value) 'Kostenstelle
-			Device.PatientPara(15).Value = RTrim(Device.PatientPara(15).Value) 'Modus
+			Device.PatientPara(PatientNames.ID).Value = RTrim(Device.PatientPara(PatientNames.ID).Value)
+			Device.PatientPara(PatientNames.LastName).Value = RTrim(Device.PatientPara(PatientNames.LastName).Value)
+			Device.PatientPara(PatientNames.FirstName).Value = RTrim(Device.PatientPara(PatientNames.FirstName).Value)
+			Device.PatientPara(PatientNames.Street).Value = RTrim(Device.PatientPara(PatientNames.Street).Value)
+			Device.PatientPara(PatientNames.City).Value = RTrim(Device.PatientPara(PatientNames.City).Value)
+			Device.PatientPara(PatientNames.Zip).Value = RTrim(Device.PatientPara(PatientNames.Zip).Value)
+			Device.PatientPara(PatientNames.Phone).Value = RTrim(Device.PatientPara(PatientNames.Phone).Value) 'Zusatzname1
+			Device.PatientPara(PatientNames.Insurance).Value = RTrim(Device.PatientPara(PatientNames.Insurance).Value) 'Zusatzname2
+			Device.PatientPara(PatientNames.Physician).Value = RTrim(Device.PatientPara(PatientNames.Physician).Value) 'Kostenstelle
+			Device.PatientPara(PatientNames.Comment).Value = RTrim(Device.PatientPara(PatientNames.Comment).Value) 'Modus
 
 			' Names 0 to 2 take 64 bytes each, at offsets 0, 64 and 128.
 			Dim ArrayZeiger As Long = 0

@@ -467,55 +467,55 @@ Public Class TRENDevent
                     ' character. Zero units are skipped rather than treated as a terminator, and
                     ' trailing spaces are trimmed after the loop.
                     tempvalue = PatientData(index) + PatientData(index + 1) * 256
-                    If Not tempvalue = 0 Then PatientPara(0).Saved = PatientPara(0).Saved & Microsoft.VisualBasic.ChrW(tempvalue)
+                    If Not tempvalue = 0 Then PatientPara(PatientNames.ID).Saved = PatientPara(PatientNames.ID).Saved & Microsoft.VisualBasic.ChrW(tempvalue)
                     index = index + 2
                 Next
-                PatientPara(0).Saved = RTrim(PatientPara(0).Saved)
+                PatientPara(PatientNames.ID).Saved = RTrim(PatientPara(PatientNames.ID).Saved)
                 'Second Parameter Lname
                 index = 64
                 For character = 0 To 31
                     tempvalue = PatientData(index) + PatientData(index + 1) * 256
-                    If Not tempvalue = 0 Then PatientPara(1).Saved = PatientPara(1).Saved & Microsoft.VisualBasic.ChrW(tempvalue)
+                    If Not tempvalue = 0 Then PatientPara(PatientNames.LastName).Saved = PatientPara(PatientNames.LastName).Saved & Microsoft.VisualBasic.ChrW(tempvalue)
                     index = index + 2
                 Next
-                PatientPara(1).Saved = RTrim(PatientPara(1).Saved)
+                PatientPara(PatientNames.LastName).Saved = RTrim(PatientPara(PatientNames.LastName).Saved)
                 index = 128
                 'Street Street
                 For character = 0 To 31
                     tempvalue = PatientData(index) + PatientData(index + 1) * 256
-                    If Not tempvalue = 0 Then PatientPara(2).Saved = PatientPara(2).Saved & Microsoft.VisualBasic.ChrW(tempvalue)
+                    If Not tempvalue = 0 Then PatientPara(PatientNames.FirstName).Saved = PatientPara(PatientNames.FirstName).Saved & Microsoft.VisualBasic.ChrW(tempvalue)
                     index = index + 2
                 Next
-                PatientPara(2).Saved = RTrim(PatientPara(2).Saved)
+                PatientPara(PatientNames.FirstName).Saved = RTrim(PatientPara(PatientNames.FirstName).Saved)
                 index = 192
                 'City Place
                 For character = 0 To 31
                     tempvalue = PatientData(index) + PatientData(index + 1) * 256
-                    If Not tempvalue = 0 Then PatientPara(3).Saved = PatientPara(3).Saved & Microsoft.VisualBasic.ChrW(tempvalue)
+                    If Not tempvalue = 0 Then PatientPara(PatientNames.Street).Saved = PatientPara(PatientNames.Street).Saved & Microsoft.VisualBasic.ChrW(tempvalue)
                     index = index + 2
                 Next
-                PatientPara(3).Saved = RTrim(PatientPara(3).Saved)
+                PatientPara(PatientNames.Street).Saved = RTrim(PatientPara(PatientNames.Street).Saved)
                 index = 256
                 'zip code
                 For character = 0 To 31
                     tempvalue = PatientData(index) + PatientData(index + 1) * 256
-                    If Not tempvalue = 0 Then PatientPara(4).Saved = PatientPara(4).Saved & Microsoft.VisualBasic.ChrW(tempvalue)
+                    If Not tempvalue = 0 Then PatientPara(PatientNames.City).Saved = PatientPara(PatientNames.City).Saved & Microsoft.VisualBasic.ChrW(tempvalue)
                     index = index + 2
                 Next
-                PatientPara(4).Saved = RTrim(PatientPara(4).Saved)
+                PatientPara(PatientNames.City).Saved = RTrim(PatientPara(PatientNames.City).Saved)
                 index = 320
                 'PatientID
                 For character = 0 To 15
                     tempvalue = PatientData(index) + PatientData(index + 1) * 256
-                    If Not tempvalue = 0 Then PatientPara(5).Saved = PatientPara(5).Saved & Microsoft.VisualBasic.ChrW(tempvalue)
+                    If Not tempvalue = 0 Then PatientPara(PatientNames.Zip).Saved = PatientPara(PatientNames.Zip).Saved & Microsoft.VisualBasic.ChrW(tempvalue)
                     index = index + 2
                 Next
-                PatientPara(5).Saved = RTrim(PatientPara(5).Saved)
+                PatientPara(PatientNames.Zip).Saved = RTrim(PatientPara(PatientNames.Zip).Saved)
 
                 'Bytenumber 352
                 'Gender
                 index = 352
-                PatientPara(6).Saved = CLng(PatientData(index))
+                PatientPara(PatientNames.Sex).Saved = CLng(PatientData(index))
 
                 'Bytenumber 353
                 'Birthday
@@ -526,68 +526,68 @@ Public Class TRENDevent
                 Year = PatientData(index + 2) + PatientData(index + 3) * 256
 
                 If Day = 0 And Month = 0 And Year = 0 Then
-                    PatientPara(7).Saved = 0
+                    PatientPara(PatientNames.Birthday).Saved = 0
                 Else
                     ' The birthday is packed as Year * 65536 + Month * 256 + Day. Year 1970, month
                     ' 3, day 15 gives 129106703. All-zero bytes map to 0, meaning no birthday.
-                    PatientPara(7).Saved = Year * 65536 + Month * 256 + Day
+                    PatientPara(PatientNames.Birthday).Saved = Year * 65536 + Month * 256 + Day
                 End If
 
                 index = 357
                 'Weight
-                PatientPara(8).Saved = PatientData(index) + PatientData(index + 1) * 256
+                PatientPara(PatientNames.Weight).Saved = PatientData(index) + PatientData(index + 1) * 256
 
                 index = 359
                 'Size
-                PatientPara(9).Saved = PatientData(index)
+                PatientPara(PatientNames.Height).Saved = PatientData(index)
 
                 index = 360
                 'Maximum
                 Dim value As Long
                 value = PatientData(index) + PatientData(index + 1) * 256
-                PatientPara(10).Saved = value
+                PatientPara(PatientNames.BPsys).Saved = value
 
                 index = 362
                 'Minimum
                 value = PatientData(index) + PatientData(index + 1) * 256
-                PatientPara(11).Saved = value
+                PatientPara(PatientNames.BPdias).Saved = value
 
 
                 index = 364
                 'Telefone Phone
                 For character = 0 To 31
                     value = PatientData(index) + PatientData(index + 1) * 256
-                    If Not value = 0 Then PatientPara(12).Saved = PatientPara(12).Saved & ChrW(value)
+                    If Not value = 0 Then PatientPara(PatientNames.Phone).Saved = PatientPara(PatientNames.Phone).Saved & ChrW(value)
                     index = index + 2
                 Next
-                PatientPara(12).Saved = RTrim(PatientPara(12).Saved)
+                PatientPara(PatientNames.Phone).Saved = RTrim(PatientPara(PatientNames.Phone).Saved)
 
                 index = 428
                 'Insurance
                 For character = 0 To 31
                     value = PatientData(index) + PatientData(index + 1) * 256
-                    If Not value = 0 Then PatientPara(13).Saved = PatientPara(13).Saved & ChrW(value)
+                    If Not value = 0 Then PatientPara(PatientNames.Insurance).Saved = PatientPara(PatientNames.Insurance).Saved & ChrW(value)
                     index = index + 2
                 Next
-                PatientPara(13).Saved = RTrim(PatientPara(13).Saved)
+                PatientPara(PatientNames.Insurance).Saved = RTrim(PatientPara(PatientNames.Insurance).Saved)
 
                 index = 492
                 'Docter
                 For character = 0 To 31
                     value = PatientData(index) + PatientData(index + 1) * 256
-                    If Not value = 0 Then PatientPara(14).Saved = PatientPara(14).Saved & ChrW(value)
+                    If Not value = 0 Then PatientPara(PatientNames.Physician).Saved = PatientPara(PatientNames.Physician).Saved & ChrW(value)
                     index = index + 2
                 Next
-                PatientPara(14).Saved = RTrim(PatientPara(14).Saved)
+                PatientPara(PatientNames.Physician).Saved = RTrim(PatientPara(PatientNames.Physician).Saved)
 
                 index = 556
                 'Comment
                 For character = 0 To 1023
                     value = PatientData(index) + PatientData(index + 1) * 256
-                    If Not value = 0 Then PatientPara(15).Saved = PatientPara(15).Saved & ChrW(value)
+                    If Not value = 0 Then PatientPara(PatientNames.Comment).Saved = PatientPara(PatientNames.Comment).Saved & ChrW(value)
                     index = index + 2
                 Next
-                PatientPara(15).Saved = RTrim(PatientPara(15).Saved)
+                PatientPara(PatientNames.Comment).Saved = RTrim(PatientPara(PatientNames.Comment).Saved)
             Else
                 For loopVar2 As Long = 0 To UBound(PatientPara)
                     PatientPara(loopVar2).Value = PatientPara(loopVar2).Saved
@@ -1110,17 +1110,17 @@ Public Class TRENDevent
         Try
             ' Trailing spaces are trimmed before encoding, so the later compare against the
             ' RTrim'd read-back matches.
-            PatientPara(0).Value = RTrim(PatientPara(0).Value)
-            PatientPara(1).Value = RTrim(PatientPara(1).Value)
-            PatientPara(2).Value = RTrim(PatientPara(2).Value)
-            PatientPara(3).Value = RTrim(PatientPara(3).Value)
-            PatientPara(4).Value = RTrim(PatientPara(4).Value)
-            PatientPara(5).Value = RTrim(PatientPara(5).Value)
+            PatientPara(PatientNames.ID).Value = RTrim(PatientPara(PatientNames.ID).Value)
+            PatientPara(PatientNames.LastName).Value = RTrim(PatientPara(PatientNames.LastName).Value)
+            PatientPara(PatientNames.FirstName).Value = RTrim(PatientPara(PatientNames.FirstName).Value)
+            PatientPara(PatientNames.Street).Value = RTrim(PatientPara(PatientNames.Street).Value)
+            PatientPara(PatientNames.City).Value = RTrim(PatientPara(PatientNames.City).Value)
+            PatientPara(PatientNames.Zip).Value = RTrim(PatientPara(PatientNames.Zip).Value)
 
-            PatientPara(12).Value = RTrim(PatientPara(12).Value)
-            PatientPara(13).Value = RTrim(PatientPara(13).Value)
-            PatientPara(14).Value = RTrim(PatientPara(14).Value)
-            PatientPara(15).Value = RTrim(PatientPara(15).Value)
+            PatientPara(PatientNames.Phone).Value = RTrim(PatientPara(PatientNames.Phone).Value)
+            PatientPara(PatientNames.Insurance).Value = RTrim(PatientPara(PatientNames.Insurance).Value)
+            PatientPara(PatientNames.Physician).Value = RTrim(PatientPara(PatientNames.Physician).Value)
+            PatientPara(PatientNames.Comment).Value = RTrim(PatientPara(PatientNames.Comment).Value)
 
             Dim para As Long
             Dim index0 As Long
@@ -1232,7 +1232,7 @@ Public Class TRENDevent
             para = 6
             If PatientPara(para).Changed = 1 Then
                 ' An out-of-range gender is replaced by its default in the outgoing byte only;
-                ' PatientPara(6).Value itself is not corrected.
+                ' PatientPara(PatientNames.Sex).Value itself is not corrected.
                 If PatientPara(para).Value >= PatientPara(para).Min And PatientPara(para).Value <= PatientPara(para).Max Then
                     ParaSend(index0) = CLng(PatientPara(para).Value)
                 Else
@@ -1703,9 +1703,9 @@ Public Class TRENDevent
                 .TxtComment.Text = PatientPara(ParaIndex).Value
 
                 If .TxtWeight.Text <> "" And .TxtHeight.Text <> "" Then
-                    If PatientPara(9).Value <> 0 Then
-                        weightValue = PatientPara(8).Value
-                        heightValue = PatientPara(9).Value
+                    If PatientPara(PatientNames.Height).Value <> 0 Then
+                        weightValue = PatientPara(PatientNames.Weight).Value
+                        heightValue = PatientPara(PatientNames.Height).Value
                         If .RBtnLb.Checked Then weightValue = weightValue * 0.45359237
                         If .RBtnIn.Checked Then
                             heightValue = heightValue * 0.0254

@@ -922,7 +922,7 @@ Public Class TRENDlife
                 .Left = 0.37 * iBoxWidth
                 .Top = (iBoxheight - .Height) / 2
                 .ForeColor = Color.Black
-                .Text = Device.PatientPara(0).Value
+                .Text = Device.PatientPara(PatientNames.ID).Value
 
             End With
 
@@ -949,7 +949,7 @@ Public Class TRENDlife
                 .Left = 0.37 * iBoxWidth
                 .Top = (iBoxheight - .Height) / 2
                 .ForeColor = Color.Black
-                .Text = Device.PatientPara(1).Value
+                .Text = Device.PatientPara(PatientNames.LastName).Value
             End With
 
 
@@ -978,7 +978,7 @@ Public Class TRENDlife
                 .Left = 0.37 * iBoxWidth
                 .Top = (iBoxheight - .Height) / 2
                 .ForeColor = Color.Black
-                .Text = Device.PatientPara(2).Value
+                .Text = Device.PatientPara(PatientNames.FirstName).Value
             End With
 
             isy = isy + iBoxheight + iyFrm
@@ -1027,9 +1027,9 @@ Public Class TRENDlife
                 .BackColor = System.Drawing.ColorTranslator.FromOle(COLOR_PANEL)
             End With
             ' A stored 1 checks male and 2 checks female; any other value leaves both unchecked.
-            If Device.PatientPara(6).Value = 1 Then
+            If Device.PatientPara(PatientNames.Sex).Value = 1 Then
                 Frm.RBtnMale.Checked = True
-            ElseIf Device.PatientPara(6).Value = 2 Then
+            ElseIf Device.PatientPara(PatientNames.Sex).Value = 2 Then
                 Frm.RBtnFemale.Checked = True
             Else
                 Frm.RBtnMale.Checked = False
@@ -1061,12 +1061,12 @@ Public Class TRENDlife
                 .Left = 0.37 * iBoxWidth
                 .Top = (iBoxheight - .Height) / 2
                 .ForeColor = Color.Black
-                If Device.PatientPara(7).Value <> 0 Then
+                If Device.PatientPara(PatientNames.Birthday).Value <> 0 Then
                     ' The birthday is packed as year * 65536 + month * 256 + day, so a month field
                     ' of 6 and a day of 9 add 6 * 256 + 9 = 1545 to the year part. Zero leaves the
                     ' field blank. DateSerial rolls an out-of-range month or day over into the
                     ' next month or year.
-                    .Text = DateSerial(Device.PatientPara(7).Value \ 65536, (Device.PatientPara(7).Value \ 256) And 255, Device.PatientPara(7).Value And 255)
+                    .Text = DateSerial(Device.PatientPara(PatientNames.Birthday).Value \ 65536, (Device.PatientPara(PatientNames.Birthday).Value \ 256) And 255, Device.PatientPara(PatientNames.Birthday).Value And 255)
                 End If
             End With
 
@@ -1095,7 +1095,7 @@ Public Class TRENDlife
                 .Left = 0.37 * iBoxWidth
                 .Top = (iBoxheight - .Height) / 2
                 .ForeColor = Color.Black
-                .Text = Device.PatientPara(3).Value
+                .Text = Device.PatientPara(PatientNames.Street).Value
             End With
 
             isy = isy + iBoxheight + iyFrm
@@ -1122,7 +1122,7 @@ Public Class TRENDlife
                 .Left = 0.37 * Frm.PnlCity.Width
                 .Top = (iBoxheight - .Height) / 2
                 .ForeColor = Color.Black
-                .Text = Device.PatientPara(4).Value
+                .Text = Device.PatientPara(PatientNames.City).Value
             End With
 
 
@@ -1151,7 +1151,7 @@ Public Class TRENDlife
                 .Left = 0.37 * iBoxWidth
                 .Top = (iBoxheight - .Height) / 2
                 .ForeColor = Color.Black
-                .Text = Device.PatientPara(5).Value
+                .Text = Device.PatientPara(PatientNames.Zip).Value
             End With
 
 
@@ -1180,7 +1180,7 @@ Public Class TRENDlife
                 .Left = 0.37 * iBoxWidth
                 .Top = (iBoxheight - .Height) / 2
                 .ForeColor = Color.Black
-                .Text = Device.PatientPara(12).Value
+                .Text = Device.PatientPara(PatientNames.Phone).Value
             End With
 
 
@@ -1323,23 +1323,23 @@ Public Class TRENDlife
                 Frm.RBtnIn.Checked = True
                 Frm.LblHeightUnit.Text = "in"
             End If
-            If Device.PatientPara(8).Value <> 0 Then
+            If Device.PatientPara(PatientNames.Weight).Value <> 0 Then
                 If UnitWeight = 1 Then
                     ' Pounds = kilograms * 2.204623, so Value 700 with Convert 10 is 70.0 kg and
                     ' shows "154.3".
-                    Frm.TxtWeight.Text = Format(2.204623 * Device.PatientPara(8).Value / Device.PatientPara(8).Convert, "0.0")
+                    Frm.TxtWeight.Text = Format(2.204623 * Device.PatientPara(PatientNames.Weight).Value / Device.PatientPara(PatientNames.Weight).Convert, "0.0")
                 Else
-                    Frm.TxtWeight.Text = Format(Device.PatientPara(8).Value / Device.PatientPara(8).Convert, "0.0")
+                    Frm.TxtWeight.Text = Format(Device.PatientPara(PatientNames.Weight).Value / Device.PatientPara(PatientNames.Weight).Convert, "0.0")
                 End If
 
             End If
-            If Device.PatientPara(9).Value <> 0 Then
+            If Device.PatientPara(PatientNames.Height).Value <> 0 Then
                 If UnitHeight = 1 Then
                     ' The centimetre display uses the raw stored value without Convert. Inches are
                     ' rounded to whole numbers, for example 175 * 0.393701 = 68.9, shown as 69.
-                    Frm.TxtHeight.Text = Math.Round(Device.PatientPara(9).Value * 0.393701, 0)
+                    Frm.TxtHeight.Text = Math.Round(Device.PatientPara(PatientNames.Height).Value * 0.393701, 0)
                 Else
-                    Frm.TxtHeight.Text = Device.PatientPara(9).Value
+                    Frm.TxtHeight.Text = Device.PatientPara(PatientNames.Height).Value
                 End If
             End If
 
@@ -1396,8 +1396,8 @@ Public Class TRENDlife
                 .ForeColor = Color.Black
                 ' Zero blood pressure values leave the boxes blank. TxtMax sits at 60 % and TxtMin
                 ' at 80 % of the panel, with the slash between them at 75 %.
-                If Device.PatientPara(11).Value <> 0 Then
-                    .Text = Device.PatientPara(11).Value
+                If Device.PatientPara(PatientNames.BPdias).Value <> 0 Then
+                    .Text = Device.PatientPara(PatientNames.BPdias).Value
                 End If
             End With
             With Frm.LblSlash
@@ -1413,8 +1413,8 @@ Public Class TRENDlife
                 .Left = 0.6 * Frm.PnlBP.Width
                 .Top = (iBoxheight - .Height) / 2
                 .ForeColor = Color.Black
-                If Device.PatientPara(10).Value <> 0 Then
-                    .Text = Device.PatientPara(10).Value
+                If Device.PatientPara(PatientNames.BPsys).Value <> 0 Then
+                    .Text = Device.PatientPara(PatientNames.BPsys).Value
                 End If
             End With
 
@@ -1423,10 +1423,10 @@ Public Class TRENDlife
             ' 175 under Convert 100: 70 / 1.75 ^ 2 = 22.86, shown as "22.9". A zero height is
             ' skipped, since it would make the quotient infinite.
             If Frm.TxtWeight.Text <> "" And Frm.TxtHeight.Text <> "" Then
-                If Device.PatientPara(9).Value <> 0 Then
-                    Dim sgWeight As Single = Device.PatientPara(8).Value / Device.PatientPara(8).Convert
+                If Device.PatientPara(PatientNames.Height).Value <> 0 Then
+                    Dim sgWeight As Single = Device.PatientPara(PatientNames.Weight).Value / Device.PatientPara(PatientNames.Weight).Convert
                     Dim sgHeight As Single
-                    sgHeight = Device.PatientPara(9).Value / Device.PatientPara(9).Convert
+                    sgHeight = Device.PatientPara(PatientNames.Height).Value / Device.PatientPara(PatientNames.Height).Convert
                     'BMI = Gewicht [kg] / (Groesse [m])^2
                     Frm.LblBMIValue.Text = Format(sgWeight / (sgHeight ^ 2), "0.0")
                 End If
@@ -1456,7 +1456,7 @@ Public Class TRENDlife
                 .Left = 0.37 * iBoxWidth
                 .Top = (iBoxheight - .Height) / 2
                 .ForeColor = Color.Black
-                .Text = Device.PatientPara(13).Value
+                .Text = Device.PatientPara(PatientNames.Insurance).Value
             End With
 
             isy = isy + iBoxheight + iyFrm
@@ -1484,7 +1484,7 @@ Public Class TRENDlife
                 .Left = 0.37 * iBoxWidth
                 .Top = (iBoxheight - .Height) / 2
                 .ForeColor = Color.Black
-                .Text = Device.PatientPara(14).Value
+                .Text = Device.PatientPara(PatientNames.Physician).Value
             End With
 
             isy = isy + iBoxheight + iyFrm
@@ -1501,7 +1501,7 @@ Public Class TRENDlife
 
             With Frm.TxtComment
                 .ForeColor = Color.Black
-                .Text = Device.PatientPara(15).Value
+                .Text = Device.PatientPara(PatientNames.Comment).Value
             End With
 
             isy = isy + iBoxheight + iyFrm

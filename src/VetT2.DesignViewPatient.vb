@@ -118,7 +118,7 @@ Partial Public Class VetT2
                 ' height instead of 0.9*v, so the actual height is used for centering.
                 .Top = CInt((v - Frm.TxtPatID.Height) / 2)
                 .ForeColor = Color.Black
-                .Text = PatientPara(0).Value
+                .Text = PatientPara(PatientNames.ID).Value
             End With
             TrendAbstand += (v + h)
 
@@ -147,7 +147,7 @@ Partial Public Class VetT2
                 .Left = CInt(0.37 * Breite)
                 .Top = CInt((v - Frm.TxtLName.Height) / 2)
                 .ForeColor = Drawing.Color.Black
-                .Text = PatientPara(1).Value
+                .Text = PatientPara(PatientNames.LastName).Value
 
 
             End With
@@ -178,7 +178,7 @@ Partial Public Class VetT2
                 .Left = CInt(0.37 * Breite)
                 .Top = CInt((v - Frm.TxtFName.Height) / 2)
                 .ForeColor = Drawing.Color.Black
-                .Text = PatientPara(2).Value
+                .Text = PatientPara(PatientNames.FirstName).Value
             End With
 
             TrendAbstand += (v + h)
@@ -218,9 +218,9 @@ Partial Public Class VetT2
 
 
             ' please don't ask, it' patient related
-            If PatientPara(6).Value = 1 Then
+            If PatientPara(PatientNames.Sex).Value = 1 Then
                 Frm.RBtnMale.Checked = True
-            ElseIf PatientPara(6).Value = 2 Then
+            ElseIf PatientPara(PatientNames.Sex).Value = 2 Then
                 Frm.RBtnFemale.Checked = True
             Else
                 Frm.RBtnMale.Checked = False
@@ -260,14 +260,14 @@ Partial Public Class VetT2
             ' so both toggles must stay paired.
             Frm.IsInitialized = Not Frm.IsInitialized
 
-            If PatientPara(7).Value <> 0 Then
+            If PatientPara(PatientNames.Birthday).Value <> 0 Then
                 Dim myDate As Date
 
                 With Frm.TxtBirthday
                     ' The birthday is packed as year*65536 + month*256 + day. For example,
                     ' 129434382 unpacks to 1975, 3, 14. DateSerial rolls an out-of-range month or
                     ' day over into the next period, and a value of 0 is shown as empty.
-                    myDate = DateSerial(CInt(PatientPara(7).Value \ 65536), CInt((PatientPara(7).Value \ 256) And 255), CInt(PatientPara(7).Value And 255))
+                    myDate = DateSerial(CInt(PatientPara(PatientNames.Birthday).Value \ 65536), CInt((PatientPara(PatientNames.Birthday).Value \ 256) And 255), CInt(PatientPara(PatientNames.Birthday).Value And 255))
                     .Text = myDate.ToShortDateString
                 End With
             Else
@@ -302,7 +302,7 @@ Partial Public Class VetT2
                 .Left = CInt(0.37 * Breite)
                 .Top = CInt((v - Frm.TxtStreet.Height) / 2)
                 .ForeColor = Drawing.Color.Black
-                .Text = PatientPara(3).Value
+                .Text = PatientPara(PatientNames.Street).Value
             End With
 
             TrendAbstand += (v + h)
@@ -331,7 +331,7 @@ Partial Public Class VetT2
                 .Left = CInt(0.37 * Frm.PnlCity.Width)
                 .Top = CInt((v - Frm.TxtCity.Height) / 2)
                 .ForeColor = Drawing.Color.Black
-                .Text = PatientPara(4).Value
+                .Text = PatientPara(PatientNames.City).Value
             End With
 
             TrendAbstand += (v + h)
@@ -358,7 +358,7 @@ Partial Public Class VetT2
                 .Left = CInt(0.37 * Breite)
                 .Top = CInt((v - Frm.TxtZipCode.Height) / 2)
                 .ForeColor = Drawing.Color.Black
-                .Text = PatientPara(5).Value
+                .Text = PatientPara(PatientNames.Zip).Value
             End With
 
 
@@ -388,7 +388,7 @@ Partial Public Class VetT2
                 .Left = CInt(0.37 * Breite)
                 .Top = CInt((v - Frm.TxtPhone.Height) / 2)
                 .ForeColor = Drawing.Color.Black
-                .Text = PatientPara(12).Value
+                .Text = PatientPara(PatientNames.Phone).Value
             End With
 
             ' Weight
@@ -507,24 +507,24 @@ Partial Public Class VetT2
 
             ' Value/Convert is the weight in kg. The pound conversion applies only when UnitWeight
             ' is exactly 1. For example, 80 kg shows as 176.4 lb, and 0 shows an empty box.
-            If (PatientPara(8).Value <> 0) Then
+            If (PatientPara(PatientNames.Weight).Value <> 0) Then
                 If (UnitWeight = 1) Then
-                    Frm.TxtWeight.Text = Format((2.204623 * PatientPara(8).Value) / PatientPara(8).Convert, "0.0")
+                    Frm.TxtWeight.Text = Format((2.204623 * PatientPara(PatientNames.Weight).Value) / PatientPara(PatientNames.Weight).Convert, "0.0")
                 Else
-                    Frm.TxtWeight.Text = Format((PatientPara(8).Value) / PatientPara(8).Convert, "0.0")
+                    Frm.TxtWeight.Text = Format((PatientPara(PatientNames.Weight).Value) / PatientPara(PatientNames.Weight).Convert, "0.0")
                 End If
             Else
                 Frm.TxtWeight.Text = ""
 
             End If
 
-            If (PatientPara(9).Value <> 0) Then
+            If (PatientPara(PatientNames.Height).Value <> 0) Then
                 If (UnitHeight = 1) Then
                     ' 0.393701 converts cm to inches, so 180 cm shows as 71. Math.Round with 0
                     ' digits rounds halves to even.
-                    Frm.TxtHeight.Text = Math.Round(PatientPara(9).Value * 0.393701, 0)
+                    Frm.TxtHeight.Text = Math.Round(PatientPara(PatientNames.Height).Value * 0.393701, 0)
                 Else
-                    Frm.TxtHeight.Text = PatientPara(9).Value
+                    Frm.TxtHeight.Text = PatientPara(PatientNames.Height).Value
                 End If
             Else
                 Frm.TxtHeight.Text = ""
@@ -584,8 +584,8 @@ Partial Public Class VetT2
             ' The first stored BP value goes to TxtMin and the other to TxtMax. TxtMax sits at 60%
             ' of the BP panel, the slash at 75% and TxtMin at 80%, so the max value appears left
             ' of the min value. 0 shows an empty box.
-            If (PatientPara(11).Value <> 0) Then
-                Frm.TxtMin.Text = PatientPara(11).Value
+            If (PatientPara(PatientNames.BPdias).Value <> 0) Then
+                Frm.TxtMin.Text = PatientPara(PatientNames.BPdias).Value
             Else
                 Frm.TxtMin.Text = ""
             End If
@@ -604,8 +604,8 @@ Partial Public Class VetT2
                 .Top = CInt((v - Frm.TxtMax.Height) / 2)
                 .ForeColor = Drawing.Color.Black
             End With
-            If (PatientPara(10).Value <> 0) Then
-                Frm.TxtMax.Text = PatientPara(10).Value
+            If (PatientPara(PatientNames.BPsys).Value <> 0) Then
+                Frm.TxtMax.Text = PatientPara(PatientNames.BPsys).Value
             Else
                 Frm.TxtMax.Text = ""
 
@@ -614,9 +614,9 @@ Partial Public Class VetT2
             'Berechnung des Bodymass Index
             If (Frm.TxtWeight.Text <> "" And Frm.TxtHeight.Text <> "") Then
 
-                If (PatientPara(9).Value <> 0) Then
-                    BMIWeight = (PatientPara(8).Value / PatientPara(8).Convert)
-                    BMIHeight = (PatientPara(9).Value / PatientPara(9).Convert / 100)
+                If (PatientPara(PatientNames.Height).Value <> 0) Then
+                    BMIWeight = (PatientPara(PatientNames.Weight).Value / PatientPara(PatientNames.Weight).Convert)
+                    BMIHeight = (PatientPara(PatientNames.Height).Value / PatientPara(PatientNames.Height).Convert / 100)
                     Frm.LblBMIValue.Text = Format(BMIWeight / (BMIHeight ^ 2), "0.0")
                 End If
 
@@ -647,7 +647,7 @@ Partial Public Class VetT2
                 .Left = CInt(0.37 * Breite)
                 .Top = CInt((v - Frm.TxtInsurance.Height) / 2)
                 .ForeColor = Drawing.Color.Black
-                .Text = PatientPara(13).Value
+                .Text = PatientPara(PatientNames.Insurance).Value
             End With
 
 
@@ -676,7 +676,7 @@ Partial Public Class VetT2
                 .Left = CInt(0.37 * Breite)
                 .Top = CInt((v - Frm.TxtGP.Height) / 2)
                 .ForeColor = Drawing.Color.Black
-                .Text = PatientPara(14).Value
+                .Text = PatientPara(PatientNames.Physician).Value
             End With
 
             TrendAbstand += (v + h)
@@ -693,7 +693,7 @@ Partial Public Class VetT2
 
             With Frm.TxtComment
                 .ForeColor = Drawing.Color.Black
-                .Text = PatientPara(15).Value
+                .Text = PatientPara(PatientNames.Comment).Value
             End With
 
             ' Comments var height

@@ -461,11 +461,11 @@ Partial Public Class VetT2
 
           ' BMI is computed only when both text boxes are filled and the stored height is not
           ' zero. The height check keeps the division from using zero.
-          If PatientPara(9).Value <> 0 Then
+          If PatientPara(PatientNames.Height).Value <> 0 Then
 
-            ' PatientPara(8) is stored in kg and PatientPara(9) in cm, whatever unit is shown.
-            Weight = PatientPara(8).Value / PatientPara(8).Convert
-            Heigth = PatientPara(9).Value
+            ' PatientPara(PatientNames.Weight) is stored in kg and PatientPara(PatientNames.Height) in cm, whatever unit is shown.
+            Weight = PatientPara(PatientNames.Weight).Value / PatientPara(PatientNames.Weight).Convert
+            Heigth = PatientPara(PatientNames.Height).Value
 
             ' 180 cm becomes 1.8 m, so BMI = weight / 3.24.
             Heigth = Heigth / 100               'Cm to m

@@ -26,16 +26,16 @@ Partial Public Class VetT2
         Dim Version As String
         Try
             ' patient data
-            Frm.TxtPatID.Text = PatientPara(0).Value
+            Frm.TxtPatID.Text = PatientPara(PatientNames.ID).Value
             Frm.TxtPatID.ForeColor = Color.Black
             ' lastname
-            Frm.TxtLName.Text = PatientPara(1).Value
+            Frm.TxtLName.Text = PatientPara(PatientNames.LastName).Value
             Frm.TxtLName.ForeColor = Color.Black
             ' firstname
-            Frm.TxtFName.Text = PatientPara(2).Value
+            Frm.TxtFName.Text = PatientPara(PatientNames.FirstName).Value
             Frm.TxtFName.ForeColor = Color.Black
             ' gender
-            Select Case PatientPara(6).Value
+            Select Case PatientPara(PatientNames.Sex).Value
                 Case 1
                     Frm.RBtnMale.Checked = True
                 Case 2
@@ -48,28 +48,28 @@ Partial Public Class VetT2
             Frm.RBtnFemale.ForeColor = Color.Black
             ' birthday
             Frm.IsInitialized = Not Frm.IsInitialized
-            If PatientPara(7).Value = 0 Then
+            If PatientPara(PatientNames.Birthday).Value = 0 Then
                 Frm.TxtBirthday.Text = ""
             Else
                 ' The birthday is packed as year * 65536 + month * 256 + day, so 15 March 2000 is
                 ' stored as 131072783 (2000 * 65536 + 3 * 256 + 15). A value of 0 means no
                 ' birthday and leaves the field blank.
-                Frm.TxtBirthday.Text = DateSerial((PatientPara(7).Value \ 65536), (PatientPara(7).Value \ 256) And &HFF, PatientPara(7).Value And &HFF).ToShortDateString
+                Frm.TxtBirthday.Text = DateSerial((PatientPara(PatientNames.Birthday).Value \ 65536), (PatientPara(PatientNames.Birthday).Value \ 256) And &HFF, PatientPara(PatientNames.Birthday).Value And &HFF).ToShortDateString
             End If
             Frm.TxtBirthday.ForeColor = Color.Black
             Frm.IsInitialized = Not Frm.IsInitialized
 
             ' street
-            Frm.TxtStreet.Text = PatientPara(3).Value
+            Frm.TxtStreet.Text = PatientPara(PatientNames.Street).Value
             Frm.TxtStreet.ForeColor = Color.Black
             ' city
-            Frm.TxtCity.Text = PatientPara(4).Value
+            Frm.TxtCity.Text = PatientPara(PatientNames.City).Value
             Frm.TxtCity.ForeColor = Color.Black
             ' zip code
-            Frm.TxtZipCode.Text = PatientPara(5).Value
+            Frm.TxtZipCode.Text = PatientPara(PatientNames.Zip).Value
             Frm.TxtZipCode.ForeColor = Color.Black
             ' phone
-            Frm.TxtPhone.Text = PatientPara(12).Value
+            Frm.TxtPhone.Text = PatientPara(PatientNames.Phone).Value
             Frm.TxtPhone.ForeColor = Color.Black
             '' weight
             If UnitWeight = 0 Then
@@ -92,25 +92,25 @@ Partial Public Class VetT2
                 Frm.LblHeightUnit.Text = "in"
             End If
             '' Pat. Body weigth
-            If PatientPara(8).Value <> 0 Then
+            If PatientPara(PatientNames.Weight).Value <> 0 Then
                 If UnitWeight = 1 Then
                     ' Example: a stored value of 800 with a Convert of 10 is 80.0 kg, shown as
                     ' 176.4 lb at 2.204623 lb per kg.
-                    Frm.TxtWeight.Text = Format((2.204623 * PatientPara(8).Value) / PatientPara(8).Convert, "0.0")
+                    Frm.TxtWeight.Text = Format((2.204623 * PatientPara(PatientNames.Weight).Value) / PatientPara(PatientNames.Weight).Convert, "0.0")
                 Else
-                    Frm.TxtWeight.Text = Format(PatientPara(8).Value / PatientPara(8).Convert, "0.0")
+                    Frm.TxtWeight.Text = Format(PatientPara(PatientNames.Weight).Value / PatientPara(PatientNames.Weight).Convert, "0.0")
                 End If
             Else
                 Frm.TxtWeight.Text = ""
             End If
             Frm.TxtWeight.ForeColor = Color.Black
             '' Pat. Body height
-            If PatientPara(9).Value <> 0 Then
+            If PatientPara(PatientNames.Height).Value <> 0 Then
                 If UnitHeight = 1 Then
                     ' Example: 180 cm * 0.393701 = 70.87, rounded to 71 in.
-                    Frm.TxtHeight.Text = Math.Round(PatientPara(9).Value * 0.393701, 0)
+                    Frm.TxtHeight.Text = Math.Round(PatientPara(PatientNames.Height).Value * 0.393701, 0)
                 Else
-                    Frm.TxtHeight.Text = PatientPara(9).Value
+                    Frm.TxtHeight.Text = PatientPara(PatientNames.Height).Value
                 End If
             Else
                 Frm.TxtHeight.Text = ""
@@ -118,14 +118,14 @@ Partial Public Class VetT2
             Frm.TxtHeight.ForeColor = Color.Black
 
             ' min & max pressure
-            If PatientPara(11).Value <> 0 Then
-                Frm.TxtMin.Text = PatientPara(11).Value
+            If PatientPara(PatientNames.BPdias).Value <> 0 Then
+                Frm.TxtMin.Text = PatientPara(PatientNames.BPdias).Value
             Else
                 Frm.TxtMin.Text = ""
             End If
             Frm.TxtMin.ForeColor = Color.Black
-            If PatientPara(10).Value <> 0 Then
-                Frm.TxtMax.Text = PatientPara(10).Value
+            If PatientPara(PatientNames.BPsys).Value <> 0 Then
+                Frm.TxtMax.Text = PatientPara(PatientNames.BPsys).Value
             Else
                 Frm.TxtMax.Text = ""
             End If
@@ -133,25 +133,25 @@ Partial Public Class VetT2
             '' Pat. BMI
             Frm.LblBMIValue.Text = ""
             If Frm.TxtWeight.Text <> "" And Frm.TxtHeight.Text <> "" Then
-                If PatientPara(9).Value <> 0 Then
+                If PatientPara(PatientNames.Height).Value <> 0 Then
                     Dim lPWeight As Single
                     Dim lPBMIHeight As Single
                     ' stored values are metric (kg, cm)
-                    lPWeight = PatientPara(8).Value / PatientPara(8).Convert
-                    lPBMIHeight = PatientPara(9).Value / PatientPara(9).Convert
+                    lPWeight = PatientPara(PatientNames.Weight).Value / PatientPara(PatientNames.Weight).Convert
+                    lPBMIHeight = PatientPara(PatientNames.Height).Value / PatientPara(PatientNames.Height).Convert
                     lPBMIHeight = lPBMIHeight / 100.0F
                     Frm.LblBMIValue.Visible = True
                     Frm.LblBMIValue.Text = Format(lPWeight / lPBMIHeight ^ 2, "0.0")
                 End If
             End If
             ' insurance
-            Frm.TxtInsurance.Text = PatientPara(13).Value
+            Frm.TxtInsurance.Text = PatientPara(PatientNames.Insurance).Value
             Frm.TxtInsurance.ForeColor = Color.Black
             ' general practioner
-            Frm.TxtGP.Text = PatientPara(14).Value
+            Frm.TxtGP.Text = PatientPara(PatientNames.Physician).Value
             Frm.TxtGP.ForeColor = Color.Black
             ' comment
-            Frm.TxtComment.Text = PatientPara(15).Value
+            Frm.TxtComment.Text = PatientPara(PatientNames.Comment).Value
             Frm.TxtComment.ForeColor = Color.Black
             ' device data
             PanelHeight = Frm.PnlStartPressure.Top - Frm.PnlMode.Top - Frm.PnlMode.Height

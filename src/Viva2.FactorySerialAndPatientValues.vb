@@ -196,16 +196,16 @@ Partial Public Class Viva2
 
         Try
             'Writes all Values which are saved in the PatientPara Array in View
-            Frm.TxtPatID.Text = PatientPara(0).Value
+            Frm.TxtPatID.Text = PatientPara(PatientNames.ID).Value
             Frm.TxtPatID.ForeColor = Color.Black
-            Frm.TxtLName.Text = PatientPara(1).Value
+            Frm.TxtLName.Text = PatientPara(PatientNames.LastName).Value
             Frm.TxtLName.ForeColor = Color.Black
-            Frm.TxtFName.Text = PatientPara(2).Value
+            Frm.TxtFName.Text = PatientPara(PatientNames.FirstName).Value
             Frm.TxtFName.ForeColor = Color.Black
             ' 1 is male and 2 is female. Any other value leaves both buttons unchecked.
-            If PatientPara(6).Value = 1 Then
+            If PatientPara(PatientNames.Sex).Value = 1 Then
                 Frm.RBtnMale.Checked = True
-            ElseIf PatientPara(6).Value = 2 Then
+            ElseIf PatientPara(PatientNames.Sex).Value = 2 Then
                 Frm.RBtnFemale.Checked = True
             Else
                 Frm.RBtnMale.Checked = False
@@ -216,22 +216,22 @@ Partial Public Class Viva2
             ' The flag is inverted only while the birthday text is set. Both toggles must stay
             ' paired.
             Frm.IsInitialized = Not Frm.IsInitialized
-            If Not PatientPara(7).Value = 0 Then
+            If Not PatientPara(PatientNames.Birthday).Value = 0 Then
                 ' The birthday is packed as year * 65536 + month * 256 + day, e.g. 2001-03-15 is
                 ' 131138319. A value of 0 means not set.
-                Frm.TxtBirthday.Text = DateSerial(PatientPara(7).Value \ 65536, (PatientPara(7).Value \ 256) And 255, (PatientPara(7).Value) And 255).ToShortDateString
+                Frm.TxtBirthday.Text = DateSerial(PatientPara(PatientNames.Birthday).Value \ 65536, (PatientPara(PatientNames.Birthday).Value \ 256) And 255, (PatientPara(PatientNames.Birthday).Value) And 255).ToShortDateString
             Else
                 Frm.TxtBirthday.Text = ""
             End If
             Frm.TxtBirthday.ForeColor = Color.Black
             Frm.IsInitialized = Not Frm.IsInitialized
-            Frm.TxtStreet.Text = PatientPara(3).Value
+            Frm.TxtStreet.Text = PatientPara(PatientNames.Street).Value
             Frm.TxtStreet.ForeColor = Color.Black
-            Frm.TxtCity.Text = PatientPara(4).Value
+            Frm.TxtCity.Text = PatientPara(PatientNames.City).Value
             Frm.TxtCity.ForeColor = Color.Black
-            Frm.TxtZipCode.Text = PatientPara(5).Value
+            Frm.TxtZipCode.Text = PatientPara(PatientNames.Zip).Value
             Frm.TxtZipCode.ForeColor = Color.Black
-            Frm.TxtPhone.Text = PatientPara(12).Value
+            Frm.TxtPhone.Text = PatientPara(PatientNames.Phone).Value
             Frm.TxtPhone.ForeColor = Color.Black
             If UnitWeight = 0 Then
                 Frm.RBtnKg.Checked = True
@@ -251,37 +251,37 @@ Partial Public Class Viva2
                 Frm.RBtnIn.Checked = True
                 Frm.LblHeightUnit.Text = "in"
             End If
-            If Not PatientPara(8).Value = 0 Then
+            If Not PatientPara(PatientNames.Weight).Value = 0 Then
                 If UnitWeight = 1 Then
                     ' Value / Convert is in kg, e.g. 805 / 10 = 80.5 kg, shown as 177.5 lb.
-                    Frm.TxtWeight.Text = Format(2.204623 * PatientPara(8).Value / PatientPara(8).Convert, "0.0")
+                    Frm.TxtWeight.Text = Format(2.204623 * PatientPara(PatientNames.Weight).Value / PatientPara(PatientNames.Weight).Convert, "0.0")
                 Else
-                    Frm.TxtWeight.Text = Format(PatientPara(8).Value / PatientPara(8).Convert, "0.0")
+                    Frm.TxtWeight.Text = Format(PatientPara(PatientNames.Weight).Value / PatientPara(PatientNames.Weight).Convert, "0.0")
                 End If
             Else
                 Frm.TxtWeight.Text = ""
             End If
             Frm.TxtWeight.ForeColor = Color.Black
-            If Not PatientPara(9).Value = 0 Then
+            If Not PatientPara(PatientNames.Height).Value = 0 Then
                 If UnitHeight = 1 Then
                     ' The stored height is in cm. It is shown rounded to whole inches, e.g. 180
                     ' becomes 71.
-                    Frm.TxtHeight.Text = Math.Round(PatientPara(9).Value * 0.393701, 0)
+                    Frm.TxtHeight.Text = Math.Round(PatientPara(PatientNames.Height).Value * 0.393701, 0)
                 Else
-                    Frm.TxtHeight.Text = PatientPara(9).Value
+                    Frm.TxtHeight.Text = PatientPara(PatientNames.Height).Value
                 End If
             Else
                 Frm.TxtHeight.Text = ""
             End If
             Frm.TxtHeight.ForeColor = Color.Black
-            If Not PatientPara(11).Value = 0 Then
-                Frm.TxtMin.Text = PatientPara(11).Value
+            If Not PatientPara(PatientNames.BPdias).Value = 0 Then
+                Frm.TxtMin.Text = PatientPara(PatientNames.BPdias).Value
             Else
                 Frm.TxtMin.Text = ""
             End If
             Frm.TxtMin.ForeColor = Color.Black
-            If Not PatientPara(10).Value = 0 Then
-                Frm.TxtMax.Text = PatientPara(10).Value
+            If Not PatientPara(PatientNames.BPsys).Value = 0 Then
+                Frm.TxtMax.Text = PatientPara(PatientNames.BPsys).Value
             Else
                 Frm.TxtMax.Text = ""
             End If
@@ -289,21 +289,21 @@ Partial Public Class Viva2
             ' The BMI is only shown when both fields are filled, and the height check avoids
             ' dividing by zero.
             If (Not Frm.TxtWeight.Text = "") And (Not Frm.TxtHeight.Text = "") Then
-                If Not PatientPara(9).Value = 0 Then
-                    BMISquare = PatientPara(8).Value / PatientPara(8).Convert
-                    BMIMan = PatientPara(9).Value / PatientPara(9).Convert
-                    ' PatientPara(8) is stored in kg and PatientPara(9) in cm, whatever unit is shown.
+                If Not PatientPara(PatientNames.Height).Value = 0 Then
+                    BMISquare = PatientPara(PatientNames.Weight).Value / PatientPara(PatientNames.Weight).Convert
+                    BMIMan = PatientPara(PatientNames.Height).Value / PatientPara(PatientNames.Height).Convert
+                    ' PatientPara(PatientNames.Weight) is stored in kg and PatientPara(PatientNames.Height) in cm, whatever unit is shown.
                     ' BMI is kg / m², e.g. 80.5 kg and 180 cm give 80.5 / 1.8² = 24.8.
                     BMIMan = BMIMan / 100
                     Frm.LblBMIValue.Visible = True
                     Frm.LblBMIValue.Text = Format(BMISquare / (BMIMan ^ 2), "0.0")
                 End If
             End If
-            Frm.TxtInsurance.Text = PatientPara(13).Value
+            Frm.TxtInsurance.Text = PatientPara(PatientNames.Insurance).Value
             Frm.TxtInsurance.ForeColor = Color.Black
-            Frm.TxtGP.Text = PatientPara(14).Value
+            Frm.TxtGP.Text = PatientPara(PatientNames.Physician).Value
             Frm.TxtGP.ForeColor = Color.Black
-            Frm.TxtComment.Text = PatientPara(15).Value
+            Frm.TxtComment.Text = PatientPara(PatientNames.Comment).Value
             Frm.TxtComment.ForeColor = Color.Black
 
             'Sets the position of the Panels

@@ -341,9 +341,9 @@ Partial Public Class Viva2
                 ' A BMI is only shown when both weight and height are present. Otherwise the label
                 ' is cleared.
                 If .TxtWeight.Text <> "" And .TxtHeight.Text <> "" Then
-                    If Device.PatientPara(9).Value <> 0 Then
-                        pc = Device.PatientPara(8).Value / Device.PatientPara(8).Convert       'Weight (kg)
-                        height = Device.PatientPara(9).Value   'Height (cm)
+                    If Device.PatientPara(PatientNames.Height).Value <> 0 Then
+                        pc = Device.PatientPara(PatientNames.Weight).Value / Device.PatientPara(PatientNames.Weight).Convert       'Weight (kg)
+                        height = Device.PatientPara(PatientNames.Height).Value   'Height (cm)
                         'Convert to metrisch
                         If (.RBtnLb.Checked = True) Then
                             'Pound > Kilogram Conversion 1 kg = 2,2 lb

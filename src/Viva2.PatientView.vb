@@ -83,7 +83,7 @@ Partial Public Class Viva2
             Frm.TxtPatID.Left = 0.37 * width
             Frm.TxtPatID.Top = (height - Frm.TxtPatID.Height) / 2
             Frm.TxtPatID.ForeColor = Color.Black
-            Frm.TxtPatID.Text = PatientPara(0).Value
+            Frm.TxtPatID.Text = PatientPara(PatientNames.ID).Value
 
             'Lastname
             top = top + height + BorderWidth
@@ -104,7 +104,7 @@ Partial Public Class Viva2
             Frm.TxtLName.Left = 0.37 * width
             Frm.TxtLName.Top = (height - Frm.TxtLName.Height) / 2
             Frm.TxtLName.ForeColor = Color.Black
-            Frm.TxtLName.Text = PatientPara(1).Value
+            Frm.TxtLName.Text = PatientPara(PatientNames.LastName).Value
 
             'Firstname
             top = top + height + BorderWidth
@@ -125,7 +125,7 @@ Partial Public Class Viva2
             Frm.TxtFName.Left = 0.37 * width
             Frm.TxtFName.Top = (height - Frm.TxtFName.Height) / 2
             Frm.TxtFName.ForeColor = Color.Black
-            Frm.TxtFName.Text = PatientPara(2).Value
+            Frm.TxtFName.Text = PatientPara(PatientNames.FirstName).Value
 
             'Sex
             top = top + height + BorderWidth
@@ -159,10 +159,10 @@ Partial Public Class Viva2
             Frm.RBtnMale.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
             Frm.RBtnFemale.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
             ' Sex code 1 is male and 2 is female. Any other value clears both radio buttons.
-            If PatientPara(6).Value = 1 Then
+            If PatientPara(PatientNames.Sex).Value = 1 Then
                 'male
                 Frm.RBtnMale.Checked = True
-            ElseIf PatientPara(6).Value = 2 Then
+            ElseIf PatientPara(PatientNames.Sex).Value = 2 Then
                 'female
                 Frm.RBtnFemale.Checked = True
             Else
@@ -194,13 +194,13 @@ Partial Public Class Viva2
             ' its real value. The flag is unchanged afterwards.
             Frm.IsInitialized = Not Frm.IsInitialized
 
-            If PatientPara(7).Value <> 0 Then
+            If PatientPara(PatientNames.Birthday).Value <> 0 Then
 
                 ' The birthday is packed into one number. The bits above 16 hold the year, bits 8
                 ' to 15 the month, and the low 8 bits the day. \ binds tighter than And, so the
                 ' month is (Value \ 256) And 255. A zero value means no birthday and leaves the
                 ' box empty.
-                Frm.TxtBirthday.Text = DateSerial(PatientPara(7).Value \ 65536, PatientPara(7).Value \ 256 And 255, PatientPara(7).Value And 255).ToShortDateString
+                Frm.TxtBirthday.Text = DateSerial(PatientPara(PatientNames.Birthday).Value \ 65536, PatientPara(PatientNames.Birthday).Value \ 256 And 255, PatientPara(PatientNames.Birthday).Value And 255).ToShortDateString
 
             Else
                 Frm.TxtBirthday.Text = ""
@@ -227,7 +227,7 @@ Partial Public Class Viva2
             Frm.TxtStreet.Left = 0.37 * width
             Frm.TxtStreet.Top = (height - Frm.TxtStreet.Height) / 2
             Frm.TxtStreet.ForeColor = Color.Black
-            Frm.TxtStreet.Text = PatientPara(3).Value
+            Frm.TxtStreet.Text = PatientPara(PatientNames.Street).Value
 
             'city
             top = top + height + BorderWidth
@@ -248,7 +248,7 @@ Partial Public Class Viva2
             Frm.TxtCity.Left = 0.37 * Frm.PnlCity.Width
             Frm.TxtCity.Top = (height - Frm.TxtCity.Height) / 2
             Frm.TxtCity.ForeColor = Color.Black
-            Frm.TxtCity.Text = PatientPara(4).Value
+            Frm.TxtCity.Text = PatientPara(PatientNames.City).Value
 
             'zipcode
             top = top + height + BorderWidth
@@ -269,7 +269,7 @@ Partial Public Class Viva2
             Frm.TxtZipCode.Left = 0.37 * width
             Frm.TxtZipCode.Top = (height - Frm.TxtZipCode.Height) / 2
             Frm.TxtZipCode.ForeColor = Color.Black
-            Frm.TxtZipCode.Text = PatientPara(5).Value
+            Frm.TxtZipCode.Text = PatientPara(PatientNames.Zip).Value
 
             'phone
             top = top + height + BorderWidth
@@ -290,7 +290,7 @@ Partial Public Class Viva2
             Frm.TxtPhone.Left = 0.37 * width
             Frm.TxtPhone.Top = (height - Frm.TxtPhone.Height) / 2
             Frm.TxtPhone.ForeColor = Color.Black
-            Frm.TxtPhone.Text = PatientPara(12).Value
+            Frm.TxtPhone.Text = PatientPara(PatientNames.Phone).Value
 
             'weight:
             'Patientbezogene Daten RECHTE Seite
@@ -398,14 +398,14 @@ Partial Public Class Viva2
                 Frm.LblHeightUnit.Text = "in"
             End If
             ' A stored weight of zero is shown as an empty box rather than "0.0".
-            If PatientPara(8).Value <> 0 Then
+            If PatientPara(PatientNames.Weight).Value <> 0 Then
 
                 If UnitWeight = 1 Then 'lb
                     ' Value / Convert is the weight in kg. 2.204623 converts kg to lb. If Value
                     ' were 755 with Convert 10, that is 75.5 kg, shown as 166.4 lb.
-                    Frm.TxtWeight.Text = Format((2.204623 * PatientPara(8).Value) / PatientPara(8).Convert, "0.0")
+                    Frm.TxtWeight.Text = Format((2.204623 * PatientPara(PatientNames.Weight).Value) / PatientPara(PatientNames.Weight).Convert, "0.0")
                 Else 'kg
-                    Frm.TxtWeight.Text = Format((PatientPara(8).Value) / PatientPara(8).Convert, "0.0")
+                    Frm.TxtWeight.Text = Format((PatientPara(PatientNames.Weight).Value) / PatientPara(PatientNames.Weight).Convert, "0.0")
 
                 End If
             Else
@@ -413,13 +413,13 @@ Partial Public Class Viva2
             End If
 
 
-            If PatientPara(9).Value <> 0 Then
+            If PatientPara(PatientNames.Height).Value <> 0 Then
                 If UnitHeight = 1 Then 'inch
                     ' The height is stored in whole centimetres and shown as such. 0.393701
                     ' converts to inches, rounded to a whole number, so 175 becomes 69.
-                    Frm.TxtHeight.Text = System.Math.Round(PatientPara(9).Value * 0.393701, 0)
+                    Frm.TxtHeight.Text = System.Math.Round(PatientPara(PatientNames.Height).Value * 0.393701, 0)
                 Else
-                    Frm.TxtHeight.Text = PatientPara(9).Value
+                    Frm.TxtHeight.Text = PatientPara(PatientNames.Height).Value
                 End If
             Else
                 Frm.TxtHeight.Text = ""
@@ -462,8 +462,8 @@ Partial Public Class Viva2
             Frm.TxtMin.Left = 0.8 * Frm.PnlBP.Width
             Frm.TxtMin.Top = (height - Frm.TxtMin.Height) / 2
             Frm.TxtMin.ForeColor = Color.Black
-            If PatientPara(11).Value <> 0 Then
-                Frm.TxtMin.Text = PatientPara(11).Value
+            If PatientPara(PatientNames.BPdias).Value <> 0 Then
+                Frm.TxtMin.Text = PatientPara(PatientNames.BPdias).Value
             Else
                 Frm.TxtMin.Text = ""
             End If
@@ -481,8 +481,8 @@ Partial Public Class Viva2
             Frm.TxtMax.Left = 0.6 * Frm.PnlBP.Width
             Frm.TxtMax.Top = (height - Frm.TxtMax.Height) / 2
             Frm.TxtMax.ForeColor = Color.Black
-            If PatientPara(10).Value <> 0 Then
-                Frm.TxtMax.Text = PatientPara(10).Value
+            If PatientPara(PatientNames.BPsys).Value <> 0 Then
+                Frm.TxtMax.Text = PatientPara(PatientNames.BPsys).Value
             Else
                 Frm.TxtMax.Text = ""
             End If
@@ -491,10 +491,10 @@ Partial Public Class Viva2
             If Not Frm.TxtWeight.Text = "" And Not Frm.TxtHeight.Text = "" Then
                 ' A zero height is checked again here so that the division below never divides by
                 ' zero.
-                If PatientPara(9).Value <> 0 Then
+                If PatientPara(PatientNames.Height).Value <> 0 Then
                     Dim WeightD As Single, HeightD As Single
-                    WeightD = (PatientPara(8).Value / PatientPara(8).Convert)
-                    HeightD = PatientPara(9).Value / PatientPara(9).Convert
+                    WeightD = (PatientPara(PatientNames.Weight).Value / PatientPara(PatientNames.Weight).Convert)
+                    HeightD = PatientPara(PatientNames.Height).Value / PatientPara(PatientNames.Height).Convert
                     ' The BMI always uses the stored values scaled by Convert, whatever units the
                     ' form shows. For 75.5 and 1.75: 75.5 / 3.0625 = 24.65, shown as "24.7".
                     Frm.LblBMIValue.Text = Format(WeightD / (HeightD ^ 2), "0.0")
@@ -521,7 +521,7 @@ Partial Public Class Viva2
             Frm.TxtInsurance.Left = 0.37 * width
             Frm.TxtInsurance.Top = (height - Frm.TxtInsurance.Height) / 2
             Frm.TxtInsurance.ForeColor = Color.Black
-            Frm.TxtInsurance.Text = PatientPara(13).Value
+            Frm.TxtInsurance.Text = PatientPara(PatientNames.Insurance).Value
 
             'GeneralPhysician
             top = top + height + BorderWidth
@@ -542,7 +542,7 @@ Partial Public Class Viva2
             Frm.TxtGP.Left = 0.37 * width
             Frm.TxtGP.Top = (height - Frm.TxtGP.Height) / 2
             Frm.TxtGP.ForeColor = Color.Black
-            Frm.TxtGP.Text = PatientPara(14).Value
+            Frm.TxtGP.Text = PatientPara(PatientNames.Physician).Value
 
             'comment
             top = top + height + BorderWidth
@@ -554,7 +554,7 @@ Partial Public Class Viva2
             Frm.LblComment.Top = top + 0.02 * Frm.PnlPatient.Height
 
             Frm.TxtComment.ForeColor = Color.Black
-            Frm.TxtComment.Text = PatientPara(15).Value
+            Frm.TxtComment.Text = PatientPara(PatientNames.Comment).Value
 
             'insert the buttons
             top = top + height + BorderWidth

@@ -62,12 +62,12 @@ Partial Public Class [Viva2]
 					c = c + buffer(f + 1) * CType(256, Long)
 					If c <> 0 Then
 
-						Device.PatientPara(0).Saved = Device.PatientPara(0).Saved & ChrW(c)
+						Device.PatientPara(PatientNames.ID).Saved = Device.PatientPara(PatientNames.ID).Saved & ChrW(c)
 					End If
 					f = f + 2
 
 				Next i
-                Device.PatientPara(0).Saved = RTrim(Device.PatientPara(0).Saved)
+                Device.PatientPara(PatientNames.ID).Saved = RTrim(Device.PatientPara(PatientNames.ID).Saved)
 
 				'firstname
 				f = 64
@@ -77,12 +77,12 @@ Partial Public Class [Viva2]
 					c = c + buffer(f + 1) * CType(256, Long)
 					If c <> 0 Then
 
-						Device.PatientPara(1).Saved = Device.PatientPara(1).Saved & ChrW(c)
+						Device.PatientPara(PatientNames.LastName).Saved = Device.PatientPara(PatientNames.LastName).Saved & ChrW(c)
 					End If
 					f = f + 2
 
 				Next i
-                Device.PatientPara(1).Saved = RTrim(Device.PatientPara(1).Saved)
+                Device.PatientPara(PatientNames.LastName).Saved = RTrim(Device.PatientPara(PatientNames.LastName).Saved)
 
 				'Birthdate
 				f = 128
@@ -92,12 +92,12 @@ Partial Public Class [Viva2]
 					c = c + buffer(f + 1) * CType(256, Long)
 					If c <> 0 Then
 
-						Device.PatientPara(2).Saved = Device.PatientPara(2).Saved & ChrW(c)
+						Device.PatientPara(PatientNames.FirstName).Saved = Device.PatientPara(PatientNames.FirstName).Saved & ChrW(c)
 					End If
 					f = f + 2
 
 				Next i
-                Device.PatientPara(2).Saved = RTrim(Device.PatientPara(2).Saved)
+                Device.PatientPara(PatientNames.FirstName).Saved = RTrim(Device.PatientPara(PatientNames.FirstName).Saved)
 
 				'Patient ID
 				f = 192
@@ -107,12 +107,12 @@ Partial Public Class [Viva2]
 					c = c + buffer(f + 1) * CType(256, Long)
 					If c <> 0 Then
 
-						Device.PatientPara(3).Saved = Device.PatientPara(3).Saved & ChrW(c)
+						Device.PatientPara(PatientNames.Street).Saved = Device.PatientPara(PatientNames.Street).Saved & ChrW(c)
 					End If
 					f = f + 2
 
 				Next i
-                Device.PatientPara(3).Saved = RTrim(Device.PatientPara(3).Saved)
+                Device.PatientPara(PatientNames.Street).Saved = RTrim(Device.PatientPara(PatientNames.Street).Saved)
 
 
 				' Patient Notes
@@ -123,12 +123,12 @@ Partial Public Class [Viva2]
 					c = c + buffer(f + 1) * CType(256, Long)
 					If c <> 0 Then
 
-						Device.PatientPara(4).Saved = Device.PatientPara(4).Saved & ChrW(c)
+						Device.PatientPara(PatientNames.City).Saved = Device.PatientPara(PatientNames.City).Saved & ChrW(c)
 					End If
 					f = f + 2
 
 				Next i
-                Device.PatientPara(4).Saved = RTrim(Device.PatientPara(4).Saved)
+                Device.PatientPara(PatientNames.City).Saved = RTrim(Device.PatientPara(PatientNames.City).Saved)
 
 				f = 320
 				' This field holds 16 characters, 32 bytes from 320 to 351.
@@ -138,16 +138,16 @@ Partial Public Class [Viva2]
 					c = c + buffer(f + 1) * CType(256, Long)
 					If c <> 0 Then
 
-						Device.PatientPara(5).Saved = Device.PatientPara(5).Saved & ChrW(c)
+						Device.PatientPara(PatientNames.Zip).Saved = Device.PatientPara(PatientNames.Zip).Saved & ChrW(c)
 					End If
 					f = f + 2
 
 				Next i
-                Device.PatientPara(5).Saved = RTrim(Device.PatientPara(5).Saved)
+                Device.PatientPara(PatientNames.Zip).Saved = RTrim(Device.PatientPara(PatientNames.Zip).Saved)
 
 				' Sex
 				f = 352
-                Device.PatientPara(6).Saved = CType(buffer(f), Long)
+                Device.PatientPara(PatientNames.Sex).Saved = CType(buffer(f), Long)
 
 
 				' Bytes 353 to 356 form one value, lowest byte first. For example, 01 02 03 00
@@ -158,25 +158,25 @@ Partial Public Class [Viva2]
 				a = buffer(f + 2) + buffer(f + 3) * 256
 				st = c = 0 And b = 0 And a = 0
                 If st Then
-                    Device.PatientPara(7).Saved = 0
+                    Device.PatientPara(PatientNames.Birthday).Saved = 0
                 Else
-                    Device.PatientPara(7).Saved = a * 65536 + b * 256 + c
+                    Device.PatientPara(PatientNames.Birthday).Saved = a * 65536 + b * 256 + c
                 End If
 				f = 357
-                Device.PatientPara(8).Saved = buffer(f) + buffer(f + 1) * 256
+                Device.PatientPara(PatientNames.Weight).Saved = buffer(f) + buffer(f + 1) * 256
 
 
 				f = 359
-                Device.PatientPara(9).Saved = buffer(f)
+                Device.PatientPara(PatientNames.Height).Saved = buffer(f)
 
 				' Year
 				f = 360
                 c = buffer(f) + buffer(f + 1) * CType(256, Long)
-                Device.PatientPara(10).Saved = c
+                Device.PatientPara(PatientNames.BPsys).Saved = c
 				' Month
 				f = 362
                 c = buffer(f) + buffer(f + 1) * CType(256, Long)
-                Device.PatientPara(11).Saved = c
+                Device.PatientPara(PatientNames.BPdias).Saved = c
 
 				' diagnosis 
 				f = 364
@@ -185,12 +185,12 @@ Partial Public Class [Viva2]
                     c = buffer(f) + buffer(f + 1) * CType(256, Long)
                     If c <> 0 Then
 
-                        Device.PatientPara(12).Saved = Device.PatientPara(12).Saved & ChrW(c)
+                        Device.PatientPara(PatientNames.Phone).Saved = Device.PatientPara(PatientNames.Phone).Saved & ChrW(c)
                     End If
                     f = f + 2
 
 				Next i
-                Device.PatientPara(12).Saved = RTrim(Device.PatientPara(12).Saved)
+                Device.PatientPara(PatientNames.Phone).Saved = RTrim(Device.PatientPara(PatientNames.Phone).Saved)
 
 				f = 428
 				For i = 0 To 31
@@ -198,12 +198,12 @@ Partial Public Class [Viva2]
                     c = buffer(f) + buffer(f + 1) * CType(256, Long)
                     If c <> 0 Then
 
-                        Device.PatientPara(13).Saved = Device.PatientPara(13).Saved & ChrW(c)
+                        Device.PatientPara(PatientNames.Insurance).Saved = Device.PatientPara(PatientNames.Insurance).Saved & ChrW(c)
                     End If
                     f = f + 2
 
 				Next i
-                Device.PatientPara(13).Saved = RTrim(Device.PatientPara(13).Saved)
+                Device.PatientPara(PatientNames.Insurance).Saved = RTrim(Device.PatientPara(PatientNames.Insurance).Saved)
 
 				f = 492
 				For i = 0 To 31
@@ -211,12 +211,12 @@ Partial Public Class [Viva2]
                     c = buffer(f) + buffer(f + 1) * CType(256, Long)
                     If c <> 0 Then
 
-                        Device.PatientPara(14).Saved = Device.PatientPara(14).Saved & ChrW(c)
+                        Device.PatientPara(PatientNames.Physician).Saved = Device.PatientPara(PatientNames.Physician).Saved & ChrW(c)
                     End If
                     f = f + 2
 
 				Next i
-                Device.PatientPara(14).Saved = RTrim(Device.PatientPara(14).Saved)
+                Device.PatientPara(PatientNames.Physician).Saved = RTrim(Device.PatientPara(PatientNames.Physician).Saved)
 
 				f = 556
 				' 1024 characters, 2048 bytes from 556 to 2603.
@@ -225,12 +225,12 @@ Partial Public Class [Viva2]
                     c = buffer(f) + buffer(f + 1) * CType(256, Long)
                     If c <> 0 Then
 
-                        Device.PatientPara(15).Saved = Device.PatientPara(15).Saved & ChrW(c)
+                        Device.PatientPara(PatientNames.Comment).Saved = Device.PatientPara(PatientNames.Comment).Saved & ChrW(c)
                     End If
                     f = f + 2
 
                 Next i
-                Device.PatientPara(15).Saved = RTrim(Device.PatientPara(15).Saved)
+                Device.PatientPara(PatientNames.Comment).Saved = RTrim(Device.PatientPara(PatientNames.Comment).Saved)
 
 			Else ' Unsaved
 				For i = 0 To UBound(Device.PatientPara)

@@ -14,17 +14,17 @@ Partial Public Class Viva2
             ' Trailing spaces are trimmed and written back into PatientPara, so the stored
             ' value changes too, not just the bytes sent. Only the text fields (0-5, 12-15)
             ' are trimmed.
-            Device.PatientPara(0).Value = RTrim(Device.PatientPara(0).Value)
-            Device.PatientPara(1).Value = RTrim(Device.PatientPara(1).Value)
-            Device.PatientPara(2).Value = RTrim(Device.PatientPara(2).Value)
-            Device.PatientPara(3).Value = RTrim(Device.PatientPara(3).Value)
-            Device.PatientPara(4).Value = RTrim(Device.PatientPara(4).Value)
-            Device.PatientPara(5).Value = RTrim(Device.PatientPara(5).Value)
+            Device.PatientPara(PatientNames.ID).Value = RTrim(Device.PatientPara(PatientNames.ID).Value)
+            Device.PatientPara(PatientNames.LastName).Value = RTrim(Device.PatientPara(PatientNames.LastName).Value)
+            Device.PatientPara(PatientNames.FirstName).Value = RTrim(Device.PatientPara(PatientNames.FirstName).Value)
+            Device.PatientPara(PatientNames.Street).Value = RTrim(Device.PatientPara(PatientNames.Street).Value)
+            Device.PatientPara(PatientNames.City).Value = RTrim(Device.PatientPara(PatientNames.City).Value)
+            Device.PatientPara(PatientNames.Zip).Value = RTrim(Device.PatientPara(PatientNames.Zip).Value)
 
-            Device.PatientPara(12).Value = RTrim(Device.PatientPara(12).Value)
-            Device.PatientPara(13).Value = RTrim(Device.PatientPara(13).Value)
-            Device.PatientPara(14).Value = RTrim(Device.PatientPara(14).Value)
-            Device.PatientPara(15).Value = RTrim(Device.PatientPara(15).Value)
+            Device.PatientPara(PatientNames.Phone).Value = RTrim(Device.PatientPara(PatientNames.Phone).Value)
+            Device.PatientPara(PatientNames.Insurance).Value = RTrim(Device.PatientPara(PatientNames.Insurance).Value)
+            Device.PatientPara(PatientNames.Physician).Value = RTrim(Device.PatientPara(PatientNames.Physician).Value)
+            Device.PatientPara(PatientNames.Comment).Value = RTrim(Device.PatientPara(PatientNames.Comment).Value)
 
             Dim PatientNum As Long
             Dim PC As Long
