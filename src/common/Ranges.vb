@@ -53,7 +53,7 @@ Public Class Range
             ' gives -4.
             If m_max > 0 Then
                 'add one because the maximum is in the range
-                Count = CInt(m_max + 1 - m_min)
+                Count = m_max + 1 - m_min
             Else
                 Count = 0
             End If

@@ -267,7 +267,7 @@ Public Class DebugDataWorker : Inherits ThreadWorker
                             ' and a new 1150 give 15 percent and are accepted, while 1250 gives 25
                             ' percent and is rejected.
                             Dim driftInPercent As Single = (100 * relativeDiff) / lastTurbineValue
-                            addPackage = System.Math.Abs(driftInPercent) <= Convert.ToSingle(20)
+                            addPackage = System.Math.Abs(driftInPercent) <= 20
                             If (Not addPackage) Then
                                 log.DebugFormat("turbineValue: {0} not in range", debugData.TurbineValue)
                                 ommitCounter += 1

@@ -952,7 +952,7 @@ Namespace devicecom
                                 If HK * 256 + RK = 2590 Then
                                     SWV = 1.101
                                 Else
-                                    SWV = CInt(HK * 256 + RK) / 1000.0
+                                    SWV = (HK * 256 + RK) / 1000.0
                                 End If
                             Else
                                 If status = 0 Then ' keine vivamitte mehr nur noch Monolevel und Viva
@@ -1866,7 +1866,7 @@ Namespace devicecom
                             If amountOf128ByteData > 0 Then
                                 ' Byte 6 acknowledges a good block and asks for the next one. With
                                 ' a single block, no acknowledgement is sent.
-                                cmdBuffer(0) = CType(6, Byte)
+                                cmdBuffer(0) = 6
                                 write(cmdBuffer)
                             End If
                             ret = 0
@@ -3105,7 +3105,7 @@ Namespace devicecom
                     For j As Integer = receivedDataPackageList.Count To MemorySize - 1
                         Dim fillarray(PROCESSOR_MEM_BLOCK_SIZE - 1) As Byte
                         For i As Integer = 0 To PROCESSOR_MEM_BLOCK_SIZE - 1
-                            fillarray(i) = CType(DeleteByte, Byte)
+                            fillarray(i) = DeleteByte
                         Next
                         receivedDataPackageList.Add(fillarray)
 
