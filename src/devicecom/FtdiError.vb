@@ -30,43 +30,43 @@ Namespace devicecom
                 ' included, also gives "ft other error", so the text cannot tell code 18 from an
                 ' unknown code.
                 Select Case m_id
-                    Case 0
+                    Case FTDI.FtdiState.FT_OK
                         Return "ft ok"
-                    Case 1
+                    Case FTDI.FtdiState.FT_INVALID_HANDLE
                         Return "ft has invalid handle"
-                    Case 2
+                    Case FTDI.FtdiState.FT_DEVICE_NOT_FOUND
                         Return "ft device not found"
-                    Case 3
+                    Case FTDI.FtdiState.FT_DEVICE_NOT_OPENED
                         Return "ft device not opened"
-                    Case 4
+                    Case FTDI.FtdiState.FT_IO_ERROR
                         Return "ft io error"
-                    Case 5
+                    Case FTDI.FtdiState.FT_INSUFFICIENT_RESOURCES
                         Return "ft insufficient resources"
-                    Case 6
+                    Case FTDI.FtdiState.FT_INVALID_PARAMETER
                         Return "ft invalid parameter"
-                    Case 7
+                    Case FTDI.FtdiState.FT_INVALID_BAUD_RATE
                         Return "ft invalid baud rate"
-                    Case 8
+                    Case FTDI.FtdiState.FT_DEVICE_NOT_OPENED_FOR_ERASE
                         Return "ft device not opened for erase"
-                    Case 9
+                    Case FTDI.FtdiState.FT_DEVICE_NOT_OPENED_FOR_WRITE
                         Return "ft device not opened for write"
-                    Case 10
+                    Case FTDI.FtdiState.FT_FAILED_TO_WRITE_DEVICE
                         Return "ft failed to write to device"
-                    Case 11
+                    Case FTDI.FtdiState.FT_EEPROM_READ_FAILED
                         Return "ft eeprom read failed"
-                    Case 12
+                    Case FTDI.FtdiState.FT_EEPROM_WRITE_FAILED
                         Return "ft eeprom write failed"
-                    Case 13
+                    Case FTDI.FtdiState.FT_EEPROM_ERASE_FAILED
                         Return "ft eeprom erase failed"
-                    Case 14
+                    Case FTDI.FtdiState.FT_EEPROM_NOT_PRESENT
                         Return "ft eeprom not present"
-                    Case 15
+                    Case FTDI.FtdiState.FT_EEPROM_NOT_PROGRAMMED
                         Return "ft eeprom not programmed"
-                    Case 16
+                    Case FTDI.FtdiState.FT_INVALID_ARGS
                         Return "ft invalid arguments"
-                    Case 17
+                    Case FTDI.FtdiState.FT_NOT_SUPPORTED
                         Return "ft not supported"
-                    Case 18
+                    Case FTDI.FtdiState.FT_OTHER_ERROR
                         Return "ft other error"
                     Case Else
                         Return "ft other error"
