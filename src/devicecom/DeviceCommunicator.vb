@@ -1294,7 +1294,7 @@ Namespace devicecom
                             ' stop current communication job
                             log.WarnFormat(Port & ": >> stop current communication job")
 
-                            ret = 1111
+                            ret = RCI.ErrorCodes.APP_CANCEL
                             Exit While
                         End If
 
@@ -1345,7 +1345,7 @@ Namespace devicecom
                             retry_count = 0
                             loose = 0
                             ret = 0
-                        ElseIf readResult = 2222 Then
+                        ElseIf readResult = RCI.ErrorCodes.APP_NO_DATA_RECEIVED Then
                             ' do nothing within errors in the sent header
                             ret = readResult
                             loose += 1
@@ -1372,7 +1372,7 @@ Namespace devicecom
 
                         If cmd = RCIcommand.THERAPY_READ.CmdValue Then
                             If Deklarationen.PRFrmMain.LoadingCanceledByUser Then
-                                ret = 1111
+                                ret = RCI.ErrorCodes.APP_CANCEL
                                 log.Info(Port & ": >> communication job cancelled by user")
                                 Exit While
                             End If
@@ -1383,7 +1383,7 @@ Namespace devicecom
                     ' taken to have fallen back to 9600. The port switches, waits 5 s,
                     ' re-identifies and repeats the whole read. The nested call starts at 9600, so
                     ' this branch is not taken again unless the rate was raised in between.
-                    If ret = 2222 Or ret = 1040 Then
+                    If ret = RCI.ErrorCodes.APP_NO_DATA_RECEIVED Or ret = RCI.ErrorCodes.APP_TRANSFER_ERROR Then
                         ' raise communication error only if no updating is in progress
                         If Not DeviceModel.getInstance().Updater.IsUpdateInProgress Then
                             With DeviceModel.getInstance()
@@ -1422,7 +1422,7 @@ Namespace devicecom
 
             ' After a cancel, Data goes back to the one-byte placeholder so that no partial
             ' payload is handed on.
-            If ret = 1111 Then
+            If ret = RCI.ErrorCodes.APP_CANCEL Then
                 Dim cmda(0) As Byte
                 m_communication.Data = cmda
             End If
@@ -1543,7 +1543,7 @@ Namespace devicecom
                     If ret = 0 Then
                         retry_count = 0
                         loosed = 0
-                    ElseIf ret = 2222 Then
+                    ElseIf ret = RCI.ErrorCodes.APP_NO_DATA_RECEIVED Then
                         retry_count += 1
                     Else
                         loosed += 1
@@ -1759,7 +1759,7 @@ Namespace devicecom
                             retry_count = 0
                             lose = 0
                             ResultValue = 0
-                        Case 2222
+                        Case RCI.ErrorCodes.APP_NO_DATA_RECEIVED
                             'do nothing within errors in the sent header
                             ResultValue = readResult
                             lose += 1
@@ -1783,7 +1783,7 @@ Namespace devicecom
                     End If
 
                     If Deklarationen.PRFrmMain IsNot Nothing AndAlso Deklarationen.PRFrmMain.LoadingCanceledByUser() Then
-                        ResultValue = 1111
+                        ResultValue = RCI.ErrorCodes.APP_CANCEL
                         Exit While
                     End If
 
@@ -1797,7 +1797,7 @@ Namespace devicecom
             ' 2 = Timeout beim Empfang (Gerät hat keine Verbindung)
             If ResultValue = 1 Then ResultValue = 0 ' Datenstruktur konnte noch nicht gelesen werden, da noch nicht vollständig (siehe fehlerliste)
 
-            If ResultValue = 1111 Then
+            If ResultValue = RCI.ErrorCodes.APP_CANCEL Then
                 Dim cmda(0) As Byte
                 m_communication.Data = cmda
             End If
@@ -1947,7 +1947,7 @@ Namespace devicecom
                         retry_count = 0
                         loose = 0
                         sequence += 1
-                    ElseIf ResultValue = 2222 Then
+                    ElseIf ResultValue = RCI.ErrorCodes.APP_NO_DATA_RECEIVED Then
                         returnCode = CType(ResultValue, RCI.ErrorCodes)
                         loose += 1
                     Else
@@ -2172,7 +2172,7 @@ Namespace devicecom
                         ' stop current communication job
                         log.WarnFormat(">> stop current communication job")
 
-                        ret = 1111
+                        ret = RCI.ErrorCodes.APP_CANCEL
                         Exit While
                     End If
 
@@ -2469,7 +2469,7 @@ Namespace devicecom
                     If ret = 0 Then
                         retry_count = 0
                         timeoutCount = 0
-                    ElseIf ret = 2222 Then
+                    ElseIf ret = RCI.ErrorCodes.APP_NO_DATA_RECEIVED Then
                         'do nothing within errors in the sent header
                         retry_count += 1
                     Else
