@@ -859,15 +859,15 @@ Namespace devicecom
 
             Dim status As Integer = 0
             Dim isSTData As Boolean = False
-            Dim b As Integer
-            Dim SWV As Single
-            Dim HK As Byte
-            Dim RK As Byte
+            Dim modelCode As Integer
+            Dim softwareVersion As Single
+            Dim versionHighByte As Byte
+            Dim versionLowByte As Byte
             Dim alles As Byte() = Nothing
 
             Dim result As ObdeRa.devicedef.BreathDevice
 
-            Dim kk As CIDeviceType
+            Dim ciType As CIDeviceType
             Try
                 log.DebugFormat(Port & ": >> get ci identity to baudrate: {0}", BaudrateOfOpenPort)
 
@@ -897,8 +897,8 @@ Namespace devicecom
                 End If
 
                 RaiseEvent RaiseProgressBar()
-                kk = getCiDeviceType()
-                If kk <> CIDeviceType.Undefined Then
+                ciType = getCiDeviceType()
+                If ciType <> CIDeviceType.Undefined Then
                     Dim x As Byte() = getAllParameterCI()
                     If x IsNot Nothing Then
                         RaiseEvent RaiseProgressBar()
@@ -910,22 +910,22 @@ Namespace devicecom
 
                         ' Byte 8 holds the version in tenths, so 48 gives 4.8. The comparisons
                         ' below with CSng(4.8) and CSng(5.8) depend on this conversion to Single.
-                        SWV = alles(8) / 10.0  'Version
-                        HK = alles(37)
-                        RK = alles(38)
+                        softwareVersion = alles(8) / 10.0  'Version
+                        versionHighByte = alles(37)
+                        versionLowByte = alles(38)
 
-                        ' A value of 128 or more in byte 23 selects bilevel software. b is a local
+                        ' A value of 128 or more in byte 23 selects bilevel software. modelCode is a local
                         ' model code chosen from that flag and the version.
                         If alles(23) >= 128 Then
 
-                            If SWV < 5 Then
-                                b = 155 ' case bilevel software
+                            If softwareVersion < 5 Then
+                                modelCode = 155 ' case bilevel software
                             Else
                                 ' cPRISMA LED
-                                b = 180 ' case bilevel ST software
+                                modelCode = 180 ' case bilevel ST software
                             End If
                         Else
-                            b = 166
+                            modelCode = 166
                         End If
                     End If
 
@@ -937,7 +937,7 @@ Namespace devicecom
                     Else
                         PType = ObdeRa.devicedef.ProcessorType.Motorola
                     End If
-                    Select Case b
+                    Select Case modelCode
                         Case 166 ''####################### mono, viva
                             If isSTData Then
                                 If kind = "Y" Then  'ST normal
@@ -949,14 +949,14 @@ Namespace devicecom
                                 ' For ST data, the version comes from bytes 37 and 38 as a 16-bit
                                 ' value in thousandths: 0x05 and 0xDC give 1500, which is 1.5. The
                                 ' value 2590 is reported as 1.101 instead.
-                                If HK * 256 + RK = 2590 Then
-                                    SWV = 1.101
+                                If versionHighByte * 256 + versionLowByte = 2590 Then
+                                    softwareVersion = 1.101
                                 Else
-                                    SWV = (HK * 256 + RK) / 1000.0
+                                    softwareVersion = (versionHighByte * 256 + versionLowByte) / 1000.0
                                 End If
                             Else
                                 If status = 0 Then ' keine vivamitte mehr nur noch Monolevel und Viva
-                                    If SWV = CSng(4.8) Then
+                                    If softwareVersion = CSng(4.8) Then
                                         result = devicedef.AcceptedDevices.VIVA
                                     Else
                                         result = devicedef.AcceptedDevices.MONOLEVEL
@@ -967,7 +967,7 @@ Namespace devicecom
                             End If
                         Case 155 ''####################### prisma
                             If status = 0 Then
-                                If SWV = CSng(4.8) Then
+                                If softwareVersion = CSng(4.8) Then
                                     result = devicedef.AcceptedDevices.PRISMA
                                 Else
                                     result = devicedef.AcceptedDevices.BILEVEL
@@ -983,7 +983,7 @@ Namespace devicecom
                             If status = 0 Then
                                 'mit SW 5.8 ist das Design anders ...
                                 If alles(8) < 60 And alles(8) >= 50 Then
-                                    If SWV = CSng(5.8) Then
+                                    If softwareVersion = CSng(5.8) Then
                                         result = devicedef.AcceptedDevices.MELODY
                                     Else
                                         result = devicedef.AcceptedDevices.BILEVELST20
@@ -1015,7 +1015,7 @@ Namespace devicecom
                     serial = ByteTools.getString(alles, 56, 8, False)
                     result.SerialNumber = New devicedef.SerialNumber(serial)
 
-                    result.SoftwareVersion = SWV
+                    result.SoftwareVersion = softwareVersion
 
                 End If
             Catch ex As Exception
@@ -2229,7 +2229,7 @@ Namespace devicecom
         ''' Anything else leaves the result Undefined.
         ''' </summary>
         Public Function getCiDeviceType() As ObdeRa.devicedef.CIDeviceType
-            Dim BOU As Integer = BaudrateOfOpenPort
+            Dim previousBaudrate As Integer = BaudrateOfOpenPort
             BaudrateOfOpenPort = 9600
 
             Dim cmda(0) As Byte
@@ -2274,7 +2274,7 @@ Namespace devicecom
             Catch ex As Exception
                 log.ErrorFormat("error while get ci device type on Port: {0}, err: {1}, stack: {2}", Port, ex.Message, ex.StackTrace)
             Finally
-                BaudrateOfOpenPort = BOU
+                BaudrateOfOpenPort = previousBaudrate
             End Try
         End Function
 
@@ -2289,7 +2289,7 @@ Namespace devicecom
             ' Runs at 9600, and the previous rate is restored in Finally. The last received byte
             ' is the checksum of all bytes before it. With no answer or a mismatch, mainParams
             ' stays Nothing and is still passed to the constructor.
-            Dim BOU As Integer = BaudrateOfOpenPort
+            Dim previousBaudrate As Integer = BaudrateOfOpenPort
             BaudrateOfOpenPort = 9600
             Dim mainParams() As Byte
             Dim paraI2C_Checksum As Byte
@@ -2314,7 +2314,7 @@ Namespace devicecom
                 End If
 
             Finally
-                BaudrateOfOpenPort = BOU
+                BaudrateOfOpenPort = previousBaudrate
 
             End Try
 
@@ -2330,7 +2330,7 @@ Namespace devicecom
         Public Function getAllParameterCI() As Byte()
             ' Runs at 9600, and the previous rate is restored in Finally. Cancel is checked before
             ' sending and again after the 1 s wait. A stop at either point returns Nothing.
-            Dim BOU As Integer = BaudrateOfOpenPort
+            Dim previousBaudrate As Integer = BaudrateOfOpenPort
             BaudrateOfOpenPort = 9600
             Dim allParams() As Byte = Nothing
 
@@ -2360,7 +2360,7 @@ Namespace devicecom
 
 
             Finally
-                BaudrateOfOpenPort = BOU
+                BaudrateOfOpenPort = previousBaudrate
             End Try
 
             Return allParams
@@ -2821,10 +2821,10 @@ Namespace devicecom
             ' 64-byte packages as one continuous address range. Each part is padded to its
             ' expected package count. Only when every part succeeds is Data replaced, with
             ' therapy, compliance and EDS packages in that order.
-            Const DELT_VALUE As Integer = 1070
+            Const TIMEOUT_VALUE As Integer = 1070
             Dim PROCESSOR_MEM_BLOCK_SIZE As Byte = 64
             Dim RequestTimer As Integer = 1
-            Dim result As Integer = DELT_VALUE
+            Dim result As Integer = TIMEOUT_VALUE
             Dim device As ObdeRa.devicedef.BreathDevice
 
             If ObdeRa.devicelog.DeviceModel.getInstance.PortCommunication.BaudrateOfOpenPort = 115200 Then
@@ -2969,7 +2969,7 @@ Namespace devicecom
                 ' lastPackage is the worker's inclusive bound, so exactly MemoryPackageSize
                 ' requests go out: a size of 32 gives requests 0 to 31.
                 Dim sendingPackagecnt As Integer = lastPackage
-                Dim errorCnt As Integer = StartAddress
+                Dim nextStartAddress As Integer = StartAddress
 
                 ' Each round starts with a 300 ms pause and a cleared input buffer. This keeps
                 ' leftover answers from the previous round from being parsed as new packages.
@@ -2981,9 +2981,9 @@ Namespace devicecom
                     ClearInputBuffer()
 
                     log.Info(">> start threaded requests with repeating time: " & RequestTimer.ToString())
-                    log.Info("start at package address: " & errorCnt.ToString())
+                    log.Info("start at package address: " & nextStartAddress.ToString())
 
-                    startReadingCMDsendingThread(ReadingCMD, errorCnt, RequestTimer, sendingPackagecnt)
+                    startReadingCMDsendingThread(ReadingCMD, nextStartAddress, RequestTimer, sendingPackagecnt)
 
                     InternResult = readAndParseAllReceivingData(MemoryPackageDataList)
 
@@ -2997,13 +2997,13 @@ Namespace devicecom
                             log.Info(">>parsing of receiving data failure: Threaded Job - Receiving TherapyMemory - cancelled")
 
                             ' result of the parsing was failure,
-                            ' so love the errorCnt is increased
+                            ' so love the nextStartAddress is increased
                             ' set to the value of the history
                             RequestTimer += 2
                             ' Resume point example: with start address 128 and 20 of 32 packages
                             ' received, the next round starts at address 148 and sends 12 requests
                             ' (bound 11). Each resume adds 2 ms to the request interval.
-                            errorCnt = StartAddress + MemoryPackageDataList.Count()
+                            nextStartAddress = StartAddress + MemoryPackageDataList.Count()
                             sendingPackagecnt = lastPackage - MemoryPackageDataList.Count()
 
                             loose += 1
@@ -3040,11 +3040,11 @@ Namespace devicecom
 
 
                                 ' result of the parsing was failure,
-                                ' so love the errorCnt is increased
+                                ' so love the nextStartAddress is increased
                                 ' set to the value of the history
 
                                 RequestTimer += 2
-                                errorCnt = StartAddress + MemoryPackageDataList.Count()
+                                nextStartAddress = StartAddress + MemoryPackageDataList.Count()
                                 sendingPackagecnt = lastPackage - MemoryPackageDataList.Count()
                                 retry_count += 1
 
@@ -3143,7 +3143,7 @@ Namespace devicecom
                     ' Its single slot receives the start byte.
                     Dim curCompleteReceivedPackage(0) As Byte
 
-                    If (readNextGuiltyPackage(DataPackageList, parsedPackageCount, curCompleteReceivedPackage)) Then
+                    If (readNextValidPackage(DataPackageList, parsedPackageCount, curCompleteReceivedPackage)) Then
 
                         writeDebugCommunication(True, curCompleteReceivedPackage)
 
@@ -3263,7 +3263,7 @@ Namespace devicecom
         ''' <param name="curReadedData"></param>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Private Function readNextGuiltyPackage(ByRef PackageList As ArrayList, ByVal expectedPackageNumber As Integer, ByRef curReadedData() As Byte) As Boolean
+        Private Function readNextValidPackage(ByRef PackageList As ArrayList, ByVal expectedPackageNumber As Integer, ByRef curReadedData() As Byte) As Boolean
 
             ' Parses one THERAPY_READ answer. The expected frame is: 1, the command echo (command
             ' or command + 1), a sequence byte equal to expectedPackageNumber mod 256, a length of
