@@ -1355,7 +1355,7 @@ Public Class Updater
             If parentFolder.Exists Then
                 'search update files in apicationdata\update
                 Dim updateFiles As FileInfo() = parentFolder.GetFiles("*.hex")
-                data = getAllGuiltyUpdateFiles(updateFiles, updatableDevice)
+                data = getAllValidUpdateFiles(updateFiles, updatableDevice)
             End If
             ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
             'if actual doesn't exist, then store current update file and to highes update file with same software verion
@@ -1399,8 +1399,8 @@ Public Class Updater
         Return docName
     End Function
 
-    Private Function getAllGuiltyUpdateFiles(ByVal allUpdateFiles As FileInfo(), ByVal UpdateDevice As BreathDevice) As Hashtable
-        Dim allGuiltyFiles As New Hashtable()
+    Private Function getAllValidUpdateFiles(ByVal allUpdateFiles As FileInfo(), ByVal UpdateDevice As BreathDevice) As Hashtable
+        Dim allValidFiles As New Hashtable()
         Dim updateFile As FileInfo = Nothing
         Try
             'UpdateDevice=the cuurent device to be updated. Could only be given as an argument, if current device is in updated. 
@@ -1418,11 +1418,11 @@ Public Class Updater
                     log.ErrorFormat("The metainfo interpretation of the file : {0} causes an error. ", updateFile.FullName, ex.Message, ex.StackTrace)
                 End Try
 
-                Dim corrBool As Boolean = False
+                Dim fitsDevice As Boolean = False
 
                 If UpdateDevice Is Nothing Then
                     log.Error("Error in Updater: no updatable Device is available.")
-                    Return allGuiltyFiles
+                    Return allValidFiles
                 End If
 
                 If Not (updateInfo Is Nothing) Then
@@ -1448,7 +1448,7 @@ Public Class Updater
                                 parsedSoftwareVersion = Regex.Matches(updateFile.Name, "\d+\.\d+")(0).Value
                                 parsedDevice = Regex.Replace(filenameWithoutExt, parsedSoftwareVersion, "")
                                 parsedDevice = Regex.Replace(parsedDevice, "(\s+|_+|)", "").Trim
-                                corrBool = UpdateDevice.ID.ToUpperInvariant.Equals(parsedDevice.ToUpperInvariant)
+                                fitsDevice = UpdateDevice.ID.ToUpperInvariant.Equals(parsedDevice.ToUpperInvariant)
                             End If
                         Else
                             Dim exception_DeviceName = "TREND210"
@@ -1458,15 +1458,15 @@ Public Class Updater
                                 If UpdateDevice IsNot Nothing Then
                                     If allowedDevice.ToUpperInvariant.Equals(exception_DeviceName) Then
                                         ''testing exception case: Flextrend name differs from internal devicename
-                                        corrBool = AcceptedDevices.FLEXTREND.DeviceName.ToUpper.Equals(UpdateDevice.DeviceName.ToUpper)
+                                        fitsDevice = AcceptedDevices.FLEXTREND.DeviceName.ToUpper.Equals(UpdateDevice.DeviceName.ToUpper)
                                     Else
-                                        corrBool = allowedDevice.ToUpperInvariant.Equals(UpdateDevice.ID.ToUpperInvariant)
+                                        fitsDevice = allowedDevice.ToUpperInvariant.Equals(UpdateDevice.ID.ToUpperInvariant)
                                     End If
-                                    If corrBool Then Exit For
+                                    If fitsDevice Then Exit For
                                 End If
                             Next
                         End If
-                        If corrBool Then
+                        If fitsDevice Then
                             'Check, if current device version fits into allowed Versionrange from updatefile
                             If allowedFrom <= UpdateDevice.SoftwareVersion And UpdateDevice.SoftwareVersion <= allowedUntil Then
                                 log.InfoFormat("Matching device with version: {0} fits into versionrange of updatefile metainfo: from {1} until {2} ", UpdateDevice.SoftwareVersion.ToString, allowedFrom.ToString, allowedUntil.ToString)
@@ -1477,15 +1477,15 @@ Public Class Updater
                                 End If
                             Else
                                 log.InfoFormat("Matching device with version: {0} doesn't fits into versionrange of updatefile metainfo: from {1} until {2} ", UpdateDevice.SoftwareVersion.ToString, allowedFrom.ToString, allowedUntil.ToString)
-                                corrBool = False
+                                fitsDevice = False
                             End If
                         Else
                             log.InfoFormat("Updater: No matching with current updatefile: {0} to current device.", updateFile.FullName)
                         End If
-                        If corrBool Then
+                        If fitsDevice Then
 
                             log.InfoFormat("found matching update file: {0}, UpdateFileVersion: {1}", updateFile.Name, parsedUpdateVersion)
-                            allGuiltyFiles.Add(updateFile.FullName, parsedUpdateVersion)
+                            allValidFiles.Add(updateFile.FullName, parsedUpdateVersion)
                         End If
                     Else
                         log.InfoFormat("Updater error: No correct Name of update-file: {0} parsed Version: {1}.", updateFile.Name, parsedUpdateVersion.ToString)
@@ -1497,7 +1497,7 @@ Public Class Updater
         Catch ex As Exception
             log.ErrorFormat("error while check update file '{0}' for matching with current device, err: {1}, stack: {2}", updateFile.FullName, ex.Message, ex.StackTrace)
         End Try
-        Return allGuiltyFiles
+        Return allValidFiles
     End Function
 
     ''' <summary>
@@ -1606,7 +1606,7 @@ Public Class Updater
                         Me.IsUpdateInProgress = True
                         cmdValue = DeviceModel.getInstance().PortCommunication.ReadData(cmd, RCISubCommand.EMPTY_COMMAND)
                     Else
-                        Dim saveUpdateInProgressFalgue As Boolean = Me.IsUpdateInProgress
+                        Dim savedUpdateInProgress As Boolean = Me.IsUpdateInProgress
                         If cmd = RCIcommand.DEVICE_IDENTITY.CmdValue Or cmd = RCIcommand.AIB_IDENTIFY.CmdValue Then
                             '''''''''''''''''
                             Me.IsUpdateInProgress = False
@@ -1619,7 +1619,7 @@ Public Class Updater
                             cmdValue = 1
                         End If
 
-                        Me.IsUpdateInProgress = saveUpdateInProgressFalgue
+                        Me.IsUpdateInProgress = savedUpdateInProgress
                     End If
                     If cmdValue = 0 Then
                         Dim firmware As String = String.Empty
