@@ -32,19 +32,19 @@ Namespace devicecom
                 If DeviceModel.getInstance().CurrentDevice.SoftwareVersion >= 2 Then
                     Dim adValueMaximum As Integer = 1024 ' maximum values of an AD-converter with 10 bit
                     Dim resolutionMiliVolt As Integer = 5000 ' resolution of an 5.0Volt starting voltage in miliVolt
-                    Dim resistanceLSB2 As Single = CSng(resolutionMiliVolt / adValueMaximum)   ' this is the LSB step.
+                    Dim lsbStep As Single = CSng(resolutionMiliVolt / adValueMaximum)   ' this is the LSB step.
                     ' The turbine value uses six steps per count, e.g. raw 100 at 4.0 mV gives
                     ' 2400.
-                    adValueLSB = 6 * resistanceLSB2
-                    resistanceLSB = resistanceLSB2
-                    snoreLSB = resistanceLSB2
+                    adValueLSB = 6 * lsbStep
+                    resistanceLSB = lsbStep
+                    snoreLSB = lsbStep
                 Else
                     Dim adValueMaximum As Integer = 1024 ' maximum values of an AD-converter with 10 bit
                     Dim resolutionMiliVolt As Integer = 4096 ' resolution of an 4.096Volt starting voltage in miliVolt
-                    Dim resistanceLSB2 As Single = CSng(resolutionMiliVolt / adValueMaximum)   ' this is the LSB step.
-                    adValueLSB = 6 * resistanceLSB2
-                    resistanceLSB = resistanceLSB2
-                    snoreLSB = resistanceLSB2
+                    Dim lsbStep As Single = CSng(resolutionMiliVolt / adValueMaximum)   ' this is the LSB step.
+                    adValueLSB = 6 * lsbStep
+                    resistanceLSB = lsbStep
+                    snoreLSB = lsbStep
                 End If
                 ' Only the three 2-byte fields at offsets 4, 6 and 8 are read, and CInt rounds
                 ' each scaled result.
