@@ -10,10 +10,6 @@ Namespace devicedef
 ''' </summary>
 Public Class RCIParameterDefinition
 
-  ''' <summary>
-  ''' Also serves as the upper bound of RelativeBreathVolumeRange and OxygenRange, so changing it
-  ''' moves those ranges too.
-  ''' </summary>
   Public Const PRESSURE_CONVERSION_VALUE As Integer = 100
   Public Const PRESSURE_MINIMUM As Integer = 4
   Public Const PRESSURE_MAXIMUM As Integer = 18
@@ -286,17 +282,17 @@ Public Class RCIParameterDefinition
   End Function
 
   ''' <summary>
-  ''' Runs from 0 up to PRESSURE_CONVERSION_VALUE, which is 0 to 100 with the current constant.
+  ''' Runs from 0 to 100 percent.
   ''' </summary>
   Public Shared Function RelativeBreathVolumeRange() As Range
-    Return New Range(0, PRESSURE_CONVERSION_VALUE)
+    Return New Range(0, 100)
   End Function
 
   ''' <summary>
-  ''' Runs from 70 up to PRESSURE_CONVERSION_VALUE, which is 70 to 100 with the current constant.
+  ''' Runs from 70 to 100 percent.
   ''' </summary>
   Public Shared Function OxygenRange() As Range
-    Return New Range(70, PRESSURE_CONVERSION_VALUE)
+    Return New Range(70, 100)
   End Function
 
   Public Shared Function PulseRange() As Range
