@@ -811,7 +811,7 @@ Namespace ValueMeasuring
                             stateAfter = DeviceModel.getInstance.PortCommunication.getMainParametersCI(IsCalypso)
                             ' The step value i is reported as the demand, and the device's display
                             ' pressure in hPa as the measured value.
-                            RaiseEvent PressureValueDetermined(CSng(stateAfter.DisplayPressureInHectoPascal), i)
+                            RaiseEvent PressureValueDetermined(stateAfter.DisplayPressureInHectoPascal, i)
                             System.Windows.Forms.Application.DoEvents()
                             If ADUtestIsCancelled Then
                                 Exit For
@@ -889,7 +889,7 @@ Namespace ValueMeasuring
                         End If
 
                     Else
-                        Return CSng(0)
+                        Return 0
                     End If
                     System.Threading.Thread.Sleep(500)
                     timeP2S_Now = Date.Now

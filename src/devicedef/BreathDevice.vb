@@ -748,7 +748,7 @@ Public Class BreathDevice
                         newBlock(3) = 21
                     ElseIf Me.SoftwareVersion < Convert.ToSingle(3) Then
                         newBlock(3) = 23
-                    ElseIf Me.RCIprotocolVersion < Convert.ToSingle(1) Then
+                    ElseIf Me.RCIprotocolVersion < 1 Then
                         newBlock(3) = 29
                     Else
                         newBlock(3) = 43

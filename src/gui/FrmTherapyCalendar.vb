@@ -951,7 +951,7 @@ Public Class FrmTherapyCalendar
                 backBrush.Color = ColorTranslator.FromOle(COLOR_NIGHTLINES_GRID)
 
                 'Malen der Bauten Kästen Ausmalen vor der Datumsspalte
-                calendarGraphics.FillRectangle(backBrush, xPos - Convert.ToSingle(4), yPos, Convert.ToSingle(8), m_lineHeight)
+                calendarGraphics.FillRectangle(backBrush, xPos - 4, yPos, 8, m_lineHeight)
 
                 xPos += m_hourWidth
                 'Malen der Bauten Kästen Ausmalen zwischen den Zeiteinheiten

@@ -729,7 +729,7 @@ Public Class SimpleChart
                     'get the mapped specific hour of the specific data 
                     mappedHour = CInt(mappedHoursDictionary(oldOriginXTextAxis.ToString))
                     textSize = aGraphics.MeasureString(mappedHour.ToString, textFontChart)
-                    aGraphics.DrawString(mappedHour.ToString, textFontChart, Brushes.Black, position.X - Convert.ToSingle(textSize.Width) / 2, position.Y + lineSpace + ticksLinerWidth \ 2)
+                    aGraphics.DrawString(mappedHour.ToString, textFontChart, Brushes.Black, position.X - textSize.Width / 2, position.Y + lineSpace + ticksLinerWidth \ 2)
 
                     If PaintXGridLine Then
                         aGraphics.DrawLine(distancePen, position.X, startDraw.Y, position.X, position.Y - ticksLinerWidth \ 2)
@@ -746,7 +746,7 @@ Public Class SimpleChart
                 While Not (oldOriginXTextAxis > xDataMax)
                     aGraphics.DrawLine(myPen, position.X, position.Y - ticksLinerWidth \ 2, position.X, position.Y + ticksLinerWidth \ 2)
                     textSize = aGraphics.MeasureString(oldOriginXTextAxis.ToString, textFontChart)
-                    aGraphics.DrawString(oldOriginXTextAxis.ToString, textFontChart, Brushes.Black, position.X - Convert.ToSingle(textSize.Width) / 2, position.Y + lineSpace + ticksLinerWidth \ 2)
+                    aGraphics.DrawString(oldOriginXTextAxis.ToString, textFontChart, Brushes.Black, position.X - textSize.Width / 2, position.Y + lineSpace + ticksLinerWidth \ 2)
                     If PaintXGridLine Then
                         aGraphics.DrawLine(distancePen, position.X, startDraw.Y, position.X, position.Y - ticksLinerWidth \ 2)
                     End If
