@@ -200,30 +200,30 @@ Public Class DeviceParameters
                     End If
                 ElseIf parameterDefinition.Type.Equals(GetType(System.String)) Then
                     If allowChange Then
-                        Dim s As String
-                        Dim m_s As String
+                        Dim textOnDevice As String
+                        Dim textOnMemory As String
                         ' The definition at data index &H51 is read up to its first 0 or 255 byte,
                         ' while the others go through ByteTools.getString.
                         If parameterDefinition.DataIndex = &H51 Then
-                            s = getIntrotext(savedParameterSettings, parameterDefinition.DataIndex, parameterDefinition.Length)
-                            m_s = getIntrotext(newParameterSettings, parameterDefinition.DataIndex, parameterDefinition.Length)
+                            textOnDevice = getIntrotext(savedParameterSettings, parameterDefinition.DataIndex, parameterDefinition.Length)
+                            textOnMemory = getIntrotext(newParameterSettings, parameterDefinition.DataIndex, parameterDefinition.Length)
                         Else
-                            s = ByteTools.getString(savedParameterSettings, parameterDefinition.DataIndex, parameterDefinition.Length, False)
-                            m_s = ByteTools.getString(newParameterSettings, parameterDefinition.DataIndex, parameterDefinition.Length, False)
+                            textOnDevice = ByteTools.getString(savedParameterSettings, parameterDefinition.DataIndex, parameterDefinition.Length, False)
+                            textOnMemory = ByteTools.getString(newParameterSettings, parameterDefinition.DataIndex, parameterDefinition.Length, False)
                         End If
                         ' If either side could not be read, nothing is written for this parameter,
                         ' and the target keeps its bytes for it.
-                        If (s IsNot Nothing And m_s IsNot Nothing) Then
+                        If (textOnDevice IsNot Nothing And textOnMemory IsNot Nothing) Then
                             ' Both strings are padded to Length so that they compare over the same
                             ' width and indexing up to Length - 1 is valid. For example, Length 4
                             ' and "AB" write 41 42 20 20 when the values differ.
-                            s = s.PadRight(parameterDefinition.Length)
-                            m_s = m_s.PadRight(parameterDefinition.Length)
-                            If Not s.Equals(m_s) Then
+                            textOnDevice = textOnDevice.PadRight(parameterDefinition.Length)
+                            textOnMemory = textOnMemory.PadRight(parameterDefinition.Length)
+                            If Not textOnDevice.Equals(textOnMemory) Then
                                 For loopIndex As Integer = 0 To parameterDefinition.Length - 1
                                     ' A character above 255 makes Convert.ToByte throw. The outer
                                     ' handler logs it, and the bytes already written stay.
-                                    newParameterSettings(parameterDefinition.DataIndex + loopIndex) = Convert.ToByte(s(loopIndex))
+                                    newParameterSettings(parameterDefinition.DataIndex + loopIndex) = Convert.ToByte(textOnDevice(loopIndex))
                                 Next
                             Else
                                 For loopIndex As Integer = 0 To parameterDefinition.Length - 1
@@ -299,12 +299,12 @@ Public Class DeviceParameters
     ''' </summary>
     Public Shared Sub prepareChangedDevicePara(ByVal sourceDevicePara() As Byte, ByRef targetMemDevicePara() As Byte, ByVal initialize As Boolean)
         ' This is the last valid index of the source, not its length.
-        Dim device_paraLength As Integer = sourceDevicePara.Length - 1
+        Dim lastSourceIndex As Integer = sourceDevicePara.Length - 1
         Dim clocks As String() = {"seconds", "minutes", "hour", "weekDay", "day", "month", "year"}
         Try
             ' Parameters returns a fresh copy, so it is built once for this loop.
             For Each parameterDefinition As RCIParameterDefinition In Parameters
-                If (parameterDefinition.DataIndex + parameterDefinition.Length - 1) <= device_paraLength Then
+                If (parameterDefinition.DataIndex + parameterDefinition.Length - 1) <= lastSourceIndex Then
                     If Not initialize Then
                         ' The match is by exact name, so a clock definition whose Name differs in
                         ' case from these entries is treated as writable.
