@@ -1610,9 +1610,9 @@ Public Class FrmTherapyCalendar
         Dim currentElement = getDataUnderMousePos(mousePos)
 
         Dim xDiff As Integer
-        Dim yDiff, m_pixel, m_localpixel As Double
+        Dim yDiff, offsetInTicks, offsetInMinutes As Double
         Dim minutesOffset As System.TimeSpan
-        Dim currentIngf As Date
+        Dim timeUnderMouse As Date
 
         Dim xPos = pnlTherapy.Left + xOFFSET + m_InfoColumnWidth
 
@@ -1621,9 +1621,9 @@ Public Class FrmTherapyCalendar
         ' The x offset divided by pixels per minute gives minutes. Times 60 × 10,000,000 gives
         ' ticks of 100 ns. Example: m_hourWidth 40 and 100 pixels right of the grid give 150
         ' minutes, that is 90,000,000,000 ticks or 2.5 hours after the row's Start.
-        m_localpixel = xDiff / (m_hourWidth / 60)
-        m_pixel = m_localpixel * 10000000 * 60
-        minutesOffset = New TimeSpan(m_pixel)
+        offsetInMinutes = xDiff / (m_hourWidth / 60)
+        offsetInTicks = offsetInMinutes * 10000000 * 60
+        minutesOffset = New TimeSpan(offsetInTicks)
 
         ' TherapyDay is tested first since it also passes the ComplianceDay test.
         If TypeOf (currentElement) Is TherapyDay Then
@@ -1631,18 +1631,18 @@ Public Class FrmTherapyCalendar
             Dim currentContent As TherapyDay = _
              DirectCast(currentElement, TherapyDay)
 
-            currentIngf = currentContent.Start.Add(minutesOffset)
+            timeUnderMouse = currentContent.Start.Add(minutesOffset)
 
         ElseIf TypeOf (currentElement) Is ComplianceDay Then
 
             Dim currentCompliance As ComplianceDay = _
              DirectCast(currentElement, ComplianceDay)
 
-            currentIngf = currentCompliance.Start.Add(minutesOffset)
+            timeUnderMouse = currentCompliance.Start.Add(minutesOffset)
 
         End If
 
-        Return currentIngf
+        Return timeUnderMouse
 
     End Function
     Private Function getPresentableInformationsUnderMousePos( _
@@ -1834,14 +1834,14 @@ Public Class FrmTherapyCalendar
         Dim selectionXPos As Integer
         Dim labelDimension As Size
         Dim schnittStartPunkt, schnittEndPunkt As Single
-        Dim SetValue As Single
+        Dim barWidth As Single
         Dim CurCompDay As ObdeRa.devicelog.ComplianceDay
         Dim CurTherapyDay As ObdeRa.devicelog.TherapyDay
         Dim firstPos As Single
         Dim secondPos As Single
         Dim displayEndDate As DateTime
         Dim displayDurString As String
-        Dim EDS_HyoxieIndex As String
+        Dim EDS_ApnoeHypopnoeIndex As String
         Dim EDS_Leackage As String
         Dim CurDev As BreathDevice
         Dim xPosition As Integer
@@ -1937,23 +1937,23 @@ Public Class FrmTherapyCalendar
                         ' Suchen nach 1 ter passender resul der EDS zum Dateum
                         ' bestimmen und zuzuordnen
                         Dim CompareDays As IList = Me.getEDSDaysList()
-                        EDS_HyoxieIndex = "---"
+                        EDS_ApnoeHypopnoeIndex = "---"
                         EDS_Leackage = "---"
                         For Each EDS_deviceEntry As ObdeRa.devicelog.EDS_Entry In _
                         CompareDays
                             If EDS_deviceEntry.StartDate.Date.Equals(dateOfDay.Date) Then
-                                EDS_HyoxieIndex = EDS_deviceEntry.ApnoeHypopnoeIndexString
+                                EDS_ApnoeHypopnoeIndex = EDS_deviceEntry.ApnoeHypopnoeIndexString
                                 EDS_Leackage = EDS_deviceEntry.LeckageInPercentString
                                 Exit For
                             End If
                         Next
 
-                        textDimension = ViewUtils.getTextSize(EDS_HyoxieIndex, pnlTherapy.Font)
+                        textDimension = ViewUtils.getTextSize(EDS_ApnoeHypopnoeIndex, pnlTherapy.Font)
                         ' After the duration come AHI/AI at +5 plus one column and leakage at +10
                         ' plus two columns, each centred. paintTherapyScala and paintEmptyRows use
                         ' the same offsets.
                         xPosition = CInt(selectionXPos + m_InfoColumnWidth + 24 * m_hourWidth + 5 + m_InfoColumnWidth + (m_InfoColumnWidth - textDimension.Width) / 2)
-                        calendarGraphics.DrawString(EDS_HyoxieIndex, pnlTherapy.Font, backBrush, _
+                        calendarGraphics.DrawString(EDS_ApnoeHypopnoeIndex, pnlTherapy.Font, backBrush, _
                                                 xPosition, _
                                                 yPos + (m_lineHeight - minuteDimension.Height) / 2)
 
@@ -1999,9 +1999,9 @@ Public Class FrmTherapyCalendar
                             ' colour.
                             secondPos = schnittStartPunkt + curcompliance.StartTime.Subtract(CurCompDay.Start).TotalSeconds / 60.0 * (m_hourWidth / 60)
                             firstPos = schnittStartPunkt + curcompliance.EndTime.Subtract(CurCompDay.Start).TotalSeconds / 60.0 * (m_hourWidth / 60)
-                            SetValue = firstPos - secondPos
+                            barWidth = firstPos - secondPos
 
-                            calendarGraphics.FillRectangle(usageBrush, secondPos, yPos + CSng(m_lineHeight * 0.1), SetValue, CSng(m_lineHeight * 0.8))
+                            calendarGraphics.FillRectangle(usageBrush, secondPos, yPos + CSng(m_lineHeight * 0.1), barWidth, CSng(m_lineHeight * 0.8))
                         Next
                     End If
 
@@ -2185,7 +2185,7 @@ Public Class FrmTherapyCalendar
         Dim CurPressure As Integer
         Dim firstPos As Single
         Dim secondPos As Single
-        Dim SetValue As Single
+        Dim barWidth As Single
 
         Try
             xPos = pnlTherapy.Left + xOFFSET + m_InfoColumnWidth
@@ -2222,9 +2222,9 @@ Public Class FrmTherapyCalendar
             ' 60). Example: with m_hourWidth 40, an entry starting 90 minutes after Start begins
             ' 60 pixels right of the grid's left edge.
             secondPos = xPos + aIntervalEvent.EndTime.Subtract(curTheraDay.Start).TotalSeconds / 60.0 * (m_hourWidth / 60)
-            SetValue = secondPos - firstPos
+            barWidth = secondPos - firstPos
 
-            curScalaGraphics.FillRectangle(Deklarationen.Brush, firstPos, curY + CSng(m_lineHeight * 0.1), SetValue, CSng(m_lineHeight * 0.8))
+            curScalaGraphics.FillRectangle(Deklarationen.Brush, firstPos, curY + CSng(m_lineHeight * 0.1), barWidth, CSng(m_lineHeight * 0.8))
         Catch ex As Exception
             log.ErrorFormat("Error in method paintDiscretePressureBar " + ex.ToString, _
                                  ex.StackTrace)

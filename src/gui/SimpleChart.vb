@@ -763,8 +763,8 @@ Public Class SimpleChart
             Dim zeroPositionX As PointF = Me.getPositionToValue(New PointPair(xDataMin, 0), xDataMin, yDataMin, xDataMax, yDataMax, dataRect)
             ' The y = 0 line spans the full width. When 0 lies outside the y range, it falls
             ' outside the data area.
-            Dim zeroPosiinArea As PointF = Me.getPositionToValue(New PointPair(xDataMax, 0), xDataMin, yDataMin, xDataMax, yDataMax, dataRect)
-            aGraphics.DrawLine(myPen, zeroPositionX.X, zeroPositionX.Y, zeroPosiinArea.X, zeroPosiinArea.Y)
+            Dim zeroLineEnd As PointF = Me.getPositionToValue(New PointPair(xDataMax, 0), xDataMin, yDataMin, xDataMax, yDataMax, dataRect)
+            aGraphics.DrawLine(myPen, zeroPositionX.X, zeroPositionX.Y, zeroLineEnd.X, zeroLineEnd.Y)
 
             ' Drawn in addition to any tick label already at that height.
             aGraphics.DrawString("0", textFontChart, Brushes.Black, dataRect.X - (textSize.Width + lineSpace + ticksLinerWidth \ 2), zeroPositionX.Y - Convert.ToSingle(textFontChart.Height) / 2)

@@ -159,8 +159,8 @@ Namespace gui
         ''' </returns>
         Public Shared Function getParameterValueIndex(ByVal list As System.Collections.IList, ByVal parameter As Device.Parameter) As Integer
             Dim ret As Integer = -1
-            Dim act As Integer = 0
-            Dim val_ As Integer
+            Dim entryIndex As Integer = 0
+            Dim parameterValue As Integer
 
             If Not list Is Nothing Then
                 Try
@@ -169,16 +169,16 @@ Namespace gui
                         ' underlying number.
                         Dim t As System.Type = parameter.Value.GetType()
                         If t.IsEnum Then
-                            val_ = CType(parameter.Value, Integer)
+                            parameterValue = CType(parameter.Value, Integer)
                         Else
-                            val_ = CType(parameter.Value, Integer)
+                            parameterValue = CType(parameter.Value, Integer)
                         End If
-                        If entry.Value = val_ Then 'vorsicht, vorher parameter.Value
+                        If entry.Value = parameterValue Then 'vorsicht, vorher parameter.Value
                             'Index gefunden, raus aus der Schleife
-                            ret = act
+                            ret = entryIndex
                             Exit For
                         End If
-                        act += 1
+                        entryIndex += 1
 
                     Next
                 Catch exp As Exception
