@@ -308,8 +308,7 @@ Public Class BreathDevice
             ' The device clock is extrapolated by adding the seconds elapsed since the last
             ' updateTime to the stored time. Example: if 10:15:00 was read and Time is asked 90 s
             ' later, it returns 10:16:30.
-            Dim newDateTime As DateTime = Me.m_time.AddSeconds(nowtime.Subtract(Me.m_timeStampOfParameterRead).TotalSeconds)
-            Return newDateTime
+            Return Me.m_time.AddSeconds(nowtime.Subtract(Me.m_timeStampOfParameterRead).TotalSeconds)
         End Get
     End Property
 
