@@ -21,7 +21,7 @@ Public Class FrmTherapyCalendar
     ''' </summary>
     Private Const xOFFSET As Integer = 10
     ''' <summary>
-    ''' Gap between rows. It has to match the literal 5 used elsewhere for the same gap.
+    ''' Gap between rows.
     ''' </summary>
     Private Const yOFFSET As Integer = 5
     Private Const xCOLDIST As Integer = 5
@@ -813,9 +813,9 @@ Public Class FrmTherapyCalendar
         m_upperTherapyScalaPos = pnlTherapy.Top + labelDimension.Height * 1.5
         m_upperTherapyDataPos = m_upperTherapyScalaPos + labelDimension.Height + yOFFSET
 
-        ' The row pitch is m_lineHeight + yOFFSET. The literal 5 used as the row gap in
-        ' paintEmptyRows, updateDataView, paintMouseHint and getDataUnderMousePos has to stay
-        ' equal to yOFFSET. The \ operator rounds Single operands to whole numbers first. Example:
+        ' The row pitch is m_lineHeight + yOFFSET, as in paintEmptyRows, updateDataView,
+        ' paintMouseHint and getDataUnderMousePos. The \ operator rounds Single operands to whole
+        ' numbers first. Example:
         ' 268 pixels free and a pitch of 25.8 give 268 \ 26 = 10 rows.
         Dim predictedViewCount As Integer = (pnlTherapy.Height - m_upperTherapyDataPos) \ _
                                             (m_lineHeight + yOFFSET)
@@ -963,7 +963,7 @@ Public Class FrmTherapyCalendar
 
                 calendarGraphics.FillRectangle(backBrush, xPos - 4, yPos, 8, m_lineHeight)
                 'Malen der Bauten Kästen Ausmalen nach der Zeiteinheiten
-                yPos += m_lineHeight + 5
+                yPos += m_lineHeight + yOFFSET
 
             Next
 
@@ -1513,7 +1513,7 @@ Public Class FrmTherapyCalendar
                 End If
 
                 If unitMousePos.Y < m_upperTherapyDataPos Or _
-                   unitMousePos.Y > m_upperTherapyDataPos + m_lineCount * (m_lineHeight + 5) Then
+                   unitMousePos.Y > m_upperTherapyDataPos + m_lineCount * (m_lineHeight + yOFFSET) Then
                     Exit Sub
                 End If
 
@@ -1531,7 +1531,7 @@ Public Class FrmTherapyCalendar
                            yOFFSET * 3)
 
                 'Die Koordinaten müssen errechnet werden 
-                yEndPos = m_upperTherapyDataPos + m_lineCount * (m_lineHeight + 5) - 5 - 1
+                yEndPos = m_upperTherapyDataPos + m_lineCount * (m_lineHeight + yOFFSET) - yOFFSET - 1
 
                 calendarGraphics.DrawLine(gridPen, unitMousePos.X, m_upperTherapyDataPos, unitMousePos.X, yEndPos)
 
@@ -1712,7 +1712,7 @@ Public Class FrmTherapyCalendar
     Private Function getDataUnderMousePos(ByVal mousePos As Point) As Object
         Dim objectIndex As Integer
 
-        objectIndex = (mousePos.Y - m_upperTherapyDataPos) \ (m_lineHeight + 5) + m_upperDataIndex
+        objectIndex = (mousePos.Y - m_upperTherapyDataPos) \ (m_lineHeight + yOFFSET) + m_upperDataIndex
         If (0 <= objectIndex And objectIndex < m_complianceTherapyList.Count) Then
             'Man befindet sich im aktuellen Therapy-Data-Bereich
             Return m_complianceTherapyList(objectIndex)
@@ -2007,7 +2007,7 @@ Public Class FrmTherapyCalendar
 
                 End If
 
-                yPos += m_lineHeight + 5
+                yPos += m_lineHeight + yOFFSET
             Next
             CurDev = Nothing
 
