@@ -281,7 +281,7 @@ Public Class FrmUpdate
     Public Sub updateView(ByVal offerAllDeviceTypes As Boolean)
 
         Dim d As UpdateViewDelegate
-        Dim btnOffset As Integer
+        Dim optionRowCount As Integer
 
         log.InfoFormat(">> update UpdateForm")
 
@@ -342,7 +342,7 @@ Public Class FrmUpdate
                 Me.BtnRecover.Text = ResourceTools.getResourceString(Deklarationen.PRFrmMain.BootLng, 5)
                 Me.BtnManual.Text = ResourceTools.getResourceString(Deklarationen.PRFrmMain.BtnLng, 7)
 
-                btnOffset = 1
+                optionRowCount = 1
 
                 ' While the search runs, only the header is shown and all buttons stay disabled.
                 If DeviceModel.getInstance().Updater.SearchRunning Then
@@ -378,7 +378,7 @@ Public Class FrmUpdate
                             End If
 
                             ' Four option rows, passed to layoutForm as deviceCount.
-                            btnOffset = 4
+                            optionRowCount = 4
 
                         Else
                             Me.LblHead1.Text = ResourceTools.getResourceString(Deklarationen.PRFrmMain.BootLng, 2)
@@ -444,7 +444,7 @@ Public Class FrmUpdate
                                 End If
 
                             End If
-                            btnOffset = 4
+                            optionRowCount = 4
 
                         Else
 
@@ -469,7 +469,7 @@ Public Class FrmUpdate
 
                 Me.registerOptionHandlers()
 
-                Me.layoutForm(btnOffset)
+                Me.layoutForm(optionRowCount)
 
             End If
 
@@ -483,7 +483,7 @@ Public Class FrmUpdate
     ''' the AcceptedDevices entry matching the checked option, carrying the detected software
     ''' version and serial number.
     ''' </summary>
-    Private Function getDisiredRemoteDevice() As BreathDevice
+    Private Function getDesiredRemoteDevice() As BreathDevice
 
         Dim device As BreathDevice = Nothing
 
@@ -579,7 +579,7 @@ Public Class FrmUpdate
 
             ' With no group and no port the updater detects on its own. The remote variant is
             ' passed only for REMOTE devices.
-            devicelog.DeviceModel.getInstance().Updater.startUpdate(DeviceGroupId.NO_DEVICE_GROUP, Me.getDisiredRemoteDevice(), Nothing)
+            devicelog.DeviceModel.getInstance().Updater.startUpdate(DeviceGroupId.NO_DEVICE_GROUP, Me.getDesiredRemoteDevice(), Nothing)
         Else
 
             If Me.m_origDevice IsNot Nothing Then
