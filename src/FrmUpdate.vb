@@ -99,9 +99,8 @@ Public Class FrmUpdate
 
         Else
             Dim d As New UpdateInfoDelegate(AddressOf OnUpdateInfo)
-            Dim a As Object = append
 
-            Me.Invoke(d, New Object() {updateText, a})
+            Me.Invoke(d, New Object() {updateText, append})
         End If
     End Sub
 
