@@ -50,21 +50,20 @@ Partial Public Class Printer
                 ' 20 is the value axis column and 15 a right margin. For example, a width of 800
                 ' with a 100 wide label column leaves 665 for the plot.
                 Dim widthForDiagramPlot As Single = paintRegion.Width - FlowpanelLabels.Width - 20 - 15
-                ' Despite the name, this is the distance between two time grid lines, not one
+                ' This is the distance between two time grid lines, not one
                 ' second. For example, 60 s steps over a 600 s range on 665 units give 66.5 per
                 ' step. The same value spaces the vertical lines in paintEmptyDiagram, so labels
                 ' and grid lines match.
-                Dim PixelPerSecond As Single = (ScaleSteps.TotalSeconds * widthForDiagramPlot) / (curROIrange.Span.TotalSeconds)
-                ' BorderBottom and borderBottom are the same variable, since Visual Basic ignores
-                ' case. It starts at the top of the time labels and moves up as each row is
+                Dim PixelsPerTimeStep As Single = (ScaleSteps.TotalSeconds * widthForDiagramPlot) / (curROIrange.Span.TotalSeconds)
+                ' borderBottom starts at the top of the time labels and moves up as each row is
                 ' placed.
-                Dim BorderBottom As Single = paintRegion.Bottom - FlowpanelTimeLabels.Height
+                Dim borderBottom As Single = paintRegion.Bottom - FlowpanelTimeLabels.Height
                 Dim curLabel As Windows.Forms.Label
                 Dim ScaleLinesNumberInOrder As Integer = 0
                 For Each curLabel In FlowpanelTimeLabels.Controls
                     ' The label's centre sits on the grid line of its step index.
-                    Dim curX As Single = CSng(borderLeft + PixelPerSecond * ScaleLinesNumberInOrder - curLabel.Width / 2)
-                    e.Graphics.DrawString(curLabel.Text, FontMicro, Brushes.Black, curX, BorderBottom)
+                    Dim curX As Single = CSng(borderLeft + PixelsPerTimeStep * ScaleLinesNumberInOrder - curLabel.Width / 2)
+                    e.Graphics.DrawString(curLabel.Text, FontMicro, Brushes.Black, curX, borderBottom)
                     ScaleLinesNumberInOrder += 1
                 Next
 
@@ -89,7 +88,7 @@ Partial Public Class Printer
                         Dim curLabelTop As Integer = borderBottom - (LabelPlotRectHeight + LabelDistance)
                         e.Graphics.DrawString(DiagramLabels(curKindOfBarView), FontMicro, Brushes.Black, paintRegion.Left, curLabelTop)
                         Dim CurEmptyBarDiagramRegion As New Rectangle(borderLeft, curLabelTop, widthForDiagramPlot, LabelPlotRectHeight)
-                        paintEmptyDiagram(e, curInnerDiagramPen, CurEmptyBarDiagramRegion, PixelPerSecond)
+                        paintEmptyDiagram(e, curInnerDiagramPen, CurEmptyBarDiagramRegion, PixelsPerTimeStep)
                         ' The data band runs 3 below the frame top and 3 above the frame bottom:
                         ' the frame spans bottom-18 to bottom-3 and the band spans bottom-15 to
                         ' bottom-6.
@@ -117,14 +116,14 @@ Partial Public Class Printer
                 For Each curKindOfCurveView As KindOfCurveView In allCurveData.Keys
                     If m_FormMain.m_therapyInformationsView.IsCurveFolded(curKindOfCurveView) Then NumberOfFoldedCurves += 1
                 Next
-                ' Despite the name, this is the height shared by the unfolded curves. For example,
+                ' This is the height shared by the unfolded curves. For example,
                 ' 400 with two folded curves leaves 340; four unfolded curves then get 85 each.
-                Dim WidthForDiagrams As Single = maximumOverallDiagramPaintRegion.Height - LabelDiagramCurveHeight * NumberOfFoldedCurves
+                Dim HeightForUnfoldedCurves As Single = maximumOverallDiagramPaintRegion.Height - LabelDiagramCurveHeight * NumberOfFoldedCurves
                 Dim NumberOfNonFoldedCurves As Integer = CurveDiagramCount - NumberOfFoldedCurves
                 ' With no unfolded curves this divides by zero, which yields Infinity or NaN for
                 ' Single rather than an exception; the value is then never used, because every
                 ' curve is folded or there are none.
-                Dim heightPerCurve As Single = WidthForDiagrams / NumberOfNonFoldedCurves
+                Dim heightPerCurve As Single = HeightForUnfoldedCurves / NumberOfNonFoldedCurves
                 '!! calculate AllCurveDiagramHeight
                 For Each curKindOfCurveView As KindOfCurveView In allCurveData.Keys
                     If m_FormMain.m_therapyInformationsView.IsCurveFolded(curKindOfCurveView) Then
@@ -152,7 +151,7 @@ Partial Public Class Printer
 
                         Dim CurEmptyCurveDiagramRegion As New Rectangle(borderLeft, curLabelTop, _
                                                         widthForDiagramPlot, allCurveCurveDiagramRegions(curKindOfCurveView))
-                        paintEmptyDiagram(e, curInnerDiagramPen, CurEmptyCurveDiagramRegion, PixelPerSecond)
+                        paintEmptyDiagram(e, curInnerDiagramPen, CurEmptyCurveDiagramRegion, PixelsPerTimeStep)
                         Dim curValuesToPaint As IList = allCurveData(curKindOfCurveView)
                         ' An empty list still gets its frame and time grid but no value scale or
                         ' curve.
