@@ -22,7 +22,7 @@ Partial Public Class Printer
             Dim allCurveData As New Hashtable
             Dim DiagramLabels As New Hashtable
 
-            Dim curInnerDiagramPen As New Pen(Color.Gray, CSng(0.5))
+            Dim curInnerDiagramPen As New Pen(Color.Gray, 0.5F)
             Dim FlowpanelLabels As FlowLayoutPanel = Nothing
             Dim FlowpanelTimeLabels As FlowLayoutPanel = Nothing
             Try
