@@ -396,7 +396,7 @@ Public Class FrmStart
             LblSNUmberCur.Text = sn + ": " + curDeviceIdentity.SerialNumber.ToString()
 
             Dim PnlDeviceCur As New Panel
-            PnlDeviceCur.BackColor = System.Drawing.Color.FromArgb(CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer))
+            PnlDeviceCur.BackColor = System.Drawing.Color.FromArgb(240, 240, 240)
             PnlDeviceCur.Location = New System.Drawing.Point(18, 0)
             PnlDeviceCur.Dock = System.Windows.Forms.DockStyle.Fill
             PnlDeviceCur.Padding = New System.Windows.Forms.Padding(5, 2, 2, 2)
