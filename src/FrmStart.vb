@@ -471,13 +471,13 @@ Public Class FrmStart
     ''' </summary>
     Private Sub OnDeviceSelectedClicked(ByVal sender As Object, ByVal e As System.EventArgs)
         Try
-            Dim curDevicePicture As Panel
+            Dim curDevicePanel As Panel
             If (TypeOf sender Is Label Or TypeOf sender Is PictureBox) Then
-                curDevicePicture = CType(sender.parent, Panel)
+                curDevicePanel = CType(sender.parent, Panel)
             Else
-                curDevicePicture = CType(sender, Panel)
+                curDevicePanel = CType(sender, Panel)
             End If
-            Dim parentPanel As Panel = CType(curDevicePicture.Parent, Panel)
+            Dim parentPanel As Panel = CType(curDevicePanel.Parent, Panel)
             Dim curSelectedDeviceByUser As DeviceIdentity = CType(parentPanel.Tag, DeviceIdentity)
             With m_ParentFrm.m_DeviceSearcher
                 .SelectedDeviceIdentityByUser = curSelectedDeviceByUser
