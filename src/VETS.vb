@@ -264,13 +264,13 @@ Public Class VETS
                 ' Any other index leaves the title text unchanged and draws no curve.
                 Select Case CurveIndex
                     Case 1
-                        .LblGraphic.Text = CStr(.LblPressure.Text)
+                        .LblGraphic.Text = .LblPressure.Text
                     Case 2
-                        .LblGraphic.Text = CStr(.LblRespiration.Text)
+                        .LblGraphic.Text = .LblRespiration.Text
                     Case 3
-                        .LblGraphic.Text = CStr(.LblSoftstart.Text)
+                        .LblGraphic.Text = .LblSoftstart.Text
                     Case 4
-                        .LblGraphic.Text = CStr(.LblMaskAlarm.Text)
+                        .LblGraphic.Text = .LblMaskAlarm.Text
                 End Select
                 .LblGraphic.Left = CInt(((.PnlGraphic.Width) - gui.ViewUtils.getLabelSize(.LblGraphic).Width) / 2)
 
