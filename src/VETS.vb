@@ -246,7 +246,7 @@ Public Class VETS
     Public Overrides Sub UpdateSettingsGraphicDisplay()
         Dim SFont As Font = New Font(FontFamily.GenericSansSerif, 8.0!, FontStyle.Regular)
         Dim GraPen As Pen = New Pen(ColorTranslator.FromOle(Deklarationen.COLOR_BACKGROUND))
-        Dim StringToLength As Integer
+        Dim AxisMaxPressure As Integer
         Dim hstep As Integer
         Dim CanvasGra As Graphics
         Dim i As Integer
@@ -292,16 +292,16 @@ Public Class VETS
                     ' The top of the vertical scale is Max / Convert rounded to a whole number:
                     ' Max 200 with Convert 10 gives 20. Mode 0 scales to PressCPAP, every other
                     ' mode to PressureExsp.
-                    StringToLength = CInt(Device.DevicePara(Deklarationen.ParaNames.PressCPAP).Max / Device.DevicePara(Deklarationen.ParaNames.PressCPAP).Convert)
+                    AxisMaxPressure = CInt(Device.DevicePara(Deklarationen.ParaNames.PressCPAP).Max / Device.DevicePara(Deklarationen.ParaNames.PressCPAP).Convert)
                 Else
-                    StringToLength = CInt(Device.DevicePara(Deklarationen.ParaNames.PressureExsp).Max / Device.DevicePara(Deklarationen.ParaNames.PressureExsp).Convert)
+                    AxisMaxPressure = CInt(Device.DevicePara(Deklarationen.ParaNames.PressureExsp).Max / Device.DevicePara(Deklarationen.ParaNames.PressureExsp).Convert)
                 End If
 
                 ' 20 gives hstep 5 (labels 20, 15, 10, 5, 0). 12 and 14 both give 3. For 14 the
                 ' labels are 14, 11, 8, 5, 2 and zero is left unlabelled.
-                If StringToLength Mod 5 = 0 Then
+                If AxisMaxPressure Mod 5 = 0 Then
                     hstep = 5
-                ElseIf StringToLength Mod 3 = 0 Then
+                ElseIf AxisMaxPressure Mod 3 = 0 Then
                     hstep = 3
                 Else
                     hstep = 3
@@ -313,7 +313,7 @@ Public Class VETS
                 Select Case CurveIndex
                     Case 1
                         .StepX = CSng(.PicWidth / 20)
-                        .StepY = CSng(.PicHeight / StringToLength)
+                        .StepY = CSng(.PicHeight / AxisMaxPressure)
                         CurX = 0
                         CurY = .LblGraphic.Top + .LblGraphic.Height
                         .LblTest.Text = bar
@@ -323,16 +323,16 @@ Public Class VETS
                         CurX = .PicLeft
                         CurY = .PicTop
                         GraPen.Color = ColorTranslator.FromOle(Deklarationen.COLOR_BACKGROUND)
-                        ' Labels count down from the top, so the top row shows StringToLength and
+                        ' Labels count down from the top, so the top row shows AxisMaxPressure and
                         ' the bottom row 0.
-                        For i = 0 To StringToLength
-                            .LblTest.Text = CStr(StringToLength - i)
+                        For i = 0 To AxisMaxPressure
+                            .LblTest.Text = CStr(AxisMaxPressure - i)
 
                             CurY = .PicTop + i * .StepY
                             .GraPnlGraphic.DrawString(.LblTest.Text, SFont, Deklarationen.Brush, CurX - .LblTest.Width, CurY - (.LblTest.Height / 2))
                             ' The first and last rows lie on the canvas edges, so no grid line is
                             ' drawn there.
-                            If (i <> 0) And (i <> StringToLength) Then
+                            If (i <> 0) And (i <> AxisMaxPressure) Then
                                 CanvasGra.DrawLine(GraPen, 0, CurY - .PicTop, .PicWidth, CurY - .PicTop)
                             End If
                         Next
@@ -347,7 +347,7 @@ Public Class VETS
                             .HorBitmap2 = CType(.PicAux4.Image, Bitmap)
                         End If
                     Case 2
-                        .StepY = CSng(.PicHeight / StringToLength)
+                        .StepY = CSng(.PicHeight / AxisMaxPressure)
                         .StepX = CSng(.PicWidth / 7)
                         CurX = 0
                         CurY = .LblGraphic.Top + .LblGraphic.Height
@@ -358,13 +358,13 @@ Public Class VETS
                         CurX = .PicLeft
                         CurY = .PicTop
                         GraPen.Color = ColorTranslator.FromOle(Deklarationen.COLOR_BACKGROUND)
-                        For i = 0 To StringToLength
-                            .LblTest.Text = CStr(StringToLength - i)
+                        For i = 0 To AxisMaxPressure
+                            .LblTest.Text = CStr(AxisMaxPressure - i)
                             CurY = .PicTop + i * .StepY
                             If i Mod hstep = 0 Then 'every step print values
                                 .GraPnlGraphic.DrawString(.LblTest.Text, SFont, Deklarationen.Brush, CurX - .LblTest.Width, CurY - (.LblTest.Height / 2))
                             End If
-                            If (i <> 0) And (i <> StringToLength) Then
+                            If (i <> 0) And (i <> AxisMaxPressure) Then
                                 CanvasGra.DrawLine(GraPen, 0, CurY - .PicTop, .PicWidth, CurY - .PicTop)
                             End If
                         Next
@@ -422,9 +422,9 @@ Public Class VETS
                             ' the axis. With 8 and 40 this is exactly StepX. With 8 and 37.5 it is
                             ' about 1.07 * StepX. Five intervals end near 6 * StepX, like the
                             ' percent axis.
-                            Dim AAValue As Single = (5 * .StepX * (valueToDraw) / loopInterval)
+                            Dim TickSpacing As Single = (5 * .StepX * (valueToDraw) / loopInterval)
                             For i = 0 To 5
-                                CurX = .StepX + i * AAValue
+                                CurX = .StepX + i * TickSpacing
                                 .LblTest.Text = Format(i * (valueToDraw / 10), "0.0")
 
                                 CanvasGra.DrawLine(GraPen, CurX, 0, CurX, .PicHeight)
@@ -435,7 +435,7 @@ Public Class VETS
                         .HorBitmap1 = CType(.PicAux4.Image, Bitmap)
                     Case 3
                         .StepX = CSng(.PicWidth / 20)
-                        .StepY = CSng(.PicHeight / StringToLength)
+                        .StepY = CSng(.PicHeight / AxisMaxPressure)
 
                         CurX = 0
                         CurY = .LblGraphic.Top + .LblGraphic.Height
@@ -446,11 +446,11 @@ Public Class VETS
                         CurX = .PicLeft
                         CurY = .PicTop
                         GraPen.Color = ColorTranslator.FromOle(Deklarationen.COLOR_BACKGROUND)
-                        For i = 0 To StringToLength
-                            .LblTest.Text = CStr(StringToLength - i)
+                        For i = 0 To AxisMaxPressure
+                            .LblTest.Text = CStr(AxisMaxPressure - i)
                             CurY = .PicTop + i * .StepY
                             .GraPnlGraphic.DrawString(.LblTest.Text, SFont, Deklarationen.Brush, CurX - .LblTest.Width, CurY - (.LblTest.Height / 2))
-                            If (i <> 0) And (i <> StringToLength) Then
+                            If (i <> 0) And (i <> AxisMaxPressure) Then
                                 CanvasGra.DrawLine(GraPen, 0, CurY - .PicTop, .PicWidth, CurY - .PicTop)
                             End If
                         Next
