@@ -399,11 +399,11 @@ Or (Device.DevicePara(Deklarationen.ParaNames.Mode).Value = DeviceMode.BIPAPT.Va
         Dim Grid As Integer             ' Grid size
         Dim TmpFont As Font             ' Temporary font
 
-        Dim Mess As String
+        Dim PressureUnitLabel As String
 
         Dim PressType As Boolean
 
-        Dim PlotBI As Single
+        Dim DivisionWidth As Single
 
         TmpFont = New Font(FontFamily.GenericSansSerif, 8, FontStyle.Regular)
         Pen = New Pen(ColorTranslator.FromOle(COLOR_BACKGROUND))
@@ -463,7 +463,7 @@ Or (Device.DevicePara(Deklarationen.ParaNames.Mode).Value = DeviceMode.BIPAPT.Va
                     Grid = 3
                 End If
 
-                Mess = gui.ViewUtils.getUnitString(Device.DevicePara(Deklarationen.ParaNames.PressureUnit).Value)
+                PressureUnitLabel = gui.ViewUtils.getUnitString(Device.DevicePara(Deklarationen.ParaNames.PressureUnit).Value)
 
                 Select Case ACurve
                     Case 1 ' Pressure
@@ -472,7 +472,7 @@ Or (Device.DevicePara(Deklarationen.ParaNames.Mode).Value = DeviceMode.BIPAPT.Va
 
                         Left = 0
                         Top = .LblGraphic.Top + .LblGraphic.Height
-                        .LblTest.Text = Mess
+                        .LblTest.Text = PressureUnitLabel
 
                         Brush.Color = Color.Black
                         .GraPnlGraphic.DrawString(.LblTest.Text, TmpFont, Brush, Left, Top)
@@ -570,7 +570,7 @@ Or (Device.DevicePara(Deklarationen.ParaNames.Mode).Value = DeviceMode.BIPAPT.Va
 
                         Left = 0
                         Top = .LblGraphic.Top + .LblGraphic.Height
-                        .LblTest.Text = Mess
+                        .LblTest.Text = PressureUnitLabel
 
                         Brush.Color = Color.Black
                         .GraPnlGraphic.DrawString(.LblTest.Text, TmpFont, Brush, Left, Top)
@@ -640,20 +640,20 @@ Or (Device.DevicePara(Deklarationen.ParaNames.Mode).Value = DeviceMode.BIPAPT.Va
                                 MyInspirationPerTime = 600 / (Deklarationen.prDeviceHandle.DevicePara(Deklarationen.ParaNames.Frequency).Value / Deklarationen.prDeviceHandle.DevicePara(Deklarationen.ParaNames.Frequency).Convert)
                             End If
 
-                            'PlotBI makes relation between Frequency per minute and per second.
-                            'PlotBI is also important for ciclically display of Frequency (inspiration + expiration) with some uncertance.
+                            'DivisionWidth makes relation between Frequency per minute and per second.
+                            'DivisionWidth is also important for ciclically display of Frequency (inspiration + expiration) with some uncertance.
                             Dim TDivision As Integer
                             ' Convert.ToInt32 rounds to the nearest integer, ties to even: 40 / 5
                             ' = 8, and 42 / 5 = 8.4 also gives 8. Each of the five divisions spans
                             ' TDivision tenths of a second.
                             TDivision = Convert.ToInt32(MyInspirationPerTime / 5)
-                            ' PlotBI is the pixel width of one division, sized so that five
+                            ' DivisionWidth is the pixel width of one division, sized so that five
                             ' divisions of TDivision fit MyInspirationPerTime into 5 StepX. For 40
                             ' and TDivision 8 it equals StepX, and the labels read 0.0, 0.8, 1.6,
                             ' 2.4, 3.2, 4.0.
-                            PlotBI = 5 * .StepX * TDivision / MyInspirationPerTime
+                            DivisionWidth = 5 * .StepX * TDivision / MyInspirationPerTime
                             For i = 0 To 5
-                                Left = .StepX + i * PlotBI
+                                Left = .StepX + i * DivisionWidth
                                 .LblTest.Text = Format(i * (TDivision / 10), "0.0")
                                 GraphicDisplay.DrawLine(Pen, Left, 0, Left, .PicHeight)
                                 .GraPnlGraphic.DrawString(.LblTest.Text, TmpFont, Brush, Left + .PicLeft - .LblTest.Width / 2, Top + .PicHeight)
@@ -668,7 +668,7 @@ Or (Device.DevicePara(Deklarationen.ParaNames.Mode).Value = DeviceMode.BIPAPT.Va
 
                         Left = 0
                         Top = .LblGraphic.Top + .LblGraphic.Height
-                        .LblTest.Text = Mess
+                        .LblTest.Text = PressureUnitLabel
 
                         Brush.Color = Color.Black
                         .GraPnlGraphic.DrawString(.LblTest.Text, TmpFont, Brush, Left, Top)
