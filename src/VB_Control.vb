@@ -38,8 +38,8 @@ Partial Public Class Viva2
   ''' </summary>
   Public Overrides Sub UpdateSettingsGraphicDisplay()
     Dim i As Integer
-    Dim MaxVolt As Integer
-    Dim Galileo As System.Drawing.Graphics
+    Dim AxisMaxPressure As Integer
+    Dim CanvasGraphics As System.Drawing.Graphics
     Dim ScaleY As Integer
     Dim PosX As Single
     Dim PosY As Single
@@ -69,28 +69,28 @@ Partial Public Class Viva2
           Exit Sub
         End If
 
-        Galileo = System.Drawing.Graphics.FromImage(.PicDrawCanvas.Image)
+        CanvasGraphics = System.Drawing.Graphics.FromImage(.PicDrawCanvas.Image)
 
         If .GraPnlGraphic IsNot Nothing Then .GraPnlGraphic.Dispose()
         .GraPnlGraphic = .PnlGraphic.CreateGraphics
         .GraPnlGraphic.Clear(System.Drawing.ColorTranslator.FromOle(COLOR_PANEL))
 
-        Galileo.Clear(System.Drawing.ColorTranslator.FromOle(COLOR_DIAGRAMM))
+        CanvasGraphics.Clear(System.Drawing.ColorTranslator.FromOle(COLOR_DIAGRAMM))
 
         ' The mode picks the parameter whose maximum sets the top of the pressure axis. Max
         ' divided by Convert gives display units, for example 200 / 10 = 20. Storing it in an
         ' Integer rounds any fraction.
         If DevicePara(ParaNames.Mode).Value = 0 Then
-          MaxVolt = DevicePara(ParaNames.PressCPAP).Max / DevicePara(ParaNames.PressCPAP).Convert
+          AxisMaxPressure = DevicePara(ParaNames.PressCPAP).Max / DevicePara(ParaNames.PressCPAP).Convert
         ElseIf DevicePara(ParaNames.Mode).Value = 1 Then
-          MaxVolt = DevicePara(ParaNames.StartPress).Max / DevicePara(ParaNames.StartPress).Convert
+          AxisMaxPressure = DevicePara(ParaNames.StartPress).Max / DevicePara(ParaNames.StartPress).Convert
         ElseIf DevicePara(ParaNames.Mode).Value = 2 Then
-          MaxVolt = DevicePara(ParaNames.PressFlex).Max / DevicePara(ParaNames.PressFlex).Convert
+          AxisMaxPressure = DevicePara(ParaNames.PressFlex).Max / DevicePara(ParaNames.PressFlex).Convert
         End If
 
-        If (MaxVolt Mod 5) = 0 Then
+        If (AxisMaxPressure Mod 5) = 0 Then
           ScaleY = 5
-        ElseIf (MaxVolt Mod 3) = 0 Then
+        ElseIf (AxisMaxPressure Mod 3) = 0 Then
           ScaleY = 3
         Else
           ScaleY = 3
@@ -99,8 +99,8 @@ Partial Public Class Viva2
         Select Case .SelectedCurveIndex
           Case 1
             .StepX = .PicWidth / 6
-            ' There is one row per unit, so a height of 200 with MaxVolt 20 gives StepY 10.
-            .StepY = (.PicHeight) / MaxVolt
+            ' There is one row per unit, so a height of 200 with AxisMaxPressure 20 gives StepY 10.
+            .StepY = (.PicHeight) / AxisMaxPressure
             PosX = 0
             PosY = .LblGraphic.Top + .LblGraphic.Height
 
@@ -114,14 +114,14 @@ Partial Public Class Viva2
 
             penBack.Color = System.Drawing.ColorTranslator.FromOle(COLOR_BACKGROUND)
 
-            ' Labels count down from MaxVolt at the top to 0 at the bottom. The canvas uses image
+            ' Labels count down from AxisMaxPressure at the top to 0 at the bottom. The canvas uses image
             ' coordinates, so PicTop is subtracted. The top and bottom rows get no grid line.
-            For i = 0 To MaxVolt
-              .LblTest.Text = CStr(MaxVolt - i)
+            For i = 0 To AxisMaxPressure
+              .LblTest.Text = CStr(AxisMaxPressure - i)
               PosY = .PicTop + (i * .StepY)
               .GraPnlGraphic.DrawString(.LblTest.Text, ImgFont, Brush, PosX - .LblTest.Width, PosY - (.LblTest.Height / 2))
-              If i <> 0 And i <> MaxVolt Then
-                Galileo.DrawLine(penBack, 0, PosY - .PicTop, .PicWidth, PosY - .PicTop)
+              If i <> 0 And i <> AxisMaxPressure Then
+                CanvasGraphics.DrawLine(penBack, 0, PosY - .PicTop, .PicWidth, PosY - .PicTop)
               End If
             Next
 
@@ -138,7 +138,7 @@ Partial Public Class Viva2
 
           Case 3
             .StepX = .PicWidth / 20
-            .StepY = (.PicHeight) / MaxVolt
+            .StepY = (.PicHeight) / AxisMaxPressure
             PosX = 0
             PosY = .LblGraphic.Top + .LblGraphic.Height
 
@@ -152,12 +152,12 @@ Partial Public Class Viva2
 
             penBack.Color = System.Drawing.ColorTranslator.FromOle(COLOR_BACKGROUND)
 
-            For i = 0 To MaxVolt
-              .LblTest.Text = CStr(MaxVolt - i)
+            For i = 0 To AxisMaxPressure
+              .LblTest.Text = CStr(AxisMaxPressure - i)
               PosY = .PicTop + (i * .StepY)
               .GraPnlGraphic.DrawString(.LblTest.Text, ImgFont, Brush, PosX - .LblTest.Width, PosY - (.LblTest.Height / 2))
-              If i <> 0 And i <> MaxVolt Then
-                Galileo.DrawLine(penBack, 0, PosY - .PicTop, .PicWidth, PosY - .PicTop)
+              If i <> 0 And i <> AxisMaxPressure Then
+                CanvasGraphics.DrawLine(penBack, 0, PosY - .PicTop, .PicWidth, PosY - .PicTop)
               End If
             Next
 
@@ -198,7 +198,7 @@ Partial Public Class Viva2
               Else
                 penBack.Color = System.Drawing.ColorTranslator.FromOle(COLOR_FONT)
               End If
-              Galileo.DrawLine(penBack, PosX - .PicLeft, 0, PosX - .PicLeft, .PicHeight)
+              CanvasGraphics.DrawLine(penBack, PosX - .PicLeft, 0, PosX - .PicLeft, .PicHeight)
             Next
 
             .HorBitmap1 = .PicAux4.Image
@@ -224,7 +224,7 @@ Partial Public Class Viva2
               Else
                 penBack.Color = System.Drawing.ColorTranslator.FromOle(COLOR_BACKGROUND)
               End If
-              Galileo.DrawLine(penBack, 0, PosY - .PicTop, .PicWidth, PosY - .PicTop)
+              CanvasGraphics.DrawLine(penBack, 0, PosY - .PicTop, .PicWidth, PosY - .PicTop)
             Next
 
             PosX = .PicLeft
@@ -245,7 +245,7 @@ Partial Public Class Viva2
                 .GraPnlGraphic.DrawString(.LblTest.Text, ImgFont, Brush, PosX - .LblTest.Width / 2, PosY)
               End If
               If i <> 0 And i < 13 Then
-                Galileo.DrawLine(penBack, PosX - .PicLeft, 0, PosX - .PicLeft, .PicHeight)
+                CanvasGraphics.DrawLine(penBack, PosX - .PicLeft, 0, PosX - .PicLeft, .PicHeight)
               End If
             Next
 
@@ -269,7 +269,7 @@ Partial Public Class Viva2
       If Debugvar Then ErrorMessage("UpdateSettingsGraphicDisplay, " & ex.ToString, "AutoCPAP.vb")
     Finally
       penBack.Dispose()
-      If Galileo IsNot Nothing Then Galileo.Dispose()
+      If CanvasGraphics IsNot Nothing Then CanvasGraphics.Dispose()
     End Try
 
   End Sub
