@@ -1458,7 +1458,6 @@ Public Class TRENDevent
         Dim Messagestr As String
         Dim index As Long
         Dim KeyIndex As Long
-        Dim RawPatientData(2603) As Byte
 
         Dim SWError As Boolean
         Try

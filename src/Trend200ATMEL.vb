@@ -44,14 +44,10 @@ Public Class Trend200ATMEL
     Public Overrides Sub UpdateSettingsGraphicDisplay()
 
         Dim i As Integer
-        Dim ColorLoc As Integer
         Dim LenghtLoc As Integer
-        Dim LenghtMinusLoc As Integer
         Dim LineLenghtY As Single
         Dim SingleTemp As Single
         Dim Font As New Font(FontFamily.GenericSansSerif, 8.0F, FontStyle.Regular)
-        Dim Bm As Bitmap
-        Dim recLoc As Rectangle
         Dim pdut As New Pen(ColorTranslator.FromOle(COLOR_BACKGROUND))
         Dim NameOfCurve As Integer
 

@@ -407,7 +407,6 @@ Public Class VETHST20
     Public Overrides Sub UpdateSettingsGraphicDisplay()
 
         Dim CurveIndex As Integer
-        Dim bm As Bitmap
         Dim G As Graphics
         Dim i As Integer
         Dim Font As New Font(FontFamily.GenericSansSerif, 8, FontStyle.Regular)

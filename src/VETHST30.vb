@@ -392,8 +392,6 @@ Partial Public Class VETHST30
         Dim I, J, K As Integer
         Dim X As Single
         Dim Y As Single
-        Dim Diff As Integer
-        Dim Rsp1 As Single
         Dim Step1 As Single
         Dim Temp As Integer
         Dim Pen1 As Pen = New Pen(ColorTranslator.FromOle(Deklarationen.COLOR_BACKGROUND))
