@@ -48,7 +48,7 @@ Public Class Trend200ATMEL
         Dim LineLenghtY As Single
         Dim SingleTemp As Single
         Dim Font As New Font(FontFamily.GenericSansSerif, 8.0F, FontStyle.Regular)
-        Dim pdut As New Pen(ColorTranslator.FromOle(COLOR_BACKGROUND))
+        Dim GridPen As New Pen(ColorTranslator.FromOle(COLOR_BACKGROUND))
         Dim NameOfCurve As Integer
 
         Try
@@ -120,7 +120,7 @@ Public Class Trend200ATMEL
                             ' set the pen for graphic
                             SingleTemp = .PicLeft
                             LineLenghtY = .PicTop
-                            pdut.Color = ColorTranslator.FromOle(COLOR_BACKGROUND)
+                            GridPen.Color = ColorTranslator.FromOle(COLOR_BACKGROUND)
 
                             ' Labels count down from MaxPress at the top edge to 0 at the bottom
                             ' edge.
@@ -134,7 +134,7 @@ Public Class Trend200ATMEL
                                 If Not (LenghtLoc = 0) And Not (LenghtLoc = MaxPress) Then
                                     ' The canvas starts at PicTop on the panel, so panel Y is
                                     ' shifted back by PicTop.
-                                    graDiag.DrawLine(pdut, 0, LineLenghtY - .PicTop, .PicWidth, LineLenghtY - .PicTop)
+                                    graDiag.DrawLine(GridPen, 0, LineLenghtY - .PicTop, .PicWidth, LineLenghtY - .PicTop)
                                 End If
                             Next LenghtLoc
 
@@ -157,7 +157,7 @@ Public Class Trend200ATMEL
                             ' set the pen for graphic
                             SingleTemp = .PicLeft
                             LineLenghtY = .PicTop
-                            pdut.Color = ColorTranslator.FromOle(COLOR_BACKGROUND)
+                            GridPen.Color = ColorTranslator.FromOle(COLOR_BACKGROUND)
 
                             For LenghtLoc = 0 To MaxPress
                                 .LblTest.Text = CType((MaxPress - LenghtLoc), String)
@@ -165,14 +165,14 @@ Public Class Trend200ATMEL
                                 .GraPnlGraphic.DrawString(.LblTest.Text, Font, Brush, SingleTemp - .LblTest.Width, LineLenghtY - .LblTest.Height / 2)
 
                                 If Not (LenghtLoc = 0) And Not (LenghtLoc = MaxPress) Then
-                                    graDiag.DrawLine(pdut, 0, LineLenghtY - .PicTop, .PicWidth, LineLenghtY - .PicTop)
+                                    graDiag.DrawLine(GridPen, 0, LineLenghtY - .PicTop, .PicWidth, LineLenghtY - .PicTop)
                                 End If
                             Next LenghtLoc
 
-                            pdut.Color = Color.Black
+                            GridPen.Color = Color.Black
                             ' Black line at the minimum pressure. For example MaxPress 20 and Min
                             ' 4 put it 16 rows below the top.
-                            graDiag.DrawLine(pdut, 0, .StepY * (MaxPress - MaxPressMinus), .PicWidth, .StepY * (MaxPress - MaxPressMinus))
+                            graDiag.DrawLine(GridPen, 0, .StepY * (MaxPress - MaxPressMinus), .PicWidth, .StepY * (MaxPress - MaxPressMinus))
 
                             '--------------------------------------------------------------------------
                             '--- draw seconds on the x axes
@@ -209,12 +209,12 @@ Public Class Trend200ATMEL
 
                                 ' Pen color
                                 If i = 10 Then           'draw the zero x-line black
-                                    pdut.Color = Color.Black
+                                    GridPen.Color = Color.Black
                                 Else
-                                    pdut.Color = ColorTranslator.FromOle(COLOR_FONT)
+                                    GridPen.Color = ColorTranslator.FromOle(COLOR_FONT)
                                 End If
 
-                                graDiag.DrawLine(pdut, SingleTemp - .PicLeft, 0, SingleTemp - .PicLeft, .PicHeight)
+                                graDiag.DrawLine(GridPen, SingleTemp - .PicLeft, 0, SingleTemp - .PicLeft, .PicHeight)
                             Next i
 
                             .HorBitmap1 = CType(.PicAux4.Image, Bitmap)
@@ -243,11 +243,11 @@ Public Class Trend200ATMEL
                                 End If
 
                                 If i = 6 Then
-                                    pdut.Color = ColorTranslator.FromOle(COLOR_RED)
+                                    GridPen.Color = ColorTranslator.FromOle(COLOR_RED)
                                 Else
-                                    pdut.Color = ColorTranslator.FromOle(COLOR_BACKGROUND)
+                                    GridPen.Color = ColorTranslator.FromOle(COLOR_BACKGROUND)
                                 End If
-                                graDiag.DrawLine(pdut, 0, LineLenghtY - .PicTop, .PicWidth, LineLenghtY - .PicTop)
+                                graDiag.DrawLine(GridPen, 0, LineLenghtY - .PicTop, .PicWidth, LineLenghtY - .PicTop)
                             Next i
 
                             '--------------------------------------------------------------------------
@@ -257,7 +257,7 @@ Public Class Trend200ATMEL
                             Brush.Color = Color.Black
                             .LblTest.Text = "sec."
                             .GraPnlGraphic.DrawString(.LblTest.Text, Font, Brush, SingleTemp + .PicWidth - .LblTest.Width, LineLenghtY)
-                            pdut.Color = ColorTranslator.FromOle(COLOR_FONT)
+                            GridPen.Color = ColorTranslator.FromOle(COLOR_FONT)
 
                             ' calculate lines x value
                             For i = 0 To 14
@@ -273,7 +273,7 @@ Public Class Trend200ATMEL
 
                                 ' Grid lines are drawn for columns 1 to 12 only.
                                 If i <> 0 And i < 13 Then
-                                    graDiag.DrawLine(pdut, SingleTemp - .PicLeft, 0, SingleTemp - .PicLeft, .PicHeight)
+                                    graDiag.DrawLine(GridPen, SingleTemp - .PicLeft, 0, SingleTemp - .PicLeft, .PicHeight)
                                 End If
                             Next i
 
@@ -307,7 +307,7 @@ NoImage:
             ' partly drawn.
             If Debugvar Then ErrorMessage("UpdateSettingsGraphicDisplay, " & ex.ToString, "Trend200.vb")
         Finally
-            pdut.Dispose()
+            GridPen.Dispose()
         End Try
     End Sub
 
