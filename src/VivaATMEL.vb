@@ -69,7 +69,7 @@ Public Class VivaATMEL
             FontNorm.Dispose()
             FontNorm = FontNormal
             With prFrmSettings
-                Dim pw As Integer
+                Dim AxisMaxPressure As Integer
                 SelectedIndex = .SelectedCurveIndex
                 Select Case SelectedIndex
                     Case 1 ' Pressure
@@ -92,11 +92,11 @@ Public Class VivaATMEL
                 .GraPnlGraphic.Clear(Drawing.ColorTranslator.FromOle(COLOR_PANEL))
                 GraphicOut.Clear(Drawing.ColorTranslator.FromOle(COLOR_DIAGRAMM))
 
-                pw = Device.DevicePara(ParaNames.PressureInsp).Max / Device.DevicePara(ParaNames.PressureInsp).Convert
-                If pw Mod 5 = 0 Then
+                AxisMaxPressure = Device.DevicePara(ParaNames.PressureInsp).Max / Device.DevicePara(ParaNames.PressureInsp).Convert
+                If AxisMaxPressure Mod 5 = 0 Then
                     picThickness = 5
                 Else
-                    If pw Mod 3 = 0 Then
+                    If AxisMaxPressure Mod 3 = 0 Then
                         picThickness = 3
                     Else
                         picThickness = 3
@@ -106,7 +106,7 @@ Public Class VivaATMEL
                 i = Device.DevicePara(ParaNames.PressureInsp).Min / Device.DevicePara(ParaNames.PressureInsp).Convert
                 Select Case SelectedIndex
                     Case 1  ' Pressure
-                        .StepY = CSng(.PicHeight / pw)
+                        .StepY = CSng(.PicHeight / AxisMaxPressure)
                         .StepX = .PicWidth / 6
                         Left = 0
                         Top = .LblGraphic.Top + .LblGraphic.Height
@@ -116,12 +116,12 @@ Public Class VivaATMEL
                         Left = .PicLeft
                         Top = .PicTop
                         pntBackground.Color = Drawing.ColorTranslator.FromOle(COLOR_BACKGROUND)
-                        For k = 0 To pw
+                        For k = 0 To AxisMaxPressure
 
-                            .LblTest.Text = pw - k ' Y-Werte messen
+                            .LblTest.Text = AxisMaxPressure - k ' Y-Werte messen
                             Top = .PicTop + k * .StepY
                             .GraPnlGraphic.DrawString(.LblTest.Text, FontNorm, Brush, Left - .LblTest.Width, Top - .LblTest.Height / 2)
-                            If (k <> 0) And (k <> pw) Then
+                            If (k <> 0) And (k <> AxisMaxPressure) Then
                                 GraphicOut.DrawLine(pntBackground, 0, Top - .PicTop, .PicWidth, Top - .PicTop) ' Horizontalen Strich zeichnen
                             End If
 
@@ -132,7 +132,7 @@ Public Class VivaATMEL
 
 
                     Case 3  ' Softstart
-                        .StepY = CSng(.PicHeight / pw)
+                        .StepY = CSng(.PicHeight / AxisMaxPressure)
                         .StepX = .PicWidth / 20
                         Left = 0
                         Top = .LblGraphic.Top + .LblGraphic.Height
@@ -142,17 +142,17 @@ Public Class VivaATMEL
                         Left = .PicLeft
                         Top = .PicTop
                         pntBackground.Color = Drawing.ColorTranslator.FromOle(COLOR_BACKGROUND)
-                        For k = 0 To pw
-                            .LblTest.Text = pw - k ' Y-Werte messen
+                        For k = 0 To AxisMaxPressure
+                            .LblTest.Text = AxisMaxPressure - k ' Y-Werte messen
                             Top = .PicTop + k * .StepY
                             .GraPnlGraphic.DrawString(.LblTest.Text, FontNorm, Brush, Left - .LblTest.Width, Top - .LblTest.Height / 2)
-                            If (k <> 0) And (k <> pw) Then
+                            If (k <> 0) And (k <> AxisMaxPressure) Then
                                 GraphicOut.DrawLine(pntBackground, 0, Top - .PicTop, .PicWidth, Top - .PicTop) ' Horizontalen Strich 
                             End If
 
                         Next
                         pntBackground.Color = Drawing.Color.Black
-                        GraphicOut.DrawLine(pntBackground, 0, .StepY * (pw - i), .PicWidth, .StepY * (pw - i))
+                        GraphicOut.DrawLine(pntBackground, 0, .StepY * (AxisMaxPressure - i), .PicWidth, .StepY * (AxisMaxPressure - i))
                         Left = .PicLeft
                         Top = .PicTop + .PicHeight
                         Brush.Color = Drawing.ColorTranslator.FromOle(COLOR_RED)
