@@ -4,7 +4,7 @@ Public Class Prisma
     Inherits BiLevel
     Public Sub New()
         ShowAll = True
-        Bound = 95
+        Bound = Deklarationen.EnumBounds.Bound95
         ' Upper bounds 1 and 0 give a 2-by-1 array with cells (0,0) and (1,0).
         Device.RealTimeData = New Object(1, 0) {}
         Deklarationen.WaitTime = 500

@@ -11,7 +11,7 @@ Public Class Trend200
     ''' </summary>
     Public Sub New()
         ShowAll = True
-        Bound = 95
+        Bound = Deklarationen.EnumBounds.Bound95
         Device.RealTimeData = New Object(1, 0) {}
         WaitTime = 500
     End Sub

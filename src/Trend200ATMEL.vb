@@ -14,7 +14,7 @@ Public Class Trend200ATMEL
         MyBase.New()
 
         ShowAll = True
-        Bound = 95
+        Bound = Deklarationen.EnumBounds.Bound95
 
         ' Device Parameters
         ReDim Device.RealTimeData(1, 0)

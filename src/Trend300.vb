@@ -18,7 +18,7 @@ Public Class Trend300
         ShowAll = True                  'Grafik Anzeige gewünscht
 
         'Default Ueberdrucklimit
-        Bound = 95
+        Bound = Deklarationen.EnumBounds.Bound95
 
         ' The real-time buffer starts with two rows and a single column.
         ReDim Device.RealTimeData(1, 0)

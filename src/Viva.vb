@@ -6,7 +6,7 @@ Public Class Viva
 
     Public Sub New()
         ShowAll = True
-        Bound = 95
+        Bound = Deklarationen.EnumBounds.Bound95
         Device.RealTimeData = New Object(1, 0) {}
         WaitTime = 500
     End Sub

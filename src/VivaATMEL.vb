@@ -9,7 +9,7 @@ Public Class VivaATMEL
     Public Sub New()
         MyBase.New()
         Me.ShowAll = True
-        Me.Bound = 95
+        Me.Bound = Deklarationen.EnumBounds.Bound95
         Device.RealTimeData = New Object(1, 0) {}
         WaitTime = 500
     End Sub
