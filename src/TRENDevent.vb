@@ -724,7 +724,7 @@ Public Class TRENDevent
             For loopVar = 0 To UBound(DevicePara)
                 Select Case loopVar
                     Case ParaNames.StartPress, ParaNames.MinPress, ParaNames.MaxPress, ParaNames.SoftPressAPAP, ParaNames.Mode, ParaNames.PressCPAP, ParaNames.SoftPressCPAP, ParaNames.SoftPressFlex, ParaNames.PressFlex
-                        If DevicePara(loopVar).Changed = 1 Then Changes = True
+                        If DevicePara(loopVar).Changed = ParaChangedState.Changed Then Changes = True
                 End Select
             Next
 
@@ -759,41 +759,41 @@ Public Class TRENDevent
 
             End If
 
-            If DevicePara(ParaNames.Language).Changed = 1 Then
+            If DevicePara(ParaNames.Language).Changed = ParaChangedState.Changed Then
                 ParaSend(8) = DevicePara(ParaNames.Language).Value
             End If
 
-            If DevicePara(ParaNames.AutoState).Changed = 1 Then
+            If DevicePara(ParaNames.AutoState).Changed = ParaChangedState.Changed Then
                 ParaSend(10) = DevicePara(ParaNames.AutoState).Value
             End If
 
-            If DevicePara(ParaNames.MaskTestTime).Changed = 1 Then
+            If DevicePara(ParaNames.MaskTestTime).Changed = ParaChangedState.Changed Then
                 ParaSend(11) = DevicePara(ParaNames.MaskTestTime).Value
             End If
 
-            If DevicePara(ParaNames.SoftStartTime).Changed = 1 Then
+            If DevicePara(ParaNames.SoftStartTime).Changed = ParaChangedState.Changed Then
                 ParaSend(12) = DevicePara(ParaNames.SoftStartTime).Value
             End If
-            If DevicePara(ParaNames.HeatingStep).Changed = 1 Then
+            If DevicePara(ParaNames.HeatingStep).Changed = ParaChangedState.Changed Then
                 ParaSend(13) = DevicePara(ParaNames.HeatingStep).Value
             End If
 
 
-            If DevicePara(ParaNames.AutoTime).Changed = 1 Then
+            If DevicePara(ParaNames.AutoTime).Changed = ParaChangedState.Changed Then
                 ParaSend(21) = DevicePara(ParaNames.AutoTime).Value
             End If
 
 
-            If DevicePara(ParaNames.MaskAlarmTime).Changed = 1 Then
+            If DevicePara(ParaNames.MaskAlarmTime).Changed = ParaChangedState.Changed Then
                 ParaSend(22) = DevicePara(ParaNames.MaskAlarmTime).Value
             End If
 
-            If DevicePara(ParaNames.PressStep).Changed = 1 Then
+            If DevicePara(ParaNames.PressStep).Changed = ParaChangedState.Changed Then
                 ParaSend(24) = DevicePara(ParaNames.PressStep).Value
 
             End If
 
-            If DevicePara(ParaNames.PinCode).Changed = 1 Or DevicePara(ParaNames.PinState).Changed = 1 Then
+            If DevicePara(ParaNames.PinCode).Changed = ParaChangedState.Changed Or DevicePara(ParaNames.PinState).Changed = ParaChangedState.Changed Then
                 ParaSend(37) = DevicePara(ParaNames.PinCode).Value Mod 256
                 ParaSend(38) = DevicePara(ParaNames.PinCode).Value \ 256
                 ' Byte 38 carries the PIN high byte plus bit 6 (64), which is set when PinState is
@@ -802,12 +802,12 @@ Public Class TRENDevent
                 ParaSend(38) = ParaSend(38) + (1 - DevicePara(ParaNames.PinState).Value) * 64
             End If
 
-            If DevicePara(ParaNames.AutoPress).Changed = 1 Then
+            If DevicePara(ParaNames.AutoPress).Changed = ParaChangedState.Changed Then
                 ParaSend(41) = DevicePara(ParaNames.AutoPress).Value Mod 256
                 ParaSend(42) = DevicePara(ParaNames.AutoPress).Value \ 256
             End If
 
-            If DevicePara(ParaNames.MaskAlarmPress).Changed = 1 Or DevicePara(ParaNames.MaskAlarmState).Changed = 1 Then
+            If DevicePara(ParaNames.MaskAlarmPress).Changed = ParaChangedState.Changed Or DevicePara(ParaNames.MaskAlarmState).Changed = ParaChangedState.Changed Then
                 If DevicePara(ParaNames.MaskAlarmState).Value = 0 Then
                     ' State 0 is encoded as pressure 0; the decoder reads that back as alarm off.
                     ParaSend(43) = 0
@@ -818,7 +818,7 @@ Public Class TRENDevent
                 End If
             End If
 
-            If DevicePara(ParaNames.IntroText).Changed = 1 Then
+            If DevicePara(ParaNames.IntroText).Changed = ParaChangedState.Changed Then
                 Dim temp As Long
                 Dim Converted As String
                 ' Only the first line break is cut out, and temp + 2 is the first character after
@@ -865,7 +865,7 @@ Public Class TRENDevent
                 Loop
             End If
 
-            If DevicePara(ParaNames.ExistingLanguage).Changed = 1 Then
+            If DevicePara(ParaNames.ExistingLanguage).Changed = ParaChangedState.Changed Then
                 ' Whenever ExistingLanguage is marked changed, bytes 153-156 are written as the
                 ' fixed 32-bit value 2, not from DevicePara(ExistingLanguage).Value.
                 ParaSend(153) = 2
@@ -875,11 +875,11 @@ Public Class TRENDevent
             End If
             saveRCIParameter(ParaNames.MenuType, ParaSend)
             saveRCIParameter(ParaNames.MenuTypeChangeBlocked, ParaSend)
-            If DevicePara(ParaNames.FlexLevel).Changed = 1 Then
+            If DevicePara(ParaNames.FlexLevel).Changed = ParaChangedState.Changed Then
                 ParaSend(158) = DevicePara(ParaNames.FlexLevel).Value
             End If
 
-            If DevicePara(ParaNames.AutoPress2).Changed = 1 Then
+            If DevicePara(ParaNames.AutoPress2).Changed = ParaChangedState.Changed Then
                 ParaSend(163) = DevicePara(ParaNames.AutoPress2).Value Mod 256
                 ParaSend(164) = DevicePara(ParaNames.AutoPress2).Value \ 256
             End If
@@ -900,7 +900,7 @@ Public Class TRENDevent
             Dim temp2 As Integer
 
             temp = ParaNames.FilterTime
-            If DevicePara(temp).Changed = 1 Then
+            If DevicePara(temp).Changed = ParaChangedState.Changed Then
                 ' The 32-bit split is the reverse of the decoder: 100000 gives bytes 160, 134, 1,
                 ' 0. FilterTime is written for every user level, unlike the counters inside the
                 ' ServiceMode block below.
@@ -912,19 +912,19 @@ Public Class TRENDevent
                 ParaSend(60) = temp2 \ 256
             End If
 
-            If DevicePara(ParaNames.AlarmClockState).Changed = 1 Or DevicePara(ParaNames.AlarmClockHour).Changed = 1 Or DevicePara(ParaNames.AlarmClockMinute).Changed = 1 Then
+            If DevicePara(ParaNames.AlarmClockState).Changed = ParaChangedState.Changed Or DevicePara(ParaNames.AlarmClockHour).Changed = ParaChangedState.Changed Or DevicePara(ParaNames.AlarmClockMinute).Changed = ParaChangedState.Changed Then
                 ParaSend(39) = DevicePara(ParaNames.AlarmClockState).Value * 128 + DevicePara(ParaNames.AlarmClockMinute).Value
                 ParaSend(40) = DevicePara(ParaNames.AlarmClockHour).Value
             End If
 
-            If DevicePara(ParaNames.AlarmClockSlumber).Changed = 1 Then
+            If DevicePara(ParaNames.AlarmClockSlumber).Changed = ParaChangedState.Changed Then
                 ParaSend(23) = DevicePara(ParaNames.AlarmClockSlumber).Value
             End If
 
             ' The clock block is sent only when minute, hour, day, month or year changed. A change
             ' to TimeSecond alone does not trigger it, though the current seconds go out with the
             ' rest.
-            If DevicePara(ParaNames.TimeMinute).Changed = 1 Or DevicePara(ParaNames.TimeHour).Changed = 1 Or DevicePara(ParaNames.DateDay).Changed = 1 Or DevicePara(ParaNames.DateMonth).Changed = 1 Or DevicePara(ParaNames.DateYear).Changed = 1 Then
+            If DevicePara(ParaNames.TimeMinute).Changed = ParaChangedState.Changed Or DevicePara(ParaNames.TimeHour).Changed = ParaChangedState.Changed Or DevicePara(ParaNames.DateDay).Changed = ParaChangedState.Changed Or DevicePara(ParaNames.DateMonth).Changed = ParaChangedState.Changed Or DevicePara(ParaNames.DateYear).Changed = ParaChangedState.Changed Then
                 ParaSend(0) = 0
                 ParaSend(1) = DevicePara(ParaNames.TimeSecond).Value
                 ParaSend(2) = DevicePara(ParaNames.TimeMinute).Value
@@ -944,7 +944,7 @@ Public Class TRENDevent
             If (ServiceMode >= UserType.DEV) Then
                 'Hersteller
                 temp = ParaNames.StandByTime
-                If DevicePara(temp).Changed = 1 Then
+                If DevicePara(temp).Changed = ParaChangedState.Changed Then
                     ParaSend(45) = DevicePara(temp).Value Mod 256
                     temp2 = DevicePara(temp).Value \ 256
                     ParaSend(46) = temp2 Mod 256
@@ -954,7 +954,7 @@ Public Class TRENDevent
                 End If
 
                 temp = ParaNames.BlowerTime
-                If DevicePara(temp).Changed = 1 Then
+                If DevicePara(temp).Changed = ParaChangedState.Changed Then
                     ParaSend(49) = DevicePara(temp).Value Mod 256
                     temp2 = DevicePara(temp).Value \ 256
                     ParaSend(50) = temp2 Mod 256
@@ -964,7 +964,7 @@ Public Class TRENDevent
                 End If
 
                 temp = ParaNames.TherapyTime
-                If DevicePara(temp).Changed = 1 Then
+                If DevicePara(temp).Changed = ParaChangedState.Changed Then
                     ParaSend(53) = DevicePara(temp).Value Mod 256
                     temp2 = DevicePara(temp).Value \ 256
                     ParaSend(54) = temp2 Mod 256
@@ -974,7 +974,7 @@ Public Class TRENDevent
                 End If
 
                 temp = ParaNames.BlowerCycle
-                If DevicePara(temp).Changed = 1 Then
+                If DevicePara(temp).Changed = ParaChangedState.Changed Then
                     ParaSend(65) = DevicePara(temp).Value Mod 256
                     temp2 = DevicePara(temp).Value \ 256
                     ParaSend(66) = temp2 Mod 256
@@ -985,7 +985,7 @@ Public Class TRENDevent
 
 
                 temp = ParaNames.FilterCycle
-                If DevicePara(temp).Changed = 1 Then
+                If DevicePara(temp).Changed = ParaChangedState.Changed Then
                     ParaSend(69) = DevicePara(temp).Value Mod 256
                     temp2 = DevicePara(temp).Value \ 256
                     ParaSend(70) = temp2 Mod 256
@@ -995,7 +995,7 @@ Public Class TRENDevent
                 End If
 
                 temp = ParaNames.StandByServiceTime
-                If DevicePara(temp).Changed = 1 Then
+                If DevicePara(temp).Changed = ParaChangedState.Changed Then
                     ParaSend(145) = DevicePara(temp).Value Mod 256
                     temp2 = DevicePara(temp).Value \ 256
                     ParaSend(146) = temp2 Mod 256
@@ -1006,7 +1006,7 @@ Public Class TRENDevent
 
 
                 temp = ParaNames.BlowerServiceTime
-                If DevicePara(temp).Changed = 1 Then
+                If DevicePara(temp).Changed = ParaChangedState.Changed Then
                     ParaSend(149) = DevicePara(temp).Value Mod 256
                     temp2 = DevicePara(temp).Value \ 256
                     ParaSend(150) = temp2 Mod 256
@@ -1041,19 +1041,19 @@ Public Class TRENDevent
                 ' ServiceMode 2. The serial number is written here again with the same bytes.
                 If ServiceMode = 2 Then
                     temp = ParaNames.DisplayIntro
-                    If DevicePara(temp).Changed = 1 Then ParaSend(16) = DevicePara(temp).Value
+                    If DevicePara(temp).Changed = ParaChangedState.Changed Then ParaSend(16) = DevicePara(temp).Value
                     temp = ParaNames.DisplaySWVersion
-                    If DevicePara(temp).Changed = 1 Then ParaSend(17) = DevicePara(temp).Value
+                    If DevicePara(temp).Changed = ParaChangedState.Changed Then ParaSend(17) = DevicePara(temp).Value
                     temp = ParaNames.DisplayTherapy
-                    If DevicePara(temp).Changed = 1 Then ParaSend(18) = DevicePara(temp).Value
+                    If DevicePara(temp).Changed = ParaChangedState.Changed Then ParaSend(18) = DevicePara(temp).Value
                     temp = ParaNames.EEPROMStorage
-                    If DevicePara(temp).Changed = 1 Then ParaSend(19) = DevicePara(temp).Value
+                    If DevicePara(temp).Changed = ParaChangedState.Changed Then ParaSend(19) = DevicePara(temp).Value
                     temp = ParaNames.DisplayParameter
-                    If DevicePara(temp).Changed = 1 Then ParaSend(20) = DevicePara(temp).Value
+                    If DevicePara(temp).Changed = ParaChangedState.Changed Then ParaSend(20) = DevicePara(temp).Value
 
 
                     temp = ParaNames.StandByCycle
-                    If DevicePara(temp).Changed = 1 Then
+                    If DevicePara(temp).Changed = ParaChangedState.Changed Then
                         ParaSend(61) = DevicePara(temp).Value Mod 256
                         temp2 = DevicePara(temp).Value \ 256
                         ParaSend(62) = temp2 Mod 256
@@ -1063,7 +1063,7 @@ Public Class TRENDevent
                     End If
 
                     temp = ParaNames.StandByRealTime
-                    If DevicePara(temp).Changed = 1 Then
+                    If DevicePara(temp).Changed = ParaChangedState.Changed Then
                         ParaSend(73) = DevicePara(temp).Value Mod 256
                         temp2 = DevicePara(temp).Value \ 256
                         ParaSend(74) = temp2 Mod 256
@@ -1073,7 +1073,7 @@ Public Class TRENDevent
                     End If
 
                     temp = ParaNames.BlowerRealTime
-                    If DevicePara(temp).Changed = 1 Then
+                    If DevicePara(temp).Changed = ParaChangedState.Changed Then
                         ParaSend(77) = DevicePara(temp).Value Mod 256
                         temp2 = DevicePara(temp).Value \ 256
                         ParaSend(78) = temp2 Mod 256
@@ -1135,7 +1135,7 @@ Public Class TRENDevent
                         para = 2
                     Case Else
                 End Select
-                If PatientPara(para).Changed = 1 Then
+                If PatientPara(para).Changed = ParaChangedState.Changed Then
 
                     Dim index As Long
                     index = 0
@@ -1180,7 +1180,7 @@ Public Class TRENDevent
                         para = 5
                     Case Else
                 End Select
-                If PatientPara(para).Changed = 1 Then
+                If PatientPara(para).Changed = ParaChangedState.Changed Then
 
                     Dim index As Long
                     index = 0
@@ -1230,7 +1230,7 @@ Public Class TRENDevent
             index0 = 352
 
             para = 6
-            If PatientPara(para).Changed = 1 Then
+            If PatientPara(para).Changed = ParaChangedState.Changed Then
                 ' An out-of-range gender is replaced by its default in the outgoing byte only;
                 ' PatientPara(PatientNames.Sex).Value itself is not corrected.
                 If PatientPara(para).Value >= PatientPara(para).Min And PatientPara(para).Value <= PatientPara(para).Max Then
@@ -1243,7 +1243,7 @@ Public Class TRENDevent
 
             index0 = 353
             para = 7
-            If PatientPara(para).Changed = 1 Then
+            If PatientPara(para).Changed = ParaChangedState.Changed Then
                 Dim dayValue, monthValue, yearValue As Integer
                 If Not (PatientPara(para).Value = 0) Then
                     ' This unpacks the Year * 65536 + Month * 256 + Day form built in
@@ -1266,7 +1266,7 @@ Public Class TRENDevent
 
             index0 = 357
             para = 8
-            If PatientPara(para).Changed = 1 Then
+            If PatientPara(para).Changed = ParaChangedState.Changed Then
                 ' Weight, size, maximum and minimum send zero bytes for 0. Otherwise they are
                 ' split into low and high byte, except size, which is a single byte at 359.
                 If PatientPara(para).Value = 0 Then
@@ -1281,7 +1281,7 @@ Public Class TRENDevent
             End If
             index0 = 359
             para = 9
-            If PatientPara(para).Changed = 1 Then
+            If PatientPara(para).Changed = ParaChangedState.Changed Then
                 If PatientPara(para).Value = 0 Then
                     ParaSend(index0) = 0
                 Else
@@ -1290,7 +1290,7 @@ Public Class TRENDevent
             End If
             index0 = 360
             para = 10
-            If PatientPara(para).Changed = 1 Then
+            If PatientPara(para).Changed = ParaChangedState.Changed Then
                 If PatientPara(para).Value = 0 Then
                     ParaSend(index0) = 0
                     ParaSend(index0 + 1) = 0
@@ -1305,7 +1305,7 @@ Public Class TRENDevent
             End If
             index0 = 362
             para = 11
-            If PatientPara(para).Changed = 1 Then
+            If PatientPara(para).Changed = ParaChangedState.Changed Then
                 If PatientPara(para).Value = 0 Then
                     ParaSend(index0) = 0
                     ParaSend(index0 + 1) = 0
@@ -1319,7 +1319,7 @@ Public Class TRENDevent
 
             index0 = 364
             para = 12
-            If PatientPara(para).Changed = 1 Then
+            If PatientPara(para).Changed = ParaChangedState.Changed Then
                 Dim index As Long
                 index = 0
                 Dim Name As String
@@ -1355,7 +1355,7 @@ Public Class TRENDevent
                         para = 14
                     Case Else
                 End Select
-                If PatientPara(para).Changed = 1 Then
+                If PatientPara(para).Changed = ParaChangedState.Changed Then
 
                     Dim index As Long
                     index = 0
@@ -1388,7 +1388,7 @@ Public Class TRENDevent
             index0 = 556
             para = 15
             Dim name1 As String
-            If PatientPara(para).Changed = 1 Then
+            If PatientPara(para).Changed = ParaChangedState.Changed Then
                 Dim index As Long
                 index = 0
 
@@ -1552,16 +1552,16 @@ Public Class TRENDevent
 
             Dim scanVar As Long
             For scanVar = 0 To UBound(PatientPara)
-                If PatientPara(scanVar).Changed = 1 Then
+                If PatientPara(scanVar).Changed = ParaChangedState.Changed Then
                     ' WritePatientData(False) refreshed only Saved, so Value still holds what was
                     ' sent. A field whose Value differs from what the device returned keeps
                     ' Changed = 1 and triggers message 1080. This compare relies on both sides
                     ' being RTrim'd.
                     If PatientPara(scanVar).Value = PatientPara(scanVar).Saved Then
-                        PatientPara(scanVar).Changed = 0
+                        PatientPara(scanVar).Changed = ParaChangedState.NotChanged
                     Else
                         SWError = True
-                        PatientPara(scanVar).Changed = 1
+                        PatientPara(scanVar).Changed = ParaChangedState.Changed
                     End If
                 End If
             Next scanVar
@@ -1583,7 +1583,7 @@ Public Class TRENDevent
             For loopVar = 0 To UBound(PatientPara)
                 PatientPara(loopVar).Value = PatientPara(loopVar).Def
                 PatientPara(loopVar).Saved = PatientPara(loopVar).Def
-                PatientPara(loopVar).Changed = 1
+                PatientPara(loopVar).Changed = ParaChangedState.Changed
             Next
             ' Every field is reset to its default and marked changed, so the whole record is
             ' rewritten and verified.
@@ -1751,7 +1751,7 @@ Public Class TRENDevent
             ' differ from the fill in ParaSend.
             For Para = 0 To UBound(DevicePara)
                 If DevicePara(Para).Factory Then
-                    DevicePara(Para).Changed = 1
+                    DevicePara(Para).Changed = ParaChangedState.Changed
                     DevicePara(Para).Value = DevicePara(Para).Def
                 End If
             Next Para
@@ -1812,14 +1812,14 @@ Public Class TRENDevent
 
             Dim loopVar As Integer
             For loopVar = 0 To UBound(DevicePara)
-                If DevicePara(loopVar).Changed = 1 And DevicePara(loopVar).Factory Then
+                If DevicePara(loopVar).Changed = ParaChangedState.Changed And DevicePara(loopVar).Factory Then
                     If Not DevicePara(loopVar).Def = DevicePara(loopVar).Value Then
                         ' A factory parameter that reads back different from its default is an
                         ' error, except for index 18. That index keeps Changed = 1 without raising
                         ' the 1080 message.
                         If loopVar <> 18 Then
                             SWError = True
-                            DevicePara(loopVar).Changed = 1
+                            DevicePara(loopVar).Changed = ParaChangedState.Changed
                         End If
                     Else
                         ' A factory parameter that reads back equal to its default is confirmed
@@ -1836,7 +1836,7 @@ Public Class TRENDevent
                         If loopVar = ParaNames.Mode Then
                             ModeChangedwarnig = True
                         End If
-                        DevicePara(loopVar).Changed = 0
+                        DevicePara(loopVar).Changed = ParaChangedState.NotChanged
                     End If
                 End If
             Next

@@ -267,67 +267,67 @@ Public Class VivaATMEL
                 ParaSend(lngIndexCnt) = DeviceParameterData(lngIndexCnt + 16)
             Next lngIndexCnt
 
-            If DevicePara(ParaNames.AutoState).Changed = 1 Then
+            If DevicePara(ParaNames.AutoState).Changed = ParaChangedState.Changed Then
                 iTempValue = ParaSend(0) And 1
                 ParaSend(0) = CByte((ParaSend(0) - iTempValue) Or (1 * DevicePara(ParaNames.AutoState).Value))
             End If
-            If DevicePara(ParaNames.MaskAlarmState).Changed = 1 Then
+            If DevicePara(ParaNames.MaskAlarmState).Changed = ParaChangedState.Changed Then
                 iTempValue = ParaSend(0) And 2
                 ParaSend(0) = CByte((ParaSend(0) - iTempValue) Or (2 * (1 - DevicePara(ParaNames.MaskAlarmState).Value)))
             End If
-            If DevicePara(ParaNames.LCD).Changed = 1 Then
+            If DevicePara(ParaNames.LCD).Changed = ParaChangedState.Changed Then
                 iTempValue = ParaSend(0) And 4
                 ParaSend(0) = CByte((ParaSend(0) - iTempValue) Or (4 * DevicePara(ParaNames.LCD).Value))
             End If
-            If DevicePara(ParaNames.SoftStartState).Changed = 1 Then
+            If DevicePara(ParaNames.SoftStartState).Changed = ParaChangedState.Changed Then
                 iTempValue = ParaSend(0) And &H20
                 ParaSend(0) = CByte((ParaSend(0) - iTempValue) Or (&H20 * DevicePara(ParaNames.SoftStartState).Value))
             End If
-            If DevicePara(ParaNames.DisplayAccuracy).Changed = 1 Then
+            If DevicePara(ParaNames.DisplayAccuracy).Changed = ParaChangedState.Changed Then
                 iTempValue = ParaSend(0) And &H40
                 ParaSend(0) = CByte((ParaSend(0) - iTempValue) Or (&H40 * DevicePara(ParaNames.DisplayAccuracy).Value))
             End If
-            If DevicePara(ParaNames.HeatingState).Changed = 1 Then
+            If DevicePara(ParaNames.HeatingState).Changed = ParaChangedState.Changed Then
                 iTempValue = ParaSend(0) And &H80
                 ParaSend(0) = CByte((ParaSend(0) - iTempValue) Or (&H80 * DevicePara(ParaNames.HeatingState).Value))
             End If
-            If DevicePara(ParaNames.PressureInsp).Changed = 1 Then
+            If DevicePara(ParaNames.PressureInsp).Changed = ParaChangedState.Changed Then
                 ParaSend(1) = CByte(DevicePara(ParaNames.PressureInsp).Value)
             End If
-            If DevicePara(ParaNames.SoftStartTime).Changed = 1 Then
+            If DevicePara(ParaNames.SoftStartTime).Changed = ParaChangedState.Changed Then
                 ParaSend(2) = CByte(DevicePara(ParaNames.SoftStartTime).Value)
             End If
-            If DevicePara(ParaNames.MaskTestTime).Changed = 1 Then
+            If DevicePara(ParaNames.MaskTestTime).Changed = ParaChangedState.Changed Then
                 ParaSend(3) = CByte(DevicePara(ParaNames.MaskTestTime).Value)
             End If
-            If DevicePara(ParaNames.MaskAlarmTime).Changed = 1 Then
+            If DevicePara(ParaNames.MaskAlarmTime).Changed = ParaChangedState.Changed Then
                 ParaSend(4) = DevicePara(ParaNames.MaskAlarmTime).Value * 2
             End If
 
-            If DevicePara(ParaNames.BlockGate).Changed = 1 Then
+            If DevicePara(ParaNames.BlockGate).Changed = ParaChangedState.Changed Then
                 ParaSend(5) = CByte(DevicePara(ParaNames.BlockGate).Value)
             End If
-            If DevicePara(ParaNames.PressureExsp).Changed = 1 Then
+            If DevicePara(ParaNames.PressureExsp).Changed = ParaChangedState.Changed Then
                 ParaSend(6) = CByte(DevicePara(ParaNames.PressureExsp).Value)
             End If
 
-            If DevicePara(ParaNames.SlopeExsp).Changed = 1 Then
+            If DevicePara(ParaNames.SlopeExsp).Changed = ParaChangedState.Changed Then
                 iTempValue = ParaSend(7) And &HF
                 ParaSend(7) = CByte((ParaSend(7) - iTempValue) Or (&HF * DevicePara(ParaNames.SlopeExsp).Value))
             End If
-            If DevicePara(ParaNames.BlockTMode).Changed = 1 Then
+            If DevicePara(ParaNames.BlockTMode).Changed = ParaChangedState.Changed Then
                 iTempValue = ParaSend(7) And &H10
                 ParaSend(7) = CByte((ParaSend(7) - iTempValue) Or (&H10 * DevicePara(ParaNames.BlockTMode).Value))
             End If
-            If DevicePara(ParaNames.MenuType).Changed = 1 Then
+            If DevicePara(ParaNames.MenuType).Changed = ParaChangedState.Changed Then
                 iTempValue = ParaSend(7) And &H20
                 ParaSend(7) = CByte((ParaSend(7) - iTempValue) Or (&H20 * DevicePara(ParaNames.MenuType).Value))
             End If
-            If DevicePara(ParaNames.MenuScroll).Changed = 1 Then
+            If DevicePara(ParaNames.MenuScroll).Changed = ParaChangedState.Changed Then
                 iTempValue = ParaSend(7) And &H40
                 ParaSend(7) = CByte((ParaSend(7) - iTempValue) Or (&H40 * DevicePara(ParaNames.MenuScroll).Value))
             End If
-            If DevicePara(ParaNames.Language).Changed = 1 Then
+            If DevicePara(ParaNames.Language).Changed = ParaChangedState.Changed Then
 
                 If DeviceModel.getInstance.CurrentDevice.SoftwareVersion = 4.9F Then
 
@@ -348,33 +348,33 @@ Public Class VivaATMEL
                 ParaSend(9) = ParaSend(9)
             End If
 
-            If DevicePara(ParaNames.Frequency).Changed = 1 Then
+            If DevicePara(ParaNames.Frequency).Changed = ParaChangedState.Changed Then
                 ParaSend(21) = CByte(DevicePara(ParaNames.Frequency).Value)
             End If
-            If DevicePara(ParaNames.InspirationPerCent).Changed = 1 Then
+            If DevicePara(ParaNames.InspirationPerCent).Changed = ParaChangedState.Changed Then
                 ParaSend(22) = CByte(DevicePara(ParaNames.InspirationPerCent).Value)
             End If
-            If (DevicePara(ParaNames.MaskAlarmPress).Changed = 1) Or (DevicePara(ParaNames.MaskAlarmState).Changed = 1) Then
+            If (DevicePara(ParaNames.MaskAlarmPress).Changed = ParaChangedState.Changed) Or (DevicePara(ParaNames.MaskAlarmState).Changed = ParaChangedState.Changed) Then
                 If DevicePara(ParaNames.MaskAlarmState).Value = 0 Then
                     ParaSend(23) = 0
                 Else
                     ParaSend(23) = CByte(DevicePara(ParaNames.MaskAlarmPress).Value)
                 End If
             End If
-            If DevicePara(ParaNames.Trigger).Changed = 1 Then
+            If DevicePara(ParaNames.Trigger).Changed = ParaChangedState.Changed Then
                 ParaSend(25) = CByte(DevicePara(ParaNames.Trigger).Value)
             End If
 
-            If DevicePara(ParaNames.DelayTime).Changed = 1 Then
+            If DevicePara(ParaNames.DelayTime).Changed = ParaChangedState.Changed Then
                 ParaSend(28) = CByte(DevicePara(ParaNames.DelayTime).Value)
             End If
 
-            If DevicePara(ParaNames.SlopeInsp).Changed = 1 Then
+            If DevicePara(ParaNames.SlopeInsp).Changed = ParaChangedState.Changed Then
                 iTempValue = ParaSend(35) And &HF
                 ParaSend(35) = CByte((ParaSend(35) - iTempValue) Or (&HF * DevicePara(ParaNames.SlopeInsp).Value))
             End If
 
-            If DevicePara(ParaNames.Mode).Changed = 1 Then
+            If DevicePara(ParaNames.Mode).Changed = ParaChangedState.Changed Then
                 iTempValue = ParaSend(35) And &H60
                 'BLOCKED  
                 If DevicePara(ParaNames.Mode).Value = DeviceMode.BIPAPS.Value Then
@@ -390,14 +390,14 @@ Public Class VivaATMEL
                 End If
 
             End If
-            If DevicePara(ParaNames.PinCode).Changed = 1 Then
+            If DevicePara(ParaNames.PinCode).Changed = ParaChangedState.Changed Then
                 strTempValue = DevicePara(ParaNames.PinCode).Value
                 ParaSend(36) = Asc(Mid(strTempValue, 1, 1))
                 ParaSend(37) = Asc(Mid(strTempValue, 2, 1))
                 ParaSend(38) = Asc(Mid(strTempValue, 3, 1))
                 ParaSend(39) = Asc(Mid(strTempValue, 4, 1))
             End If
-            If DevicePara(ParaNames.IntroText).Changed = 1 Then
+            If DevicePara(ParaNames.IntroText).Changed = ParaChangedState.Changed Then
                 lngIndexCnt = InStr(DevicePara(ParaNames.IntroText).Value, "SydaRia", CompareMethod.Text)
                 If lngIndexCnt > 0 Then
                     strTempValue = ""
