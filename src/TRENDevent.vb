@@ -1039,7 +1039,7 @@ Public Class TRENDevent
 
                 ' Display flags, StandByCycle and the real-time counters are written only at
                 ' ServiceMode 2. The serial number is written here again with the same bytes.
-                If ServiceMode = 2 Then
+                If ServiceMode = ServiceModes.PHTController Then
                     temp = ParaNames.DisplayIntro
                     If DevicePara(temp).Changed = ParaChangedState.Changed Then ParaSend(16) = DevicePara(temp).Value
                     temp = ParaNames.DisplaySWVersion
