@@ -53,11 +53,11 @@ Public Class TRENDevent
             Dim checkErg As Integer = DeviceModel.getInstance.PortCommunication.ReadData(64, RCISubCommand.EMPTY_COMMAND)
             Dim tmp As Byte() = DeviceModel.getInstance.PortCommunication.Data
             If checkErg = 0 Then
-                Dim Laeuft As Integer
+                Dim bitIndex As Integer
                 ' Byte 2 is split into bits, least significant first, so Message(k) is bit k. A
                 ' byte of 20 sets bits 2 and 4 and the method returns 1. Only bits 2-5 are tested.
-                For Laeuft = 0 To 7
-                    Message(Laeuft) = tmp(2) Mod 2
+                For bitIndex = 0 To 7
+                    Message(bitIndex) = tmp(2) Mod 2
                     tmp(2) = tmp(2) \ 2
                 Next
                 If Message(2) = 1 Or Message(3) = 1 Or Message(4) = 1 Or Message(5) = 1 Then
