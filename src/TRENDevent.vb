@@ -45,8 +45,8 @@ Public Class TRENDevent
     ''' fails or an exception is caught.
     ''' </summary>
     Function CheckDevicePower() As Integer
-        Dim Message As Byte()
-        ReDim Message(7)
+        Dim statusBits As Byte()
+        ReDim statusBits(7)
 
         Try
             'Zuletzt 3 Fehler
@@ -54,13 +54,13 @@ Public Class TRENDevent
             Dim tmp As Byte() = DeviceModel.getInstance.PortCommunication.Data
             If checkErg = 0 Then
                 Dim bitIndex As Integer
-                ' Byte 2 is split into bits, least significant first, so Message(k) is bit k. A
+                ' Byte 2 is split into bits, least significant first, so statusBits(k) is bit k. A
                 ' byte of 20 sets bits 2 and 4 and the method returns 1. Only bits 2-5 are tested.
                 For bitIndex = 0 To 7
-                    Message(bitIndex) = tmp(2) Mod 2
+                    statusBits(bitIndex) = tmp(2) Mod 2
                     tmp(2) = tmp(2) \ 2
                 Next
-                If Message(2) = 1 Or Message(3) = 1 Or Message(4) = 1 Or Message(5) = 1 Then
+                If statusBits(2) = 1 Or statusBits(3) = 1 Or statusBits(4) = 1 Or statusBits(5) = 1 Then
                     Return 1
                 Else
                     Return 0
