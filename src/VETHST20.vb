@@ -416,7 +416,7 @@ Public Class VETHST20
         Dim X As Single
         Dim Y As Single
         Dim StepX As Single
-        Dim PixPerMin As Integer
+        Dim DivisionTime As Integer
         Dim TimeMax As Single
         Dim MaxRespirationVolume As Integer
         Dim CpapPressure As Single
@@ -607,7 +607,7 @@ Public Class VETHST20
                             End If
                         Next i
 
-                        Dim Show_0_to_Permille As Boolean = False
+                        Dim showInspirationTimeAxis As Boolean = False
                         If Not (devicelog.DeviceModel.getInstance().CurrentDevice Is Nothing) Then
                             ' This is the same test DesignView uses to choose InspirationPerTime
                             ' over InspirationPerCent: firmware 2.13 or higher and none of the six
@@ -619,10 +619,10 @@ Public Class VETHST20
                                     devicelog.DeviceModel.getInstance().CurrentDevice.ID = devicedef.AcceptedDevices.ATMOVITALST25.ID Or _
                                     devicelog.DeviceModel.getInstance().CurrentDevice.ID = devicedef.AcceptedDevices.POINT2S20.ID Or _
                                      devicelog.DeviceModel.getInstance().CurrentDevice.ID = devicedef.AcceptedDevices.POINT2ST25.ID)) Then
-                                Show_0_to_Permille = True
+                                showInspirationTimeAxis = True
                             End If
                         End If
-                        If Show_0_to_Permille = False Then
+                        If showInspirationTimeAxis = False Then
                             .LblTest.Text = "%"
                             X = .PicLeft + .PicWidth
                             Y = .PicTop + .PicHeight
@@ -653,21 +653,21 @@ Public Class VETHST20
                             TimeMax = 60
                             If Not prDeviceHandle.DevicePara(ParaNames.Mode).Value = 3 Then
                                 ' Worked example: a raw Frequency of 120 with Convert 10 gives 600
-                                ' / 12 = 50. That makes PixPerMin 10, the local StepX equal to
+                                ' / 12 = 50. That makes DivisionTime 10, the local StepX equal to
                                 ' .StepX, and labels 0.0 to 5.0. In mode 3 the fixed 60 gives
-                                ' PixPerMin 12 and labels 0.0, 1.2 up to 6.0.
+                                ' DivisionTime 12 and labels 0.0, 1.2 up to 6.0.
                                 TimeMax = 600 / (prDeviceHandle.DevicePara(ParaNames.Frequency).Value / prDeviceHandle.DevicePara(ParaNames.Frequency).Convert)
                             End If
                             ' Convert.ToInt32 rounds halves to even, so with TimeMax 42.5 the 8.5
                             ' becomes 8. The local StepX (no dot) is kept apart from the form's
                             ' .StepX. It rescales the tick spacing so that 5 ticks span TimeMax,
                             ' which is why the two stay near but not always equal.
-                            PixPerMin = Convert.ToInt32(TimeMax / 5) '60/5: 12 sec
-                            StepX = (5 * .StepX * PixPerMin) / TimeMax
+                            DivisionTime = Convert.ToInt32(TimeMax / 5) '60/5: 12 sec
+                            StepX = (5 * .StepX * DivisionTime) / TimeMax
                             For i = 0 To 5
                                 'next tick(ie for 10 seconds)
                                 X = .StepX + i * StepX
-                                .LblTest.Text = Format(i * (PixPerMin / 10), "0.0")
+                                .LblTest.Text = Format(i * (DivisionTime / 10), "0.0")
                                 'vertical grid line
                                 G.DrawLine(AxisPen, X, 0, X, .PicHeight)
                                 .GraPnlGraphic.DrawString(.LblTest.Text, Font, Brush, X + .PicLeft - .LblTest.Width / 2, Y + .PicHeight)
