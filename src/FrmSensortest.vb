@@ -63,7 +63,7 @@ Public Class FrmSensortest
         LblResult.Text = ResourceTools.getResourceString(PRFrmMain.ADULng, 63, "Result:")
         ' Labels are reset before the handlers are registered, so any result event that arrives
         ' later is not overwritten.
-        Call clearBAROdata()
+        Call clearTestResults()
         Call RegisterListener()
         ' The buffer is sized from PnlPictures after InitializeComponent and is never resized
         ' afterwards. This works because the form has a fixed border and no maximize box.
@@ -100,7 +100,7 @@ Public Class FrmSensortest
     ''' <summary>
     ''' Resets both results and the barometer readings to "--" in black.
     ''' </summary>
-    Private Sub clearBAROdata()
+    Private Sub clearTestResults()
         LblMICTestResultValue.Text = "--"
         LblMICTestResultValue.ForeColor = Color.Black
 
@@ -120,7 +120,7 @@ Public Class FrmSensortest
     ''' registered in the constructor.
     ''' </summary>
     Private Sub BtnStart_Click(sender As System.Object, e As System.EventArgs) Handles BtnStart.Click
-        Call clearBAROdata()
+        Call clearTestResults()
         Call startMicTest()
         Call startBaroTest()
     End Sub
