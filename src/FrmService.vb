@@ -54,7 +54,7 @@ Public Class FrmService
         Try
             ServiceMode = CboLevel.SelectedIndex
             ServiceAuto = ChkAuto.Checked
-            If ServiceMode = 2 Then
+            If ServiceMode = ServiceType.SVC_HIGH Then
                 devicelog.DeviceLogs.TherapyTimeFilter = devicelog.EnumTherapyTimeFilter.INTERN
             Else
                 devicelog.DeviceLogs.TherapyTimeFilter = devicelog.EnumTherapyTimeFilter.NORMAL
