@@ -55,11 +55,11 @@ Namespace devicelog
                     For Each entry As TherapyEventEntry In m_resistanceList
                         Dim span As Double = entry.UnSplittedTimeRange.TotalSeconds
                         If DeviceLogs.EventFilterMode = EnumEventTimeFilter.FiveSeconds Then
-                            If span >= 5 Then
+                            If span >= DeviceLogs.EVENT_FIVE_SECONDS_FILTER Then
                                 retList.Add(entry)
                             End If
                         ElseIf DeviceLogs.EventFilterMode = EnumEventTimeFilter.TenSeconds Then
-                            If span >= 10 Then
+                            If span >= DeviceLogs.EVENT_TEN_SECONDS_FILTER Then
                                 retList.Add(entry)
                             End If
                         Else
@@ -83,11 +83,11 @@ Namespace devicelog
                     For Each entry As TherapyEventEntry In m_commonArtefactList
                         Dim span As Double = entry.UnSplittedTimeRange.TotalSeconds
                         If DeviceLogs.EventFilterMode = EnumEventTimeFilter.FiveSeconds Then
-                            If span >= 5 Then
+                            If span >= DeviceLogs.EVENT_FIVE_SECONDS_FILTER Then
                                 retList.Add(entry)
                             End If
                         ElseIf DeviceLogs.EventFilterMode = EnumEventTimeFilter.TenSeconds Then
-                            If span >= 10 Then
+                            If span >= DeviceLogs.EVENT_TEN_SECONDS_FILTER Then
                                 retList.Add(entry)
                             End If
                         Else
@@ -108,11 +108,11 @@ Namespace devicelog
                     For Each entry As TherapyEventEntry In m_spontaneousBreathingList
                         Dim span As Double = entry.UnSplittedTimeRange.TotalSeconds
                         If DeviceLogs.EventFilterMode = EnumEventTimeFilter.FiveSeconds Then
-                            If span >= 5 Then
+                            If span >= DeviceLogs.EVENT_FIVE_SECONDS_FILTER Then
                                 retList.Add(entry)
                             End If
                         ElseIf DeviceLogs.EventFilterMode = EnumEventTimeFilter.TenSeconds Then
-                            If span >= 10 Then
+                            If span >= DeviceLogs.EVENT_TEN_SECONDS_FILTER Then
                                 retList.Add(entry)
                             End If
                         Else
@@ -133,11 +133,11 @@ Namespace devicelog
                     For Each entry As TherapyEventEntry In m_VentialtionList
                         Dim span As Double = entry.UnSplittedTimeRange.TotalSeconds
                         If DeviceLogs.EventFilterMode = EnumEventTimeFilter.FiveSeconds Then
-                            If span >= 5 Then
+                            If span >= DeviceLogs.EVENT_FIVE_SECONDS_FILTER Then
                                 retList.Add(entry)
                             End If
                         ElseIf DeviceLogs.EventFilterMode = EnumEventTimeFilter.TenSeconds Then
-                            If span >= 10 Then
+                            If span >= DeviceLogs.EVENT_TEN_SECONDS_FILTER Then
                                 retList.Add(entry)
                             End If
                         Else
@@ -158,11 +158,11 @@ Namespace devicelog
                     For Each entry As TherapyEventEntry In m_leckageList
                         Dim span As Double = entry.UnSplittedTimeRange.TotalSeconds
                         If DeviceLogs.EventFilterMode = EnumEventTimeFilter.FiveSeconds Then
-                            If span >= 5 Then
+                            If span >= DeviceLogs.EVENT_FIVE_SECONDS_FILTER Then
                                 retList.Add(entry)
                             End If
                         ElseIf DeviceLogs.EventFilterMode = EnumEventTimeFilter.TenSeconds Then
-                            If span >= 10 Then
+                            If span >= DeviceLogs.EVENT_TEN_SECONDS_FILTER Then
                                 retList.Add(entry)
                             End If
                         Else
@@ -183,11 +183,11 @@ Namespace devicelog
                     For Each entry As TherapyEventEntry In m_snoringList
                         Dim span As Double = entry.UnSplittedTimeRange.TotalSeconds
                         If DeviceLogs.EventFilterMode = EnumEventTimeFilter.FiveSeconds Then
-                            If span >= 5 Then
+                            If span >= DeviceLogs.EVENT_FIVE_SECONDS_FILTER Then
                                 retList.Add(entry)
                             End If
                         ElseIf DeviceLogs.EventFilterMode = EnumEventTimeFilter.TenSeconds Then
-                            If span >= 10 Then
+                            If span >= DeviceLogs.EVENT_TEN_SECONDS_FILTER Then
                                 retList.Add(entry)
                             End If
                         Else
@@ -208,11 +208,11 @@ Namespace devicelog
                     For Each entry As TherapyEventEntry In m_hyperventilationList
                         Dim span As Double = entry.UnSplittedTimeRange.TotalSeconds
                         If DeviceLogs.EventFilterMode = EnumEventTimeFilter.FiveSeconds Then
-                            If span >= 5 Then
+                            If span >= DeviceLogs.EVENT_FIVE_SECONDS_FILTER Then
                                 retList.Add(entry)
                             End If
                         ElseIf DeviceLogs.EventFilterMode = EnumEventTimeFilter.TenSeconds Then
-                            If span >= 10 Then
+                            If span >= DeviceLogs.EVENT_TEN_SECONDS_FILTER Then
                                 retList.Add(entry)
                             End If
                         Else
@@ -233,11 +233,11 @@ Namespace devicelog
                     For Each entry As TherapyEventEntry In m_mouthExpirationList
                         Dim span As Double = entry.UnSplittedTimeRange.TotalSeconds
                         If DeviceLogs.EventFilterMode = EnumEventTimeFilter.FiveSeconds Then
-                            If span >= 5 Then
+                            If span >= DeviceLogs.EVENT_FIVE_SECONDS_FILTER Then
                                 retList.Add(entry)
                             End If
                         ElseIf DeviceLogs.EventFilterMode = EnumEventTimeFilter.TenSeconds Then
-                            If span >= 10 Then
+                            If span >= DeviceLogs.EVENT_TEN_SECONDS_FILTER Then
                                 retList.Add(entry)
                             End If
                         Else
@@ -262,11 +262,11 @@ Namespace devicelog
                     For Each entry As TherapyEventEntry In m_centralApnoeList
                         Dim span As Double = entry.UnSplittedTimeRange.TotalSeconds
                         If DeviceLogs.EventFilterMode = EnumEventTimeFilter.FiveSeconds Then
-                            If span >= 5 Then
+                            If span >= DeviceLogs.EVENT_FIVE_SECONDS_FILTER Then
                                 retList.Add(entry)
                             End If
                         ElseIf DeviceLogs.EventFilterMode = EnumEventTimeFilter.TenSeconds Then
-                            If span >= 10 Then
+                            If span >= DeviceLogs.EVENT_TEN_SECONDS_FILTER Then
                                 retList.Add(entry)
                             End If
                         Else
@@ -287,11 +287,11 @@ Namespace devicelog
                     For Each entry As TherapyEventEntry In m_obstructiveApnoeList
                         Dim span As Double = entry.UnSplittedTimeRange.TotalSeconds
                         If DeviceLogs.EventFilterMode = EnumEventTimeFilter.FiveSeconds Then
-                            If span >= 5 Then
+                            If span >= DeviceLogs.EVENT_FIVE_SECONDS_FILTER Then
                                 retList.Add(entry)
                             End If
                         ElseIf DeviceLogs.EventFilterMode = EnumEventTimeFilter.TenSeconds Then
-                            If span >= 10 Then
+                            If span >= DeviceLogs.EVENT_TEN_SECONDS_FILTER Then
                                 retList.Add(entry)
                             End If
                         Else
@@ -311,11 +311,11 @@ Namespace devicelog
                     For Each entry As TherapyEventEntry In m_mixedApnoeList
                         Dim span As Double = entry.UnSplittedTimeRange.TotalSeconds
                         If DeviceLogs.EventFilterMode = EnumEventTimeFilter.FiveSeconds Then
-                            If span >= 5 Then
+                            If span >= DeviceLogs.EVENT_FIVE_SECONDS_FILTER Then
                                 retList.Add(entry)
                             End If
                         ElseIf DeviceLogs.EventFilterMode = EnumEventTimeFilter.TenSeconds Then
-                            If span >= 10 Then
+                            If span >= DeviceLogs.EVENT_TEN_SECONDS_FILTER Then
                                 retList.Add(entry)
                             End If
                         Else
@@ -336,11 +336,11 @@ Namespace devicelog
                     For Each entry As TherapyEventEntry In m_hypopnoeList
                         Dim span As Double = entry.UnSplittedTimeRange.TotalSeconds
                         If DeviceLogs.EventFilterMode = EnumEventTimeFilter.FiveSeconds Then
-                            If span >= 5 Then
+                            If span >= DeviceLogs.EVENT_FIVE_SECONDS_FILTER Then
                                 retList.Add(entry)
                             End If
                         ElseIf DeviceLogs.EventFilterMode = EnumEventTimeFilter.TenSeconds Then
-                            If span >= 10 Then
+                            If span >= DeviceLogs.EVENT_TEN_SECONDS_FILTER Then
                                 retList.Add(entry)
                             End If
                         Else
@@ -361,11 +361,11 @@ Namespace devicelog
                     For Each entry As TherapyEventEntry In m_obstructiveHypopnoeList
                         Dim span As Double = entry.UnSplittedTimeRange.TotalSeconds
                         If DeviceLogs.EventFilterMode = EnumEventTimeFilter.FiveSeconds Then
-                            If span >= 5 Then
+                            If span >= DeviceLogs.EVENT_FIVE_SECONDS_FILTER Then
                                 retList.Add(entry)
                             End If
                         ElseIf DeviceLogs.EventFilterMode = EnumEventTimeFilter.TenSeconds Then
-                            If span >= 10 Then
+                            If span >= DeviceLogs.EVENT_TEN_SECONDS_FILTER Then
                                 retList.Add(entry)
                             End If
                         Else
@@ -390,11 +390,11 @@ Namespace devicelog
                     For Each entry As TherapyEventEntry In m_rawApnoeList
                         Dim span As Double = entry.UnSplittedTimeRange.TotalSeconds
                         If DeviceLogs.EventFilterMode = EnumEventTimeFilter.FiveSeconds Then
-                            If span >= 5 Then
+                            If span >= DeviceLogs.EVENT_FIVE_SECONDS_FILTER Then
                                 retList.Add(entry)
                             End If
                         ElseIf DeviceLogs.EventFilterMode = EnumEventTimeFilter.TenSeconds Then
-                            If span >= 10 Then
+                            If span >= DeviceLogs.EVENT_TEN_SECONDS_FILTER Then
                                 retList.Add(entry)
                             End If
                         Else
@@ -464,11 +464,11 @@ Namespace devicelog
                     For Each entry As TherapyEventEntry In m_alignmentList
                         Dim span As Double = entry.UnSplittedTimeRange.TotalSeconds
                         If DeviceLogs.EventFilterMode = EnumEventTimeFilter.FiveSeconds Then
-                            If span >= 5 Then
+                            If span >= DeviceLogs.EVENT_FIVE_SECONDS_FILTER Then
                                 retList.Add(entry)
                             End If
                         ElseIf DeviceLogs.EventFilterMode = EnumEventTimeFilter.TenSeconds Then
-                            If span >= 10 Then
+                            If span >= DeviceLogs.EVENT_TEN_SECONDS_FILTER Then
                                 retList.Add(entry)
                             End If
                         Else
@@ -498,11 +498,11 @@ Namespace devicelog
                     For Each entry As TherapyEventEntry In m_basePressureRunningList
                         Dim span As Double = entry.UnSplittedTimeRange.TotalSeconds
                         If DeviceLogs.EventFilterMode = EnumEventTimeFilter.FiveSeconds Then
-                            If span >= 5 Then
+                            If span >= DeviceLogs.EVENT_FIVE_SECONDS_FILTER Then
                                 retList.Add(entry)
                             End If
                         ElseIf DeviceLogs.EventFilterMode = EnumEventTimeFilter.TenSeconds Then
-                            If span >= 10 Then
+                            If span >= DeviceLogs.EVENT_TEN_SECONDS_FILTER Then
                                 retList.Add(entry)
                             End If
                         Else

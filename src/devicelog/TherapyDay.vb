@@ -65,11 +65,11 @@ Public Class TherapyDay
             Try
                 For Each td As Therapy In m_therapies
                     If (DeviceLogs.TherapyTimeFilter = EnumTherapyTimeFilter.INTERN) Then
-                        If (td.UnSplittedTimeRange.TotalSeconds >= 60) Then
+                        If (td.UnSplittedTimeRange.TotalSeconds >= DeviceLogs.THERAPY_MIN_SECONDS_DEBUG) Then
                             result.Add(td)
                         End If
                     Else
-                        If (td.UnSplittedTimeRange.TotalSeconds >= 300) Then
+                        If (td.UnSplittedTimeRange.TotalSeconds >= DeviceLogs.THERAPY_MIN_SECONDS_NORMAL) Then
                             result.Add(td)
                         End If
                     End If
