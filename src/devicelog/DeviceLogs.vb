@@ -84,7 +84,7 @@ Public Class DeviceLogs
     Private Const DATA_SIZE As Integer = 5
     Public Const THERAPY_MIN_SECONDS_NORMAL As Integer = 300
     ''' <summary>
-    ''' Also serves as the bound of 60 for seconds and minutes in isCorrectHeader.
+    ''' Minimum therapy length in seconds under the INTERN therapy time filter.
     ''' </summary>
     Public Const THERAPY_MIN_SECONDS_DEBUG As Integer = 60
     Public Const EVENT_FIVE_SECONDS_FILTER As Integer = 5
@@ -3837,17 +3837,15 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
         'The header structur is the same for several kind of logs especially therapy und compliance)
 
         If memKind = MemoryKind.THERAPY Then
-            ' Returns False when a full header would run past the end. THERAPY_MIN_SECONDS_DEBUG
-            ' (60) is also the bound for seconds and minutes here, so changing that constant
-            ' changes header detection.
+            ' Returns False when a full header would run past the end.
             If rawData.GetLength(0) > startIndex + THERAPY_HEADER_SIZE - 1 Then
                 ' Therapy header layout: byte 1 seconds, 2 minutes, 3 hours, 4 day, 5 month. Byte
                 ' 6 (THERAPY_HEADER_SIZE - 4) must be 0..99; it is logged as the year when the
                 ' header is built.
                 idByte = rawData(startIndex + THERAPY_HEADER_SIZE - 4)
                 'allow sec < 60, min < 60, 0 <= hours < 24, 0 < day < 32, 0 < month < 13, year 0..99
-                timeCorrect = ((rawData(startIndex + 1) >= 0 And rawData(startIndex + 1) < THERAPY_MIN_SECONDS_DEBUG) And
-                                     (rawData(startIndex + 2) >= 0 And rawData(startIndex + 2) < THERAPY_MIN_SECONDS_DEBUG) And
+                timeCorrect = ((rawData(startIndex + 1) >= 0 And rawData(startIndex + 1) < 60) And
+                                     (rawData(startIndex + 2) >= 0 And rawData(startIndex + 2) < 60) And
                                      (rawData(startIndex + 3) >= 0 And rawData(startIndex + 3) < 24) And
                                      (rawData(startIndex + 4) > 0 And rawData(startIndex + 4) < 32) And
                                      (rawData(startIndex + 5) > 0 And rawData(startIndex + 5) < 13)) And
@@ -3861,7 +3859,7 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
             If rawData.GetLength(0) > startIndex + COMPLIANCE_HEADER_SIZE - 1 Then
                 jahre = rawData(startIndex + 6 - 1)
                 'allow min < 60, 0 <= hours < 24, 0 < day < 32, 0 < month < 13, year 0..99
-                timeCorrect = ((rawData(startIndex + 2 - 1) >= 0 And rawData(startIndex + 2 - 1) < THERAPY_MIN_SECONDS_DEBUG) And
+                timeCorrect = ((rawData(startIndex + 2 - 1) >= 0 And rawData(startIndex + 2 - 1) < 60) And
                                      (rawData(startIndex + 3 - 1) >= 0 And rawData(startIndex + 3 - 1) < 24) And
                                      (rawData(startIndex + 4 - 1) > 0 And rawData(startIndex + 4 - 1) < 32) And
                                      (rawData(startIndex + 5 - 1) > 0 And rawData(startIndex + 5 - 1) < 13)) And
