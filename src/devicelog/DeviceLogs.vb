@@ -658,7 +658,7 @@ Public Class DeviceLogs
                     setAPCoverviewParameterValidity(APC_Entry_ID.TherapiePressFlex, True)
                     ' FPAP below software version 3 shows FlexLevel; from version 3 on, the I/E
                     ' flex parameters are chosen by protocol version.
-                    If DeviceModel.getInstance.CurrentDevice.SoftwareVersion < CType(3, Single) Then  'DeviceFirmware.VERSION_3_00
+                    If DeviceModel.getInstance.CurrentDevice.SoftwareVersion < 3.0F Then  'DeviceFirmware.VERSION_3_00
                         setAPCoverviewParameterValidity(APC_Entry_ID.FlexLevel, True)
                     Else
                         If DeviceModel.getInstance.CurrentDevice.RCIprotocolVersion > 0 Then
@@ -676,7 +676,7 @@ Public Class DeviceLogs
                     setAPCoverviewParameterValidity(APC_Entry_ID.ThreapiePressMaxAPAP, True)
                     setAPCoverviewParameterValidity(APC_Entry_ID.ThreapiePressMinAPAP, True)
                     setAPCoverviewParameterValidity(APC_Entry_ID.PressureSteepness, True)
-                    If DeviceModel.getInstance.CurrentDevice.SoftwareVersion >= CType(3, Single) Then  'DeviceFirmware.VERSION_3_00
+                    If DeviceModel.getInstance.CurrentDevice.SoftwareVersion >= 3.0F Then  'DeviceFirmware.VERSION_3_00
                         If DeviceModel.getInstance.CurrentDevice.RCIprotocolVersion > 0 Then
                             setAPCoverviewParameterValidity(APC_Entry_ID.I_FLEX_RESISTANCE, True)
                             setAPCoverviewParameterValidity(APC_Entry_ID.E_FLEX_RESISTANCE, True)
@@ -860,7 +860,7 @@ Public Class DeviceLogs
     Private Sub setAPCoverviewParameterValidity(ByVal curID As APC_Entry_ID, ByVal validity As Boolean)
         Dim curParameter As APC_OverviewParameter
         Try
-            curParameter = CType(m_APC_ParameterOverview(CType(curID, APC_Entry_ID)), APC_OverviewParameter)
+            curParameter = CType(m_APC_ParameterOverview(curID), APC_OverviewParameter)
             If Not curParameter Is Nothing Then
                 curParameter.isValid = validity
             End If
@@ -900,7 +900,7 @@ ByVal selectedAPCeventIndex As Integer)
             For i As Integer = curAPC_ReferenceEventIndex + 1 To selectedAPCeventIndex
                 apcValueEntry = CType(m_APCentryList(i), APC_Entry)
 
-                refEntry = CType(m_APC_ParameterOverview(CType(apcValueEntry.CurAPC_ID, APC_Entry_ID)), APC_OverviewParameter)
+                refEntry = CType(m_APC_ParameterOverview(apcValueEntry.CurAPC_ID), APC_OverviewParameter)
                 If Not refEntry Is Nothing Then
                     refEntry.valueText = apcValueEntry.ValueActualStr
                     ' A Mode record re-runs setParaValidity, so the parameters shown follow the
@@ -2926,7 +2926,7 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
                 For complianceIndex = 0 To unknownCompliances.Count - 1
                     curCompliance = CType(unknownCompliances(complianceIndex), Compliance)
                     ' check if compliance is identical to last (=youngest) therapy element and with this the last compliance element of the list
-                    If CType(lastTherapieElement, Compliance).Equals(curCompliance) Then
+                    If lastTherapieElement.Equals(curCompliance) Then
                         complianceStartIndex = complianceIndex
                         Exit For
                     Else
