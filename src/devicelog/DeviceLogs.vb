@@ -1850,8 +1850,7 @@ ByVal selectedAPCeventIndex As Integer)
                     End If
                 Next
             Next
-            Dim infoMes2 As String = ">> found new ezm entries from SD-Card; Count of: breath: {0}, oxygen: {1}, pressure: {2}, pulse: {3}, sf: {4}, rav: {5}, freuqenz: {6}, Mode: {7}, TidalVolume: {8}"
-            log.InfoFormat(infoMes2, NEWEZMBreathFlowEntries.Count, NEWEZMOxygenEntries.Count, NEWEZMpressureEntries.Count, NEWEZMPulseEntries.Count, NEWEZMSystemFlowEntries.Count, NEWEZMRelativeBreathVolumeEntries.Count, NEWEZMFrequencyEntries.Count, NEWEZMModeEntries.Count, NEWEZMTidalVolumeEntries.Count)
+            log.InfoFormat(">> found new ezm entries from SD-Card; Count of: breath: {0}, oxygen: {1}, pressure: {2}, pulse: {3}, sf: {4}, rav: {5}, freuqenz: {6}, Mode: {7}, TidalVolume: {8}", NEWEZMBreathFlowEntries.Count, NEWEZMOxygenEntries.Count, NEWEZMpressureEntries.Count, NEWEZMPulseEntries.Count, NEWEZMSystemFlowEntries.Count, NEWEZMRelativeBreathVolumeEntries.Count, NEWEZMFrequencyEntries.Count, NEWEZMModeEntries.Count, NEWEZMTidalVolumeEntries.Count)
 
             'Beware: The following actions destroys eventEntries that should not appear eventually in hostel/clinic mode.
             If Me.Device.ExtendedTherapyUsageRange.Max > 0 Then
@@ -3294,8 +3293,7 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
                 ' Until the first valid header is found, entries are skipped in default-size
                 ' steps.
                 If headerIsCorrect Then
-                    Dim tmpSwitchInt As Byte = rawData(curElem)
-                    Select Case tmpSwitchInt
+                    Select Case rawData(curElem)
                         Case 0
                             If kind = MemoryKind.THERAPY Then
                                 'startwert 0 Header for THS-Logs

@@ -999,9 +999,7 @@ Namespace devicelog
 		''' </summary>
 		Private Function getKey(ByVal val As Integer) As Single
 			Dim av As Double = Math.IEEERemainder(val, 100)
-			Dim drd1 As Double = Math.Round(val / 100) * 100
-
-			Dim x As Single = CSng(drd1)
+			Dim x As Single = CSng(Math.Round(val / 100) * 100)
 			If av < 0 Then
 				x -= 50
 			End If
