@@ -1725,19 +1725,6 @@ ByVal selectedAPCeventIndex As Integer)
             'and therefore the count value refers to the index of the last list element
             'm_openEzmPressureList and m_openEzmBreathFlowList are only fed with the current SD Card data
 
-            'Save the number of unadded open data entries of the current SD Card data for setting back the state before the Next SD Card Run
-            Dim savedNumOf_m_openEzmPressureList As Integer = m_openEzmPressureList.Count
-            Dim savedNumOf_m_openEzmBreathFlowList As Integer = m_openEzmBreathFlowList.Count
-            Dim savedNumOf_m_openEzmOxygenList As Integer = m_openEzmOxygenList.Count
-
-            Dim savedNumOf_m_openEzmPulseList As Integer = m_openEzmPulseList.Count
-            Dim savedNumOf_m_openEzmRelativeBreathVolumeList As Integer = m_openEzmRelativeBreathVolumeList.Count
-            Dim savedNumOf_m_openEzmSystemFlowList As Integer = m_openEzmSystemFlowList.Count
-
-            Dim savedNumOf_m_openEzmFrequenzList As Integer = m_openEzmFrequencyList.Count
-            Dim savedNumOf_m_openEzmModeList As Integer = m_openEzmModeList.Count
-            Dim savedNumOf_m_openEzmTidalVolumeList As Integer = m_openEzmTidalVolumeList.Count
-
             ' Previous oxygen device-state bit mask. It starts at 0, so the first state event
             ' opens every state it has set.
             Dim lastEventValue As Long = 0
