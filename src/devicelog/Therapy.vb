@@ -594,14 +594,13 @@ Namespace devicelog
         ''' apnoe also stays in m_rawApnoeList.
         ''' </summary>
         Private Function classifyApnoeToResistance(ByVal startIndex As Integer, ByVal apnoe As ITherapyEvent) As Integer
-            Dim apnoeSpan As Double = 0
             Dim resistanceSpan As Double = 0
             Dim runningIndex As Integer = -1
             Dim ii As Integer
             Try
                 Dim apnoeRange As New ObdeRa.common.TimeRange(apnoe.StartTime, apnoe.EndTime)
                 ' Apnoe length in seconds; every rule below compares against it.
-                Dim lastSpan As Double = apnoeRange.Span.TotalSeconds
+                Dim apnoeSpan As Double = apnoeRange.Span.TotalSeconds
                 ' On cancellation the apnoe is left unclassified and -1 is returned.
                 If DeviceLogs.Canceled Then
                     Return runningIndex
@@ -624,7 +623,7 @@ Namespace devicelog
                             resistanceSpan += intersected.Span.TotalSeconds
                             overlapResistances.Add(therapyEvent)
                         Else
-                            resistanceSpan = lastSpan
+                            resistanceSpan = apnoeSpan
                             runningIndex = ii
                             Exit For
                         End If
@@ -649,7 +648,7 @@ Namespace devicelog
                 If resistanceSpan = 0 Then
                     apnoe.Kind = EventType.CENTRAL_APNOE
                     m_centralApnoeList.Add(apnoe)
-                ElseIf lastSpan <= resistanceSpan Then
+                ElseIf apnoeSpan <= resistanceSpan Then
                     apnoe.Kind = EventType.OBSTRUCTIVE_APNOE
                     m_obstructiveApnoeList.Add(apnoe)
                 ElseIf overlapResistances.Count = 1 Then
@@ -690,7 +689,7 @@ Namespace devicelog
                     ' Two or more partial overlaps: only the total uncovered time matters.
                     ' Example: a 30 s apnoe covered for 12 s and 14 s leaves 4 s and is
                     ' obstructive; covered for 10 s and 12 s it leaves 8 s and is mixed.
-                    If lastSpan - resistanceSpan < 5 Then
+                    If apnoeSpan - resistanceSpan < 5 Then
                         apnoe.Kind = EventType.OBSTRUCTIVE_APNOE
                         m_obstructiveApnoeList.Add(apnoe)
                     Else
