@@ -1385,7 +1385,7 @@ ByVal selectedAPCeventIndex As Integer)
             Dim maxPressure As Integer
             Dim tmpList As New ArrayList
             Dim LastEvent As TherapyDataEntry
-            Dim MaxPressureToFitInOneEvents As TherapyDataEntry
+            Dim FirstEvent As TherapyDataEntry
             Dim finalEventsList As IList
             maxPressure = 0
             finalEventsList = New ArrayList
@@ -1394,7 +1394,7 @@ ByVal selectedAPCeventIndex As Integer)
             Dim EndEntry As TherapyDataEntry
             Dim tmpDate As Date
             Dim tmpSpan As TimeSpan
-            Dim tmpLng As Double
+            Dim spanSeconds As Double
             Dim average As Integer
             Dim singleentry As TherapyDataEntry
             Dim singleevent As TherapyDataEntry
@@ -1407,16 +1407,16 @@ ByVal selectedAPCeventIndex As Integer)
                         If maxPressure < pressurEntry.Data Then maxPressure = pressurEntry.Data
                         ' The block runs from the start of the first entry in tmpList to the end
                         ' of the last.
-                        MaxPressureToFitInOneEvents = CType(tmpList(0), TherapyDataEntry)
+                        FirstEvent = CType(tmpList(0), TherapyDataEntry)
                         LastEvent = CType(tmpList(tmpList.Count - 1), TherapyDataEntry)
 
                         tmpDate = LastEvent.EndTime
-                        tmpSpan = tmpDate.Subtract(MaxPressureToFitInOneEvents.StartTime)
-                        tmpLng = tmpSpan.TotalSeconds
+                        tmpSpan = tmpDate.Subtract(FirstEvent.StartTime)
+                        spanSeconds = tmpSpan.TotalSeconds
                         ' A block closes as soon as it spans 200 s or more. Example: entries 0-60
                         ' s at 10, 60-120 s at 12 and 120-210 s at 14 close at 210 s with value
                         ' 12.
-                        If tmpLng >= 200 Then
+                        If spanSeconds >= 200 Then
                             average = 0
                             If DeviceModel.getInstance.CurrentDevice.IsRCI_BILEVEL Then
                                 average = maxPressure
@@ -1428,7 +1428,7 @@ ByVal selectedAPCeventIndex As Integer)
                                 ' = 13.5 becomes 14.
                                 average = CType(average / tmpList.Count, Integer)
                             End If
-                            NewEntry = New TherapyDataEntry(MaxPressureToFitInOneEvents.StartTime, EventType.PRESSURE, average)
+                            NewEntry = New TherapyDataEntry(FirstEvent.StartTime, EventType.PRESSURE, average)
                             ' The merged entry is always 3 minutes long, whatever the length of
                             ' the block.
                             NewEntry.EndTime = NewEntry.StartTime.AddMinutes(3)
@@ -1441,10 +1441,10 @@ ByVal selectedAPCeventIndex As Integer)
                                 EndEntry = New TherapyDataEntry(NewEntry.EndTime, EventType.PRESSURE, LastEvent.Data)
                                 EndEntry.EndTime = LastEvent.EndTime
                                 tmpSpan = EndEntry.EndTime.Subtract(EndEntry.StartTime)
-                                tmpLng = tmpSpan.TotalSeconds
+                                spanSeconds = tmpSpan.TotalSeconds
                                 ' A remainder of 200 s or more stays as its own entry; a shorter
                                 ' one starts the next block.
-                                If tmpLng >= 200 Then
+                                If spanSeconds >= 200 Then
                                     finalEventsList.Add(EndEntry)
                                 Else
                                     tmpList.Add(EndEntry)
@@ -1456,7 +1456,7 @@ ByVal selectedAPCeventIndex As Integer)
                     ' A leftover block at the end of a therapy keeps its real end time instead of
                     ' 3 minutes.
                     If tmpList.Count > 0 Then
-                        MaxPressureToFitInOneEvents = CType(tmpList(0), TherapyDataEntry)
+                        FirstEvent = CType(tmpList(0), TherapyDataEntry)
                         LastEvent = CType(tmpList(tmpList.Count - 1), TherapyDataEntry)
                         average = 0
                         If DeviceModel.getInstance.CurrentDevice.IsRCI_BILEVEL Then
@@ -1467,7 +1467,7 @@ ByVal selectedAPCeventIndex As Integer)
                             Next
                             average = CType(average / tmpList.Count, Integer)
                         End If
-                        NewEntry = New TherapyDataEntry(MaxPressureToFitInOneEvents.StartTime, EventType.PRESSURE, average)
+                        NewEntry = New TherapyDataEntry(FirstEvent.StartTime, EventType.PRESSURE, average)
                         NewEntry.EndTime = LastEvent.EndTime
                         finalEventsList.Add(NewEntry)
                     End If
@@ -1928,7 +1928,7 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
             ' An empty list gives a range from the default Date to the default Date.
             Dim breathFlowRange As TimeRange = getTimeRangeOfListEntries(curEzmBreathFlowList)
             Dim oxygenValueRange As TimeRange = getTimeRangeOfListEntries(curEzmOxygenList)
-            Dim oxygenDeviceState As TimeRange = getTimeRangeOfListEntries(curEzmOxygenDeviceStateList)
+            Dim oxygenDeviceStateRange As TimeRange = getTimeRangeOfListEntries(curEzmOxygenDeviceStateList)
             Dim curEZMpressureRange As TimeRange = getTimeRangeOfListEntries(curEzmPressureList)
             Dim pulseRange As TimeRange = getTimeRangeOfListEntries(curEzmPulseList)
             Dim relativeBreathVolumenRange As TimeRange = getTimeRangeOfListEntries(curEzmRelativeBreathVolumeList)
@@ -1983,7 +1983,7 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
                     End If
 
                     'Scan the last member of the EzmOxygenStateList if it starts in the therapy day entry and if so adjust its time range at the first end of the therapy day.
-                    If curRange.isOverlapping(oxygenDeviceState) Then
+                    If curRange.isOverlapping(oxygenDeviceStateRange) Then
                         ezmOxygenDeviceStateEvent = CType(curEzmOxygenDeviceStateList(curEzmOxygenDeviceStateList.Count - 1), TherapyEventEntry)
                         ezmOxygenDeviceStateEvent.EndTime = IIf(ezmOxygenDeviceStateEvent.StartTime > curRange.TimeUntil, ezmOxygenDeviceStateEvent.StartTime, curRange.TimeUntil)
                         curTher.overwriteEventEntries(curEzmOxygenDeviceStateList, EventType.OXYGEN_DEVICE_STATE)
@@ -2405,9 +2405,9 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
         If Canceled Then Return result 'Abort loading files immediately
         Try
             Dim posX_Count_Start As Integer
-            Dim newValue As Object 'day offset of the current EDS day entry
+            Dim dayOffset As Object 'day offset of the current EDS day entry
             Dim arrLstCurEDS, arrLstWD As ArrayList
-            Dim posX_Month0_Start As Integer, myCount As Integer
+            Dim posX_Date_Start As Integer, recordedDayCount As Integer
             Dim EDS_Entry_Year, EDS_Entry_HalfYear, EDS_Entry_Month, EDS_Entry_Week As EDS_Entry
             Dim firstDay As DateTime
             Dim myRange As Range
@@ -2415,7 +2415,7 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
             Dim endEEPROMrangeFound As Boolean
             Dim arrLength As Integer
             Dim posY_StartBasisEDS As Integer
-            Dim posX_Month3_Start, posX_Month2_Start, posX_Week1_Start, posX_Month4_Start As Integer
+            Dim posX_HalfYear_Start, posX_Month_Start, posX_Week_Start, posX_Year_Start As Integer
             Dim lastDayEntry As EDS_Entry
             Dim tmpEDSbyteArray() As Byte
             Dim weekAverage, weekDurationSum As Integer
@@ -2469,18 +2469,18 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
             Loop
             'End of EDS-Data collection
 
-            posX_Month0_Start = myRange.Min
+            posX_Date_Start = myRange.Min
             ' firstDay is the date given to the newest row, which is the last row before the
             ' marker.
-            firstDay = New DateTime(ByteTools.decodeByte(rawDataArray, posX_Month0_Start + 1, 2, True), rawDataArray(posX_Month0_Start + 3), rawDataArray(posX_Month0_Start + 4))
+            firstDay = New DateTime(ByteTools.decodeByte(rawDataArray, posX_Date_Start + 1, 2, True), rawDataArray(posX_Date_Start + 3), rawDataArray(posX_Date_Start + 4))
 
 
             ' This is the day offset of the oldest row: -(rows - 1). Example: 2 rows after and 3
             ' before the marker give -4, so the dates run firstDay-4 and -3 (after the marker),
             ' then -2, -1 and firstDay (before the marker).
-            newValue = (arrLstCurEDS.Count + arrLstWD.Count - 1) * (-1)
+            dayOffset = (arrLstCurEDS.Count + arrLstWD.Count - 1) * (-1)
             For Each row As Byte() In arrLstWD
-                Dim dayDate As DateTime = firstDay.AddDays(newValue)
+                Dim dayDate As DateTime = firstDay.AddDays(dayOffset)
                 ' Row layout: bytes 1-2, 3-4 and 5-6 are passed in the same positions as the
                 ' count, duration and leakage of the period entries below. Bytes 3-4 are passed
                 ' again as the average of the single day.
@@ -2490,23 +2490,23 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
                         , ByteTools.decodeByte(row, 5, 2, True) _
                          , ByteTools.decodeByte(row, 3, 2, True))
                 result.Add(tmpDayEDS_Entry)
-                newValue = newValue + 1
+                dayOffset = dayOffset + 1
             Next
             For Each row As Byte() In arrLstCurEDS
-                Dim dayDate As DateTime = firstDay.AddDays(newValue)
+                Dim dayDate As DateTime = firstDay.AddDays(dayOffset)
                 Dim tmpDayEDS_Entry As New EDS_Entry(dayDate _
                             , ByteTools.decodeByte(row, 1, 2, True) _
                             , ByteTools.decodeByte(row, 3, 2, True) _
                             , ByteTools.decodeByte(row, 5, 2, True) _
                              , ByteTools.decodeByte(row, 3, 2, True))
                 result.Add(tmpDayEDS_Entry)
-                newValue = newValue + 1
+                dayOffset = dayOffset + 1
             Next
 
 
             posX_Count_Start = myRange.Min + 5
             ' Number of recorded days; it caps the averaging divisor below.
-            myCount = ByteTools.decodeByte(rawDataArray, posX_Count_Start + 1, 2, True)
+            recordedDayCount = ByteTools.decodeByte(rawDataArray, posX_Count_Start + 1, 2, True)
 
             'Day: last interpreted day entry
             If result.Count > 0 Then
@@ -2524,28 +2524,28 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
 
             ' Each 13-byte period block: byte 0 is 0 when the block holds data, then a 4-byte
             ' count at +1, duration at +5 and leakage at +9.
-            posX_Week1_Start = myRange.Min + 5 + 3
-            posX_Month2_Start = posX_Week1_Start + 13
-            posX_Month3_Start = posX_Month2_Start + 13
-            posX_Month4_Start = posX_Month3_Start + 13
+            posX_Week_Start = myRange.Min + 5 + 3
+            posX_Month_Start = posX_Week_Start + 13
+            posX_HalfYear_Start = posX_Month_Start + 13
+            posX_Year_Start = posX_HalfYear_Start + 13
 
             'Week:
-            If rawDataArray(posX_Week1_Start) = 0 Then
+            If rawDataArray(posX_Week_Start) = 0 Then
                 ' Period sum = newest day + stored period sum.
-                weekDurationSum = lastDayEntry.DurationSum + ByteTools.decodeByte(rawDataArray, posX_Week1_Start + 5, 4, True)
+                weekDurationSum = lastDayEntry.DurationSum + ByteTools.decodeByte(rawDataArray, posX_Week_Start + 5, 4, True)
                 'calculate the number of days of the corresponding EDS range, on which the used hours are related for the average in [h] 
-                If myCount > 0 And myCount < 7 Then
+                If recordedDayCount > 0 And recordedDayCount < 7 Then
                     ' The divisor is the recorded day count, capped at the period length. Example:
                     ' count 4, stored 1500 plus day 300 gives 1800 / 4 = 450. A count of 0 falls
                     ' back to the period length.
-                    weekAverage = CType(weekDurationSum / myCount, Integer)
+                    weekAverage = CType(weekDurationSum / recordedDayCount, Integer)
                 Else
                     weekAverage = CType(weekDurationSum / 7, Integer)
                 End If
                 EDS_Entry_Week = New EDS_Entry(firstDay _
-                        , lastDayEntry.ApnoeHypopnoeCnt + ByteTools.decodeByte(rawDataArray, posX_Week1_Start + 1, 4, True) _
-                        , lastDayEntry.DurationSum + ByteTools.decodeByte(rawDataArray, posX_Week1_Start + 5, 4, True) _
-                        , lastDayEntry.LeakageSum + ByteTools.decodeByte(rawDataArray, posX_Week1_Start + 9, 4, True) _
+                        , lastDayEntry.ApnoeHypopnoeCnt + ByteTools.decodeByte(rawDataArray, posX_Week_Start + 1, 4, True) _
+                        , lastDayEntry.DurationSum + ByteTools.decodeByte(rawDataArray, posX_Week_Start + 5, 4, True) _
+                        , lastDayEntry.LeakageSum + ByteTools.decodeByte(rawDataArray, posX_Week_Start + 9, 4, True) _
                         , weekAverage)
             Else
                 ' A block not flagged as present falls back to the newest day entry alone.
@@ -2558,18 +2558,18 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
             End If
 
             'Month:
-            If rawDataArray(posX_Month2_Start) = 0 Then
-                monthDurationSum = lastDayEntry.DurationSum + ByteTools.decodeByte(rawDataArray, posX_Month2_Start + 5, 4, True)
+            If rawDataArray(posX_Month_Start) = 0 Then
+                monthDurationSum = lastDayEntry.DurationSum + ByteTools.decodeByte(rawDataArray, posX_Month_Start + 5, 4, True)
                 ' The month divisor is capped at 30 days.
-                If myCount > 0 And myCount < 30 Then
-                    monthAverage = CType(monthDurationSum / myCount, Integer)
+                If recordedDayCount > 0 And recordedDayCount < 30 Then
+                    monthAverage = CType(monthDurationSum / recordedDayCount, Integer)
                 Else
                     monthAverage = CType(monthDurationSum / 30, Integer)
                 End If
                 EDS_Entry_Month = New EDS_Entry(firstDay _
-                        , lastDayEntry.ApnoeHypopnoeCnt + ByteTools.decodeByte(rawDataArray, posX_Month2_Start + 1, 4, True) _
-                        , lastDayEntry.DurationSum + ByteTools.decodeByte(rawDataArray, posX_Month2_Start + 5, 4, True) _
-                        , lastDayEntry.LeakageSum + ByteTools.decodeByte(rawDataArray, posX_Month2_Start + 9, 4, True) _
+                        , lastDayEntry.ApnoeHypopnoeCnt + ByteTools.decodeByte(rawDataArray, posX_Month_Start + 1, 4, True) _
+                        , lastDayEntry.DurationSum + ByteTools.decodeByte(rawDataArray, posX_Month_Start + 5, 4, True) _
+                        , lastDayEntry.LeakageSum + ByteTools.decodeByte(rawDataArray, posX_Month_Start + 9, 4, True) _
                         , monthAverage)
             Else
                 EDS_Entry_Month = lastDayEntry
@@ -2581,18 +2581,18 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
             End If
 
             'Half year:
-            If rawDataArray(posX_Month3_Start) = 0 Then
-                halfYearDurationSum = lastDayEntry.DurationSum + ByteTools.decodeByte(rawDataArray, posX_Month3_Start + 5, 4, True)
+            If rawDataArray(posX_HalfYear_Start) = 0 Then
+                halfYearDurationSum = lastDayEntry.DurationSum + ByteTools.decodeByte(rawDataArray, posX_HalfYear_Start + 5, 4, True)
                 ' The half-year divisor is capped at 180 days.
-                If myCount > 0 And myCount < 180 Then
-                    halfYearAverage = CType(halfYearDurationSum / myCount, Integer)
+                If recordedDayCount > 0 And recordedDayCount < 180 Then
+                    halfYearAverage = CType(halfYearDurationSum / recordedDayCount, Integer)
                 Else
                     halfYearAverage = CType(halfYearDurationSum / 180, Integer)
                 End If
                 EDS_Entry_HalfYear = New EDS_Entry(firstDay _
-                        , lastDayEntry.ApnoeHypopnoeCnt + ByteTools.decodeByte(rawDataArray, posX_Month3_Start + 1, 4, True) _
-                        , lastDayEntry.DurationSum + ByteTools.decodeByte(rawDataArray, posX_Month3_Start + 5, 4, True) _
-                        , lastDayEntry.LeakageSum + ByteTools.decodeByte(rawDataArray, posX_Month3_Start + 9, 4, True) _
+                        , lastDayEntry.ApnoeHypopnoeCnt + ByteTools.decodeByte(rawDataArray, posX_HalfYear_Start + 1, 4, True) _
+                        , lastDayEntry.DurationSum + ByteTools.decodeByte(rawDataArray, posX_HalfYear_Start + 5, 4, True) _
+                        , lastDayEntry.LeakageSum + ByteTools.decodeByte(rawDataArray, posX_HalfYear_Start + 9, 4, True) _
                         , halfYearAverage)
             Else
                 EDS_Entry_HalfYear = lastDayEntry
@@ -2604,18 +2604,18 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
             End If
 
             'Year:
-            If rawDataArray(posX_Month4_Start) = 0 Then
-                yearDurationSum = lastDayEntry.DurationSum + ByteTools.decodeByte(rawDataArray, posX_Month4_Start + 5, 4, True)
+            If rawDataArray(posX_Year_Start) = 0 Then
+                yearDurationSum = lastDayEntry.DurationSum + ByteTools.decodeByte(rawDataArray, posX_Year_Start + 5, 4, True)
                 ' The year divisor is capped at 360 days.
-                If myCount > 0 And myCount < 360 Then
-                    yearAverage = CType(yearDurationSum / myCount, Integer)
+                If recordedDayCount > 0 And recordedDayCount < 360 Then
+                    yearAverage = CType(yearDurationSum / recordedDayCount, Integer)
                 Else
                     yearAverage = CType(yearDurationSum / 360, Integer)
                 End If
                 EDS_Entry_Year = New EDS_Entry(firstDay _
-                        , lastDayEntry.ApnoeHypopnoeCnt + ByteTools.decodeByte(rawDataArray, posX_Month4_Start + 1, 4, True) _
-                        , lastDayEntry.DurationSum + ByteTools.decodeByte(rawDataArray, posX_Month4_Start + 5, 4, True) _
-                        , lastDayEntry.LeakageSum + ByteTools.decodeByte(rawDataArray, posX_Month4_Start + 9, 4, True) _
+                        , lastDayEntry.ApnoeHypopnoeCnt + ByteTools.decodeByte(rawDataArray, posX_Year_Start + 1, 4, True) _
+                        , lastDayEntry.DurationSum + ByteTools.decodeByte(rawDataArray, posX_Year_Start + 5, 4, True) _
+                        , lastDayEntry.LeakageSum + ByteTools.decodeByte(rawDataArray, posX_Year_Start + 9, 4, True) _
                         , yearAverage)
             Else
                 EDS_Entry_Year = lastDayEntry
@@ -2686,7 +2686,7 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
     ''' </summary>
     Private Function getNewestComplianceList(ByVal rawDataComplianceList As IList) As IList
 
-        Dim m_least, m_latest As Compliance
+        Dim newestStored, newestRaw As Compliance
 
         Dim result As ArrayList
         ' With nothing stored yet, the raw list itself is returned, not a copy.
@@ -2700,19 +2700,19 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
             If Canceled Then Return New ArrayList
             result = New ArrayList
             Try
-                m_latest = CType(rawDataComplianceList(rawDataComplianceList.Count - 1), Compliance)
-                m_least = CType(m_complianceList(m_complianceList.Count - 1), Compliance)
+                newestRaw = CType(rawDataComplianceList(rawDataComplianceList.Count - 1), Compliance)
+                newestStored = CType(m_complianceList(m_complianceList.Count - 1), Compliance)
 
                 ' If the newest raw record is not newer than the stored one, nothing is new and
                 ' the result stays empty.
-                If m_latest.isYoungerThan(m_least) Then
-                    Dim lastEntryElement As Compliance
-                    lastEntryElement = CType(rawDataComplianceList(0), Compliance)
+                If newestRaw.isYoungerThan(newestStored) Then
+                    Dim oldestRaw As Compliance
+                    oldestRaw = CType(rawDataComplianceList(0), Compliance)
                     ' If even the oldest raw record is newer, the whole raw list is returned as it
                     ' is. Otherwise only the newer records are taken.
-                    If Not lastEntryElement.isYoungerThan(m_least) Then
+                    If Not oldestRaw.isYoungerThan(newestStored) Then
                         For Each ElementHeader As Compliance In rawDataComplianceList
-                            If ElementHeader.isYoungerThan(m_least) Then
+                            If ElementHeader.isYoungerThan(newestStored) Then
                                 result.Add(ElementHeader)
                             End If
                         Next
@@ -2734,7 +2734,7 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
     ''' </summary>
     Private Function getNewestTherapiesList(ByVal rawDataTHSList As IList) As IList
 
-        Dim m_least, m_latest As Therapy
+        Dim newestStored, newestRaw As Therapy
 
         Dim result As ArrayList
         If m_therapyList.Count = 0 Then
@@ -2747,18 +2747,18 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
             If Canceled Then Return New ArrayList
             result = New ArrayList
             Try
-                m_latest = CType(rawDataTHSList(rawDataTHSList.Count - 1), Therapy)
-                m_least = CType(m_therapyList(m_therapyList.Count - 1), Therapy)
+                newestRaw = CType(rawDataTHSList(rawDataTHSList.Count - 1), Therapy)
+                newestStored = CType(m_therapyList(m_therapyList.Count - 1), Therapy)
 
-                If m_latest.isYoungerThan(m_least) Then
-                    Dim lastEntryElement As Therapy
-                    lastEntryElement = CType(rawDataTHSList(0), Therapy)
+                If newestRaw.isYoungerThan(newestStored) Then
+                    Dim oldestRaw As Therapy
+                    oldestRaw = CType(rawDataTHSList(0), Therapy)
                     ' Filters when the stored newest therapy is newer than the oldest raw one;
                     ' otherwise the whole raw list is returned.
-                    If m_least.isYoungerThan(lastEntryElement) Then
+                    If newestStored.isYoungerThan(oldestRaw) Then
 
                         For Each ElementHeader As Therapy In rawDataTHSList
-                            If ElementHeader.isYoungerThan(m_least) Then
+                            If ElementHeader.isYoungerThan(newestStored) Then
                                 result.Add(ElementHeader)
                             End If
                         Next
@@ -3598,11 +3598,11 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
         ' This is the result of every failure path, so callers never get Nothing.
         Dim result As Byte() = {0}
         Dim arrayInfo As String
-        Dim indexOfSecondHeader As Integer, indexOfEndOfLastHeader As Integer
+        Dim writeCursorIndex As Integer, indexOfEndOfLastHeader As Integer
         Dim headerFound As Boolean
         Dim overwriteFlag As Boolean
         Dim restArrayLength As Integer, tmpRange As Range, memIndex As Integer, increment As Integer
-        Dim firstValidDataframeByteIndex As Integer, incFristValidDataFrame As Integer, numberSecondFlag As Integer
+        Dim firstValidDataframeByteIndex As Integer, incFristValidDataFrame As Integer, oldestHeaderIndex As Integer
         Dim tmpNumberOfBytes As Integer
         Dim tmpID As Byte
 
@@ -3651,12 +3651,12 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
 
             ' -1 means the write cursor has not been found yet. It is tested by the loop and again
             ' after it.
-            indexOfSecondHeader = -1
+            writeCursorIndex = -1
             memIndex = tmpRange.Min
 
             'Step 1: Look for the ring buffer ending (after the last recorded data) 
-            ' and write the position to the indexOfSecondHeader variable
-            Do Until indexOfSecondHeader <> -1 Or memIndex > tmpRange.Max
+            ' and write the position to the writeCursorIndex variable
+            Do Until writeCursorIndex <> -1 Or memIndex > tmpRange.Max
                 'look for correct header
                 If aDeviceRawData.RawDeviceMemoryData(memIndex) = 0 Then
                     ' headerFound is only re-evaluated on a 0 byte and otherwise keeps its last
@@ -3683,14 +3683,14 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
                             ' cursor. A 0 (header) widens the step to 10.
                             Case 255
                                 'the write cursor of the cyclic recording buffer
-                                indexOfSecondHeader = memIndex
+                                writeCursorIndex = memIndex
                         End Select
                     Else
                         ' Compliance records have no ID byte, so the first record starting with
                         ' 255 is the write cursor.
                         If aDeviceRawData.RawDeviceMemoryData(memIndex) = 255 Then
                             'the write cursor of the cyclic recording buffer
-                            indexOfSecondHeader = memIndex
+                            writeCursorIndex = memIndex
                         End If
 
                     End If
@@ -3701,7 +3701,7 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
 
             ' Without a cursor the order of the buffer cannot be determined, so the whole region
             ' is discarded.
-            If indexOfSecondHeader = -1 Then
+            If writeCursorIndex = -1 Then
                 log.WarnFormat(">> Have not found the expected unfilled byte (0xFF) at the end of the {0} memory or the expected Header at the beginning of the memory.", kind.ToString)
                 log.WarnFormat("Discard the readed {0} memory.", kind.ToString)
                 Return result
@@ -3714,17 +3714,17 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
                 ' A cursor index that is a multiple of 10 is stepped over by a full header size,
                 ' any other index by one event size. Example: cursor 120 gives 130, and cursor 125
                 ' also gives 130.
-                If indexOfSecondHeader Mod THERAPY_HEADER_SIZE = 0 Then
+                If writeCursorIndex Mod THERAPY_HEADER_SIZE = 0 Then
                     'the direct overwrite starts at the top of the ring buffer
-                    indexOfEndOfLastHeader = indexOfSecondHeader + THERAPY_HEADER_SIZE
+                    indexOfEndOfLastHeader = writeCursorIndex + THERAPY_HEADER_SIZE
                 Else
                     'the ring buffer overwrite start after the ending of a therapy event
-                    indexOfEndOfLastHeader = indexOfSecondHeader + 5
+                    indexOfEndOfLastHeader = writeCursorIndex + 5
                 End If
             Else
                 ' Compliance records all have the same size, so the next one starts 8 bytes after
                 ' the cursor.
-                indexOfEndOfLastHeader = indexOfSecondHeader + COMPLIANCE_HEADER_SIZE
+                indexOfEndOfLastHeader = writeCursorIndex + COMPLIANCE_HEADER_SIZE
             End If
 
             If kind = MemoryKind.THERAPY Then
@@ -3734,7 +3734,7 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
             End If
             ' Only meaningful once overwriteFlag becomes True; it then holds the index of the
             ' oldest header.
-            numberSecondFlag = increment
+            oldestHeaderIndex = increment
 
             overwriteFlag = False
             memIndex = indexOfEndOfLastHeader
@@ -3746,7 +3746,7 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
                 'take the first header behind the write cursor (oldest entry of a full ring buffer)
                 If aDeviceRawData.RawDeviceMemoryData(memIndex) = 0 Then
                     overwriteFlag = True
-                    numberSecondFlag = memIndex
+                    oldestHeaderIndex = memIndex
                     Exit Do
                 End If
 
@@ -3763,7 +3763,7 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
             '               the part of the beginning of the ring buffer until the end of the last recorded byte and
             '               write it into the result buffer-Logs-array  
             log.DebugFormat("{0}, full: {1}, write cursor position: {2}, position of oldest header in ringbuffer: {3}", _
-            arrayInfo, overwriteFlag, indexOfSecondHeader, numberSecondFlag)
+            arrayInfo, overwriteFlag, writeCursorIndex, oldestHeaderIndex)
 
             ' Therapy data begins FIRST_HEADER_INDEX (10) bytes after Min. Compliance data begins
             ' at Min itself.
@@ -3772,22 +3772,22 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
             ' Number of bytes from the first data frame up to the cursor. The copies below add 1,
             ' so the cursor byte (255) ends the result. Example: first frame 110 and cursor 250
             ' give 140, and the 141 bytes 110..250 are copied.
-            incFristValidDataFrame = indexOfSecondHeader - firstValidDataframeByteIndex
+            incFristValidDataFrame = writeCursorIndex - firstValidDataframeByteIndex
 
             ' For a wrapped buffer the result is the oldest part (oldest header .. Max) followed
             ' by the newest part (first frame .. cursor).
             If overwriteFlag Then
-                'numberSecondFlag - ranges.max = length from the oldest header until the end of the cyclic rec.buffer
-                tmpNumberOfBytes = tmpRange.Max - numberSecondFlag
+                'oldestHeaderIndex - ranges.max = length from the oldest header until the end of the cyclic rec.buffer
+                tmpNumberOfBytes = tmpRange.Max - oldestHeaderIndex
                 ' Both source spans must lie inside the dump; otherwise the default {0} is
                 ' returned. Example: Max 1000, oldest header 400, first frame 110 and cursor 250
                 ' give 601 + 141 = 742 bytes.
-                If numberSecondFlag + tmpNumberOfBytes + 1 <= aDeviceRawData.RawDeviceMemoryData.Length And _
+                If oldestHeaderIndex + tmpNumberOfBytes + 1 <= aDeviceRawData.RawDeviceMemoryData.Length And _
                 firstValidDataframeByteIndex + incFristValidDataFrame + 1 < aDeviceRawData.RawDeviceMemoryData.Length Then
                     'Build a two part buffer
                     ReDim result(tmpNumberOfBytes + incFristValidDataFrame + 1)
                     'fill the oldest part into the first part of the result buffer
-                    Array.Copy(aDeviceRawData.RawDeviceMemoryData, numberSecondFlag, result, 0, tmpNumberOfBytes + 1)
+                    Array.Copy(aDeviceRawData.RawDeviceMemoryData, oldestHeaderIndex, result, 0, tmpNumberOfBytes + 1)
                     'fill the rest of the byte array from the beginning of the cyclic data buffer to the write cursor
                     Array.Copy(aDeviceRawData.RawDeviceMemoryData, firstValidDataframeByteIndex, result, tmpNumberOfBytes + 1, incFristValidDataFrame + 1)
                 Else
@@ -3798,7 +3798,7 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
                 ' For an unwrapped buffer only the span from the first frame to the cursor is
                 ' taken.
                 If firstValidDataframeByteIndex + incFristValidDataFrame + 1 <= aDeviceRawData.RawDeviceMemoryData.Length Then
-                    ReDim result(indexOfSecondHeader - firstValidDataframeByteIndex)
+                    ReDim result(writeCursorIndex - firstValidDataframeByteIndex)
                     'take only the recorded part of the data until the write cursor
                     Array.Copy(aDeviceRawData.RawDeviceMemoryData, firstValidDataframeByteIndex, result, 0, incFristValidDataFrame + 1)
                 Else
@@ -3817,7 +3817,7 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
         ' Plausibility check for a header at startIndex. It does not test the ID byte itself;
         ' callers only call it on a 0 byte.
         Dim timeCorrect As Boolean
-        Dim idByte As Integer
+        Dim yearByte As Integer
         Dim jahre As Integer
         'The header structur is the same for several kind of logs especially therapy und compliance)
 
@@ -3827,14 +3827,14 @@ m_openEzmFrequencyList, m_openEzmModeList, m_openEzmTidalVolumeList)
                 ' Therapy header layout: byte 1 seconds, 2 minutes, 3 hours, 4 day, 5 month. Byte
                 ' 6 (THERAPY_HEADER_SIZE - 4) must be 0..99; it is logged as the year when the
                 ' header is built.
-                idByte = rawData(startIndex + THERAPY_HEADER_SIZE - 4)
+                yearByte = rawData(startIndex + THERAPY_HEADER_SIZE - 4)
                 'allow sec < 60, min < 60, 0 <= hours < 24, 0 < day < 32, 0 < month < 13, year 0..99
                 timeCorrect = ((rawData(startIndex + 1) >= 0 And rawData(startIndex + 1) < 60) And
                                      (rawData(startIndex + 2) >= 0 And rawData(startIndex + 2) < 60) And
                                      (rawData(startIndex + 3) >= 0 And rawData(startIndex + 3) < 24) And
                                      (rawData(startIndex + 4) > 0 And rawData(startIndex + 4) < 32) And
                                      (rawData(startIndex + 5) > 0 And rawData(startIndex + 5) < 13)) And
-                                    (idByte >= 0 And idByte <= 99)
+                                    (yearByte >= 0 And yearByte <= 99)
 
                 If timeCorrect Then Return True Else Return False
             End If
