@@ -725,7 +725,7 @@ Namespace devicelog
             ' closed at the session EndTime. The lists are only appended to, so a second run over
             ' the same raw events adds every entry again. Any exception stops the pass, leaving
             ' the remaining raw events and the closing step undone.
-            Dim rawApnoeIndex As Integer = -1
+            Dim addedIndex As Integer = -1
 
             Dim pressureIndex As Integer = -1
             Dim msfIndex As Integer = -1
@@ -735,7 +735,7 @@ Namespace devicelog
             Dim tidalVolumeIndex As Integer = -1
 
             Dim ezmBreathFlowCurrentIndex As Integer = -1
-            Dim ezmRelativeBreathVolumeValue As Integer = -1
+            Dim ezmRelativeBreathVolumeIndex As Integer = -1
 
             ' inTimeEndingList holds delayed apnoe/hypopnoe starts waiting for their end, oldest
             ' first; inTimeNewList holds bit-driven episodes that are still open.
@@ -761,14 +761,14 @@ Namespace devicelog
                         ' set the apnoe wins, and with neither flag nothing opens.
                         If algorithmusEntry.isDelayedSavedStart Then
                             If (algorithmusEntry.IsApnoeOn) Then
-                                ' ArrayList.Add returns the new element's index. rawApnoeIndex
+                                ' ArrayList.Add returns the new element's index. addedIndex
                                 ' only holds that index for the next line and is reused for every
                                 ' list below.
-                                rawApnoeIndex = m_rawApnoeList.Add(New TherapyEventEntry(algorithmusEntry.Time, EventType.APNOE_EVALUATING))
-                                inTimeEndingList.Add(m_rawApnoeList.Item(rawApnoeIndex))
+                                addedIndex = m_rawApnoeList.Add(New TherapyEventEntry(algorithmusEntry.Time, EventType.APNOE_EVALUATING))
+                                inTimeEndingList.Add(m_rawApnoeList.Item(addedIndex))
                             ElseIf (algorithmusEntry.IsHypopnoeOn) Then
-                                rawApnoeIndex = m_hypopnoeList.Add(New TherapyEventEntry(algorithmusEntry.Time, EventType.HYPOPNOE))
-                                inTimeEndingList.Add(m_hypopnoeList.Item(rawApnoeIndex))
+                                addedIndex = m_hypopnoeList.Add(New TherapyEventEntry(algorithmusEntry.Time, EventType.HYPOPNOE))
+                                inTimeEndingList.Add(m_hypopnoeList.Item(addedIndex))
                             End If
                         ElseIf algorithmusEntry.isDelayedEnd Then
                             ' A delayed end closes the oldest pending delayed start, whatever its
@@ -791,54 +791,54 @@ Namespace devicelog
                             Dim tmpDelState As Integer = stateAllways And Not algorithmusEntry.State
 
                             If (state And 64) <> 0 Then
-                                rawApnoeIndex = m_snoringList.Add(New TherapyEventEntry(algorithmusEntry.Time, EventType.SNORE))
-                                inTimeNewList.Add(m_snoringList.Item(rawApnoeIndex))
+                                addedIndex = m_snoringList.Add(New TherapyEventEntry(algorithmusEntry.Time, EventType.SNORE))
+                                inTimeNewList.Add(m_snoringList.Item(addedIndex))
                             End If
                             If (state And 16) <> 0 Then
-                                rawApnoeIndex = m_resistanceList.Add(New TherapyEventEntry(algorithmusEntry.Time, EventType.RESISTANCE))
-                                inTimeNewList.Add(m_resistanceList.Item(rawApnoeIndex))
+                                addedIndex = m_resistanceList.Add(New TherapyEventEntry(algorithmusEntry.Time, EventType.RESISTANCE))
+                                inTimeNewList.Add(m_resistanceList.Item(addedIndex))
                             End If
                             ' Bits 16 and 1024 both open a RESISTANCE episode, so both land in
                             ' m_resistanceList and can overlap each other.
                             If (state And 1024) <> 0 Then
-                                rawApnoeIndex = m_resistanceList.Add(New TherapyEventEntry(algorithmusEntry.Time, EventType.RESISTANCE))
-                                inTimeNewList.Add(m_resistanceList.Item(rawApnoeIndex))
+                                addedIndex = m_resistanceList.Add(New TherapyEventEntry(algorithmusEntry.Time, EventType.RESISTANCE))
+                                inTimeNewList.Add(m_resistanceList.Item(addedIndex))
                             End If
                             If (state And 2048) <> 0 Then
-                                rawApnoeIndex = m_obstructiveHypopnoeList.Add(New TherapyEventEntry(algorithmusEntry.Time, EventType.OBSTRUCTIVE_HYPOPNOE))
-                                inTimeNewList.Add(m_obstructiveHypopnoeList.Item(rawApnoeIndex))
+                                addedIndex = m_obstructiveHypopnoeList.Add(New TherapyEventEntry(algorithmusEntry.Time, EventType.OBSTRUCTIVE_HYPOPNOE))
+                                inTimeNewList.Add(m_obstructiveHypopnoeList.Item(addedIndex))
                             End If
                             If (state And 512) <> 0 Then
-                                rawApnoeIndex = m_commonArtefactList.Add(New TherapyEventEntry(algorithmusEntry.Time, EventType.COMMON_ARTEFACT))
-                                inTimeNewList.Add(m_commonArtefactList.Item(rawApnoeIndex))
+                                addedIndex = m_commonArtefactList.Add(New TherapyEventEntry(algorithmusEntry.Time, EventType.COMMON_ARTEFACT))
+                                inTimeNewList.Add(m_commonArtefactList.Item(addedIndex))
                             End If
                             If (state And 256) <> 0 Then
-                                rawApnoeIndex = m_VentialtionList.Add(New TherapyEventEntry(algorithmusEntry.Time, EventType.VENTILATION))
-                                inTimeNewList.Add(m_VentialtionList.Item(rawApnoeIndex))
+                                addedIndex = m_VentialtionList.Add(New TherapyEventEntry(algorithmusEntry.Time, EventType.VENTILATION))
+                                inTimeNewList.Add(m_VentialtionList.Item(addedIndex))
                             End If
                             If (state And 32) <> 0 Then
-                                rawApnoeIndex = m_leckageList.Add(New TherapyEventEntry(algorithmusEntry.Time, EventType.LECKAGE))
-                                inTimeNewList.Add(m_leckageList.Item(rawApnoeIndex))
+                                addedIndex = m_leckageList.Add(New TherapyEventEntry(algorithmusEntry.Time, EventType.LECKAGE))
+                                inTimeNewList.Add(m_leckageList.Item(addedIndex))
                             End If
                             If (state And 16384) <> 0 Then
-                                rawApnoeIndex = m_hyperventilationList.Add(New TherapyEventEntry(algorithmusEntry.Time, EventType.HYPERVENTILATION))
-                                inTimeNewList.Add(m_hyperventilationList.Item(rawApnoeIndex))
+                                addedIndex = m_hyperventilationList.Add(New TherapyEventEntry(algorithmusEntry.Time, EventType.HYPERVENTILATION))
+                                inTimeNewList.Add(m_hyperventilationList.Item(addedIndex))
                             End If
                             If (state And 32768) <> 0 Then
-                                rawApnoeIndex = m_mouthExpirationList.Add(New TherapyEventEntry(algorithmusEntry.Time, EventType.MOUTH_EXPIRATION))
-                                inTimeNewList.Add(m_mouthExpirationList.Item(rawApnoeIndex))
+                                addedIndex = m_mouthExpirationList.Add(New TherapyEventEntry(algorithmusEntry.Time, EventType.MOUTH_EXPIRATION))
+                                inTimeNewList.Add(m_mouthExpirationList.Item(addedIndex))
                             End If
                             If (state And 128) <> 0 Then
-                                rawApnoeIndex = m_normValueChangedList.Add(New TherapyEventEntry(algorithmusEntry.Time, EventType.NORM_VALUE_CHANGED))
-                                inTimeNewList.Add(m_normValueChangedList.Item(rawApnoeIndex))
+                                addedIndex = m_normValueChangedList.Add(New TherapyEventEntry(algorithmusEntry.Time, EventType.NORM_VALUE_CHANGED))
+                                inTimeNewList.Add(m_normValueChangedList.Item(addedIndex))
                             End If
                             If (state And 4096) <> 0 Then
-                                rawApnoeIndex = m_basePressureRunningList.Add(New TherapyEventEntry(algorithmusEntry.Time, EventType.BASE_PRESSURE_RUNNING))
-                                inTimeNewList.Add(m_basePressureRunningList.Item(rawApnoeIndex))
+                                addedIndex = m_basePressureRunningList.Add(New TherapyEventEntry(algorithmusEntry.Time, EventType.BASE_PRESSURE_RUNNING))
+                                inTimeNewList.Add(m_basePressureRunningList.Item(addedIndex))
                             End If
                             If (state And 8192) <> 0 Then
-                                rawApnoeIndex = m_pressureIncrementList.Add(New TherapyEventEntry(algorithmusEntry.Time, EventType.PRESSURE_INCREMENT))
-                                inTimeNewList.Add(m_pressureIncrementList.Item(rawApnoeIndex))
+                                addedIndex = m_pressureIncrementList.Add(New TherapyEventEntry(algorithmusEntry.Time, EventType.PRESSURE_INCREMENT))
+                                inTimeNewList.Add(m_pressureIncrementList.Item(addedIndex))
                             End If
 
                             ' Starts are queued before ends are handled. Each end closes the
@@ -948,10 +948,10 @@ Namespace devicelog
                             End If
                             ezmBreathFlowCurrentIndex = m_breathFlowList.Add(New TherapyDataEntry(entry.Time, EventType.BREATH_FLOW, dataEntry.Value))
                         ElseIf dataEntry.Kind = DataKind.EZM_RELATIVE_BREATH_VOLUME Then
-                            If ezmRelativeBreathVolumeValue <> -1 Then
-                                CType(m_relativeBreathVolumeList(ezmRelativeBreathVolumeValue), TherapyDataEntry).EndTime = dataEntry.Time
+                            If ezmRelativeBreathVolumeIndex <> -1 Then
+                                CType(m_relativeBreathVolumeList(ezmRelativeBreathVolumeIndex), TherapyDataEntry).EndTime = dataEntry.Time
                             End If
-                            ezmRelativeBreathVolumeValue = m_relativeBreathVolumeList.Add(New TherapyDataEntry(entry.Time, EventType.RELATIVE_BREATH_VOLUME, dataEntry.Value))
+                            ezmRelativeBreathVolumeIndex = m_relativeBreathVolumeList.Add(New TherapyDataEntry(entry.Time, EventType.RELATIVE_BREATH_VOLUME, dataEntry.Value))
                         ElseIf dataEntry.Kind = DataKind.OXYGEN_VALUE_QUALITY Then
                             If oxygenIndex <> -1 Then
                                 CType(m_oxygenList(oxygenIndex), OxygenDataEntry).EndTime = dataEntry.Time
