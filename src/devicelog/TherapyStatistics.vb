@@ -248,12 +248,12 @@ Namespace devicelog
 
 					Dim title As String = ResourceTools.getResourceString(PRFrmMain.MnuLng, 20, "Statistics")
 					Dim msg As String = ResourceTools.getResourceString(PRFrmMain.StatLng, 101, "Please wait, generating statistics for selected therapy days....")
-					Dim captionText As String = ResourceTools.getResourceString(PRFrmMain.BtnLng, 3, "Cancel")
+					Dim cancelText As String = ResourceTools.getResourceString(PRFrmMain.BtnLng, 3, "Cancel")
 					' idx counts the selected days, so the progress maximum matches the number of
 					' RaiseProgressView calls inside the loop.
 					Dim maxProgressValue As Integer = idx
 					Dim aShowCancel As Boolean = True
-					RaiseEvent InitProgressView(title, msg, maxProgressValue, captionText, aShowCancel)
+					RaiseEvent InitProgressView(title, msg, maxProgressValue, cancelText, aShowCancel)
 
 					RaiseEvent ShowProgressView()
 					RaiseEvent RaiseProgressView()
@@ -409,24 +409,24 @@ Namespace devicelog
 							' Every list is scanned in full once per hour, so the work is 24 times
 							' the number of events of the day.
 							Dim e As System.Collections.IEnumerator = list.GetEnumerator()
-							Dim pressureTimeStart As DateTime
+							Dim hourStart As DateTime
 
 
 							While e.MoveNext
 
-								Dim eDp As TherapyEventEntry = CType(e.Current, TherapyEventEntry)
-								Dim snoreRange As New TimeRange(eDp.StartTime, eDp.EndTime)
-								pressureTimeStart = secondPeriodStart.AddHours(startHour)
-								Dim pressureTimeRange As TimeRange = New TimeRange(pressureTimeStart, pressureTimeStart.AddHours(1))
+								Dim eventEntry As TherapyEventEntry = CType(e.Current, TherapyEventEntry)
+								Dim eventRange As New TimeRange(eventEntry.StartTime, eventEntry.EndTime)
+								hourStart = secondPeriodStart.AddHours(startHour)
+								Dim hourRange As TimeRange = New TimeRange(hourStart, hourStart.AddHours(1))
 								' Unlike the pressure tables, only the part of the event that
 								' falls inside the hour is credited. An event that crosses an hour
 								' boundary is added to both hours' keys.
-								Dim intersectedTimeRange As TimeRange = pressureTimeRange.intersectedRange(snoreRange)
+								Dim intersectedTimeRange As TimeRange = hourRange.intersectedRange(eventRange)
 
 								' Events that only touch the hour boundary have a zero overlap and
 								' are not counted for that hour.
 								If intersectedTimeRange.Span.TotalSeconds > 0 Then
-									updateDurationCounterHash(timeHash, startHour, intersectedTimeRange.Span, eDp)
+									updateDurationCounterHash(timeHash, startHour, intersectedTimeRange.Span, eventEntry)
 								End If
 
 							End While
@@ -456,25 +456,25 @@ Namespace devicelog
 				Dim resistanceCounter As Integer = 0
 				Dim snoreCounter As Integer = 0
 
-				For Each DpTh As Therapy In thday.Therapies
-					updateCurveDataStatistics(thday, CommonStatisticType.Pressure, DpTh.PressureList)
-					updateCurveDataStatistics(thday, CommonStatisticType.Oxigene, DpTh.OxygenValueList)
-					updateCurveDataStatistics(thday, CommonStatisticType.Pulse, DpTh.PulsList)
+				For Each dayTherapy As Therapy In thday.Therapies
+					updateCurveDataStatistics(thday, CommonStatisticType.Pressure, dayTherapy.PressureList)
+					updateCurveDataStatistics(thday, CommonStatisticType.Oxigene, dayTherapy.OxygenValueList)
+					updateCurveDataStatistics(thday, CommonStatisticType.Pulse, dayTherapy.PulsList)
 
-					apnoeCounter += DpTh.ApneaList.Count
-					centralApnoeCounter += DpTh.CentralApnoeList.Count
-					obstructiveApnoeCounter += DpTh.ObstructiveApnoeList.Count
-					mixedApnoeCounter += DpTh.MixedApnoeList.Count
-					hypopnoeCounter += DpTh.HypopnoeList.Count
-					obstructiveHypopnoeCounter += DpTh.ObstructiveHypopnoeList.Count
-					resistanceCounter += DpTh.ResistanceList.Count
-					snoreCounter += DpTh.SnoringList.Count
-					hyperventilationCounter += DpTh.HyperventilationList.Count
-					adjustmentPhaseCounter += DpTh.AlignmentList.Count
-					leakageCounter += DpTh.LeckageList.Count
-					commonArtefactCounter += DpTh.CommonArtefactList.Count
-					mouthExpirationCounter += DpTh.MouthExpirationList.Count
-					basePressureCounter += DpTh.BasePressureRunningList.Count
+					apnoeCounter += dayTherapy.ApneaList.Count
+					centralApnoeCounter += dayTherapy.CentralApnoeList.Count
+					obstructiveApnoeCounter += dayTherapy.ObstructiveApnoeList.Count
+					mixedApnoeCounter += dayTherapy.MixedApnoeList.Count
+					hypopnoeCounter += dayTherapy.HypopnoeList.Count
+					obstructiveHypopnoeCounter += dayTherapy.ObstructiveHypopnoeList.Count
+					resistanceCounter += dayTherapy.ResistanceList.Count
+					snoreCounter += dayTherapy.SnoringList.Count
+					hyperventilationCounter += dayTherapy.HyperventilationList.Count
+					adjustmentPhaseCounter += dayTherapy.AlignmentList.Count
+					leakageCounter += dayTherapy.LeckageList.Count
+					commonArtefactCounter += dayTherapy.CommonArtefactList.Count
+					mouthExpirationCounter += dayTherapy.MouthExpirationList.Count
+					basePressureCounter += dayTherapy.BasePressureRunningList.Count
 				Next
 
 				updateEvent_StatesStatistics(thday, CommonStatisticType.Apnoe, apnoeCounter)
@@ -998,9 +998,9 @@ Namespace devicelog
 		''' 12.0 and 1270 gives 13.0 minus 0.5, which is 12.5.
 		''' </summary>
 		Private Function getKey(ByVal val As Integer) As Single
-			Dim av As Double = Math.IEEERemainder(val, 100)
+			Dim remainder As Double = Math.IEEERemainder(val, 100)
 			Dim x As Single = CSng(Math.Round(val / 100) * 100)
-			If av < 0 Then
+			If remainder < 0 Then
 				x -= 50
 			End If
 			Return x / 100
@@ -1199,7 +1199,7 @@ Namespace devicelog
 		End Function
 
 		''' <summary>
-		''' The keys are clock hours 0 to 23, even though the loop variable is named pressure. An
+		''' The keys are clock hours 0 to 23. An
 		''' event that crosses an hour boundary is counted in both hours.
 		''' </summary>
 		Public Function getEventsPerTimeValueList() As IList
@@ -1210,19 +1210,19 @@ Namespace devicelog
 				Dim eventTypeCounter As New Hashtable
 				Dim overallEvents As Integer = 0
 				For Each durationCounterHash As Hashtable In allDurationCounter
-					Dim pressureListEnum As IEnumerator = durationCounterHash.Keys.GetEnumerator
-					While pressureListEnum.MoveNext
-						Dim pressure As Single = CSng(pressureListEnum.Current)
-						statEvents = CType(durationCounterHash.Item(pressure), StatisticsDuration)
+					Dim hourListEnum As IEnumerator = durationCounterHash.Keys.GetEnumerator
+					While hourListEnum.MoveNext
+						Dim hour As Single = CSng(hourListEnum.Current)
+						statEvents = CType(durationCounterHash.Item(hour), StatisticsDuration)
 						overallEvents += statEvents.TherapyEvents.Length
-						updateCounterHash(eventTypeCounter, pressure, statEvents.TherapyEvents.Length)
+						updateCounterHash(eventTypeCounter, hour, statEvents.TherapyEvents.Length)
 					End While
 				Next
 
 				Dim eventEnum As IEnumerator = eventTypeCounter.Keys.GetEnumerator
 				While eventEnum.MoveNext
-					Dim pressure As Single = CSng(eventEnum.Current)
-					valueList.Add(New ValuePair(pressure, getPercent(overallEvents, CType(eventTypeCounter.Item(pressure), Double))))
+					Dim hour As Single = CSng(eventEnum.Current)
+					valueList.Add(New ValuePair(hour, getPercent(overallEvents, CType(eventTypeCounter.Item(hour), Double))))
 				End While
 				valueList.Sort(ValuePairComparer.instance)
 			Catch ex As Exception
@@ -1232,12 +1232,12 @@ Namespace devicelog
 		End Function
 
 		''' <summary>
-		''' Returns minValue as a percentage of hundredValue, or 0 when the total is zero or
+		''' Returns partValue as a percentage of hundredValue, or 0 when the total is zero or
 		''' negative.
 		''' </summary>
-		Private Function getPercent(ByVal hundredValue As Double, ByVal minValue As Double) As Double
+		Private Function getPercent(ByVal hundredValue As Double, ByVal partValue As Double) As Double
 			If hundredValue > 0 Then
-				Return (100 * minValue) / hundredValue
+				Return (100 * partValue) / hundredValue
 			Else
 				Return 0
 			End If
