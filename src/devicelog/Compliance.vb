@@ -41,7 +41,7 @@ Public Class Compliance
     Protected m_resistanceList As IList
     Protected m_commonArtefactList As IList
     Protected m_spontaneousBreathingList As IList
-    Protected m_VentialtionList As IList
+    Protected m_ventilationList As IList
     Protected m_snoringList As IList
     Protected m_centralApnoeList As IList
     Protected m_obstructiveApnoeList As IList
@@ -81,7 +81,7 @@ Public Class Compliance
         m_resistanceList = New ArrayList()
         m_commonArtefactList = New ArrayList()
         m_spontaneousBreathingList = New ArrayList()
-        m_VentialtionList = New ArrayList()
+        m_ventilationList = New ArrayList()
         m_leckageList = New ArrayList()
         m_snoringList = New ArrayList()
         m_hyperventilationList = New ArrayList()
@@ -618,7 +618,7 @@ Public Class Compliance
         Me.m_obstructiveHypopnoeList = Compliance.getEventsInRange(thera.ObstructiveHypopnoeList, startTime, endTime)
         m_commonArtefactList = Compliance.getEventsInRange(thera.CommonArtefactList, startTime, endTime)
         m_spontaneousBreathingList = Compliance.getEventsInRange(thera.SpontaneousBreathingList, startTime, endTime)
-        m_VentialtionList = Compliance.getEventsInRange(thera.VentilationList, startTime, endTime)
+        m_ventilationList = Compliance.getEventsInRange(thera.VentilationList, startTime, endTime)
         m_leckageList = Compliance.getEventsInRange(thera.LeckageList, startTime, endTime)
         m_snoringList = Compliance.getEventsInRange(thera.SnoringList, startTime, endTime)
         m_hyperventilationList = Compliance.getEventsInRange(thera.HyperventilationList, startTime, endTime)

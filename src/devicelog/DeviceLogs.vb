@@ -597,7 +597,7 @@ Public Class DeviceLogs
     Private Sub createAPCparameterOverview(ByVal curAPC_ReferenceEventIndex As Integer)
         Dim paraValue As Integer
         Dim paraValueText As String
-        Dim curAPCing_ID As APC_Entry_ID
+        Dim curAPC_ID As APC_Entry_ID
         Dim reference_Entry As APC_DATreference_Entry
         Try
             ' Cleared first, so -1 or a failure leaves an empty overview.
@@ -612,11 +612,11 @@ Public Class DeviceLogs
 
             ' A failing parameter is logged and skipped while the others continue. A duplicate ID
             ' makes Hashtable.Add throw and is skipped the same way.
-            For Each curAPCing_ID In APC_OverviewParameter.CollectionArrangement
+            For Each curAPC_ID In APC_OverviewParameter.CollectionArrangement
                 Try
-                    paraValue = reference_Entry(curAPCing_ID)
-                    paraValueText = APC_Entry.getConvertedValueStr(curAPCing_ID, paraValue)
-                    m_APC_ParameterOverview.Add(curAPCing_ID, New APC_OverviewParameter(curAPCing_ID, paraValueText))
+                    paraValue = reference_Entry(curAPC_ID)
+                    paraValueText = APC_Entry.getConvertedValueStr(curAPC_ID, paraValue)
+                    m_APC_ParameterOverview.Add(curAPC_ID, New APC_OverviewParameter(curAPC_ID, paraValueText))
                 Catch ex As Exception
                     log.ErrorFormat("Error while assigning parameter data for the APC-View." & ex.ToString, ex.StackTrace)
                 End Try

@@ -130,7 +130,7 @@ Namespace devicelog
             Get
                 Dim retList As ArrayList = New ArrayList
                 Try
-                    For Each entry As TherapyEventEntry In m_VentialtionList
+                    For Each entry As TherapyEventEntry In m_ventilationList
                         Dim span As Double = entry.UnSplittedTimeRange.TotalSeconds
                         If DeviceLogs.EventFilterMode = EnumEventTimeFilter.FiveSeconds Then
                             If span >= DeviceLogs.EVENT_FIVE_SECONDS_FILTER Then
@@ -813,8 +813,8 @@ Namespace devicelog
                                 inTimeNewList.Add(m_commonArtefactList.Item(addedIndex))
                             End If
                             If (state And 256) <> 0 Then
-                                addedIndex = m_VentialtionList.Add(New TherapyEventEntry(algorithmusEntry.Time, EventType.VENTILATION))
-                                inTimeNewList.Add(m_VentialtionList.Item(addedIndex))
+                                addedIndex = m_ventilationList.Add(New TherapyEventEntry(algorithmusEntry.Time, EventType.VENTILATION))
+                                inTimeNewList.Add(m_ventilationList.Item(addedIndex))
                             End If
                             If (state And 32) <> 0 Then
                                 addedIndex = m_leckageList.Add(New TherapyEventEntry(algorithmusEntry.Time, EventType.LECKAGE))
@@ -1051,9 +1051,9 @@ Namespace devicelog
                         CType(m_spontaneousBreathingList(m_spontaneousBreathingList.Count - 1), TherapyEventEntry).EndTime = EndTime
                     End If
                 End If
-                If m_VentialtionList.Count > 0 Then
-                    If CType(m_VentialtionList(m_VentialtionList.Count - 1), TherapyEventEntry).EndTime.Ticks = 0 Then
-                        CType(m_VentialtionList(m_VentialtionList.Count - 1), TherapyEventEntry).EndTime = EndTime
+                If m_ventilationList.Count > 0 Then
+                    If CType(m_ventilationList(m_ventilationList.Count - 1), TherapyEventEntry).EndTime.Ticks = 0 Then
+                        CType(m_ventilationList(m_ventilationList.Count - 1), TherapyEventEntry).EndTime = EndTime
                     End If
                 End If
                 If m_snoringList.Count > 0 Then
