@@ -96,7 +96,7 @@ Public Class AutoTREND1300
             ' bisherige SendeParameter der Pumpe zurücksetzen
             ' die Menüparameter aktuellen Wert der View übernehmen
             Parameternumber = ParaNames.FilterTime
-            If devicepara(Parameternumber).Changed = 1 Then
+            If devicepara(Parameternumber).Changed = ParaChangedState.Changed Then
                 ' Counters go out as four little-endian bytes. Example: 70000 is sent as 112, 17,
                 ' 1, 0 in bytes 57 to 60. Values of 2^32 or more, and negative values, make CInt
                 ' or CByte throw, and the Catch then skips every field after it.
@@ -108,7 +108,7 @@ Public Class AutoTREND1300
                 ParaSend(60) = CByte(RealValue \ 256)
             End If
 
-            If devicepara(ParaNames.AlarmClockState).Changed = 1 Or devicepara(ParaNames.AlarmClockHour).Changed = 1 Or devicepara(ParaNames.AlarmClockMinute).Changed = 1 Then
+            If devicepara(ParaNames.AlarmClockState).Changed = ParaChangedState.Changed Or devicepara(ParaNames.AlarmClockHour).Changed = ParaChangedState.Changed Or devicepara(ParaNames.AlarmClockMinute).Changed = ParaChangedState.Changed Then
                 ' The state sits in bit 7 and the minute in the low seven bits, matching the split
                 ' in WriteDeviceParameters. The state must be 0 or 1. Example: state 1, minute 30
                 ' gives 158.
@@ -116,14 +116,14 @@ Public Class AutoTREND1300
                 ParaSend(40) = devicepara(ParaNames.AlarmClockHour).Value
             End If
 
-            If devicepara(ParaNames.AlarmClockSlumber).Changed = 1 Then
+            If devicepara(ParaNames.AlarmClockSlumber).Changed = ParaChangedState.Changed Then
                 ParaSend(23) = devicepara(ParaNames.AlarmClockSlumber).Value
             End If
 
             ' TimeSecond is not in the trigger list, so editing only the seconds sends nothing.
             ' Byte 4 always goes out as 0xFF, the same fill IniParaSend uses for untouched bytes.
             ' The year is cut to two digits, e.g. 2024 becomes 24.
-            If devicepara(ParaNames.TimeMinute).Changed = 1 Or devicepara(ParaNames.TimeHour).Changed = 1 Or devicepara(ParaNames.DateDay).Changed = 1 Or devicepara(ParaNames.DateMonth).Changed = 1 Or devicepara(ParaNames.DateYear).Changed = 1 Then
+            If devicepara(ParaNames.TimeMinute).Changed = ParaChangedState.Changed Or devicepara(ParaNames.TimeHour).Changed = ParaChangedState.Changed Or devicepara(ParaNames.DateDay).Changed = ParaChangedState.Changed Or devicepara(ParaNames.DateMonth).Changed = ParaChangedState.Changed Or devicepara(ParaNames.DateYear).Changed = ParaChangedState.Changed Then
                 ParaSend(0) = 0
                 ParaSend(1) = devicepara(ParaNames.TimeSecond).Value
                 ParaSend(2) = devicepara(ParaNames.TimeMinute).Value
@@ -143,7 +143,7 @@ Public Class AutoTREND1300
                 ' StandByCycle and the two real-time counters further down need ServiceMode 2.
                 ' FilterTime, the alarm clock and the clock above are written at any mode.
                 Parameternumber = ParaNames.StandByTime
-                If devicepara(Parameternumber).Changed = 1 Then
+                If devicepara(Parameternumber).Changed = ParaChangedState.Changed Then
                     ParaSend(45) = CByte(Devicepara(Parameternumber).Value Mod 256)
                     RealValue = CInt(Devicepara(Parameternumber).Value \ 256)
                     ParaSend(46) = CByte(RealValue Mod 256)
@@ -152,7 +152,7 @@ Public Class AutoTREND1300
                     ParaSend(48) = CByte(RealValue \ 256)
                 End If
                 Parameternumber = ParaNames.BlowerTime
-                If devicepara(Parameternumber).Changed = 1 Then
+                If devicepara(Parameternumber).Changed = ParaChangedState.Changed Then
                     ParaSend(49) = CByte(Devicepara(Parameternumber).Value Mod 256)
                     RealValue = CInt(Devicepara(Parameternumber).Value \ 256)
                     ParaSend(50) = CByte(RealValue Mod 256)
@@ -161,7 +161,7 @@ Public Class AutoTREND1300
                     ParaSend(52) = CByte(RealValue \ 256)
                 End If
                 Parameternumber = ParaNames.TherapyTime
-                If devicepara(Parameternumber).Changed = 1 Then
+                If devicepara(Parameternumber).Changed = ParaChangedState.Changed Then
                     ParaSend(53) = CByte(Devicepara(Parameternumber).Value Mod 256)
                     RealValue = CInt(Devicepara(Parameternumber).Value \ 256)
                     ParaSend(54) = CByte(RealValue Mod 256)
@@ -171,7 +171,7 @@ Public Class AutoTREND1300
                 End If
 
                 Parameternumber = ParaNames.BlowerCycle
-                If devicepara(Parameternumber).Changed = 1 Then
+                If devicepara(Parameternumber).Changed = ParaChangedState.Changed Then
                     ParaSend(65) = CByte(Devicepara(Parameternumber).Value Mod 256)
                     RealValue = CInt(Devicepara(Parameternumber).Value \ 256)
                     ParaSend(66) = CByte(RealValue Mod 256)
@@ -181,7 +181,7 @@ Public Class AutoTREND1300
                 End If
 
                 Parameternumber = ParaNames.FilterCycle
-                If devicepara(Parameternumber).Changed = 1 Then
+                If devicepara(Parameternumber).Changed = ParaChangedState.Changed Then
                     ParaSend(69) = CByte(Devicepara(Parameternumber).Value Mod 256)
                     RealValue = CInt(Devicepara(Parameternumber).Value \ 256)
                     ParaSend(70) = CByte(RealValue Mod 256)
@@ -212,18 +212,18 @@ Public Class AutoTREND1300
 
                 If ServiceMode = 2 Then
                     Parameternumber = ParaNames.DisplayIntro
-                    If devicepara(Parameternumber).Changed = 1 Then ParaSend(16) = devicepara(Parameternumber).Value
+                    If devicepara(Parameternumber).Changed = ParaChangedState.Changed Then ParaSend(16) = devicepara(Parameternumber).Value
                     Parameternumber = ParaNames.DisplaySWVersion
-                    If devicepara(Parameternumber).Changed = 1 Then ParaSend(17) = devicepara(Parameternumber).Value
+                    If devicepara(Parameternumber).Changed = ParaChangedState.Changed Then ParaSend(17) = devicepara(Parameternumber).Value
                     Parameternumber = ParaNames.DisplayTherapy
-                    If devicepara(Parameternumber).Changed = 1 Then ParaSend(18) = devicepara(Parameternumber).Value
+                    If devicepara(Parameternumber).Changed = ParaChangedState.Changed Then ParaSend(18) = devicepara(Parameternumber).Value
                     Parameternumber = ParaNames.EEPROMStorage
-                    If devicepara(Parameternumber).Changed = 1 Then ParaSend(19) = devicepara(Parameternumber).Value
+                    If devicepara(Parameternumber).Changed = ParaChangedState.Changed Then ParaSend(19) = devicepara(Parameternumber).Value
                     Parameternumber = ParaNames.DisplayParameter
-                    If devicepara(Parameternumber).Changed = 1 Then ParaSend(20) = devicepara(Parameternumber).Value
+                    If devicepara(Parameternumber).Changed = ParaChangedState.Changed Then ParaSend(20) = devicepara(Parameternumber).Value
 
                     Parameternumber = ParaNames.StandByCycle
-                    If devicepara(Parameternumber).Changed = 1 Then
+                    If devicepara(Parameternumber).Changed = ParaChangedState.Changed Then
                         ParaSend(61) = CByte(Devicepara(Parameternumber).Value Mod 256)
                         RealValue = CInt(Devicepara(Parameternumber).Value \ 256)
                         ParaSend(62) = CByte(RealValue Mod 256)
@@ -233,7 +233,7 @@ Public Class AutoTREND1300
                     End If
 
                     Parameternumber = ParaNames.StandByRealTime
-                    If devicepara(Parameternumber).Changed = 1 Then
+                    If devicepara(Parameternumber).Changed = ParaChangedState.Changed Then
                         ParaSend(73) = CByte(Devicepara(Parameternumber).Value Mod 256)
                         RealValue = CInt(Devicepara(Parameternumber).Value \ 256)
                         ParaSend(74) = CByte(RealValue Mod 256)
@@ -243,7 +243,7 @@ Public Class AutoTREND1300
                     End If
 
                     Parameternumber = ParaNames.BlowerRealTime
-                    If devicepara(Parameternumber).Changed = 1 Then
+                    If devicepara(Parameternumber).Changed = ParaChangedState.Changed Then
                         ParaSend(77) = CByte(Devicepara(Parameternumber).Value Mod 256)
                         RealValue = CInt(Devicepara(Parameternumber).Value \ 256)
                         ParaSend(78) = CByte(RealValue Mod 256)
@@ -558,7 +558,7 @@ Public Class AutoTREND1300
             Do While ParaIndex <= UBound(devicepara)
                 Select Case ParaIndex
                     Case ParaNames.StartPress, ParaNames.MinPress, ParaNames.MaxPress, ParaNames.SoftPressAPAP, ParaNames.Mode, ParaNames.PressCPAP, ParaNames.SoftPressCPAP
-                        If devicepara(ParaIndex).Changed = 1 Then Ereignis = True
+                        If devicepara(ParaIndex).Changed = ParaChangedState.Changed Then Ereignis = True
                 End Select
                 ParaIndex = ParaIndex + 1
             Loop
@@ -581,16 +581,16 @@ Public Class AutoTREND1300
                 ParaSend(36) = CByte(devicepara(ParaNames.SoftPressAPAP).Value \ 256)
             End If
 
-            If devicepara(ParaNames.Language).Changed = 1 Then ParaSend(8) = devicepara(ParaNames.Language).Value
-            If devicepara(ParaNames.AutoState).Changed = 1 Then ParaSend(10) = devicepara(ParaNames.AutoState).Value
-            If devicepara(ParaNames.MaskTestTime).Changed = 1 Then ParaSend(11) = devicepara(ParaNames.MaskTestTime).Value
-            If devicepara(ParaNames.SoftStartTime).Changed = 1 Then ParaSend(12) = devicepara(ParaNames.SoftStartTime).Value
-            If devicepara(ParaNames.HeatingStep).Changed = 1 Then ParaSend(13) = devicepara(ParaNames.HeatingStep).Value
-            If devicepara(ParaNames.AutoTime).Changed = 1 Then ParaSend(21) = devicepara(ParaNames.AutoTime).Value
-            If devicepara(ParaNames.MaskAlarmTime).Changed = 1 Then ParaSend(22) = devicepara(ParaNames.MaskAlarmTime).Value
-            If devicepara(ParaNames.PressStep).Changed = 1 Then ParaSend(24) = devicepara(ParaNames.PressStep).Value
+            If devicepara(ParaNames.Language).Changed = ParaChangedState.Changed Then ParaSend(8) = devicepara(ParaNames.Language).Value
+            If devicepara(ParaNames.AutoState).Changed = ParaChangedState.Changed Then ParaSend(10) = devicepara(ParaNames.AutoState).Value
+            If devicepara(ParaNames.MaskTestTime).Changed = ParaChangedState.Changed Then ParaSend(11) = devicepara(ParaNames.MaskTestTime).Value
+            If devicepara(ParaNames.SoftStartTime).Changed = ParaChangedState.Changed Then ParaSend(12) = devicepara(ParaNames.SoftStartTime).Value
+            If devicepara(ParaNames.HeatingStep).Changed = ParaChangedState.Changed Then ParaSend(13) = devicepara(ParaNames.HeatingStep).Value
+            If devicepara(ParaNames.AutoTime).Changed = ParaChangedState.Changed Then ParaSend(21) = devicepara(ParaNames.AutoTime).Value
+            If devicepara(ParaNames.MaskAlarmTime).Changed = ParaChangedState.Changed Then ParaSend(22) = devicepara(ParaNames.MaskAlarmTime).Value
+            If devicepara(ParaNames.PressStep).Changed = ParaChangedState.Changed Then ParaSend(24) = devicepara(ParaNames.PressStep).Value
 
-            If devicepara(ParaNames.PinCode).Changed = 1 Or devicepara(ParaNames.PinState).Changed = 1 Then
+            If devicepara(ParaNames.PinCode).Changed = ParaChangedState.Changed Or devicepara(ParaNames.PinState).Changed = ParaChangedState.Changed Then
                 ParaSend(37) = CByte(devicepara(ParaNames.PinCode).Value Mod 256)
                 ParaSend(38) = CByte(devicepara(ParaNames.PinCode).Value \ 256)
                 ' Bit 6 of byte 38 carries the inverted PinState: state 1 adds nothing, state 0
@@ -600,12 +600,12 @@ Public Class AutoTREND1300
                 ParaSend(38) = ParaSend(38) + ((1 - devicepara(ParaNames.PinState).Value) * &H40) ' PinState hinzufügen.
             End If
 
-            If devicepara(ParaNames.AutoPress).Changed = 1 Then
+            If devicepara(ParaNames.AutoPress).Changed = ParaChangedState.Changed Then
                 ParaSend(41) = CByte(devicepara(ParaNames.AutoPress).Value Mod 256)
                 ParaSend(42) = CByte(devicepara(ParaNames.AutoPress).Value \ 256)
             End If
 
-            If devicepara(ParaNames.MaskAlarmPress).Changed = 1 Or devicepara(ParaNames.MaskAlarmState).Changed = 1 Then
+            If devicepara(ParaNames.MaskAlarmPress).Changed = ParaChangedState.Changed Or devicepara(ParaNames.MaskAlarmState).Changed = ParaChangedState.Changed Then
                 If devicepara(ParaNames.MaskAlarmState).Value = 0 Then
                     ParaSend(43) = 0
                     ParaSend(44) = 0
@@ -615,7 +615,7 @@ Public Class AutoTREND1300
                 End If
             End If
 
-            If devicepara(ParaNames.IntroText).Changed = 1 Then
+            If devicepara(ParaNames.IntroText).Changed = ParaChangedState.Changed Then
                 ' The search text is the two-character line break vbCrLf, and ParaIndex +
                 ' 2 skips exactly that length, so both must change together. Only the first match
                 ' is cut out.
@@ -698,7 +698,7 @@ Public Class AutoTREND1300
                     ' resets the buffer and the two writers copy only fields with Changed = 1.
                     ' WriteServiceParaSend still applies its ServiceMode gates, so counters are
                     ' reset only at the matching mode.
-                    Device.devicepara(ParaIndex).Changed = 1
+                    Device.devicepara(ParaIndex).Changed = ParaChangedState.Changed
                     Device.devicepara(ParaIndex).Value = Device.devicepara(ParaIndex).Def
                 End If
             Next ParaIndex
@@ -762,16 +762,16 @@ Public Class AutoTREND1300
             End If
 
             For ParaIndex = 0 To UBound(devicepara)
-                If devicepara(ParaIndex).Changed = 1 And devicepara(ParaIndex).Factory Then
+                If devicepara(ParaIndex).Changed = ParaChangedState.Changed And devicepara(ParaIndex).Factory Then
                     If devicepara(ParaIndex).Def = devicepara(ParaIndex).Value Then
-                        devicepara(ParaIndex).Changed = 0
+                        devicepara(ParaIndex).Changed = ParaChangedState.NotChanged
                     Else
                         ' A mismatch at index 18 does not set ParaCheck; its Changed flag simply
                         ' stays 1. Any other factory parameter that did not come back equal to Def
                         ' stays Changed and raises error 1080.
                         If ParaIndex <> 18 Then
                             ParaCheck = True
-                            devicepara(ParaIndex).Changed = 1
+                            devicepara(ParaIndex).Changed = ParaChangedState.Changed
                         End If
                     End If
                 End If
@@ -815,10 +815,10 @@ Public Class AutoTREND1300
             PatDataSave = True
             ParaIndex = 0
             Do While ParaIndex <= UBound(PatientPara)
-                If PatientPara(ParaIndex).Changed = 1 Then
+                If PatientPara(ParaIndex).Changed = ParaChangedState.Changed Then
                     PatientPara(ParaIndex).Saved = PatientPara(ParaIndex).Value
                     PatDataSave = False
-                    PatientPara(ParaIndex).Changed = 0
+                    PatientPara(ParaIndex).Changed = ParaChangedState.NotChanged
                 End If
                 ParaIndex = ParaIndex + 1
             Loop

@@ -64,7 +64,7 @@ Public Class AutoTREND1302
         Dim SerialNumber As String
         Try
             k = ParaNames.FilterTime
-            If Device.DevicePara(k).Changed = 1 Then
+            If Device.DevicePara(k).Changed = ParaChangedState.Changed Then
                 ' Four bytes, least significant first. For example, 70000 gives 112, 17, 1, 0 at
                 ' 57 to 60. A value of 2^32 or more makes CByte throw, and the catch then ends the
                 ' method with the remaining fields unpacked. The counters below follow the same
@@ -77,9 +77,9 @@ Public Class AutoTREND1302
                 ParaSend(60) = CByte(n \ 256)
             End If
 
-            If Device.DevicePara(ParaNames.AlarmClockState).Changed = 1 Or _
-               Device.DevicePara(ParaNames.AlarmClockHour).Changed = 1 Or _
-               Device.DevicePara(ParaNames.AlarmClockMinute).Changed = 1 Then
+            If Device.DevicePara(ParaNames.AlarmClockState).Changed = ParaChangedState.Changed Or _
+               Device.DevicePara(ParaNames.AlarmClockHour).Changed = ParaChangedState.Changed Or _
+               Device.DevicePara(ParaNames.AlarmClockMinute).Changed = ParaChangedState.Changed Then
                 ' A change to any of the three alarm fields rewrites both bytes, since state and
                 ' minute share byte 39 (state 1, minute 30 gives 158). Minute must stay below 128
                 ' and state 0 or 1 for the byte to fit.
@@ -87,17 +87,17 @@ Public Class AutoTREND1302
                 ParaSend(40) = Device.DevicePara(ParaNames.AlarmClockHour).Value
             End If
 
-            If Device.DevicePara(ParaNames.AlarmClockSlumber).Changed = 1 Then
+            If Device.DevicePara(ParaNames.AlarmClockSlumber).Changed = ParaChangedState.Changed Then
                 ParaSend(23) = Device.DevicePara(ParaNames.AlarmClockSlumber).Value
             End If
 
             ' TimeSecond alone does not trigger this block, but its value goes out with the block
             ' whenever another clock field changed.
-            If Device.DevicePara(ParaNames.TimeMinute).Changed = 1 Or _
-               Device.DevicePara(ParaNames.TimeHour).Changed = 1 Or _
-               Device.DevicePara(ParaNames.DateDay).Changed = 1 Or _
-               Device.DevicePara(ParaNames.DateMonth).Changed = 1 Or _
-               Device.DevicePara(ParaNames.DateYear).Changed = 1 Then
+            If Device.DevicePara(ParaNames.TimeMinute).Changed = ParaChangedState.Changed Or _
+               Device.DevicePara(ParaNames.TimeHour).Changed = ParaChangedState.Changed Or _
+               Device.DevicePara(ParaNames.DateDay).Changed = ParaChangedState.Changed Or _
+               Device.DevicePara(ParaNames.DateMonth).Changed = ParaChangedState.Changed Or _
+               Device.DevicePara(ParaNames.DateYear).Changed = ParaChangedState.Changed Then
                 ParaSend(0) = 0
                 ParaSend(1) = Device.DevicePara(ParaNames.TimeSecond).Value
                 ParaSend(2) = Device.DevicePara(ParaNames.TimeMinute).Value
@@ -120,7 +120,7 @@ Public Class AutoTREND1302
                 ' display flags, StandByCycle and the real-time counters further down need
                 ' ServiceMode 2.
                 k = ParaNames.StandByTime
-                If Device.DevicePara(k).Changed = 1 Then
+                If Device.DevicePara(k).Changed = ParaChangedState.Changed Then
                     ParaSend(45) = CByte(Device.DevicePara(k).Value Mod 256)
                     n = CInt(Device.DevicePara(k).Value \ 256)
                     ParaSend(46) = CByte(n Mod 256)
@@ -130,7 +130,7 @@ Public Class AutoTREND1302
                 End If
                 'BlowerTime
                 k = ParaNames.BlowerTime
-                If Device.DevicePara(k).Changed = 1 Then
+                If Device.DevicePara(k).Changed = ParaChangedState.Changed Then
                     ParaSend(49) = CByte(Device.DevicePara(k).Value Mod 256)
                     n = CInt(Device.DevicePara(k).Value \ 256)
                     ParaSend(50) = CByte(n Mod 256)
@@ -140,7 +140,7 @@ Public Class AutoTREND1302
                 End If
                 'Therapy Time
                 k = ParaNames.TherapyTime
-                If Device.DevicePara(k).Changed = 1 Then
+                If Device.DevicePara(k).Changed = ParaChangedState.Changed Then
                     ParaSend(53) = CByte(Device.DevicePara(k).Value Mod 256)
                     n = CInt(Device.DevicePara(k).Value \ 256)
                     ParaSend(54) = CByte(n Mod 256)
@@ -151,7 +151,7 @@ Public Class AutoTREND1302
 
                 'BlowerCycle
                 k = ParaNames.BlowerCycle
-                If Device.DevicePara(k).Changed = 1 Then
+                If Device.DevicePara(k).Changed = ParaChangedState.Changed Then
                     ParaSend(65) = CByte(Device.DevicePara(k).Value Mod 256)
                     n = CInt(Device.DevicePara(k).Value \ 256)
                     ParaSend(66) = CByte(n Mod 256)
@@ -161,7 +161,7 @@ Public Class AutoTREND1302
                 End If
                 'FilterCycle
                 k = ParaNames.FilterCycle
-                If Device.DevicePara(k).Changed = 1 Then
+                If Device.DevicePara(k).Changed = ParaChangedState.Changed Then
                     ParaSend(69) = CByte(Device.DevicePara(k).Value Mod 256)
                     n = CInt(Device.DevicePara(k).Value \ 256)
                     ParaSend(70) = CByte(n Mod 256)
@@ -193,29 +193,29 @@ Public Class AutoTREND1302
 
                 If ServiceMode = 2 Then
                     k = ParaNames.DisplayIntro
-                    If Device.DevicePara(k).Changed = 1 Then
+                    If Device.DevicePara(k).Changed = ParaChangedState.Changed Then
                         ParaSend(16) = Device.DevicePara(k).Value
                     End If
                     k = ParaNames.DisplaySWVersion
-                    If Device.DevicePara(k).Changed = 1 Then
+                    If Device.DevicePara(k).Changed = ParaChangedState.Changed Then
                         ParaSend(17) = Device.DevicePara(k).Value
                     End If
                     k = ParaNames.DisplayTherapy
-                    If Device.DevicePara(k).Changed = 1 Then
+                    If Device.DevicePara(k).Changed = ParaChangedState.Changed Then
                         ParaSend(18) = Device.DevicePara(k).Value
                     End If
                     k = ParaNames.EEPROMStorage
-                    If Device.DevicePara(k).Changed = 1 Then
+                    If Device.DevicePara(k).Changed = ParaChangedState.Changed Then
                         ParaSend(19) = Device.DevicePara(k).Value
                     End If
                     k = ParaNames.DisplayParameter
-                    If Device.DevicePara(k).Changed = 1 Then
+                    If Device.DevicePara(k).Changed = ParaChangedState.Changed Then
                         ParaSend(20) = Device.DevicePara(k).Value
                     End If
 
                     'StandBy Cycle
                     k = ParaNames.StandByCycle
-                    If Device.DevicePara(k).Changed = 1 Then
+                    If Device.DevicePara(k).Changed = ParaChangedState.Changed Then
                         ParaSend(61) = CByte(Device.DevicePara(k).Value Mod 256)
                         n = CInt(Device.DevicePara(k).Value \ 256)
                         ParaSend(62) = CByte(n Mod 256)
@@ -227,7 +227,7 @@ Public Class AutoTREND1302
 
                     'StandByRealTime
                     k = ParaNames.StandByRealTime
-                    If Device.DevicePara(k).Changed = 1 Then
+                    If Device.DevicePara(k).Changed = ParaChangedState.Changed Then
                         ParaSend(73) = CByte(Device.DevicePara(k).Value Mod 256)
                         n = CInt(Device.DevicePara(k).Value \ 256)
                         ParaSend(74) = CByte(n Mod 256)
@@ -238,7 +238,7 @@ Public Class AutoTREND1302
 
                     'BlowerRealTime
                     k = ParaNames.BlowerRealTime
-                    If Device.DevicePara(k).Changed = 1 Then
+                    If Device.DevicePara(k).Changed = ParaChangedState.Changed Then
                         ParaSend(77) = CByte(Device.DevicePara(k).Value Mod 256)
                         n = CInt(Device.DevicePara(k).Value \ 256)
                         ParaSend(78) = CByte(n Mod 256)
@@ -603,7 +603,7 @@ Public Class AutoTREND1302
                 Select Case i
                     Case ParaNames.StartPress, ParaNames.MinPress, ParaNames.MaxPress, ParaNames.SoftPressAPAP, ParaNames.Mode, _
                          ParaNames.PressCPAP, ParaNames.SoftPressCPAP
-                        If Device.DevicePara(i).Changed = 1 Then ResetFlag = True
+                        If Device.DevicePara(i).Changed = ParaChangedState.Changed Then ResetFlag = True
                 End Select
             Next i
 
@@ -626,32 +626,32 @@ Public Class AutoTREND1302
             End If
 
             'Language
-            If Device.DevicePara(ParaNames.Language).Changed = 1 Then ParaSend(8) = Device.DevicePara(ParaNames.Language).Value
+            If Device.DevicePara(ParaNames.Language).Changed = ParaChangedState.Changed Then ParaSend(8) = Device.DevicePara(ParaNames.Language).Value
             'AutoState
-            If Device.DevicePara(ParaNames.AutoState).Changed = 1 Then ParaSend(10) = Device.DevicePara(ParaNames.AutoState).Value
+            If Device.DevicePara(ParaNames.AutoState).Changed = ParaChangedState.Changed Then ParaSend(10) = Device.DevicePara(ParaNames.AutoState).Value
             'MaskTestTime
-            If Device.DevicePara(ParaNames.MaskTestTime).Changed = 1 Then ParaSend(11) = Device.DevicePara(ParaNames.MaskTestTime).Value
+            If Device.DevicePara(ParaNames.MaskTestTime).Changed = ParaChangedState.Changed Then ParaSend(11) = Device.DevicePara(ParaNames.MaskTestTime).Value
             'SoftStartTime
-            If Device.DevicePara(ParaNames.SoftStartTime).Changed = 1 Then ParaSend(12) = Device.DevicePara(ParaNames.SoftStartTime).Value
+            If Device.DevicePara(ParaNames.SoftStartTime).Changed = ParaChangedState.Changed Then ParaSend(12) = Device.DevicePara(ParaNames.SoftStartTime).Value
             'Heatingstep 
-            If Device.DevicePara(ParaNames.HeatingStep).Changed = 1 Then ParaSend(13) = Device.DevicePara(ParaNames.HeatingStep).Value
+            If Device.DevicePara(ParaNames.HeatingStep).Changed = ParaChangedState.Changed Then ParaSend(13) = Device.DevicePara(ParaNames.HeatingStep).Value
 
             'AutoTime
-            If Device.DevicePara(ParaNames.AutoTime).Changed = 1 Then
+            If Device.DevicePara(ParaNames.AutoTime).Changed = ParaChangedState.Changed Then
                 ParaSend(21) = Device.DevicePara(ParaNames.AutoTime).Value
             End If
             'MaskAlarmTime
-            If Device.DevicePara(ParaNames.MaskAlarmTime).Changed = 1 Then
+            If Device.DevicePara(ParaNames.MaskAlarmTime).Changed = ParaChangedState.Changed Then
                 ParaSend(22) = Device.DevicePara(ParaNames.MaskAlarmTime).Value
             End If
 
             'PressStep
-            If Device.DevicePara(ParaNames.PressStep).Changed = 1 Then
+            If Device.DevicePara(ParaNames.PressStep).Changed = ParaChangedState.Changed Then
                 ParaSend(24) = Device.DevicePara(ParaNames.PressStep).Value
             End If
 
             'PinCode
-            If Device.DevicePara(ParaNames.PinCode).Changed = 1 Or Device.DevicePara(ParaNames.PinState).Changed = 1 Then
+            If Device.DevicePara(ParaNames.PinCode).Changed = ParaChangedState.Changed Or Device.DevicePara(ParaNames.PinState).Changed = ParaChangedState.Changed Then
                 ParaSend(37) = CByte(Device.DevicePara(ParaNames.PinCode).Value Mod 256)
                 ParaSend(38) = CByte(Device.DevicePara(ParaNames.PinCode).Value \ 256)
                 ' Bit 6 of byte 38 is set when PinState is 0 and left clear when it is 1. For
@@ -661,13 +661,13 @@ Public Class AutoTREND1302
             End If
 
             'AutoPress
-            If Device.DevicePara(ParaNames.AutoPress).Changed = 1 Then
+            If Device.DevicePara(ParaNames.AutoPress).Changed = ParaChangedState.Changed Then
                 ParaSend(41) = CByte(Device.DevicePara(ParaNames.AutoPress).Value Mod 256)
                 ParaSend(42) = CByte(Device.DevicePara(ParaNames.AutoPress).Value \ 256)
             End If
 
             'Maske Lufverlusat
-            If Device.DevicePara(ParaNames.MaskAlarmPress).Changed = 1 Or Device.DevicePara(ParaNames.MaskAlarmState).Changed = 1 Then
+            If Device.DevicePara(ParaNames.MaskAlarmPress).Changed = ParaChangedState.Changed Or Device.DevicePara(ParaNames.MaskAlarmState).Changed = ParaChangedState.Changed Then
                 ' State 0 sends pressure 0, which the read side turns back into state 0.
                 If Device.DevicePara(ParaNames.MaskAlarmState).Value = 0 Then
                     ParaSend(43) = 0
@@ -679,7 +679,7 @@ Public Class AutoTREND1302
             End If
 
             'Anzeigetext
-            If Device.DevicePara(ParaNames.IntroText).Changed = 1 Then
+            If Device.DevicePara(ParaNames.IntroText).Changed = ParaChangedState.Changed Then
                 i = InStr(Device.DevicePara(ParaNames.IntroText).Value, vbCrLf)
                 If i = 0 Then
                     Str1 = Device.DevicePara(ParaNames.IntroText).Value
@@ -732,7 +732,7 @@ Public Class AutoTREND1302
                 ' Changed flags, so a pending edit to one of them is packed along with the
                 ' defaults.
                 If Device.DevicePara(i).Factory = True Then
-                    Device.DevicePara(i).Changed = 1
+                    Device.DevicePara(i).Changed = ParaChangedState.Changed
                     Device.DevicePara(i).Value = Device.DevicePara(i).Def
                 End If
             Next i
@@ -802,13 +802,13 @@ Public Class AutoTREND1302
             ' equals its default is cleared. One that differs stays Changed and sets ErrorFlag,
             ' except index 18, which stays Changed without raising the error.
             For i = 0 To UBound(Device.DevicePara)
-                If Device.DevicePara(i).Changed = 1 And Device.DevicePara(i).Factory Then
+                If Device.DevicePara(i).Changed = ParaChangedState.Changed And Device.DevicePara(i).Factory Then
                     If Device.DevicePara(i).Def = Device.DevicePara(i).Value Then
-                        Device.DevicePara(i).Changed = 0
+                        Device.DevicePara(i).Changed = ParaChangedState.NotChanged
                     Else
                         If i <> 18 Then
                             ErrorFlag = True
-                            Device.DevicePara(i).Changed = 1
+                            Device.DevicePara(i).Changed = ParaChangedState.Changed
                         End If
                     End If
                 End If
@@ -848,11 +848,11 @@ Public Class AutoTREND1302
             ' send buffers are built.
             PatDataSave = True
             For i = 0 To UBound(Device.PatientPara)
-                If Device.PatientPara(i).Changed = 1 Then
+                If Device.PatientPara(i).Changed = ParaChangedState.Changed Then
                     'save value 
                     Device.PatientPara(i).Saved = Device.PatientPara(i).Value
                     PatDataSave = False
-                    Device.PatientPara(i).Changed = 0
+                    Device.PatientPara(i).Changed = ParaChangedState.NotChanged
                 End If
             Next i
 

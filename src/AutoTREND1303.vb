@@ -84,7 +84,7 @@ Public Class AutoTREND1303
         Try
 
             i = ParaNames.FilterTime
-            If Device.DevicePara(i).Changed = 1 Then
+            If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                 ' Four-byte counters go low byte first, matching how WriteDeviceParameters reads
                 ' them. Example: 70000 = &H00011170 gives &H70, &H11, &H01, &H00 in bytes 57 to
                 ' 60.
@@ -96,7 +96,7 @@ Public Class AutoTREND1303
                 ParaSend(60) = CInt(tmp \ 256)
             End If
 
-            If Device.DevicePara(ParaNames.AlarmClockState).Changed = 1 Or Device.DevicePara(ParaNames.AlarmClockHour).Changed = 1 Or Device.DevicePara(ParaNames.AlarmClockMinute).Changed = 1 Then
+            If Device.DevicePara(ParaNames.AlarmClockState).Changed = ParaChangedState.Changed Or Device.DevicePara(ParaNames.AlarmClockHour).Changed = ParaChangedState.Changed Or Device.DevicePara(ParaNames.AlarmClockMinute).Changed = ParaChangedState.Changed Then
                 ' Byte 39 holds the alarm state in bit 7 and the minute in the low seven bits, so
                 ' state 1 and minute 30 give 158. State must be 0 or 1 and the minute below 128,
                 ' or the two fields run into each other. This matches the split at reading time.
@@ -104,13 +104,13 @@ Public Class AutoTREND1303
                 ParaSend(40) = CInt(Device.DevicePara(ParaNames.AlarmClockHour).Value)
             End If
 
-            If Device.DevicePara(ParaNames.AlarmClockSlumber).Changed = 1 Then
+            If Device.DevicePara(ParaNames.AlarmClockSlumber).Changed = ParaChangedState.Changed Then
                 ParaSend(23) = CInt(Device.DevicePara(ParaNames.AlarmClockSlumber).Value)
             End If
 
             ' A change of the seconds alone does not trigger this block, but the current seconds
             ' value is sent whenever it runs. Bytes 0 and 4 always get 0 and 255.
-            If Device.DevicePara(ParaNames.TimeMinute).Changed = 1 Or Device.DevicePara(ParaNames.TimeHour).Changed = 1 Or Device.DevicePara(ParaNames.DateDay).Changed = 1 Or Device.DevicePara(ParaNames.DateMonth).Changed = 1 Or Device.DevicePara(ParaNames.DateYear).Changed = 1 Then
+            If Device.DevicePara(ParaNames.TimeMinute).Changed = ParaChangedState.Changed Or Device.DevicePara(ParaNames.TimeHour).Changed = ParaChangedState.Changed Or Device.DevicePara(ParaNames.DateDay).Changed = ParaChangedState.Changed Or Device.DevicePara(ParaNames.DateMonth).Changed = ParaChangedState.Changed Or Device.DevicePara(ParaNames.DateYear).Changed = ParaChangedState.Changed Then
                 ParaSend(0) = 0
                 ParaSend(1) = Device.DevicePara(ParaNames.TimeSecond).Value
                 ParaSend(2) = Device.DevicePara(ParaNames.TimeMinute).Value
@@ -129,7 +129,7 @@ Public Class AutoTREND1303
             If ServiceMode >= 1 Then
 
                 i = ParaNames.StandByTime
-                If Device.DevicePara(i).Changed = 1 Then
+                If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                     ParaSend(45) = CInt(Device.DevicePara(i).Value Mod 256)
                     tmp = Device.DevicePara(i).Value \ 256
                     ParaSend(46) = CInt(tmp Mod 256)
@@ -139,7 +139,7 @@ Public Class AutoTREND1303
                 End If
 
                 i = ParaNames.BlowerTime
-                If Device.DevicePara(i).Changed = 1 Then
+                If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                     ParaSend(49) = CInt(Device.DevicePara(i).Value Mod 256)
                     tmp = Device.DevicePara(i).Value \ 256
                     ParaSend(50) = CInt(tmp Mod 256)
@@ -149,7 +149,7 @@ Public Class AutoTREND1303
                 End If
 
                 i = ParaNames.TherapyTime
-                If Device.DevicePara(i).Changed = 1 Then
+                If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                     ParaSend(53) = CInt(Device.DevicePara(i).Value Mod 256)
                     tmp = Device.DevicePara(i).Value \ 256
                     ParaSend(54) = CInt(tmp Mod 256)
@@ -159,7 +159,7 @@ Public Class AutoTREND1303
                 End If
 
                 i = ParaNames.BlowerCycle
-                If Device.DevicePara(i).Changed = 1 Then
+                If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                     ParaSend(65) = CInt(Device.DevicePara(i).Value Mod 256)
                     tmp = Device.DevicePara(i).Value \ 256
                     ParaSend(66) = CInt(tmp Mod 256)
@@ -169,7 +169,7 @@ Public Class AutoTREND1303
                 End If
 
                 i = ParaNames.FilterCycle
-                If Device.DevicePara(i).Changed = 1 Then
+                If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                     ParaSend(69) = CInt(Device.DevicePara(i).Value Mod 256)
                     tmp = Device.DevicePara(i).Value \ 256
                     ParaSend(70) = CInt(tmp Mod 256)
@@ -179,7 +179,7 @@ Public Class AutoTREND1303
                 End If
 
                 i = ParaNames.StandByServiceTime
-                If Device.DevicePara(i).Changed = 1 Then
+                If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                     ParaSend(145) = CInt(Device.DevicePara(i).Value Mod 256)
                     tmp = Device.DevicePara(i).Value \ 256
                     ParaSend(146) = CInt(tmp Mod 256)
@@ -189,7 +189,7 @@ Public Class AutoTREND1303
                 End If
 
                 i = ParaNames.BlowerServiceTime
-                If Device.DevicePara(i).Changed = 1 Then
+                If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                     ParaSend(149) = CInt(Device.DevicePara(i).Value Mod 256)
                     tmp = Device.DevicePara(i).Value \ 256
                     ParaSend(150) = CInt(tmp Mod 256)
@@ -226,21 +226,21 @@ Public Class AutoTREND1303
 
 
                     i = ParaNames.DisplayIntro
-                    If Device.DevicePara(i).Changed = 1 Then ParaSend(16) = CInt(Device.DevicePara(i).Value)
+                    If Device.DevicePara(i).Changed = ParaChangedState.Changed Then ParaSend(16) = CInt(Device.DevicePara(i).Value)
                     i = ParaNames.DisplaySWVersion
-                    If Device.DevicePara(i).Changed = 1 Then ParaSend(17) = CInt(Device.DevicePara(i).Value)
+                    If Device.DevicePara(i).Changed = ParaChangedState.Changed Then ParaSend(17) = CInt(Device.DevicePara(i).Value)
 
                     i = ParaNames.DisplayTherapy
-                    If Device.DevicePara(i).Changed = 1 Then ParaSend(18) = CInt(Device.DevicePara(i).Value)
+                    If Device.DevicePara(i).Changed = ParaChangedState.Changed Then ParaSend(18) = CInt(Device.DevicePara(i).Value)
 
                     i = ParaNames.EEPROMStorage
-                    If Device.DevicePara(i).Changed = 1 Then ParaSend(19) = CInt(Device.DevicePara(i).Value)
+                    If Device.DevicePara(i).Changed = ParaChangedState.Changed Then ParaSend(19) = CInt(Device.DevicePara(i).Value)
 
                     i = ParaNames.DisplayParameter
-                    If Device.DevicePara(i).Changed = 1 Then ParaSend(20) = CInt(Device.DevicePara(i).Value)
+                    If Device.DevicePara(i).Changed = ParaChangedState.Changed Then ParaSend(20) = CInt(Device.DevicePara(i).Value)
 
                     i = ParaNames.StandByCycle
-                    If Device.DevicePara(i).Changed = 1 Then
+                    If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                         ParaSend(61) = CInt(Device.DevicePara(i).Value Mod 256)
                         tmp = Device.DevicePara(i).Value \ 256
                         ParaSend(62) = CInt(tmp Mod 256)
@@ -250,7 +250,7 @@ Public Class AutoTREND1303
                     End If
 
                     i = ParaNames.StandByRealTime
-                    If Device.DevicePara(i).Changed = 1 Then
+                    If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                         ParaSend(73) = CInt(Device.DevicePara(i).Value Mod 256)
                         tmp = Device.DevicePara(i).Value \ 256
                         ParaSend(74) = CInt(tmp Mod 256)
@@ -260,7 +260,7 @@ Public Class AutoTREND1303
                     End If
 
                     i = ParaNames.BlowerRealTime
-                    If Device.DevicePara(i).Changed = 1 Then
+                    If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                         ParaSend(77) = CInt(Device.DevicePara(i).Value Mod 256)
                         tmp = Device.DevicePara(i).Value \ 256
                         ParaSend(78) = CInt(tmp Mod 256)
@@ -613,7 +613,7 @@ Public Class AutoTREND1303
             For i = 0 To UBound(Device.DevicePara)
                 Select Case i
                     Case ParaNames.StartPress, ParaNames.MinPress, ParaNames.MaxPress, ParaNames.SoftPressAPAP, ParaNames.Mode, ParaNames.PressCPAP, ParaNames.SoftPressCPAP
-                        If Device.DevicePara(i).Changed = 1 Then
+                        If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                             changedModePress = True
                         End If
                 End Select
@@ -638,29 +638,29 @@ Public Class AutoTREND1303
 
             End If
 
-            If Device.DevicePara(ParaNames.Language).Changed = 1 Then ParaSend(8) = CInt(Device.DevicePara(ParaNames.Language).Value)
-            If Device.DevicePara(ParaNames.AutoState).Changed = 1 Then ParaSend(10) = CInt(Device.DevicePara(ParaNames.AutoState).Value)
-            If Device.DevicePara(ParaNames.MaskTestTime).Changed = 1 Then ParaSend(11) = CInt(Device.DevicePara(ParaNames.MaskTestTime).Value)
-            If Device.DevicePara(ParaNames.SoftStartTime).Changed = 1 Then ParaSend(12) = CInt(Device.DevicePara(ParaNames.SoftStartTime).Value)
-            If Device.DevicePara(ParaNames.HeatingStep).Changed = 1 Then ParaSend(13) = CInt(Device.DevicePara(ParaNames.HeatingStep).Value)
-            If Device.DevicePara(ParaNames.AutoTime).Changed = 1 Then ParaSend(21) = CInt(Device.DevicePara(ParaNames.AutoTime).Value)
-            If Device.DevicePara(ParaNames.MaskAlarmTime).Changed = 1 Then ParaSend(22) = CInt(Device.DevicePara(ParaNames.MaskAlarmTime).Value)
-            If Device.DevicePara(ParaNames.PressStep).Changed = 1 Then ParaSend(24) = CInt(Device.DevicePara(ParaNames.PressStep).Value)
+            If Device.DevicePara(ParaNames.Language).Changed = ParaChangedState.Changed Then ParaSend(8) = CInt(Device.DevicePara(ParaNames.Language).Value)
+            If Device.DevicePara(ParaNames.AutoState).Changed = ParaChangedState.Changed Then ParaSend(10) = CInt(Device.DevicePara(ParaNames.AutoState).Value)
+            If Device.DevicePara(ParaNames.MaskTestTime).Changed = ParaChangedState.Changed Then ParaSend(11) = CInt(Device.DevicePara(ParaNames.MaskTestTime).Value)
+            If Device.DevicePara(ParaNames.SoftStartTime).Changed = ParaChangedState.Changed Then ParaSend(12) = CInt(Device.DevicePara(ParaNames.SoftStartTime).Value)
+            If Device.DevicePara(ParaNames.HeatingStep).Changed = ParaChangedState.Changed Then ParaSend(13) = CInt(Device.DevicePara(ParaNames.HeatingStep).Value)
+            If Device.DevicePara(ParaNames.AutoTime).Changed = ParaChangedState.Changed Then ParaSend(21) = CInt(Device.DevicePara(ParaNames.AutoTime).Value)
+            If Device.DevicePara(ParaNames.MaskAlarmTime).Changed = ParaChangedState.Changed Then ParaSend(22) = CInt(Device.DevicePara(ParaNames.MaskAlarmTime).Value)
+            If Device.DevicePara(ParaNames.PressStep).Changed = ParaChangedState.Changed Then ParaSend(24) = CInt(Device.DevicePara(ParaNames.PressStep).Value)
             ' The PIN goes low byte into 37 and high byte into 38. With the PIN at most 2047 the
             ' high byte is at most 7, which leaves bit 6 free. That bit is set (adding 64) when
             ' PinState is 0. Example: PIN 1234 with PinState 0 gives 210 and 68.
-            If Device.DevicePara(ParaNames.PinCode).Changed = 1 Or Device.DevicePara(ParaNames.PinState).Changed = 1 Then
+            If Device.DevicePara(ParaNames.PinCode).Changed = ParaChangedState.Changed Or Device.DevicePara(ParaNames.PinState).Changed = ParaChangedState.Changed Then
                 ParaSend(37) = CInt(Device.DevicePara(ParaNames.PinCode).Value Mod 256)
                 ParaSend(38) = CInt(Device.DevicePara(ParaNames.PinCode).Value \ 256)
                 ' range PIN 0..2047
                 ParaSend(38) = ParaSend(38) + (1 - Device.DevicePara(ParaNames.PinState).Value) * 64
             End If
-            If Device.DevicePara(ParaNames.AutoPress).Changed = 1 Then
+            If Device.DevicePara(ParaNames.AutoPress).Changed = ParaChangedState.Changed Then
                 ParaSend(41) = CInt(Device.DevicePara(ParaNames.AutoPress).Value Mod 256)
                 ParaSend(42) = CInt(Device.DevicePara(ParaNames.AutoPress).Value \ 256)
             End If
             ' State 0 sends pressure 0, which the reader turns back into state 0.
-            If Device.DevicePara(ParaNames.MaskAlarmPress).Changed = 1 Or Device.DevicePara(ParaNames.MaskAlarmState).Changed = 1 Then
+            If Device.DevicePara(ParaNames.MaskAlarmPress).Changed = ParaChangedState.Changed Or Device.DevicePara(ParaNames.MaskAlarmState).Changed = ParaChangedState.Changed Then
                 If Device.DevicePara(ParaNames.MaskAlarmState).Value = 0 Then
                     ParaSend(43) = 0
                     ParaSend(44) = 0
@@ -670,7 +670,7 @@ Public Class AutoTREND1303
                 End If
             End If
 
-            If Device.DevicePara(ParaNames.IntroText).Changed = 1 Then
+            If Device.DevicePara(ParaNames.IntroText).Changed = ParaChangedState.Changed Then
                 ' Only the first line break (two characters) is cut out; i + 2 resumes just after
                 ' it.
                 i = InStr(CStr(Device.DevicePara(ParaNames.IntroText).Value), vbCrLf)
@@ -711,7 +711,7 @@ Public Class AutoTREND1303
                 Next
             End If
 
-            If Device.DevicePara(ParaNames.ExistingLanguage).Changed = 1 Then
+            If Device.DevicePara(ParaNames.ExistingLanguage).Changed = ParaChangedState.Changed Then
                 ParaSend(153) = 2
                 ParaSend(154) = 0
                 ParaSend(155) = 0
@@ -721,7 +721,7 @@ Public Class AutoTREND1303
             saveRCIParameter(ParaNames.MenuType, ParaSend)
             saveRCIParameter(ParaNames.MenuTypeChangeBlocked, ParaSend)
 
-            If Device.DevicePara(ParaNames.FlexLevel).Changed = 1 Then ParaSend(158) = CInt(Device.DevicePara(ParaNames.FlexLevel).Value)
+            If Device.DevicePara(ParaNames.FlexLevel).Changed = ParaChangedState.Changed Then ParaSend(158) = CInt(Device.DevicePara(ParaNames.FlexLevel).Value)
 
         Catch ex As Exception
             If Debugvar = True Then ErrorMessage("WriteParaSend, " & ex.ToString(), "AutoTREND.vb")
@@ -745,7 +745,7 @@ Public Class AutoTREND1303
 
             For i = 0 To UBound(Device.DevicePara)
                 If Device.DevicePara(i).Factory = True Then
-                    Device.DevicePara(i).Changed = 1
+                    Device.DevicePara(i).Changed = ParaChangedState.Changed
                     Device.DevicePara(i).Value = Device.DevicePara(i).Def
                 End If
             Next i
@@ -809,12 +809,12 @@ Public Class AutoTREND1303
                 MsgBox(PRFrmMain.IniLng(4) & "1060" & vbCrLf & PRFrmMain.IniLng(34) & vbCrLf & PRFrmMain.IniLng(35), MsgBoxStyle.Exclamation, ProgName)
             End If
             For i = 0 To UBound(Device.DevicePara)
-                If (Device.DevicePara(i).Changed = 1) And (Device.DevicePara(i).Factory = True) Then
+                If (Device.DevicePara(i).Changed = ParaChangedState.Changed) And (Device.DevicePara(i).Factory = True) Then
                     If Device.DevicePara(i).Def = Device.DevicePara(i).Value Then
-                        Device.DevicePara(i).Changed = 0
+                        Device.DevicePara(i).Changed = ParaChangedState.NotChanged
                     ElseIf i <> 18 Then
                         hrerr = True
-                        Device.DevicePara(i).Changed = 1
+                        Device.DevicePara(i).Changed = ParaChangedState.Changed
                     End If
                 End If
             Next i
@@ -851,10 +851,10 @@ Public Class AutoTREND1303
         Try
             PatDataSave = True
             For p = 0 To UBound(Device.PatientPara)
-                If Device.PatientPara(p).Changed = 1 Then
+                If Device.PatientPara(p).Changed = ParaChangedState.Changed Then
                     Device.PatientPara(p).Saved = Device.PatientPara(p).Value
                     PatDataSave = False
-                    Device.PatientPara(p).Changed = 0
+                    Device.PatientPara(p).Changed = ParaChangedState.NotChanged
                 End If
             Next
             DesignView(prFrmPatient)

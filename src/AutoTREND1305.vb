@@ -89,7 +89,7 @@ Public Class AutoTREND1305
         Try
 
 
-            If DevicePara(ParaNames.FilterTime).Changed = 1 Then
+            If DevicePara(ParaNames.FilterTime).Changed = ParaChangedState.Changed Then
 
                 ' 32-bit little-endian split, lowest byte first, matching the read in
                 ' WriteDeviceParameters: 70000 goes out as 112, 17, 1, 0. Every counter below
@@ -108,7 +108,7 @@ Public Class AutoTREND1305
 
             End If
 
-            If DevicePara(ParaNames.AlarmClockState).Changed = 1 Or DevicePara(ParaNames.AlarmClockHour).Changed = 1 Or DevicePara(ParaNames.AlarmClockMinute).Changed = 1 Then
+            If DevicePara(ParaNames.AlarmClockState).Changed = ParaChangedState.Changed Or DevicePara(ParaNames.AlarmClockHour).Changed = ParaChangedState.Changed Or DevicePara(ParaNames.AlarmClockMinute).Changed = ParaChangedState.Changed Then
 
                 ' Byte 39 packs the alarm state into bit 7 and the minute into the low seven
                 ' bits: state 1, minute 30 gives 158. All three alarm fields are resent when
@@ -119,7 +119,7 @@ Public Class AutoTREND1305
 
             End If
 
-            If DevicePara(ParaNames.AlarmClockSlumber).Changed = 1 Then
+            If DevicePara(ParaNames.AlarmClockSlumber).Changed = ParaChangedState.Changed Then
 
                 ParaSend(23) = DevicePara(ParaNames.AlarmClockSlumber).Value
 
@@ -128,7 +128,7 @@ Public Class AutoTREND1305
             ' The whole clock block is resent when minute, hour or any date field changes, and
             ' the current second goes along with it. A change to TimeSecond alone sends
             ' nothing. Byte 4 is always &HFF here.
-            If DevicePara(ParaNames.TimeMinute).Changed = 1 Or DevicePara(ParaNames.TimeHour).Changed = 1 Or DevicePara(ParaNames.DateDay).Changed = 1 Or DevicePara(ParaNames.DateMonth).Changed = 1 Or DevicePara(ParaNames.DateYear).Changed = 1 Then
+            If DevicePara(ParaNames.TimeMinute).Changed = ParaChangedState.Changed Or DevicePara(ParaNames.TimeHour).Changed = ParaChangedState.Changed Or DevicePara(ParaNames.DateDay).Changed = ParaChangedState.Changed Or DevicePara(ParaNames.DateMonth).Changed = ParaChangedState.Changed Or DevicePara(ParaNames.DateYear).Changed = ParaChangedState.Changed Then
 
                 ParaSend(0) = 0
                 ParaSend(1) = DevicePara(ParaNames.TimeSecond).Value
@@ -154,7 +154,7 @@ Public Class AutoTREND1305
 
                 i = ParaNames.StandByTime
 
-                If DevicePara(i).Changed = 1 Then
+                If DevicePara(i).Changed = ParaChangedState.Changed Then
 
                     ParaSend(45) = DevicePara(i).Value Mod 256
                     Dim TestByte As Integer = DevicePara(i).Value \ 256
@@ -167,7 +167,7 @@ Public Class AutoTREND1305
 
                 i = ParaNames.BlowerTime
 
-                If DevicePara(i).Changed = 1 Then
+                If DevicePara(i).Changed = ParaChangedState.Changed Then
 
                     ParaSend(49) = DevicePara(i).Value Mod 256
                     Dim TestByte As Integer = DevicePara(i).Value \ 256
@@ -180,7 +180,7 @@ Public Class AutoTREND1305
 
                 i = ParaNames.TherapyTime
 
-                If DevicePara(i).Changed = 1 Then
+                If DevicePara(i).Changed = ParaChangedState.Changed Then
 
                     ParaSend(53) = DevicePara(i).Value Mod 256
                     Dim TestByte As Integer = DevicePara(i).Value \ 256
@@ -193,7 +193,7 @@ Public Class AutoTREND1305
 
                 i = ParaNames.BlowerCycle
 
-                If DevicePara(i).Changed = 1 Then
+                If DevicePara(i).Changed = ParaChangedState.Changed Then
 
                     ParaSend(65) = DevicePara(i).Value Mod 256
                     Dim TestByte As Integer = DevicePara(i).Value \ 256
@@ -206,7 +206,7 @@ Public Class AutoTREND1305
 
                 i = ParaNames.FilterCycle
 
-                If DevicePara(i).Changed = 1 Then
+                If DevicePara(i).Changed = ParaChangedState.Changed Then
 
                     ParaSend(69) = DevicePara(i).Value Mod 256
                     Dim TestByte As Integer = DevicePara(i).Value \ 256
@@ -219,7 +219,7 @@ Public Class AutoTREND1305
 
                 i = ParaNames.StandByServiceTime
 
-                If DevicePara(i).Changed = 1 Then
+                If DevicePara(i).Changed = ParaChangedState.Changed Then
 
                     ParaSend(145) = DevicePara(i).Value Mod 256
                     Dim TestByte As Integer = DevicePara(i).Value \ 256
@@ -232,7 +232,7 @@ Public Class AutoTREND1305
 
                 i = ParaNames.BlowerServiceTime
 
-                If DevicePara(i).Changed = 1 Then
+                If DevicePara(i).Changed = ParaChangedState.Changed Then
 
                     ParaSend(149) = DevicePara(i).Value Mod 256
                     Dim TestByte As Integer = DevicePara(i).Value \ 256
@@ -286,7 +286,7 @@ Public Class AutoTREND1305
 
                     i = ParaNames.DisplayIntro
 
-                    If DevicePara(i).Changed = 1 Then
+                    If DevicePara(i).Changed = ParaChangedState.Changed Then
 
                         ParaSend(16) = DevicePara(i).Value
 
@@ -294,7 +294,7 @@ Public Class AutoTREND1305
 
                     i = ParaNames.DisplaySWVersion
 
-                    If DevicePara(i).Changed = 1 Then
+                    If DevicePara(i).Changed = ParaChangedState.Changed Then
 
                         ParaSend(17) = DevicePara(i).Value
 
@@ -302,7 +302,7 @@ Public Class AutoTREND1305
 
                     i = ParaNames.DisplayTherapy
 
-                    If DevicePara(i).Changed = 1 Then
+                    If DevicePara(i).Changed = ParaChangedState.Changed Then
 
                         ParaSend(18) = DevicePara(i).Value
 
@@ -310,7 +310,7 @@ Public Class AutoTREND1305
 
                     i = ParaNames.EEPROMStorage
 
-                    If DevicePara(i).Changed = 1 Then
+                    If DevicePara(i).Changed = ParaChangedState.Changed Then
 
                         ParaSend(19) = DevicePara(i).Value
 
@@ -318,7 +318,7 @@ Public Class AutoTREND1305
 
                     i = ParaNames.DisplayParameter
 
-                    If DevicePara(i).Changed = 1 Then
+                    If DevicePara(i).Changed = ParaChangedState.Changed Then
 
                         ParaSend(20) = DevicePara(i).Value
 
@@ -326,7 +326,7 @@ Public Class AutoTREND1305
 
                     i = ParaNames.StandByCycle
 
-                    If DevicePara(i).Changed = 1 Then
+                    If DevicePara(i).Changed = ParaChangedState.Changed Then
 
                         ParaSend(61) = DevicePara(i).Value Mod 256
                         Dim TestByte As Integer = DevicePara(i).Value \ 256
@@ -339,7 +339,7 @@ Public Class AutoTREND1305
 
                     i = ParaNames.StandByRealTime
 
-                    If DevicePara(i).Changed = 1 Then
+                    If DevicePara(i).Changed = ParaChangedState.Changed Then
 
                         ParaSend(73) = DevicePara(i).Value Mod 256
                         Dim TestByte As Integer = DevicePara(i).Value \ 256
@@ -352,7 +352,7 @@ Public Class AutoTREND1305
 
                     i = ParaNames.BlowerRealTime
 
-                    If DevicePara(i).Changed = 1 Then
+                    If DevicePara(i).Changed = ParaChangedState.Changed Then
 
                         ParaSend(77) = DevicePara(i).Value Mod 256
                         Dim TestByte As Integer = DevicePara(i).Value \ 256
@@ -906,7 +906,7 @@ Public Class AutoTREND1305
                     ' changed, all seven fields are rewritten from their current values.
                     Case ParaNames.StartPress, ParaNames.MinPress, ParaNames.MaxPress, ParaNames.SoftPressAPAP, ParaNames.Mode, ParaNames.PressCPAP, ParaNames.SoftPressCPAP
 
-                        If DevicePara(i).Changed = 1 Then density8 = True
+                        If DevicePara(i).Changed = ParaChangedState.Changed Then density8 = True
 
                 End Select
 
@@ -930,55 +930,55 @@ Public Class AutoTREND1305
 
             End If
 
-            If DevicePara(ParaNames.Language).Changed = 1 Then
+            If DevicePara(ParaNames.Language).Changed = ParaChangedState.Changed Then
 
                 ParaSend(8) = DevicePara(ParaNames.Language).Value
 
             End If
 
-            If DevicePara(ParaNames.AutoState).Changed = 1 Then
+            If DevicePara(ParaNames.AutoState).Changed = ParaChangedState.Changed Then
 
                 ParaSend(10) = DevicePara(ParaNames.AutoState).Value
 
             End If
 
-            If DevicePara(ParaNames.MaskTestTime).Changed = 1 Then
+            If DevicePara(ParaNames.MaskTestTime).Changed = ParaChangedState.Changed Then
 
                 ParaSend(11) = DevicePara(ParaNames.MaskTestTime).Value
 
             End If
 
-            If DevicePara(ParaNames.SoftStartTime).Changed = 1 Then
+            If DevicePara(ParaNames.SoftStartTime).Changed = ParaChangedState.Changed Then
 
                 ParaSend(12) = DevicePara(ParaNames.SoftStartTime).Value
 
             End If
 
-            If DevicePara(ParaNames.HeatingStep).Changed = 1 Then
+            If DevicePara(ParaNames.HeatingStep).Changed = ParaChangedState.Changed Then
 
                 ParaSend(13) = DevicePara(ParaNames.HeatingStep).Value
 
             End If
 
-            If DevicePara(ParaNames.AutoTime).Changed = 1 Then
+            If DevicePara(ParaNames.AutoTime).Changed = ParaChangedState.Changed Then
 
                 ParaSend(21) = DevicePara(ParaNames.AutoTime).Value
 
             End If
 
-            If DevicePara(ParaNames.MaskAlarmTime).Changed = 1 Then
+            If DevicePara(ParaNames.MaskAlarmTime).Changed = ParaChangedState.Changed Then
 
                 ParaSend(22) = DevicePara(ParaNames.MaskAlarmTime).Value
 
             End If
 
-            If DevicePara(ParaNames.PressStep).Changed = 1 Then
+            If DevicePara(ParaNames.PressStep).Changed = ParaChangedState.Changed Then
 
                 ParaSend(24) = DevicePara(ParaNames.PressStep).Value
 
             End If
 
-            If DevicePara(ParaNames.PinCode).Changed = 1 Or DevicePara(ParaNames.PinState).Changed = 1 Then
+            If DevicePara(ParaNames.PinCode).Changed = ParaChangedState.Changed Or DevicePara(ParaNames.PinState).Changed = ParaChangedState.Changed Then
 
                 ' PIN code sits in bytes 37 and 38, low byte first, and bit 6 of byte 38 is
                 ' set when PinState is 0. Code 1234 with state 0 gives 210 and 68; with state
@@ -989,14 +989,14 @@ Public Class AutoTREND1305
 
             End If
 
-            If DevicePara(ParaNames.AutoPress).Changed = 1 Then
+            If DevicePara(ParaNames.AutoPress).Changed = ParaChangedState.Changed Then
 
                 ParaSend(41) = DevicePara(ParaNames.AutoPress).Value Mod 256
                 ParaSend(42) = DevicePara(ParaNames.AutoPress).Value \ 256
 
             End If
 
-            If DevicePara(ParaNames.MaskAlarmPress).Changed = 1 Or DevicePara(ParaNames.MaskAlarmState).Changed = 1 Then
+            If DevicePara(ParaNames.MaskAlarmPress).Changed = ParaChangedState.Changed Or DevicePara(ParaNames.MaskAlarmState).Changed = ParaChangedState.Changed Then
 
                 ' Alarm off is encoded as pressure 0, which WriteDeviceParameters reads back
                 ' as state 0.
@@ -1014,7 +1014,7 @@ Public Class AutoTREND1305
 
             End If
 
-            If DevicePara(ParaNames.IntroText).Changed = 1 Then
+            If DevicePara(ParaNames.IntroText).Changed = ParaChangedState.Changed Then
 
                 Buffer64 = InStr(DevicePara(ParaNames.IntroText).Value, vbCrLf)
 
@@ -1082,7 +1082,7 @@ Public Class AutoTREND1305
 
             End If
 
-            If DevicePara(ParaNames.ExistingLanguage).Changed = 1 Then
+            If DevicePara(ParaNames.ExistingLanguage).Changed = ParaChangedState.Changed Then
 
                 ' Any change to ExistingLanguage sends the fixed value 2 as a 4-byte
                 ' little-endian number, whatever the parameter holds.
@@ -1097,7 +1097,7 @@ Public Class AutoTREND1305
             saveRCIParameter(ParaNames.MenuTypeChangeBlocked, ParaSend)
 
             ' FlexLevel occupies byte 158, the last byte of the buffer.
-            If DevicePara(ParaNames.FlexLevel).Changed = 1 Then
+            If DevicePara(ParaNames.FlexLevel).Changed = ParaChangedState.Changed Then
 
                 ParaSend(158) = DevicePara(ParaNames.FlexLevel).Value
 
@@ -1131,7 +1131,7 @@ Public Class AutoTREND1305
 
                 If DevicePara(Buffer).Factory Then
 
-                    DevicePara(Buffer).Changed = 1
+                    DevicePara(Buffer).Changed = ParaChangedState.Changed
                     DevicePara(Buffer).Value = DevicePara(Buffer).Def
 
                 End If
@@ -1218,11 +1218,11 @@ Public Class AutoTREND1305
             ' entry here, since a failed write or read has already left the method.
             For Buffer = 0 To UBound(DevicePara)
 
-                If (DevicePara(Buffer).Changed = 1) And (DevicePara(Buffer).Factory) Then
+                If (DevicePara(Buffer).Changed = ParaChangedState.Changed) And (DevicePara(Buffer).Factory) Then
 
                     If DevicePara(Buffer).Def = DevicePara(Buffer).Value Then
 
-                        DevicePara(Buffer).Changed = 0
+                        DevicePara(Buffer).Changed = ParaChangedState.NotChanged
 
                     Else
 
@@ -1230,7 +1230,7 @@ Public Class AutoTREND1305
 
                             ErrorFlag = True
 
-                            DevicePara(Buffer).Changed = 1
+                            DevicePara(Buffer).Changed = ParaChangedState.Changed
 
                         End If
 
@@ -1279,11 +1279,11 @@ Public Class AutoTREND1305
 
             For Buffer = 0 To UBound(PatientPara)
 
-                If PatientPara(Buffer).Changed = 1 Then
+                If PatientPara(Buffer).Changed = ParaChangedState.Changed Then
 
                     PatientPara(Buffer).Saved = PatientPara(Buffer).Value
                     PatDataSave = False
-                    PatientPara(Buffer).Changed = 0
+                    PatientPara(Buffer).Changed = ParaChangedState.NotChanged
 
                 End If
 

@@ -65,7 +65,7 @@ Public Class AutoTREND1501
         Try
             'Filterzeit
             i = ParaNames.FilterTime
-            If Device.DevicePara(i).Changed = 1 Then
+            If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                 ParaSend(57) = Device.DevicePara(i).Value Mod 256
                 i = Device.DevicePara(i).Value \ 256
                 ParaSend(58) = i Mod 256
@@ -75,7 +75,7 @@ Public Class AutoTREND1501
             End If
 
             'Alarmzeit
-            If Device.DevicePara(ParaNames.AlarmClockState).Changed = 1 Or Device.DevicePara(ParaNames.AlarmClockHour).Changed = 1 Or Device.DevicePara(ParaNames.AlarmClockMinute).Changed = 1 Then
+            If Device.DevicePara(ParaNames.AlarmClockState).Changed = ParaChangedState.Changed Or Device.DevicePara(ParaNames.AlarmClockHour).Changed = ParaChangedState.Changed Or Device.DevicePara(ParaNames.AlarmClockMinute).Changed = ParaChangedState.Changed Then
                 ' This is the reverse of the split in WriteDeviceParameters: state in bit 7,
                 ' minute below it. State 1 at minute 30 gives 158. To fit one byte, the state must
                 ' be 0 or 1 and the minute below 128.
@@ -84,12 +84,12 @@ Public Class AutoTREND1501
 
             End If
 
-            If Device.DevicePara(ParaNames.AlarmClockSlumber).Changed = 1 Then
+            If Device.DevicePara(ParaNames.AlarmClockSlumber).Changed = ParaChangedState.Changed Then
                 ParaSend(23) = Device.DevicePara(ParaNames.AlarmClockSlumber).Value
             End If
 
             'Time-Date
-            If Device.DevicePara(ParaNames.TimeMinute).Changed = 1 Or Device.DevicePara(ParaNames.TimeHour).Changed = 1 Or Device.DevicePara(ParaNames.DateDay).Changed = 1 Or Device.DevicePara(ParaNames.DateMonth).Changed = 1 Or Device.DevicePara(ParaNames.DateYear).Changed = 1 Then
+            If Device.DevicePara(ParaNames.TimeMinute).Changed = ParaChangedState.Changed Or Device.DevicePara(ParaNames.TimeHour).Changed = ParaChangedState.Changed Or Device.DevicePara(ParaNames.DateDay).Changed = ParaChangedState.Changed Or Device.DevicePara(ParaNames.DateMonth).Changed = ParaChangedState.Changed Or Device.DevicePara(ParaNames.DateYear).Changed = ParaChangedState.Changed Then
                 ParaSend(0) = 0
                 ParaSend(1) = Device.DevicePara(ParaNames.TimeSecond).Value
                 ParaSend(2) = Device.DevicePara(ParaNames.TimeMinute).Value
@@ -108,7 +108,7 @@ Public Class AutoTREND1501
             If Deklarationen.ServiceMode >= 1 Then
                 'Standbyzeit
                 i = ParaNames.StandByTime
-                If Device.DevicePara(i).Changed = 1 Then
+                If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                     ParaSend(45) = Device.DevicePara(i).Value Mod 256
                     i = Device.DevicePara(i).Value \ 256
                     ParaSend(46) = i Mod 256
@@ -119,7 +119,7 @@ Public Class AutoTREND1501
 
                 'Gebläsezeit
                 i = ParaNames.BlowerTime
-                If Device.DevicePara(i).Changed = 1 Then
+                If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                     ParaSend(49) = Device.DevicePara(i).Value Mod 256
                     i = Device.DevicePara(i).Value \ 256
                     ParaSend(50) = i Mod 256
@@ -130,7 +130,7 @@ Public Class AutoTREND1501
 
                 'Gesamttherapiezeit
                 i = ParaNames.TherapyTime
-                If Device.DevicePara(i).Changed = 1 Then
+                If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                     ParaSend(53) = Device.DevicePara(i).Value Mod 256
                     i = Device.DevicePara(i).Value \ 256
                     ParaSend(54) = i Mod 256
@@ -141,7 +141,7 @@ Public Class AutoTREND1501
 
                 'Blower On
                 i = ParaNames.BlowerCycle
-                If Device.DevicePara(i).Changed = 1 Then
+                If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                     ParaSend(65) = Device.DevicePara(i).Value Mod 256
                     i = Device.DevicePara(i).Value \ 256
                     ParaSend(66) = i Mod 256
@@ -152,7 +152,7 @@ Public Class AutoTREND1501
 
                 'FilterCycle
                 i = ParaNames.FilterCycle
-                If Device.DevicePara(i).Changed = 1 Then
+                If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                     ParaSend(69) = Device.DevicePara(i).Value Mod 256
                     i = Device.DevicePara(i).Value \ 256
                     ParaSend(70) = i Mod 256
@@ -163,7 +163,7 @@ Public Class AutoTREND1501
 
                 'Standby-Servicetime
                 i = ParaNames.StandByServiceTime
-                If Device.DevicePara(i).Changed = 1 Then
+                If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                     ParaSend(145) = Device.DevicePara(i).Value Mod 256
                     i = Device.DevicePara(i).Value \ 256
                     ParaSend(146) = i Mod 256
@@ -174,7 +174,7 @@ Public Class AutoTREND1501
 
                 'Blower-Servicetime
                 i = ParaNames.BlowerServiceTime
-                If Device.DevicePara(i).Changed = 1 Then
+                If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                     ParaSend(149) = Device.DevicePara(i).Value Mod 256
                     i = Device.DevicePara(i).Value \ 256
                     ParaSend(150) = i Mod 256
@@ -208,37 +208,37 @@ Public Class AutoTREND1501
                 If Deklarationen.ServiceMode = 2 Then
                     'display intro visible
                     i = ParaNames.DisplayIntro
-                    If Device.DevicePara(i).Changed = 1 Then
+                    If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                         ParaSend(16) = Device.DevicePara(i).Value
                     End If
 
                     'display software version visible
                     i = ParaNames.DisplaySWVersion
-                    If Device.DevicePara(i).Changed = 1 Then
+                    If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                         ParaSend(17) = Device.DevicePara(i).Value
                     End If
 
                     'display therapy
                     i = ParaNames.DisplayTherapy
-                    If Device.DevicePara(i).Changed = 1 Then
+                    If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                         ParaSend(18) = Device.DevicePara(i).Value
                     End If
 
                     'display EEPROM storage
                     i = ParaNames.EEPROMStorage
-                    If Device.DevicePara(i).Changed = 1 Then
+                    If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                         ParaSend(19) = Device.DevicePara(i).Value
                     End If
 
                     'display parameters
                     i = ParaNames.DisplayParameter
-                    If Device.DevicePara(i).Changed = 1 Then
+                    If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                         ParaSend(20) = Device.DevicePara(i).Value
                     End If
 
                     'Standbytime
                     i = ParaNames.StandByCycle
-                    If Device.DevicePara(i).Changed = 1 Then
+                    If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
 
                         ParaSend(61) = Device.DevicePara(i).Value Mod 256
                         i = Device.DevicePara(i).Value \ 256
@@ -250,7 +250,7 @@ Public Class AutoTREND1501
 
                     'Standbytime
                     i = ParaNames.StandByRealTime
-                    If Device.DevicePara(i).Changed = 1 Then
+                    If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
 
                         ParaSend(73) = Device.DevicePara(i).Value Mod 256
                         i = Device.DevicePara(i).Value \ 256
@@ -262,7 +262,7 @@ Public Class AutoTREND1501
 
                     'Blowertime
                     i = ParaNames.BlowerRealTime
-                    If Device.DevicePara(i).Changed = 1 Then
+                    If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
 
                         ParaSend(77) = Device.DevicePara(i).Value Mod 256
                         i = Device.DevicePara(i).Value \ 256
@@ -657,7 +657,7 @@ Public Class AutoTREND1501
             For adress = 0 To UBound(Device.DevicePara)
                 Select Case adress
                     Case ParaNames.StartPress, ParaNames.MinPress, ParaNames.MaxPress, ParaNames.SoftPressAPAP, ParaNames.Mode, ParaNames.PressCPAP, ParaNames.SoftPressCPAP
-                        If Device.DevicePara(adress).Changed = 1 Then
+                        If Device.DevicePara(adress).Changed = ParaChangedState.Changed Then
                             Para = True
                         End If
                     Case Else
@@ -689,39 +689,39 @@ Public Class AutoTREND1501
             End If
 
             'Special Parameters
-            If Device.DevicePara(ParaNames.Language).Changed = 1 Then
+            If Device.DevicePara(ParaNames.Language).Changed = ParaChangedState.Changed Then
                 ParaSend(8) = Device.DevicePara(ParaNames.Language).Value
             End If
 
-            If Device.DevicePara(ParaNames.AutoState).Changed = 1 Then
+            If Device.DevicePara(ParaNames.AutoState).Changed = ParaChangedState.Changed Then
                 ParaSend(10) = Device.DevicePara(ParaNames.AutoState).Value
             End If
 
-            If Device.DevicePara(ParaNames.MaskTestTime).Changed = 1 Then
+            If Device.DevicePara(ParaNames.MaskTestTime).Changed = ParaChangedState.Changed Then
                 ParaSend(11) = Device.DevicePara(ParaNames.MaskTestTime).Value
             End If
 
-            If Device.DevicePara(ParaNames.SoftStartTime).Changed = 1 Then
+            If Device.DevicePara(ParaNames.SoftStartTime).Changed = ParaChangedState.Changed Then
                 ParaSend(12) = Device.DevicePara(ParaNames.SoftStartTime).Value
             End If
 
-            If Device.DevicePara(ParaNames.HeatingStep).Changed = 1 Then
+            If Device.DevicePara(ParaNames.HeatingStep).Changed = ParaChangedState.Changed Then
                 ParaSend(13) = Device.DevicePara(ParaNames.HeatingStep).Value
             End If
 
-            If Device.DevicePara(ParaNames.AutoTime).Changed = 1 Then
+            If Device.DevicePara(ParaNames.AutoTime).Changed = ParaChangedState.Changed Then
                 ParaSend(21) = Device.DevicePara(ParaNames.AutoTime).Value
             End If
 
-            If Device.DevicePara(ParaNames.MaskAlarmTime).Changed = 1 Then
+            If Device.DevicePara(ParaNames.MaskAlarmTime).Changed = ParaChangedState.Changed Then
                 ParaSend(22) = Device.DevicePara(ParaNames.MaskAlarmTime).Value
             End If
 
-            If Device.DevicePara(ParaNames.PressStep).Changed = 1 Then
+            If Device.DevicePara(ParaNames.PressStep).Changed = ParaChangedState.Changed Then
                 ParaSend(24) = Device.DevicePara(ParaNames.PressStep).Value
             End If
 
-            If Device.DevicePara(ParaNames.PinCode).Changed = 1 Or Device.DevicePara(ParaNames.PinState).Changed = 1 Then
+            If Device.DevicePara(ParaNames.PinCode).Changed = ParaChangedState.Changed Or Device.DevicePara(ParaNames.PinState).Changed = ParaChangedState.Changed Then
                 ParaSend(37) = Device.DevicePara(ParaNames.PinCode).Value Mod 256
                 ParaSend(38) = Device.DevicePara(ParaNames.PinCode).Value \ 256
                 ' Bit 6 of byte 38 holds the inverted PinState: state 1 adds nothing and state 0
@@ -731,13 +731,13 @@ Public Class AutoTREND1501
                 ParaSend(38) = ParaSend(38) + ((1 - Device.DevicePara(ParaNames.PinState).Value) * 64)
             End If
 
-            If Device.DevicePara(ParaNames.AutoPress).Changed = 1 Then
+            If Device.DevicePara(ParaNames.AutoPress).Changed = ParaChangedState.Changed Then
                 ParaSend(41) = Device.DevicePara(ParaNames.AutoPress).Value Mod 256
                 ParaSend(42) = Device.DevicePara(ParaNames.AutoPress).Value \ 256
             End If
 
             'Air Apnoea Mask Alarm
-            If Device.DevicePara(ParaNames.MaskAlarmPress).Changed = 1 Or Device.DevicePara(ParaNames.MaskAlarmState).Changed = 1 Then
+            If Device.DevicePara(ParaNames.MaskAlarmPress).Changed = ParaChangedState.Changed Or Device.DevicePara(ParaNames.MaskAlarmState).Changed = ParaChangedState.Changed Then
                 ' State 0 sends pressure 0, which WriteDeviceParameters reads back as the alarm
                 ' being off. The stored pressure is not sent in that case.
                 If Device.DevicePara(ParaNames.MaskAlarmState).Value = 0 Then
@@ -750,7 +750,7 @@ Public Class AutoTREND1501
             End If
 
             'Intro Text
-            If Device.DevicePara(ParaNames.IntroText).Changed = 1 Then
+            If Device.DevicePara(ParaNames.IntroText).Changed = ParaChangedState.Changed Then
                 adress = InStr(Device.DevicePara(ParaNames.IntroText).Value, vbCrLf)
 
                 If adress = 0 Then
@@ -803,7 +803,7 @@ Public Class AutoTREND1501
                 Loop
             End If
 
-            If Device.DevicePara(ParaNames.ExistingLanguage).Changed = 1 Then
+            If Device.DevicePara(ParaNames.ExistingLanguage).Changed = ParaChangedState.Changed Then
                 ParaSend(153) = 2
                 ParaSend(154) = &H0
                 ParaSend(155) = &H0
@@ -814,7 +814,7 @@ Public Class AutoTREND1501
             saveRCIParameter(ParaNames.MenuTypeChangeBlocked, ParaSend)
 
             'Flex Level
-            If Device.DevicePara(ParaNames.FlexLevel).Changed = 1 Then
+            If Device.DevicePara(ParaNames.FlexLevel).Changed = ParaChangedState.Changed Then
                 ParaSend(158) = Device.DevicePara(ParaNames.FlexLevel).Value
             End If
 
@@ -834,11 +834,11 @@ Public Class AutoTREND1501
             PatDataSave = True
 
             For i = 0 To UBound(PatientPara)
-                If PatientPara(i).Changed = 1 Then
+                If PatientPara(i).Changed = ParaChangedState.Changed Then
                     PatientPara(i).Saved = PatientPara(i).Value
 
                     PatDataSave = False
-                    PatientPara(i).Changed = 0
+                    PatientPara(i).Changed = ParaChangedState.NotChanged
                 End If
             Next
 
@@ -867,7 +867,7 @@ Public Class AutoTREND1501
         Try
             For i = 0 To UBound(Device.DevicePara)
                 If Device.DevicePara(i).Factory = True Then
-                    Device.DevicePara(i).Changed = 1
+                    Device.DevicePara(i).Changed = ParaChangedState.Changed
                     Device.DevicePara(i).Value = Device.DevicePara(i).Def
                 End If
             Next
@@ -940,13 +940,13 @@ Public Class AutoTREND1501
             ' error 1080, except index 18, which stays marked as changed but never raises the
             ' error.
             For i = 0 To UBound(Device.DevicePara)
-                If Device.DevicePara(i).Changed = 1 And Device.DevicePara(i).Factory = True Then
+                If Device.DevicePara(i).Changed = ParaChangedState.Changed And Device.DevicePara(i).Factory = True Then
                     If Device.DevicePara(i).Def = Device.DevicePara(i).Value Then
-                        Device.DevicePara(i).Changed = 0
+                        Device.DevicePara(i).Changed = ParaChangedState.NotChanged
                     Else
                         If i <> 18 Then
                             Test = True
-                            Device.DevicePara(i).Changed = 1
+                            Device.DevicePara(i).Changed = ParaChangedState.Changed
                         End If
                     End If
                 End If

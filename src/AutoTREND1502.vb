@@ -696,7 +696,7 @@ Public Class AutoTREND1502
             For Pos = 0 To UBound(DevicePara)
                 Select Case Pos
                     Case ParaNames.StartPress, ParaNames.MinPress, ParaNames.MaxPress, ParaNames.SoftPressAPAP, ParaNames.Mode, ParaNames.PressCPAP, ParaNames.SoftPressCPAP
-                        If DevicePara(Pos).Changed = 1 Then found = True
+                        If DevicePara(Pos).Changed = ParaChangedState.Changed Then found = True
                 End Select
             Next
             ' Only if the Pressure in case buildermode mdccpap is changed, change and safe the data that existed only in mdccpap
@@ -718,39 +718,39 @@ Public Class AutoTREND1502
                 ParaSend(&H24S) = CByte(DevicePara(ParaNames.SoftPressAPAP).Value \ 256)
             End If
 
-            If DevicePara(ParaNames.Language).Changed = 1 Then
+            If DevicePara(ParaNames.Language).Changed = ParaChangedState.Changed Then
                 ParaSend(8) = CByte(DevicePara(ParaNames.Language).Value)
             End If
 
-            If DevicePara(ParaNames.AutoState).Changed = 1 Then
+            If DevicePara(ParaNames.AutoState).Changed = ParaChangedState.Changed Then
                 ParaSend(&HAS) = CByte(DevicePara(ParaNames.AutoState).Value)
             End If
 
-            If DevicePara(ParaNames.MaskTestTime).Changed = 1 Then
+            If DevicePara(ParaNames.MaskTestTime).Changed = ParaChangedState.Changed Then
                 ParaSend(&HBS) = CByte(DevicePara(ParaNames.MaskTestTime).Value)
             End If
 
-            If DevicePara(ParaNames.SoftStartTime).Changed = 1 Then
+            If DevicePara(ParaNames.SoftStartTime).Changed = ParaChangedState.Changed Then
                 ParaSend(&HCS) = CByte(DevicePara(ParaNames.SoftStartTime).Value)
             End If
 
-            If DevicePara(ParaNames.HeatingStep).Changed = 1 Then
+            If DevicePara(ParaNames.HeatingStep).Changed = ParaChangedState.Changed Then
                 ParaSend(&HDS) = CByte(DevicePara(ParaNames.HeatingStep).Value)
             End If
 
-            If DevicePara(ParaNames.AutoTime).Changed = 1 Then
+            If DevicePara(ParaNames.AutoTime).Changed = ParaChangedState.Changed Then
                 ParaSend(21) = CByte(DevicePara(ParaNames.AutoTime).Value)
             End If
 
-            If DevicePara(ParaNames.MaskAlarmTime).Changed = 1 Then
+            If DevicePara(ParaNames.MaskAlarmTime).Changed = ParaChangedState.Changed Then
                 ParaSend(22) = CByte(DevicePara(ParaNames.MaskAlarmTime).Value)
             End If
 
-            If DevicePara(ParaNames.PressStep).Changed = 1 Then
+            If DevicePara(ParaNames.PressStep).Changed = ParaChangedState.Changed Then
                 ParaSend(24) = CByte(DevicePara(ParaNames.PressStep).Value)
             End If
 
-            If DevicePara(ParaNames.PinCode).Changed = 1 Or DevicePara(ParaNames.PinState).Changed = 1 Then
+            If DevicePara(ParaNames.PinCode).Changed = ParaChangedState.Changed Or DevicePara(ParaNames.PinState).Changed = ParaChangedState.Changed Then
                 ParaSend(&H25S) = CByte(DevicePara(ParaNames.PinCode).Value Mod 256)
                 ParaSend(&H26S) = CByte(DevicePara(ParaNames.PinCode).Value \ 256)
                 ' Bit 6 (&H40) of byte 38 is added on top of the code's high byte when PinState is
@@ -758,12 +758,12 @@ Public Class AutoTREND1502
                 ParaSend(&H26S) = ParaSend(&H26S) + (1 - DevicePara(ParaNames.PinState).Value) * &H40S  '64
             End If
 
-            If DevicePara(ParaNames.AutoPress).Changed = 1 Then
+            If DevicePara(ParaNames.AutoPress).Changed = ParaChangedState.Changed Then
                 ParaSend(41) = CByte(DevicePara(ParaNames.AutoPress).Value Mod 256)
                 ParaSend(&H2AS) = CByte(DevicePara(ParaNames.AutoPress).Value \ 256)
             End If
 
-            If DevicePara(ParaNames.MaskAlarmPress).Changed = 1 Or DevicePara(ParaNames.MaskAlarmState).Changed = 1 Then
+            If DevicePara(ParaNames.MaskAlarmPress).Changed = ParaChangedState.Changed Or DevicePara(ParaNames.MaskAlarmState).Changed = ParaChangedState.Changed Then
                 ' State 0 sends a pressure of 0, which WriteDeviceParameters reads back as alarm
                 ' off.
                 If DevicePara(ParaNames.MaskAlarmState).Value = 0 Then
@@ -775,7 +775,7 @@ Public Class AutoTREND1502
                 End If
             End If
 
-            If DevicePara(ParaNames.IntroText).Changed = 1 Then
+            If DevicePara(ParaNames.IntroText).Changed = ParaChangedState.Changed Then
                 Pos1 = InStr(DevicePara(ParaNames.IntroText).Value, vbCrLf)
                 If Pos1 = 0 Then
                     TmpString = DevicePara(ParaNames.IntroText).Value
@@ -813,7 +813,7 @@ Public Class AutoTREND1502
                 Next Pos
             End If
 
-            If DevicePara(ParaNames.ExistingLanguage).Changed = 1 Then
+            If DevicePara(ParaNames.ExistingLanguage).Changed = ParaChangedState.Changed Then
                 ' A change sends the fixed 32-bit value 2 in bytes 153-156, not the parameter's
                 ' own value.
                 ParaSend(&H99S) = 2
@@ -825,7 +825,7 @@ Public Class AutoTREND1502
             saveRCIParameter(ParaNames.MenuType, ParaSend)
             saveRCIParameter(ParaNames.MenuTypeChangeBlocked, ParaSend)
 
-            If DevicePara(ParaNames.FlexLevel).Changed = 1 Then
+            If DevicePara(ParaNames.FlexLevel).Changed = ParaChangedState.Changed Then
                 ParaSend(&H9ES) = CByte(DevicePara(ParaNames.FlexLevel).Value)
             End If
 
@@ -848,7 +848,7 @@ Public Class AutoTREND1502
 
         Try
             Pos = ParaNames.FilterTime
-            If DevicePara(Pos).Changed = 1 Then
+            If DevicePara(Pos).Changed = ParaChangedState.Changed Then
                 ' Counters are split into four bytes, low byte first, so 100000 becomes 160, 134,
                 ' 1, 0.
                 ParaSend(57) = CByte(DevicePara(Pos).Value Mod 256)
@@ -859,18 +859,18 @@ Public Class AutoTREND1502
                 ParaSend(60) = CByte(Value \ 256)
             End If
 
-            If DevicePara(ParaNames.AlarmClockState).Changed = 1 Or DevicePara(ParaNames.AlarmClockHour).Changed = 1 Or DevicePara(ParaNames.AlarmClockMinute).Changed = 1 Then
+            If DevicePara(ParaNames.AlarmClockState).Changed = ParaChangedState.Changed Or DevicePara(ParaNames.AlarmClockHour).Changed = ParaChangedState.Changed Or DevicePara(ParaNames.AlarmClockMinute).Changed = ParaChangedState.Changed Then
                 ParaSend(39) = CByte((DevicePara(ParaNames.AlarmClockState).Value * &H80S) + DevicePara(ParaNames.AlarmClockMinute).Value)
                 ParaSend(&H28S) = CByte(DevicePara(ParaNames.AlarmClockHour).Value)
             End If
 
-            If DevicePara(ParaNames.AlarmClockSlumber).Changed = 1 Then
+            If DevicePara(ParaNames.AlarmClockSlumber).Changed = ParaChangedState.Changed Then
                 ParaSend(23) = CByte(DevicePara(ParaNames.AlarmClockSlumber).Value)
             End If
 
             ' Any change to minute, hour, day, month or year resends the whole clock, current
             ' seconds included. A change to seconds alone does not trigger it.
-            If DevicePara(ParaNames.TimeMinute).Changed = 1 Or DevicePara(ParaNames.TimeHour).Changed = 1 Or DevicePara(ParaNames.DateDay).Changed = 1 Or DevicePara(ParaNames.DateMonth).Changed = 1 Or DevicePara(ParaNames.DateYear).Changed = 1 Then
+            If DevicePara(ParaNames.TimeMinute).Changed = ParaChangedState.Changed Or DevicePara(ParaNames.TimeHour).Changed = ParaChangedState.Changed Or DevicePara(ParaNames.DateDay).Changed = ParaChangedState.Changed Or DevicePara(ParaNames.DateMonth).Changed = ParaChangedState.Changed Or DevicePara(ParaNames.DateYear).Changed = ParaChangedState.Changed Then
                 ParaSend(0) = 0
                 ParaSend(1) = CByte(DevicePara(ParaNames.TimeSecond).Value)
                 ParaSend(2) = CByte(DevicePara(ParaNames.TimeMinute).Value)
@@ -887,7 +887,7 @@ Public Class AutoTREND1502
             If ServiceMode >= 1 Then
 
                 Pos = ParaNames.StandByTime
-                If DevicePara(Pos).Changed = 1 Then
+                If DevicePara(Pos).Changed = ParaChangedState.Changed Then
                     ParaSend(&H2DS) = CByte(DevicePara(Pos).Value Mod 256)
                     Value = DevicePara(Pos).Value \ 256
                     ParaSend(&H2ES) = CByte(Value Mod 256)
@@ -897,7 +897,7 @@ Public Class AutoTREND1502
                 End If
 
                 Pos = ParaNames.BlowerTime
-                If DevicePara(Pos).Changed = 1 Then
+                If DevicePara(Pos).Changed = ParaChangedState.Changed Then
                     ParaSend(&H31S) = CByte(DevicePara(Pos).Value Mod 256)
                     Value = DevicePara(Pos).Value \ 256
                     ParaSend(&H32S) = CByte(Value Mod 256)
@@ -907,7 +907,7 @@ Public Class AutoTREND1502
                 End If
 
                 Pos = ParaNames.TherapyTime
-                If DevicePara(Pos).Changed = 1 Then
+                If DevicePara(Pos).Changed = ParaChangedState.Changed Then
                     ParaSend(&H35S) = CByte(DevicePara(Pos).Value Mod 256)
                     Value = DevicePara(Pos).Value \ 256
                     ParaSend(&H36S) = CByte(Value Mod 256)
@@ -917,7 +917,7 @@ Public Class AutoTREND1502
                 End If
 
                 Pos = ParaNames.BlowerCycle
-                If DevicePara(Pos).Changed = 1 Then
+                If DevicePara(Pos).Changed = ParaChangedState.Changed Then
                     ParaSend(&H41S) = CByte(DevicePara(Pos).Value Mod 256)
                     Value = DevicePara(Pos).Value \ 256
                     ParaSend(&H42S) = CByte(Value Mod 256)
@@ -927,7 +927,7 @@ Public Class AutoTREND1502
                 End If
 
                 Pos = ParaNames.FilterCycle
-                If DevicePara(Pos).Changed = 1 Then
+                If DevicePara(Pos).Changed = ParaChangedState.Changed Then
                     ParaSend(&H45S) = CByte(DevicePara(Pos).Value Mod 256)
                     Value = DevicePara(Pos).Value \ 256
                     ParaSend(&H46S) = CByte(Value Mod 256)
@@ -937,7 +937,7 @@ Public Class AutoTREND1502
                 End If
 
                 Pos = ParaNames.StandByServiceTime
-                If DevicePara(Pos).Changed = 1 Then
+                If DevicePara(Pos).Changed = ParaChangedState.Changed Then
                     ParaSend(&H91S) = CByte(DevicePara(Pos).Value Mod 256)
                     Value = DevicePara(Pos).Value \ 256
                     ParaSend(&H92S) = CByte(Value Mod 256)
@@ -947,7 +947,7 @@ Public Class AutoTREND1502
                 End If
 
                 Pos = ParaNames.BlowerServiceTime
-                If DevicePara(Pos).Changed = 1 Then
+                If DevicePara(Pos).Changed = ParaChangedState.Changed Then
                     ParaSend(&H95S) = CByte(DevicePara(Pos).Value Mod 256)
                     Value = DevicePara(Pos).Value \ 256
                     ParaSend(&H96S) = CByte(Value Mod 256)
@@ -982,32 +982,32 @@ Public Class AutoTREND1502
                 If ServiceMode = 2 Then
 
                     Pos = ParaNames.DisplayIntro
-                    If DevicePara(Pos).Changed = 1 Then
+                    If DevicePara(Pos).Changed = ParaChangedState.Changed Then
                         ParaSend(&H10S) = CByte(DevicePara(Pos).Value)
                     End If
 
                     Pos = ParaNames.DisplaySWVersion
-                    If DevicePara(Pos).Changed = 1 Then
+                    If DevicePara(Pos).Changed = ParaChangedState.Changed Then
                         ParaSend(17) = CByte(DevicePara(Pos).Value)
                     End If
 
                     Pos = ParaNames.DisplayTherapy
-                    If DevicePara(Pos).Changed = 1 Then
+                    If DevicePara(Pos).Changed = ParaChangedState.Changed Then
                         ParaSend(&H12S) = CByte(DevicePara(Pos).Value)
                     End If
 
                     Pos = ParaNames.EEPROMStorage
-                    If DevicePara(Pos).Changed = 1 Then
+                    If DevicePara(Pos).Changed = ParaChangedState.Changed Then
                         ParaSend(&H13S) = CByte(DevicePara(Pos).Value)
                     End If
 
                     Pos = ParaNames.DisplayParameter
-                    If DevicePara(Pos).Changed = 1 Then
+                    If DevicePara(Pos).Changed = ParaChangedState.Changed Then
                         ParaSend(20) = CByte(DevicePara(Pos).Value)
                     End If
 
                     Pos = ParaNames.StandByCycle
-                    If DevicePara(Pos).Changed = 1 Then
+                    If DevicePara(Pos).Changed = ParaChangedState.Changed Then
                         ParaSend(&H3DS) = CByte(DevicePara(Pos).Value Mod 256)
                         Value = DevicePara(Pos).Value \ 256
                         ParaSend(&H3ES) = CByte(Value Mod 256)
@@ -1017,7 +1017,7 @@ Public Class AutoTREND1502
                     End If
 
                     Pos = ParaNames.StandByRealTime
-                    If DevicePara(Pos).Changed = 1 Then
+                    If DevicePara(Pos).Changed = ParaChangedState.Changed Then
                         ParaSend(&H49S) = CByte(DevicePara(Pos).Value Mod 256)
                         Value = DevicePara(Pos).Value \ 256
                         ParaSend(&H4AS) = CByte(Value Mod 256)
@@ -1027,7 +1027,7 @@ Public Class AutoTREND1502
                     End If
 
                     Pos = ParaNames.BlowerRealTime
-                    If DevicePara(Pos).Changed = 1 Then
+                    If DevicePara(Pos).Changed = ParaChangedState.Changed Then
                         ParaSend(&H4DS) = CByte(DevicePara(Pos).Value Mod 256)
                         Value = DevicePara(Pos).Value \ 256
                         ParaSend(&H4ES) = CByte(Value Mod 256)
@@ -1109,7 +1109,7 @@ Public Class AutoTREND1502
                         ParaIndex = 2
                 End Select
 
-                If PatientPara(ParaIndex).Changed = 1 Then
+                If PatientPara(ParaIndex).Changed = ParaChangedState.Changed Then
 
                     i = 0
                     EditText = CStr(PatientPara(ParaIndex).Value)
@@ -1153,7 +1153,7 @@ Public Class AutoTREND1502
                         ParaIndex = 5
                 End Select
 
-                If PatientPara(ParaIndex).Changed = 1 Then
+                If PatientPara(ParaIndex).Changed = ParaChangedState.Changed Then
 
                     i = 0
                     EditText = CStr(PatientPara(ParaIndex).Value)
@@ -1196,7 +1196,7 @@ Public Class AutoTREND1502
 
             Pos1 = &H160S
             Pos = 6
-            If PatientPara(Pos).Changed = 1 Then
+            If PatientPara(Pos).Changed = ParaChangedState.Changed Then
                 ' An out-of-range value is sent as Def.
                 ErrMsg = PatientPara(Pos).Value >= PatientPara(Pos).Min And PatientPara(Pos).Value <= PatientPara(Pos).Max
                 If ErrMsg = True Then
@@ -1208,7 +1208,7 @@ Public Class AutoTREND1502
 
             Pos1 = &H161S
             Pos = 7
-            If PatientPara(Pos).Changed = 1 Then
+            If PatientPara(Pos).Changed = ParaChangedState.Changed Then
                 ' A value of 0 is sent as four zero bytes, which WritePatientData reads back as 0.
                 If PatientPara(Pos).Value <> 0 Then
                     Lv = PatientPara(Pos).Value And &HFFS
@@ -1231,7 +1231,7 @@ Public Class AutoTREND1502
 
             Pos1 = &H165S
             Pos = 8
-            If PatientPara(Pos).Changed = 1 Then
+            If PatientPara(Pos).Changed = ParaChangedState.Changed Then
                 If PatientPara(Pos).Value = 0 Then
                     ParaSend(Pos1) = 0
                     ParaSend(Pos1 + 1) = 0
@@ -1244,7 +1244,7 @@ Public Class AutoTREND1502
 
             Pos1 = &H167S
             Pos = 9
-            If PatientPara(Pos).Changed = 1 Then
+            If PatientPara(Pos).Changed = ParaChangedState.Changed Then
                 If PatientPara(Pos).Value = 0 Then
                     ParaSend(Pos1) = 0
                 Else
@@ -1254,7 +1254,7 @@ Public Class AutoTREND1502
 
             Pos1 = &H168S
             Pos = 10
-            If PatientPara(Pos).Changed = 1 Then
+            If PatientPara(Pos).Changed = ParaChangedState.Changed Then
                 If PatientPara(Pos).Value = 0 Then
                     ParaSend(Pos1) = 0
                     ParaSend(Pos1 + 1) = 0
@@ -1267,7 +1267,7 @@ Public Class AutoTREND1502
 
             Pos1 = &H16AS
             Pos = 11
-            If PatientPara(Pos).Changed = 1 Then
+            If PatientPara(Pos).Changed = ParaChangedState.Changed Then
                 If PatientPara(Pos).Value = 0 Then
                     ParaSend(Pos1) = 0
                     ParaSend(Pos1 + 1) = 0
@@ -1280,7 +1280,7 @@ Public Class AutoTREND1502
 
             Pos1 = &H16CS
             Pos = 12
-            If PatientPara(Pos).Changed = 1 Then
+            If PatientPara(Pos).Changed = ParaChangedState.Changed Then
 
                 i = 0
                 EditText = CStr(PatientPara(Pos).Value)
@@ -1311,7 +1311,7 @@ Public Class AutoTREND1502
                 Select Case Pos
                     Case 13, 14
 
-                        If PatientPara(Pos).Changed = 1 Then
+                        If PatientPara(Pos).Changed = ParaChangedState.Changed Then
 
                             i = 0
                             EditText = PatientPara(Pos).Value
@@ -1345,7 +1345,7 @@ Public Class AutoTREND1502
             Pos1 = &H22CS
             i = 0
             Pos = 15
-            If PatientPara(Pos).Changed = 1 Then
+            If PatientPara(Pos).Changed = ParaChangedState.Changed Then
 
                 EditText = CStr(PatientPara(Pos).Value)
                 For TmpInt = 0 To Len(EditText) - 1
@@ -1514,12 +1514,12 @@ Public Class AutoTREND1502
             ' Value is compared with Saved as stored. This depends on WritePatientData having just
             ' refilled Saved from the record that was read back.
             For Pos = 0 To UBound(PatientPara)
-                If PatientPara(Pos).Changed = 1 Then
+                If PatientPara(Pos).Changed = ParaChangedState.Changed Then
                     If PatientPara(Pos).Value = PatientPara(Pos).Saved Then
-                        PatientPara(Pos).Changed = 0
+                        PatientPara(Pos).Changed = ParaChangedState.NotChanged
                     Else
                         Fehler = True
-                        PatientPara(Pos).Changed = 1
+                        PatientPara(Pos).Changed = ParaChangedState.Changed
                     End If
                 End If
             Next Pos
@@ -1551,7 +1551,7 @@ Public Class AutoTREND1502
             For i = 0 To UBound(PatientPara)
                 PatientPara(i).Value = PatientPara(i).Def
                 PatientPara(i).Saved = PatientPara(i).Def
-                PatientPara(i).Changed = 1
+                PatientPara(i).Changed = ParaChangedState.Changed
             Next
             SendPatientData()
         Catch ex As Exception
@@ -1744,7 +1744,7 @@ Public Class AutoTREND1502
             ' to its current Changed flag.
             For Pos = 0 To UBound(DevicePara)
                 If DevicePara(Pos).Factory = True Then
-                    DevicePara(Pos).Changed = 1
+                    DevicePara(Pos).Changed = ParaChangedState.Changed
                     DevicePara(Pos).Value = DevicePara(Pos).Def
                 End If
             Next Pos
@@ -1824,16 +1824,16 @@ Public Class AutoTREND1502
             ' FlashMem record whether SerialNumber and Mode were among them and are passed on to
             ' updateCurrentDeviceData.
             For Pos = 0 To UBound(DevicePara)
-                If (DevicePara(Pos).Changed = 1 And DevicePara(Pos).Factory = True) Then
+                If (DevicePara(Pos).Changed = ParaChangedState.Changed And DevicePara(Pos).Factory = True) Then
                     If DevicePara(Pos).Def = DevicePara(Pos).Value Then
                         If Pos = ParaNames.SerialNumber Then ServiceDate = True
                         If Pos = ParaNames.SerialNumber Then ServiceDate = True
                         If Pos = ParaNames.Mode Then FlashMem = True
-                        DevicePara(Pos).Changed = 0
+                        DevicePara(Pos).Changed = ParaChangedState.NotChanged
                     Else
                         If Pos <> 18 Then
                             Fehler = True
-                            DevicePara(Pos).Changed = 1
+                            DevicePara(Pos).Changed = ParaChangedState.Changed
                         End If
                     End If
                 End If

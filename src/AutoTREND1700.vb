@@ -767,7 +767,7 @@ Public Class AutoTREND1700
                     Case ParaNames.StartPress, ParaNames.MinPress, ParaNames.MaxPress, _
                          ParaNames.SoftPressAPAP, ParaNames.Mode, ParaNames.PressCPAP, _
                          ParaNames.SoftPressCPAP, ParaNames.SoftPressFlex, ParaNames.PressFlex
-                        If Device.DevicePara(i).Changed = 1 Then FlexModeChanged = True
+                        If Device.DevicePara(i).Changed = ParaChangedState.Changed Then FlexModeChanged = True
                 End Select
             Next
 
@@ -803,45 +803,45 @@ Public Class AutoTREND1700
             End If
 
 
-            If Device.DevicePara(ParaNames.Language).Changed = 1 Then
+            If Device.DevicePara(ParaNames.Language).Changed = ParaChangedState.Changed Then
                 ParaSend(8) = Device.DevicePara(ParaNames.Language).Value
             End If
 
-            If Device.DevicePara(ParaNames.AutoState).Changed = 1 Then
+            If Device.DevicePara(ParaNames.AutoState).Changed = ParaChangedState.Changed Then
                 ParaSend(10) = Device.DevicePara(ParaNames.AutoState).Value
             End If
-            If Device.DevicePara(ParaNames.MaskTestTime).Changed = 1 Then
+            If Device.DevicePara(ParaNames.MaskTestTime).Changed = ParaChangedState.Changed Then
                 ParaSend(11) = Device.DevicePara(ParaNames.MaskTestTime).Value
             End If
-            If Device.DevicePara(ParaNames.SoftStartTime).Changed = 1 Then
+            If Device.DevicePara(ParaNames.SoftStartTime).Changed = ParaChangedState.Changed Then
                 ParaSend(12) = Device.DevicePara(ParaNames.SoftStartTime).Value
             End If
-            If Device.DevicePara(ParaNames.HeatingStep).Changed = 1 Then
+            If Device.DevicePara(ParaNames.HeatingStep).Changed = ParaChangedState.Changed Then
                 ParaSend(13) = Device.DevicePara(ParaNames.HeatingStep).Value
             End If
-            If Device.DevicePara(ParaNames.AutoTime).Changed = 1 Then
+            If Device.DevicePara(ParaNames.AutoTime).Changed = ParaChangedState.Changed Then
                 ParaSend(21) = Device.DevicePara(ParaNames.AutoTime).Value
             End If
-            If Device.DevicePara(ParaNames.MaskAlarmTime).Changed = 1 Then
+            If Device.DevicePara(ParaNames.MaskAlarmTime).Changed = ParaChangedState.Changed Then
                 ParaSend(22) = Device.DevicePara(ParaNames.MaskAlarmTime).Value
             End If
-            If Device.DevicePara(ParaNames.PressStep).Changed = 1 Then
+            If Device.DevicePara(ParaNames.PressStep).Changed = ParaChangedState.Changed Then
                 ParaSend(24) = Device.DevicePara(ParaNames.PressStep).Value
             End If
             ' PinCode is split into a low byte at 37 and a high byte at 38, and 64 is added to
             ' byte 38 when PinState is 0. For example, code 1234 with state 0 gives 210 and 68.
             ' PinCode \ 256 must stay below 64 so it does not reach that flag.
-            If Device.DevicePara(ParaNames.PinCode).Changed = 1 Or Device.DevicePara(ParaNames.PinState).Changed = 1 Then
+            If Device.DevicePara(ParaNames.PinCode).Changed = ParaChangedState.Changed Or Device.DevicePara(ParaNames.PinState).Changed = ParaChangedState.Changed Then
                 ParaSend(37) = Device.DevicePara(ParaNames.PinCode).Value Mod 256
                 ParaSend(38) = Device.DevicePara(ParaNames.PinCode).Value \ 256
                 ParaSend(38) = ParaSend(38) + ((1 - Device.DevicePara(ParaNames.PinState).Value) * 64)
             End If
-            If Device.DevicePara(ParaNames.AutoPress).Changed = 1 Then
+            If Device.DevicePara(ParaNames.AutoPress).Changed = ParaChangedState.Changed Then
                 ParaSend(41) = Device.DevicePara(ParaNames.AutoPress).Value Mod 256
                 ParaSend(42) = Device.DevicePara(ParaNames.AutoPress).Value \ 256
             End If
             ' State 0 sends pressure 0, the same value WriteDeviceParameters reads as alarm off.
-            If Device.DevicePara(ParaNames.MaskAlarmPress).Changed = 1 Or Device.DevicePara(ParaNames.MaskAlarmState).Changed = 1 Then
+            If Device.DevicePara(ParaNames.MaskAlarmPress).Changed = ParaChangedState.Changed Or Device.DevicePara(ParaNames.MaskAlarmState).Changed = ParaChangedState.Changed Then
                 If Device.DevicePara(ParaNames.MaskAlarmState).Value = 0 Then
                     ParaSend(43) = 0
                     ParaSend(44) = 0
@@ -850,7 +850,7 @@ Public Class AutoTREND1700
                     ParaSend(44) = Device.DevicePara(ParaNames.MaskAlarmPress).Value \ 256
                 End If
             End If
-            If Device.DevicePara(ParaNames.IntroText).Changed = 1 Then
+            If Device.DevicePara(ParaNames.IntroText).Changed = ParaChangedState.Changed Then
                 Dim s As String
 
                 i = InStr(Device.DevicePara(ParaNames.IntroText).Value, vbCrLf)
@@ -893,7 +893,7 @@ Public Class AutoTREND1700
             End If
             ' Sends the fixed value 2, 0, 0, 0 whenever ExistingLanguage is marked changed; the
             ' Value itself is not used.
-            If Device.DevicePara(ParaNames.ExistingLanguage).Changed = 1 Then
+            If Device.DevicePara(ParaNames.ExistingLanguage).Changed = ParaChangedState.Changed Then
 
                 ParaSend(153) = 2
                 ParaSend(154) = 0
@@ -904,10 +904,10 @@ Public Class AutoTREND1700
             saveRCIParameter(ParaNames.MenuType, ParaSend)
             saveRCIParameter(ParaNames.MenuTypeChangeBlocked, ParaSend)
 
-            If Device.DevicePara(ParaNames.FlexLevel).Changed = 1 Then
+            If Device.DevicePara(ParaNames.FlexLevel).Changed = ParaChangedState.Changed Then
                 ParaSend(158) = Device.DevicePara(ParaNames.FlexLevel).Value
             End If
-            If Device.DevicePara(ParaNames.AutoPress2).Changed = 1 Then
+            If Device.DevicePara(ParaNames.AutoPress2).Changed = ParaChangedState.Changed Then
                 ParaSend(163) = Device.DevicePara(ParaNames.AutoPress2).Value Mod 256
                 ParaSend(164) = Device.DevicePara(ParaNames.AutoPress2).Value \ 256
             End If
@@ -936,7 +936,7 @@ Public Class AutoTREND1700
             para = ParaNames.FilterTime
             ' 32-bit little-endian split, so 100000 gives A0 86 01 00. Every counter below uses
             ' the same split.
-            If Device.DevicePara(para).Changed = 1 Then
+            If Device.DevicePara(para).Changed = ParaChangedState.Changed Then
                 ParaSend(57) = Device.DevicePara(para).Value Mod 256
                 Wert = Device.DevicePara(para).Value \ 256
                 ParaSend(58) = Wert Mod 256
@@ -947,26 +947,26 @@ Public Class AutoTREND1700
 
             'Weckzeit
 
-            If Device.DevicePara(ParaNames.AlarmClockState).Changed = 1 Or _
-                    Device.DevicePara(ParaNames.AlarmClockHour).Changed = 1 Or _
-                    Device.DevicePara(ParaNames.AlarmClockMinute).Changed = 1 Then
+            If Device.DevicePara(ParaNames.AlarmClockState).Changed = ParaChangedState.Changed Or _
+                    Device.DevicePara(ParaNames.AlarmClockHour).Changed = ParaChangedState.Changed Or _
+                    Device.DevicePara(ParaNames.AlarmClockMinute).Changed = ParaChangedState.Changed Then
                 ' Inverse of the decode in WriteDeviceParameters: state in bit 7, minute in bits
                 ' 0..6. The minute must be below 128 and the state 0 or 1.
                 ParaSend(39) = Device.DevicePara(ParaNames.AlarmClockState).Value * 128 + _
                     Device.DevicePara(ParaNames.AlarmClockMinute).Value
                 ParaSend(40) = Device.DevicePara(ParaNames.AlarmClockHour).Value
             End If
-            If Device.DevicePara(ParaNames.AlarmClockSlumber).Changed = 1 Then
+            If Device.DevicePara(ParaNames.AlarmClockSlumber).Changed = ParaChangedState.Changed Then
                 ParaSend(23) = Device.DevicePara(ParaNames.AlarmClockSlumber).Value
             End If
 
             ' A change to TimeSecond alone does not trigger a clock write. Byte 0 is 0, byte 4 is
             ' 255, and the year keeps only its last two digits.
-            If Device.DevicePara(ParaNames.TimeMinute).Changed = 1 Or _
-                    Device.DevicePara(ParaNames.TimeHour).Changed = 1 Or _
-                    Device.DevicePara(ParaNames.DateDay).Changed = 1 Or _
-                    Device.DevicePara(ParaNames.DateMonth).Changed = 1 Or _
-                    Device.DevicePara(ParaNames.DateYear).Changed = 1 Then
+            If Device.DevicePara(ParaNames.TimeMinute).Changed = ParaChangedState.Changed Or _
+                    Device.DevicePara(ParaNames.TimeHour).Changed = ParaChangedState.Changed Or _
+                    Device.DevicePara(ParaNames.DateDay).Changed = ParaChangedState.Changed Or _
+                    Device.DevicePara(ParaNames.DateMonth).Changed = ParaChangedState.Changed Or _
+                    Device.DevicePara(ParaNames.DateYear).Changed = ParaChangedState.Changed Then
                 ParaSend(0) = 0
                 ParaSend(1) = Device.DevicePara(ParaNames.TimeSecond).Value
                 ParaSend(2) = Device.DevicePara(ParaNames.TimeMinute).Value
@@ -983,7 +983,7 @@ Public Class AutoTREND1700
 
                 'Inaktivstart in Minuten
                 para = ParaNames.StandByTime
-                If Device.DevicePara(para).Changed = 1 Then
+                If Device.DevicePara(para).Changed = ParaChangedState.Changed Then
                     ParaSend(45) = Device.DevicePara(para).Value Mod 256
                     Wert = Device.DevicePara(para).Value \ 256
                     ParaSend(46) = Wert Mod 256
@@ -993,7 +993,7 @@ Public Class AutoTREND1700
                 End If
                 'Blower kurz seit
                 para = ParaNames.BlowerTime
-                If Device.DevicePara(para).Changed = 1 Then
+                If Device.DevicePara(para).Changed = ParaChangedState.Changed Then
                     ParaSend(49) = Device.DevicePara(para).Value Mod 256
                     Wert = Device.DevicePara(para).Value \ 256
                     ParaSend(50) = Wert Mod 256
@@ -1003,7 +1003,7 @@ Public Class AutoTREND1700
                 End If
                 'Therapiezeit
                 para = ParaNames.TherapyTime
-                If Device.DevicePara(para).Changed = 1 Then
+                If Device.DevicePara(para).Changed = ParaChangedState.Changed Then
                     ParaSend(53) = Device.DevicePara(para).Value Mod 256
                     Wert = Device.DevicePara(para).Value \ 256
                     ParaSend(54) = Wert Mod 256
@@ -1013,7 +1013,7 @@ Public Class AutoTREND1700
                 End If
                 'Blower-Module kurz
                 para = ParaNames.BlowerCycle
-                If Device.DevicePara(para).Changed = 1 Then
+                If Device.DevicePara(para).Changed = ParaChangedState.Changed Then
                     ParaSend(65) = Device.DevicePara(para).Value Mod 256
                     Wert = Device.DevicePara(para).Value \ 256
                     ParaSend(66) = Wert Mod 256
@@ -1023,7 +1023,7 @@ Public Class AutoTREND1700
                 End If
                 'Filter-Module
                 para = ParaNames.FilterCycle
-                If Device.DevicePara(para).Changed = 1 Then
+                If Device.DevicePara(para).Changed = ParaChangedState.Changed Then
                     ParaSend(69) = Device.DevicePara(para).Value Mod 256
                     Wert = Device.DevicePara(para).Value \ 256
                     ParaSend(70) = Wert Mod 256
@@ -1033,7 +1033,7 @@ Public Class AutoTREND1700
                 End If
                 'Service Inaktiv seit
                 para = ParaNames.StandByServiceTime
-                If Device.DevicePara(para).Changed = 1 Then
+                If Device.DevicePara(para).Changed = ParaChangedState.Changed Then
                     ParaSend(145) = Device.DevicePara(para).Value Mod 256
                     Wert = Device.DevicePara(para).Value \ 256
                     ParaSend(146) = Wert Mod 256
@@ -1043,7 +1043,7 @@ Public Class AutoTREND1700
                 End If
                 'Service Blower-Ein seit
                 para = ParaNames.BlowerServiceTime
-                If Device.DevicePara(para).Changed = 1 Then
+                If Device.DevicePara(para).Changed = ParaChangedState.Changed Then
                     ParaSend(149) = Device.DevicePara(para).Value Mod 256
                     Wert = Device.DevicePara(para).Value \ 256
                     ParaSend(150) = Wert Mod 256
@@ -1079,29 +1079,29 @@ Public Class AutoTREND1700
 
                     'Displayanzeigen
                     para = ParaNames.DisplayIntro
-                    If Device.DevicePara(para).Changed = 1 Then
+                    If Device.DevicePara(para).Changed = ParaChangedState.Changed Then
                         ParaSend(16) = Device.DevicePara(para).Value
                     End If
                     para = ParaNames.DisplaySWVersion
-                    If Device.DevicePara(para).Changed = 1 Then
+                    If Device.DevicePara(para).Changed = ParaChangedState.Changed Then
                         ParaSend(17) = Device.DevicePara(para).Value
                     End If
                     para = ParaNames.DisplayTherapy
-                    If Device.DevicePara(para).Changed = 1 Then
+                    If Device.DevicePara(para).Changed = ParaChangedState.Changed Then
                         ParaSend(18) = Device.DevicePara(para).Value
                     End If
                     para = ParaNames.EEPROMStorage
-                    If Device.DevicePara(para).Changed = 1 Then
+                    If Device.DevicePara(para).Changed = ParaChangedState.Changed Then
                         ParaSend(19) = Device.DevicePara(para).Value
                     End If
                     para = ParaNames.DisplayParameter
-                    If Device.DevicePara(para).Changed = 1 Then
+                    If Device.DevicePara(para).Changed = ParaChangedState.Changed Then
                         ParaSend(20) = Device.DevicePara(para).Value
                     End If
 
                     'Inaktivierungszyklus
                     para = ParaNames.StandByCycle
-                    If Device.DevicePara(para).Changed = 1 Then
+                    If Device.DevicePara(para).Changed = ParaChangedState.Changed Then
                         ParaSend(61) = Device.DevicePara(para).Value Mod 256
                         Wert = Device.DevicePara(para).Value \ 256
                         ParaSend(62) = Wert Mod 256
@@ -1111,7 +1111,7 @@ Public Class AutoTREND1700
                     End If
                     'Echtzeit Inaktiv seit
                     para = ParaNames.StandByRealTime
-                    If Device.DevicePara(para).Changed = 1 Then
+                    If Device.DevicePara(para).Changed = ParaChangedState.Changed Then
                         ParaSend(73) = Device.DevicePara(para).Value Mod 256
                         Wert = Device.DevicePara(para).Value \ 256
                         ParaSend(74) = Wert Mod 256
@@ -1121,7 +1121,7 @@ Public Class AutoTREND1700
                     End If
                     'Echtzeit Blower-Ein seit
                     para = ParaNames.BlowerRealTime
-                    If Device.DevicePara(para).Changed = 1 Then
+                    If Device.DevicePara(para).Changed = ParaChangedState.Changed Then
                         ParaSend(77) = Device.DevicePara(para).Value Mod 256
                         Wert = Device.DevicePara(para).Value \ 256
                         ParaSend(78) = Wert Mod 256
@@ -1195,7 +1195,7 @@ Public Class AutoTREND1700
                     Case 2
                         a = 2
                 End Select
-                If Device.PatientPara(a).Changed = 1 Then
+                If Device.PatientPara(a).Changed = ParaChangedState.Changed Then
                     k = 0
                     s = Device.PatientPara(a).Value
                     ' Each character is written as its UTF-16 code unit, low byte first. The text
@@ -1236,7 +1236,7 @@ Public Class AutoTREND1700
                         a = 5
                 End Select
 
-                If Device.PatientPara(a).Changed = 1 Then
+                If Device.PatientPara(a).Changed = ParaChangedState.Changed Then
                     k = 0
                     s = Device.PatientPara(a).Value
                     For j = 0 To Len(s) - 1
@@ -1278,7 +1278,7 @@ Public Class AutoTREND1700
             l = 352
             a = 6
             ' Entry 6 is one byte; a value outside Min..Max is sent as Def instead.
-            If Device.PatientPara(a).Changed = 1 Then
+            If Device.PatientPara(a).Changed = ParaChangedState.Changed Then
                 If Device.PatientPara(a).Value >= Device.PatientPara(a).Min And Device.PatientPara(a).Value <= Device.PatientPara(a).Max Then
                     ParaSend(l) = CLng(Device.PatientPara(a).Value)
                 Else
@@ -1289,7 +1289,7 @@ Public Class AutoTREND1700
             ' Inaktivstart
             l = 353
             a = 7
-            If Device.PatientPara(a).Changed = 1 Then
+            If Device.PatientPara(a).Changed = ParaChangedState.Changed Then
 
                 ' Same three-part split that WritePatientData decodes: low byte, middle byte, then
                 ' a 16-bit high part.
@@ -1315,7 +1315,7 @@ Public Class AutoTREND1700
             '------------------
             l = 357
             a = 8
-            If Device.PatientPara(a).Changed = 1 Then
+            If Device.PatientPara(a).Changed = ParaChangedState.Changed Then
                 If Device.PatientPara(a).Value = 0 Then
                     ParaSend(l) = 0
                     ParaSend(l + 1) = 0
@@ -1328,7 +1328,7 @@ Public Class AutoTREND1700
 
             l = 359
             a = 9
-            If Device.PatientPara(a).Changed = 1 Then
+            If Device.PatientPara(a).Changed = ParaChangedState.Changed Then
                 If Device.PatientPara(a).Value = 0 Then
                     ParaSend(l) = 0
                 Else
@@ -1338,7 +1338,7 @@ Public Class AutoTREND1700
             '------------------
             l = 360
             a = 10
-            If Device.PatientPara(a).Changed = 1 Then
+            If Device.PatientPara(a).Changed = ParaChangedState.Changed Then
                 If Device.PatientPara(a).Value = 0 Then
                     ParaSend(l) = 0
                     ParaSend(l + 1) = 0
@@ -1351,7 +1351,7 @@ Public Class AutoTREND1700
 
             l = 362
             a = 11
-            If Device.PatientPara(a).Changed = 1 Then
+            If Device.PatientPara(a).Changed = ParaChangedState.Changed Then
                 If Device.PatientPara(a).Value = 0 Then
                     ParaSend(l) = 0
                     ParaSend(l + 1) = 0
@@ -1364,7 +1364,7 @@ Public Class AutoTREND1700
             '------------------
             l = 364
             a = 12
-            If Device.PatientPara(a).Changed = 1 Then
+            If Device.PatientPara(a).Changed = ParaChangedState.Changed Then
                 k = 0
                 s = Device.PatientPara(a).Value
                 For j = 0 To Len(s) - 1
@@ -1396,7 +1396,7 @@ Public Class AutoTREND1700
                     Case 14
                         a = 14
                 End Select
-                If Device.PatientPara(a).Changed = 1 Then
+                If Device.PatientPara(a).Changed = ParaChangedState.Changed Then
                     k = 0
                     s = Device.PatientPara(a).Value
                     For j = 0 To Len(s) - 1
@@ -1426,7 +1426,7 @@ Public Class AutoTREND1700
             ' Entry 15 spans 2048 bytes from 556, ending at the last buffer index, 2603.
             pos = 0
             a = 15
-            If Device.PatientPara(a).Changed = 1 Then
+            If Device.PatientPara(a).Changed = ParaChangedState.Changed Then
                 s = Device.PatientPara(a).Value
                 For j = 0 To Len(s) - 1
                     If j = 0 Then
@@ -1602,12 +1602,12 @@ Public Class AutoTREND1700
             ' A matching entry clears Changed. A mismatch keeps Changed at 1, so the entry is sent
             ' again next time, and raises message 1080.
             For i = 0 To UBound(Device.PatientPara)
-                If Device.PatientPara(i).Changed = 1 Then
+                If Device.PatientPara(i).Changed = ParaChangedState.Changed Then
                     If Device.PatientPara(i).Value = Device.PatientPara(i).Saved Then
-                        Device.PatientPara(i).Changed = 0
+                        Device.PatientPara(i).Changed = ParaChangedState.NotChanged
                     Else
                         returnValState = True
-                        Device.PatientPara(i).Changed = 1
+                        Device.PatientPara(i).Changed = ParaChangedState.Changed
                     End If
                 End If
             Next i
@@ -1634,7 +1634,7 @@ Public Class AutoTREND1700
             For i = 0 To UBound(Device.PatientPara)
                 Device.PatientPara(i).Value = Device.PatientPara(i).Def
                 Device.PatientPara(i).Saved = Device.PatientPara(i).Def
-                Device.PatientPara(i).Changed = 1
+                Device.PatientPara(i).Changed = ParaChangedState.Changed
             Next i
 
             SendPatientData()
@@ -1834,7 +1834,7 @@ Public Class AutoTREND1700
             ' the check below does not cover them.
             For j = 0 To UBound(Device.DevicePara)
                 If Device.DevicePara(j).Factory And j <> ParaNames.LCD And (ServiceMode >= 1 Or (j <> ParaNames.FilterCycle And j <> ParaNames.BlowerCycle)) Then
-                    Device.DevicePara(j).Changed = 1
+                    Device.DevicePara(j).Changed = ParaChangedState.Changed
                     Device.DevicePara(j).Value = Device.DevicePara(j).Def
                 End If
             Next j
@@ -1892,7 +1892,7 @@ Public Class AutoTREND1700
             For i = 0 To UBound(Device.DevicePara)
                 ' An entry that reads back as Def clears Changed. Any mismatch except at index
                 ' &H12 stops the process with message 1080.
-                If Device.DevicePara(i).Changed = 1 And Device.DevicePara(i).Factory Then
+                If Device.DevicePara(i).Changed = ParaChangedState.Changed And Device.DevicePara(i).Factory Then
                     If Device.DevicePara(i).Def = Device.DevicePara(i).Value Then
                         ' serialChanged and mode are set when SerialNumber or Mode was part of the
                         ' reset and read back as Def. Both flags go to updateCurrentDeviceData.
@@ -1900,11 +1900,11 @@ Public Class AutoTREND1700
 
                         If i = ParaNames.Mode Then mode = True
 
-                        Device.DevicePara(i).Changed = 0
+                        Device.DevicePara(i).Changed = ParaChangedState.NotChanged
                     Else
                         If i <> &H12 Then
                             returnValState = True
-                            Device.DevicePara(i).Changed = 1
+                            Device.DevicePara(i).Changed = ParaChangedState.Changed
                         End If
                     End If
                 End If
@@ -2212,7 +2212,7 @@ Public Class AutoTREND1700
         Device.DevicePara(ParaNames.PressFlex).Def = 600
         Device.DevicePara(ParaNames.PressFlex).Unit = "hPa"
         Device.DevicePara(ParaNames.PressFlex).Mode = "All"
-        Device.DevicePara(ParaNames.PressFlex).Changed = 0
+        Device.DevicePara(ParaNames.PressFlex).Changed = ParaChangedState.NotChanged
         Device.DevicePara(ParaNames.PressFlex).Saved = 600
         Device.DevicePara(ParaNames.PressFlex).Value = 600
         Device.DevicePara(ParaNames.PressFlex).DataTyp = Device.DataTypes.Int
@@ -2227,7 +2227,7 @@ Public Class AutoTREND1700
         Device.DevicePara(ParaNames.SoftPressFlex).Def = 400
         Device.DevicePara(ParaNames.SoftPressFlex).Unit = "hPa"
         Device.DevicePara(ParaNames.SoftPressFlex).Mode = "All"
-        Device.DevicePara(ParaNames.SoftPressFlex).Changed = 0
+        Device.DevicePara(ParaNames.SoftPressFlex).Changed = ParaChangedState.NotChanged
         Device.DevicePara(ParaNames.SoftPressFlex).Saved = 400
         Device.DevicePara(ParaNames.SoftPressFlex).Value = 400
         Device.DevicePara(ParaNames.SoftPressFlex).DataTyp = Device.DataTypes.Int
@@ -2242,7 +2242,7 @@ Public Class AutoTREND1700
         Device.DevicePara(ParaNames.AutoPress2).Def = 200
         Device.DevicePara(ParaNames.AutoPress2).Unit = "hPa"
         Device.DevicePara(ParaNames.AutoPress2).Mode = "All"
-        Device.DevicePara(ParaNames.AutoPress2).Changed = 0
+        Device.DevicePara(ParaNames.AutoPress2).Changed = ParaChangedState.NotChanged
         Device.DevicePara(ParaNames.AutoPress2).Saved = 200
         Device.DevicePara(ParaNames.AutoPress2).Value = 200
         Device.DevicePara(ParaNames.AutoPress2).DataTyp = Device.DataTypes.Int
