@@ -138,7 +138,7 @@ Public Class AutoTREND1300
 
             ' StandByCycle wird nicht angezeigt
 
-            If ServiceMode >= 1 Then
+            If ServiceMode >= ServiceModes.CONTROLLER Then
                 ' The counters below are written only from ServiceMode 1. The display flags,
                 ' StandByCycle and the two real-time counters further down need ServiceMode 2.
                 ' FilterTime, the alarm clock and the clock above are written at any mode.
@@ -210,7 +210,7 @@ Public Class AutoTREND1300
                     End If
                 End If
 
-                If ServiceMode = 2 Then
+                If ServiceMode = ServiceModes.PHTController Then
                     Parameternumber = ParaNames.DisplayIntro
                     If devicepara(Parameternumber).Changed = ParaChangedState.Changed Then ParaSend(16) = devicepara(Parameternumber).Value
                     Parameternumber = ParaNames.DisplaySWVersion

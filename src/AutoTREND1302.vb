@@ -115,7 +115,7 @@ Public Class AutoTREND1302
             End If
 
             'Daten Service Parameter
-            If ServiceMode >= 1 Then
+            If ServiceMode >= ServiceModes.CONTROLLER Then
                 ' The counters from here on are packed only when ServiceMode is at least 1. The
                 ' display flags, StandByCycle and the real-time counters further down need
                 ' ServiceMode 2.
@@ -191,7 +191,7 @@ Public Class AutoTREND1302
                 End If
 
 
-                If ServiceMode = 2 Then
+                If ServiceMode = ServiceModes.PHTController Then
                     k = ParaNames.DisplayIntro
                     If Device.DevicePara(k).Changed = ParaChangedState.Changed Then
                         ParaSend(16) = Device.DevicePara(k).Value

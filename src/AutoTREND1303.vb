@@ -126,7 +126,7 @@ Public Class AutoTREND1303
 
             ' Counters are sent only with ServiceMode 1 or higher. Mode 2 adds the display flags,
             ' the standby cycle, the real-time counters and a second serial-number pass.
-            If ServiceMode >= 1 Then
+            If ServiceMode >= ServiceModes.CONTROLLER Then
 
                 i = ParaNames.StandByTime
                 If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
@@ -222,7 +222,7 @@ Public Class AutoTREND1303
                 saveRCIParameter(ParaNames.MenuType, ParaSend)
                 saveRCIParameter(ParaNames.MenuTypeChangeBlocked, ParaSend)
 
-                If ServiceMode = 2 Then
+                If ServiceMode = ServiceModes.PHTController Then
 
 
                     i = ParaNames.DisplayIntro

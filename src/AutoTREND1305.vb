@@ -150,7 +150,7 @@ Public Class AutoTREND1305
 
             ' Counters are written only in service mode 1 or higher. Mode 2 also unlocks the
             ' display flags and the real-time counters below.
-            If ServiceMode >= 1 Then
+            If ServiceMode >= ServiceModes.CONTROLLER Then
 
                 i = ParaNames.StandByTime
 
@@ -282,7 +282,7 @@ Public Class AutoTREND1305
                 saveRCIParameter(ParaNames.MenuType, ParaSend)
                 saveRCIParameter(ParaNames.MenuTypeChangeBlocked, ParaSend)
 
-                If ServiceMode = 2 Then
+                If ServiceMode = ServiceModes.PHTController Then
 
                     i = ParaNames.DisplayIntro
 

@@ -105,7 +105,7 @@ Public Class AutoTREND1501
             ' Counters, service times and the serial are written only in service mode 1 or higher.
             ' The display switches, cycle and real-time counters and the second serial write need
             ' mode 2.
-            If Deklarationen.ServiceMode >= 1 Then
+            If Deklarationen.ServiceMode >= ServiceModes.CONTROLLER Then
                 'Standbyzeit
                 i = ParaNames.StandByTime
                 If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
@@ -205,7 +205,7 @@ Public Class AutoTREND1501
                 saveRCIParameter(ParaNames.MenuType, ParaSend)
                 saveRCIParameter(ParaNames.MenuTypeChangeBlocked, ParaSend)
 
-                If Deklarationen.ServiceMode = 2 Then
+                If Deklarationen.ServiceMode = ServiceModes.PHTController Then
                     'display intro visible
                     i = ParaNames.DisplayIntro
                     If Device.DevicePara(i).Changed = ParaChangedState.Changed Then

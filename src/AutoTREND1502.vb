@@ -884,7 +884,7 @@ Public Class AutoTREND1502
                 ParaSend(7) = CByte(Value)
             End If
 
-            If ServiceMode >= 1 Then
+            If ServiceMode >= ServiceModes.CONTROLLER Then
 
                 Pos = ParaNames.StandByTime
                 If DevicePara(Pos).Changed = ParaChangedState.Changed Then
@@ -979,7 +979,7 @@ Public Class AutoTREND1502
                 saveRCIParameter(ParaNames.MenuType, ParaSend)
                 saveRCIParameter(ParaNames.MenuTypeChangeBlocked, ParaSend)
 
-                If ServiceMode = 2 Then
+                If ServiceMode = ServiceModes.PHTController Then
 
                     Pos = ParaNames.DisplayIntro
                     If DevicePara(Pos).Changed = ParaChangedState.Changed Then

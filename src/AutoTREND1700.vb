@@ -979,7 +979,7 @@ Public Class AutoTREND1700
                 ParaSend(7) = Wert
             End If
 
-            If ServiceMode >= 1 Then
+            If ServiceMode >= ServiceModes.CONTROLLER Then
 
                 'Inaktivstart in Minuten
                 para = ParaNames.StandByTime
@@ -1075,7 +1075,7 @@ Public Class AutoTREND1700
                 saveRCIParameter(ParaNames.MenuType, ParaSend)
                 saveRCIParameter(ParaNames.MenuTypeChangeBlocked, ParaSend)
 
-                If ServiceMode = 2 Then
+                If ServiceMode = ServiceModes.PHTController Then
 
                     'Displayanzeigen
                     para = ParaNames.DisplayIntro
@@ -1833,7 +1833,7 @@ Public Class AutoTREND1700
             ' BlowerCycle only from ServiceMode 1 on (WriteServiceParaSend): they are not reset, so
             ' the check below does not cover them.
             For j = 0 To UBound(Device.DevicePara)
-                If Device.DevicePara(j).Factory And j <> ParaNames.LCD And (ServiceMode >= 1 Or (j <> ParaNames.FilterCycle And j <> ParaNames.BlowerCycle)) Then
+                If Device.DevicePara(j).Factory And j <> ParaNames.LCD And (ServiceMode >= ServiceModes.CONTROLLER Or (j <> ParaNames.FilterCycle And j <> ParaNames.BlowerCycle)) Then
                     Device.DevicePara(j).Changed = ParaChangedState.Changed
                     Device.DevicePara(j).Value = Device.DevicePara(j).Def
                 End If
