@@ -287,7 +287,7 @@ Public Class AutoTREND1300
     ''' </summary>
     Public Overrides Sub WriteDeviceParameters(ByVal werks As Integer, ByVal ParameterRawData() As Byte)
         Dim ParaData() As Byte
-        Dim Serial As String
+        Dim IntroChar As String
         Dim ByteCount As Integer
         Dim Parameternumber As Integer
         Dim HexVal As Integer
@@ -440,23 +440,23 @@ Public Class AutoTREND1300
                     ' stops at the first 0 or 255 byte, or after 32 bytes.
                     Select Case ParaData(Parameternumber)
                         Case 132
-                            Serial = Chr(228)
+                            IntroChar = Chr(228)
                         Case 142
-                            Serial = Chr(196)
+                            IntroChar = Chr(196)
                         Case 129
-                            Serial = Chr(252)
+                            IntroChar = Chr(252)
                         Case 154
-                            Serial = Chr(220)
+                            IntroChar = Chr(220)
                         Case 148
-                            Serial = Chr(246)
+                            IntroChar = Chr(246)
                         Case 153
-                            Serial = Chr(214)
+                            IntroChar = Chr(214)
                         Case 224
-                            Serial = Chr(223)
+                            IntroChar = Chr(223)
                         Case Else
-                            Serial = Chr(ParaData(Parameternumber))
+                            IntroChar = Chr(ParaData(Parameternumber))
                     End Select
-                    devicepara(ParaNames.IntroText).Value = devicepara(ParaNames.IntroText).Value & Serial
+                    devicepara(ParaNames.IntroText).Value = devicepara(ParaNames.IntroText).Value & IntroChar
                     Parameternumber = Parameternumber + 1
                 Loop
                 devicepara(ParaNames.IntroText).Saved = devicepara(ParaNames.IntroText).Value
@@ -549,23 +549,23 @@ Public Class AutoTREND1300
 
     Public Overrides Sub WriteParaSend()
         Dim ParaIndex As Long
-        Dim Errortext As String
-        Dim Ereignis As Boolean
+        Dim IntroText As String
+        Dim PressureChanged As Boolean
 
         Try
-            Ereignis = False
+            PressureChanged = False
             ParaIndex = 0
             Do While ParaIndex <= UBound(devicepara)
                 Select Case ParaIndex
                     Case ParaNames.StartPress, ParaNames.MinPress, ParaNames.MaxPress, ParaNames.SoftPressAPAP, ParaNames.Mode, ParaNames.PressCPAP, ParaNames.SoftPressCPAP
-                        If devicepara(ParaIndex).Changed = ParaChangedState.Changed Then Ereignis = True
+                        If devicepara(ParaIndex).Changed = ParaChangedState.Changed Then PressureChanged = True
                 End Select
                 ParaIndex = ParaIndex + 1
             Loop
             ' A change to any pressure or to Mode rewrites all six pressures and Mode together
             ' (bytes 9 and 25 to 36), each pressure as two little-endian bytes. Example: 1050 goes
             ' out as 26 and 4. A value above 65535 makes CByte throw.
-            If Ereignis = True Then
+            If PressureChanged = True Then
                 ParaSend(9) = devicepara(ParaNames.Mode).Value
                 ParaSend(25) = CByte(devicepara(ParaNames.PressCPAP).Value Mod 256)
                 ParaSend(26) = CByte(devicepara(ParaNames.PressCPAP).Value \ 256)
@@ -621,14 +621,14 @@ Public Class AutoTREND1300
                 ' is cut out.
                 ParaIndex = InStr(devicepara(ParaNames.IntroText).Value, vbCrLf)
                 If ParaIndex = 0 Then
-                    Errortext = devicepara(ParaNames.IntroText).Value
+                    IntroText = devicepara(ParaNames.IntroText).Value
                 Else
-                    Errortext = Left(devicepara(ParaNames.IntroText).Value, ParaIndex - 1) & Mid(devicepara(ParaNames.IntroText).Value, ParaIndex + 2)
+                    IntroText = Left(devicepara(ParaNames.IntroText).Value, ParaIndex - 1) & Mid(devicepara(ParaNames.IntroText).Value, ParaIndex + 2)
                 End If
                 ParaIndex = 81
                 Do While ParaIndex < 113
-                    If Len(Errortext) > 0 Then
-                        ParaSend(ParaIndex) = Asc(Left(Errortext, 1))
+                    If Len(IntroText) > 0 Then
+                        ParaSend(ParaIndex) = Asc(Left(IntroText, 1))
                         ' This table must stay the exact inverse of the one in
                         ' WriteDeviceParameters so the intro text round-trips. Any other character
                         ' is sent as its Asc code unchanged. Text is padded with 0 or cut to 32
@@ -649,7 +649,7 @@ Public Class AutoTREND1300
                             Case 223
                                 ParaSend(ParaIndex) = 224
                         End Select
-                        Errortext = Mid(Errortext, 2)
+                        IntroText = Mid(IntroText, 2)
                     Else
                         ParaSend(ParaIndex) = 0
                     End If
@@ -686,7 +686,7 @@ Public Class AutoTREND1300
     ''' </summary>
     Public Overrides Sub SendFactorySettings()
         Dim ParaIndex As Integer
-        Dim ParaHex As Integer
+        Dim TimePart As Integer
         Dim text As String
         Dim result As Integer
 
@@ -711,20 +711,20 @@ Public Class AutoTREND1300
             ' TimeX values copied there.
             ParaSend(0) = 0
             Dim dtNow As Date = Now
-            ParaHex = Second(dtNow)
-            ParaSend(1) = ParaHex
-            ParaHex = Minute(dtNow)
-            ParaSend(2) = ParaHex
-            ParaHex = Hour(dtNow)
-            ParaSend(3) = ParaHex
+            TimePart = Second(dtNow)
+            ParaSend(1) = TimePart
+            TimePart = Minute(dtNow)
+            ParaSend(2) = TimePart
+            TimePart = Hour(dtNow)
+            ParaSend(3) = TimePart
             ParaSend(4) = &HFFS
-            ParaHex = DateAndTime.Day(dtNow)
-            ParaSend(5) = ParaHex
-            ParaHex = Month(dtNow)
-            ParaSend(6) = ParaHex
-            ParaHex = Year(dtNow)
-            ParaHex = ParaHex Mod 100
-            ParaSend(7) = ParaHex
+            TimePart = DateAndTime.Day(dtNow)
+            ParaSend(5) = TimePart
+            TimePart = Month(dtNow)
+            ParaSend(6) = TimePart
+            TimePart = Year(dtNow)
+            TimePart = TimePart Mod 100
+            ParaSend(7) = TimePart
 
             result = devicelog.DeviceModel.getInstance.PortCommunication.WriteData(&H10, ParaSend, prDeviceHandle.GetBlockNumber(&H10))
             ParaCheck = False
