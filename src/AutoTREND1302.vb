@@ -26,7 +26,7 @@ Public Class AutoTREND1302
     ''' ReadData fails or an exception is caught.
     ''' </summary>
     Public Function CheckDevicePower() As Integer
-        Dim Blgnr(7) As Byte 'Power[Supply,Battery,OK,nok,Warning,Lo,Diag]
+        Dim PowerBits(7) As Byte 'Power[Supply,Battery,OK,nok,Warning,Lo,Diag]
         Dim i As Integer
         Dim Result As Integer
         Dim data() As Byte
@@ -34,14 +34,14 @@ Public Class AutoTREND1302
             Result = devicelog.DeviceModel.getInstance.PortCommunication.ReadData(&H40, RCISubCommand.EMPTY_COMMAND)
             data = devicelog.DeviceModel.getInstance.PortCommunication.Data
 
-            ' Splits data(2) into bits, lowest first, so Blgnr(i) is bit i. For example, &H14 sets
-            ' Blgnr(2) and Blgnr(4) and returns 1. data(2) is 0 after the loop.
+            ' Splits data(2) into bits, lowest first, so PowerBits(i) is bit i. For example, &H14 sets
+            ' PowerBits(2) and PowerBits(4) and returns 1. data(2) is 0 after the loop.
             If Result = 0 Then
                 For i = 0 To 7
-                    Blgnr(i) = data(2) Mod 2
+                    PowerBits(i) = data(2) Mod 2
                     data(2) = data(2) \ 2
                 Next i
-                If Blgnr(2) = 1 Or Blgnr(3) = 1 Or Blgnr(4) = 1 Or Blgnr(5) = 1 Then
+                If PowerBits(2) = 1 Or PowerBits(3) = 1 Or PowerBits(4) = 1 Or PowerBits(5) = 1 Then
                     'error
                     CheckDevicePower = 1
                 Else
@@ -280,7 +280,7 @@ Public Class AutoTREND1302
 
     Public Overrides Sub WriteDeviceParameters(ByVal werks As Integer, _
                                                ByVal ParameterRawData() As Byte)
-        Dim Number As String
+        Dim IntroChar As String
         Dim data() As Byte
         Dim i As Integer
         Dim j As Integer
@@ -483,16 +483,16 @@ Public Class AutoTREND1302
                 Device.DevicePara(ParaNames.IntroText).Value = ""
                 While data(i) <> 0 And data(i) <> 255 And i < 113 '081 = 112
                     Select Case data(i)
-                        Case 132 : Number = Chr(228)
-                        Case 142 : Number = Chr(196)
-                        Case 129 : Number = Chr(252)
-                        Case 154 : Number = Chr(220)
-                        Case 148 : Number = Chr(246)
-                        Case 153 : Number = Chr(214)
-                        Case 224 : Number = Chr(223)
-                        Case Else : Number = Chr(data(i))
+                        Case 132 : IntroChar = Chr(228)
+                        Case 142 : IntroChar = Chr(196)
+                        Case 129 : IntroChar = Chr(252)
+                        Case 154 : IntroChar = Chr(220)
+                        Case 148 : IntroChar = Chr(246)
+                        Case 153 : IntroChar = Chr(214)
+                        Case 224 : IntroChar = Chr(223)
+                        Case Else : IntroChar = Chr(data(i))
                     End Select
-                    Device.DevicePara(ParaNames.IntroText).Value = Device.DevicePara(ParaNames.IntroText).Value & Number
+                    Device.DevicePara(ParaNames.IntroText).Value = Device.DevicePara(ParaNames.IntroText).Value & IntroChar
                     i = i + 1
                 End While
                 Device.DevicePara(ParaNames.IntroText).Saved = Device.DevicePara(ParaNames.IntroText).Value
@@ -534,12 +534,12 @@ Public Class AutoTREND1302
 
     Public Overrides Function GetBlockNumber(ByVal CMD As Integer) As Byte()
         ' Builds a new three-byte array on every call, the same for every CMD.
-        Dim Blgnr(2) As Byte
+        Dim BlockNumber(2) As Byte
 
-        Blgnr(0) = &H3D
-        Blgnr(1) = &H34
-        Blgnr(2) = &H20
-        GetBlockNumber = Blgnr
+        BlockNumber(0) = &H3D
+        BlockNumber(1) = &H34
+        BlockNumber(2) = &H20
+        GetBlockNumber = BlockNumber
     End Function
 
     Public Overrides Sub IniParaSend()
@@ -588,13 +588,13 @@ Public Class AutoTREND1302
     End Sub
 
     Public Overrides Sub WriteParaSend()
-        Dim ResetFlag As Boolean
+        Dim PressureChanged As Boolean
         Dim i As Long
-        Dim Str1 As String
+        Dim IntroText As String
         Dim j As Byte
         Try
             'Aufbereiten der Daten; ParaSend füllen
-            ResetFlag = False
+            PressureChanged = False
             '///START///
             '//Reset andere Werte///
             For i = 0 To UBound(Device.DevicePara)
@@ -603,11 +603,11 @@ Public Class AutoTREND1302
                 Select Case i
                     Case ParaNames.StartPress, ParaNames.MinPress, ParaNames.MaxPress, ParaNames.SoftPressAPAP, ParaNames.Mode, _
                          ParaNames.PressCPAP, ParaNames.SoftPressCPAP
-                        If Device.DevicePara(i).Changed = ParaChangedState.Changed Then ResetFlag = True
+                        If Device.DevicePara(i).Changed = ParaChangedState.Changed Then PressureChanged = True
                 End Select
             Next i
 
-            If ResetFlag = True Then
+            If PressureChanged = True Then
                 ParaSend(9) = Device.DevicePara(ParaNames.Mode).Value 'Mode
                 ' Low byte first. For example, 1000 gives 232 at 25 and 3 at 26. Values above
                 ' 65535 make CByte throw.
@@ -682,10 +682,10 @@ Public Class AutoTREND1302
             If Device.DevicePara(ParaNames.IntroText).Changed = ParaChangedState.Changed Then
                 i = InStr(Device.DevicePara(ParaNames.IntroText).Value, vbCrLf)
                 If i = 0 Then
-                    Str1 = Device.DevicePara(ParaNames.IntroText).Value
+                    IntroText = Device.DevicePara(ParaNames.IntroText).Value
                 Else
-                    Str1 = Left(Device.DevicePara(ParaNames.IntroText).Value, i - 1)
-                    Str1 = Str1 & Mid(Device.DevicePara(ParaNames.IntroText).Value, i + 2)
+                    IntroText = Left(Device.DevicePara(ParaNames.IntroText).Value, i - 1)
+                    IntroText = IntroText & Mid(Device.DevicePara(ParaNames.IntroText).Value, i + 2)
                 End If
 
                 ' The intro text fills 32 bytes from &H51 to &H70, padded with 0, and characters
@@ -693,8 +693,8 @@ Public Class AutoTREND1302
                 ' WriteDeviceParameters.
                 i = &H51&
                 While i < &H71&
-                    If Len(Str1) > 0 Then
-                        ParaSend(i) = Asc(Left(Str1, 1))
+                    If Len(IntroText) > 0 Then
+                        ParaSend(i) = Asc(Left(IntroText, 1))
                         j = ParaSend(i)
                         Select Case j 'umlaute
                             Case 228 : ParaSend(i) = 132
@@ -705,7 +705,7 @@ Public Class AutoTREND1302
                             Case 214 : ParaSend(i) = 153
                             Case 223 : ParaSend(i) = 224
                         End Select
-                        Str1 = Mid(Str1, 2)
+                        IntroText = Mid(IntroText, 2)
                     Else
                         ParaSend(i) = 0
                     End If
@@ -721,10 +721,10 @@ Public Class AutoTREND1302
     End Sub
 
     Public Overrides Sub SendFactorySettings()
-        Dim Answer As String
+        Dim ProgressComment As String
         Dim Result As Integer
         Dim ErrorFlag As Boolean
-        Dim er As Integer
+        Dim TimePart As Integer
         Dim i As Integer
         Try
             For i = 0 To UBound(Device.DevicePara)
@@ -745,24 +745,24 @@ Public Class AutoTREND1302
             WriteServiceParaSend()
             'Zeit einsetzen
             Dim dtNow As Date = Now
-            er = Second(dtNow)
+            TimePart = Second(dtNow)
             ' Bytes 0 to 7 are overwritten from the PC clock after the pack calls, so the device
             ' gets the current time even if no time field was marked Changed. The year keeps only
             ' its last two digits.
             ParaSend(0) = &H0
-            ParaSend(1) = er
-            er = Minute(dtNow)
-            ParaSend(2) = er
-            er = Hour(dtNow)
-            ParaSend(3) = er
+            ParaSend(1) = TimePart
+            TimePart = Minute(dtNow)
+            ParaSend(2) = TimePart
+            TimePart = Hour(dtNow)
+            ParaSend(3) = TimePart
             ParaSend(4) = &HFF
-            er = Microsoft.VisualBasic.DateAndTime.Day(dtNow)
-            ParaSend(5) = er
-            er = Microsoft.VisualBasic.DateAndTime.Month(dtNow)
-            ParaSend(6) = er
-            er = Microsoft.VisualBasic.DateAndTime.Year(dtNow)
-            er = er Mod 100
-            ParaSend(7) = er
+            TimePart = Microsoft.VisualBasic.DateAndTime.Day(dtNow)
+            ParaSend(5) = TimePart
+            TimePart = Microsoft.VisualBasic.DateAndTime.Month(dtNow)
+            ParaSend(6) = TimePart
+            TimePart = Microsoft.VisualBasic.DateAndTime.Year(dtNow)
+            TimePart = TimePart Mod 100
+            ParaSend(7) = TimePart
 
             Result = devicelog.DeviceModel.getInstance.PortCommunication.WriteData(&H10, ParaSend, prDeviceHandle.GetBlockNumber(&H10))
             ErrorFlag = False
@@ -772,8 +772,8 @@ Public Class AutoTREND1302
             End If
             System.Threading.Thread.Sleep(50)
             'Checking parameters
-            Answer = common.ResourceTools.getResourceString(PRFrmMain.IniLng, 38, "Checking Parameters")
-            ChangeProgressComment(Answer)
+            ProgressComment = common.ResourceTools.getResourceString(PRFrmMain.IniLng, 38, "Checking Parameters")
+            ChangeProgressComment(ProgressComment)
             Result = devicelog.DeviceModel.getInstance.PortCommunication.ReadData(&H0, RCISubCommand.EMPTY_COMMAND)
             If Result <> 0 Then
                 ' If the write already failed, the read failure does not show a second message
