@@ -36,7 +36,7 @@ Public Class AutoTREND1303
     ''' </summary>
     Function CheckDevicePower() As Integer
 
-        Dim Array(7) As Byte
+        Dim PowerBits(7) As Byte
         Dim p As Integer
         Dim rc As Integer
         Dim Data() As Byte
@@ -47,14 +47,14 @@ Public Class AutoTREND1303
             Data = ObdeRa.devicelog.DeviceModel.getInstance().PortCommunication.Data
 
             If rc = 0 Then
-                ' Splits Data(2) into bits, lowest first, so Array(p) is bit p. Example: &H14 sets
-                ' Array(2) and Array(4), giving 1; &H41 sets only bits 0 and 6, giving 0. The loop
+                ' Splits Data(2) into bits, lowest first, so PowerBits(p) is bit p. Example: &H14 sets
+                ' PowerBits(2) and PowerBits(4), giving 1; &H41 sets only bits 0 and 6, giving 0. The loop
                 ' divides Data(2) down to 0.
                 For p = 0 To 7
-                    Array(p) = Data(2) Mod 2
+                    PowerBits(p) = Data(2) Mod 2
                     Data(2) = Data(2) \ 2
                 Next p
-                If Array(2) = 1 Or Array(3) = 1 Or Array(4) = 1 Or Array(5) = 1 Then
+                If PowerBits(2) = 1 Or PowerBits(3) = 1 Or PowerBits(4) = 1 Or PowerBits(5) = 1 Then
                     CheckDevicePower = 1
                 Else
                     CheckDevicePower = 0
@@ -301,7 +301,7 @@ Public Class AutoTREND1303
     ''' </summary>
     Overrides Sub WriteDeviceParameters(ByVal werks As Integer, ByVal ParameterRawData() As Byte)
 
-        Dim sign As String
+        Dim IntroChar As String
         Dim p As Integer
         Dim tmp As Integer
         Dim Data() As Byte
@@ -489,23 +489,23 @@ Public Class AutoTREND1303
                     ' back, so both tables must stay in step.
                     Select Case Data(p)
                         Case &H84
-                            sign = Chr(228) 'ä
+                            IntroChar = Chr(228) 'ä
                         Case &H8E
-                            sign = Chr(196) 'Ä
+                            IntroChar = Chr(196) 'Ä
                         Case &H81
-                            sign = Chr(252) 'ü
+                            IntroChar = Chr(252) 'ü
                         Case &H9A
-                            sign = Chr(220) 'Ü
+                            IntroChar = Chr(220) 'Ü
                         Case &H94
-                            sign = Chr(246) 'ö
+                            IntroChar = Chr(246) 'ö
                         Case &H99
-                            sign = Chr(214) 'Ö
+                            IntroChar = Chr(214) 'Ö
                         Case &HE0
-                            sign = Chr(223) 'ß
+                            IntroChar = Chr(223) 'ß
                         Case Else
-                            sign = Chr(Data(p))
+                            IntroChar = Chr(Data(p))
                     End Select
-                    Device.DevicePara(ParaNames.IntroText).Value = Device.DevicePara(ParaNames.IntroText).Value & sign
+                    Device.DevicePara(ParaNames.IntroText).Value = Device.DevicePara(ParaNames.IntroText).Value & IntroChar
                     p = p + 1
                 End While
                 Device.DevicePara(ParaNames.IntroText).Saved = Device.DevicePara(ParaNames.IntroText).Value
@@ -551,12 +551,12 @@ Public Class AutoTREND1303
 
         'Selektion der Blocknummer
         Dim ret As Byte()
-        Dim tmp(2) As Byte
+        Dim BlockNumber(2) As Byte
         Try
-            tmp(0) = &H3D
-            tmp(1) = &H34 'Asc("4")
-            tmp(2) = &H2E 'Asc(".")
-            ret = tmp
+            BlockNumber(0) = &H3D
+            BlockNumber(1) = &H34 'Asc("4")
+            BlockNumber(2) = &H2E 'Asc(".")
+            ret = BlockNumber
         Catch ex As Exception
             If Debugvar = True Then ErrorMessage("GetBlockNumber, " & ex.ToString(), "AutoTREND.vb")
         End Try
@@ -601,7 +601,7 @@ Public Class AutoTREND1303
         Dim i As Long
         Dim c As Byte
         Dim changedModePress As Boolean
-        Dim Str As String
+        Dim IntroText As String
         Dim PressChanged As Boolean
 
         Try
@@ -675,17 +675,17 @@ Public Class AutoTREND1303
                 ' it.
                 i = InStr(CStr(Device.DevicePara(ParaNames.IntroText).Value), vbCrLf)
                 If i = 0 Then
-                    Str = CStr(Device.DevicePara(ParaNames.IntroText).Value)
+                    IntroText = CStr(Device.DevicePara(ParaNames.IntroText).Value)
                 Else
-                    Str = Left(Device.DevicePara(ParaNames.IntroText).Value, i - 1)
-                    Str = Str & Mid(Device.DevicePara(ParaNames.IntroText).Value, i + 2)
+                    IntroText = Left(Device.DevicePara(ParaNames.IntroText).Value, i - 1)
+                    IntroText = IntroText & Mid(Device.DevicePara(ParaNames.IntroText).Value, i + 2)
                 End If
                 ' Bytes 81 to 112 take at most 32 characters. Longer text is cut, and shorter text
                 ' is padded with 0, which ends the text when it is read back.
                 For i = 81 To 112
-                    If Len(Str) > 0 Then
+                    If Len(IntroText) > 0 Then
                         'Geändertes Zeichen
-                        ParaSend(i) = Asc(Left(Str, 1))
+                        ParaSend(i) = Asc(Left(IntroText, 1))
                         c = ParaSend(i)
                         ' This is the reverse of the table in WriteDeviceParameters: the character
                         ' codes of ä Ä ü Ü ö Ö ß become the device's byte values.
@@ -704,7 +704,7 @@ Public Class AutoTREND1303
                         ElseIf c = 223 Then
                             ParaSend(i) = &HE0
                         End If
-                        Str = Mid(Str, 2)
+                        IntroText = Mid(IntroText, 2)
                     Else
                         ParaSend(i) = 0
                     End If
@@ -735,11 +735,11 @@ Public Class AutoTREND1303
     ''' </summary>
     Overrides Sub SendFactorySettings()
 
-        Dim hrerr As Boolean
-        Dim X As Integer
+        Dim TransferFailed As Boolean
+        Dim TimePart As Integer
         Dim i As Integer
         Dim rc As Integer
-        Dim mem As String
+        Dim ProgressComment As String
 
         Try
 
@@ -760,42 +760,42 @@ Public Class AutoTREND1303
             ' are factory ones.
             ParaSend(0) = 0
             Dim dtNow As Date = Now
-            X = Second(dtNow)
-            ParaSend(1) = CInt(X)
-            X = Minute(dtNow)
-            ParaSend(2) = CInt(X)
-            X = Hour(dtNow)
-            ParaSend(3) = CInt(X)
+            TimePart = Second(dtNow)
+            ParaSend(1) = CInt(TimePart)
+            TimePart = Minute(dtNow)
+            ParaSend(2) = CInt(TimePart)
+            TimePart = Hour(dtNow)
+            ParaSend(3) = CInt(TimePart)
             ParaSend(4) = 255
-            X = DateAndTime.Day(dtNow)
-            ParaSend(5) = CInt(X)
-            X = Month(dtNow)
-            ParaSend(6) = CInt(X)
-            X = Year(dtNow)
-            X = X Mod 100
-            ParaSend(7) = CInt(X)
+            TimePart = DateAndTime.Day(dtNow)
+            ParaSend(5) = CInt(TimePart)
+            TimePart = Month(dtNow)
+            ParaSend(6) = CInt(TimePart)
+            TimePart = Year(dtNow)
+            TimePart = TimePart Mod 100
+            ParaSend(7) = CInt(TimePart)
 
             rc = DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
 
-            hrerr = False
+            TransferFailed = False
             If rc <> 0 Then
                 MsgBox(PRFrmMain.IniLng(4) & rc & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
-                hrerr = True
+                TransferFailed = True
             End If
             System.Threading.Thread.Sleep(50)
 
-            mem = ResourceTools.getResourceString(PRFrmMain.IniLng, 38, "Checking Parameters")
-            ChangeProgressComment(mem)
+            ProgressComment = ResourceTools.getResourceString(PRFrmMain.IniLng, 38, "Checking Parameters")
+            ChangeProgressComment(ProgressComment)
             ' Command &H0 reads the parameter block back. It runs even after a failed write, but
-            ' then no second message is shown because hrerr is already True.
+            ' then no second message is shown because TransferFailed is already True.
             If DeviceModel.getInstance().PortCommunication.ReadData(&H0, ObdeRa.devicecom.RCISubCommand.EMPTY_COMMAND) <> 0 Then
-                If hrerr = False Then MsgBox(PRFrmMain.IniLng(4) & "1070" & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
-                hrerr = True
+                If TransferFailed = False Then MsgBox(PRFrmMain.IniLng(4) & "1070" & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
+                TransferFailed = True
             End If
 
             ' After a failed write or read-back nothing is verified and the views are not
             ' refreshed.
-            If hrerr = True Then Exit Sub
+            If TransferFailed = True Then Exit Sub
 
             DeviceParameterData = DeviceModel.getInstance().PortCommunication.Data
             ' With werks 99 the read-back skips StandByTime, BlowerTime, TherapyTime, FilterTime,
@@ -813,12 +813,12 @@ Public Class AutoTREND1303
                     If Device.DevicePara(i).Def = Device.DevicePara(i).Value Then
                         Device.DevicePara(i).Changed = ParaChangedState.NotChanged
                     ElseIf i <> 18 Then
-                        hrerr = True
+                        TransferFailed = True
                         Device.DevicePara(i).Changed = ParaChangedState.Changed
                     End If
                 End If
             Next i
-            If hrerr = True Then
+            If TransferFailed = True Then
                 MsgBox(PRFrmMain.IniLng(4) & "1080" & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
             End If
 
