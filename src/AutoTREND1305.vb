@@ -84,7 +84,7 @@ Public Class AutoTREND1305
         Dim ua As Boolean
         Dim i As Integer
 
-        Dim TestStr As String
+        Dim SerialNumberText As String
 
         Try
 
@@ -96,15 +96,15 @@ Public Class AutoTREND1305
                 ' uses the same split.
                 ParaSend(57) = DevicePara(ParaNames.FilterTime).Value Mod 256
 
-                Dim TestByte As Integer = DevicePara(ParaNames.FilterTime).Value \ 256
+                Dim HighBytes As Integer = DevicePara(ParaNames.FilterTime).Value \ 256
 
-                ParaSend(58) = TestByte Mod 256
+                ParaSend(58) = HighBytes Mod 256
 
-                TestByte = TestByte \ 256
+                HighBytes = HighBytes \ 256
 
-                ParaSend(59) = TestByte Mod 256
+                ParaSend(59) = HighBytes Mod 256
 
-                ParaSend(60) = TestByte \ 256
+                ParaSend(60) = HighBytes \ 256
 
             End If
 
@@ -138,13 +138,13 @@ Public Class AutoTREND1305
                 ParaSend(5) = DevicePara(ParaNames.DateDay).Value
                 ParaSend(6) = DevicePara(ParaNames.DateMonth).Value
 
-                Dim TestByte As Integer = DevicePara(ParaNames.DateYear).Value
+                Dim HighBytes As Integer = DevicePara(ParaNames.DateYear).Value
 
                 ' Only two year digits fit. WriteDeviceParameters stores the same two-digit
                 ' value, so Mod 100 leaves it unchanged on a resend.
-                TestByte = TestByte Mod 100
+                HighBytes = HighBytes Mod 100
 
-                ParaSend(7) = TestByte
+                ParaSend(7) = HighBytes
 
             End If
 
@@ -157,11 +157,11 @@ Public Class AutoTREND1305
                 If DevicePara(i).Changed = ParaChangedState.Changed Then
 
                     ParaSend(45) = DevicePara(i).Value Mod 256
-                    Dim TestByte As Integer = DevicePara(i).Value \ 256
-                    ParaSend(46) = TestByte Mod 256
-                    TestByte = TestByte \ 256
-                    ParaSend(47) = TestByte Mod 256
-                    ParaSend(48) = TestByte \ 256
+                    Dim HighBytes As Integer = DevicePara(i).Value \ 256
+                    ParaSend(46) = HighBytes Mod 256
+                    HighBytes = HighBytes \ 256
+                    ParaSend(47) = HighBytes Mod 256
+                    ParaSend(48) = HighBytes \ 256
 
                 End If
 
@@ -170,11 +170,11 @@ Public Class AutoTREND1305
                 If DevicePara(i).Changed = ParaChangedState.Changed Then
 
                     ParaSend(49) = DevicePara(i).Value Mod 256
-                    Dim TestByte As Integer = DevicePara(i).Value \ 256
-                    ParaSend(50) = TestByte Mod 256
-                    TestByte = TestByte \ 256
-                    ParaSend(51) = TestByte Mod 256
-                    ParaSend(52) = TestByte \ 256
+                    Dim HighBytes As Integer = DevicePara(i).Value \ 256
+                    ParaSend(50) = HighBytes Mod 256
+                    HighBytes = HighBytes \ 256
+                    ParaSend(51) = HighBytes Mod 256
+                    ParaSend(52) = HighBytes \ 256
 
                 End If
 
@@ -183,11 +183,11 @@ Public Class AutoTREND1305
                 If DevicePara(i).Changed = ParaChangedState.Changed Then
 
                     ParaSend(53) = DevicePara(i).Value Mod 256
-                    Dim TestByte As Integer = DevicePara(i).Value \ 256
-                    ParaSend(54) = TestByte Mod 256
-                    TestByte = TestByte \ 256
-                    ParaSend(55) = TestByte Mod 256
-                    ParaSend(56) = TestByte \ 256
+                    Dim HighBytes As Integer = DevicePara(i).Value \ 256
+                    ParaSend(54) = HighBytes Mod 256
+                    HighBytes = HighBytes \ 256
+                    ParaSend(55) = HighBytes Mod 256
+                    ParaSend(56) = HighBytes \ 256
 
                 End If
 
@@ -196,11 +196,11 @@ Public Class AutoTREND1305
                 If DevicePara(i).Changed = ParaChangedState.Changed Then
 
                     ParaSend(65) = DevicePara(i).Value Mod 256
-                    Dim TestByte As Integer = DevicePara(i).Value \ 256
-                    ParaSend(66) = TestByte Mod 256
-                    TestByte = TestByte \ 256
-                    ParaSend(67) = TestByte Mod 256
-                    ParaSend(68) = TestByte \ 256
+                    Dim HighBytes As Integer = DevicePara(i).Value \ 256
+                    ParaSend(66) = HighBytes Mod 256
+                    HighBytes = HighBytes \ 256
+                    ParaSend(67) = HighBytes Mod 256
+                    ParaSend(68) = HighBytes \ 256
 
                 End If
 
@@ -209,11 +209,11 @@ Public Class AutoTREND1305
                 If DevicePara(i).Changed = ParaChangedState.Changed Then
 
                     ParaSend(69) = DevicePara(i).Value Mod 256
-                    Dim TestByte As Integer = DevicePara(i).Value \ 256
-                    ParaSend(70) = TestByte Mod 256
-                    TestByte = TestByte \ 256
-                    ParaSend(71) = TestByte Mod 256
-                    ParaSend(72) = TestByte \ 256
+                    Dim HighBytes As Integer = DevicePara(i).Value \ 256
+                    ParaSend(70) = HighBytes Mod 256
+                    HighBytes = HighBytes \ 256
+                    ParaSend(71) = HighBytes Mod 256
+                    ParaSend(72) = HighBytes \ 256
 
                 End If
 
@@ -222,11 +222,11 @@ Public Class AutoTREND1305
                 If DevicePara(i).Changed = ParaChangedState.Changed Then
 
                     ParaSend(145) = DevicePara(i).Value Mod 256
-                    Dim TestByte As Integer = DevicePara(i).Value \ 256
-                    ParaSend(146) = TestByte Mod 256
-                    TestByte = TestByte \ 256
-                    ParaSend(147) = TestByte Mod 256
-                    ParaSend(148) = TestByte \ 256
+                    Dim HighBytes As Integer = DevicePara(i).Value \ 256
+                    ParaSend(146) = HighBytes Mod 256
+                    HighBytes = HighBytes \ 256
+                    ParaSend(147) = HighBytes Mod 256
+                    ParaSend(148) = HighBytes \ 256
 
                 End If
 
@@ -235,11 +235,11 @@ Public Class AutoTREND1305
                 If DevicePara(i).Changed = ParaChangedState.Changed Then
 
                     ParaSend(149) = DevicePara(i).Value Mod 256
-                    Dim TestByte As Integer = DevicePara(i).Value \ 256
-                    ParaSend(150) = TestByte Mod 256
-                    TestByte = TestByte \ 256
-                    ParaSend(151) = TestByte Mod 256
-                    ParaSend(152) = TestByte \ 256
+                    Dim HighBytes As Integer = DevicePara(i).Value \ 256
+                    ParaSend(150) = HighBytes Mod 256
+                    HighBytes = HighBytes \ 256
+                    ParaSend(151) = HighBytes Mod 256
+                    ParaSend(152) = HighBytes \ 256
 
                 End If
 
@@ -253,24 +253,24 @@ Public Class AutoTREND1305
 
                     If DevicePara(i).Changed = "1" Then
 
-                        Dim Buffer64 As Long = 113
+                        Dim ByteIndex As Long = 113
 
-                        TestStr = DevicePara(i).Value
+                        SerialNumberText = DevicePara(i).Value
 
-                        Do While Buffer64 < 145
+                        Do While ByteIndex < 145
 
-                            If Len(TestStr) > 0 Then
+                            If Len(SerialNumberText) > 0 Then
 
-                                ParaSend(Buffer64) = Asc(Left(TestStr, 1))
-                                TestStr = Mid(TestStr, 2)
+                                ParaSend(ByteIndex) = Asc(Left(SerialNumberText, 1))
+                                SerialNumberText = Mid(SerialNumberText, 2)
 
                             Else
 
-                                ParaSend(Buffer64) = 0
+                                ParaSend(ByteIndex) = 0
 
                             End If
 
-                            Buffer64 += 1
+                            ByteIndex += 1
 
                         Loop
 
@@ -329,11 +329,11 @@ Public Class AutoTREND1305
                     If DevicePara(i).Changed = ParaChangedState.Changed Then
 
                         ParaSend(61) = DevicePara(i).Value Mod 256
-                        Dim TestByte As Integer = DevicePara(i).Value \ 256
-                        ParaSend(62) = TestByte Mod 256
-                        TestByte = TestByte \ 256
-                        ParaSend(63) = TestByte Mod 256
-                        ParaSend(64) = TestByte \ 256
+                        Dim HighBytes As Integer = DevicePara(i).Value \ 256
+                        ParaSend(62) = HighBytes Mod 256
+                        HighBytes = HighBytes \ 256
+                        ParaSend(63) = HighBytes Mod 256
+                        ParaSend(64) = HighBytes \ 256
 
                     End If
 
@@ -342,11 +342,11 @@ Public Class AutoTREND1305
                     If DevicePara(i).Changed = ParaChangedState.Changed Then
 
                         ParaSend(73) = DevicePara(i).Value Mod 256
-                        Dim TestByte As Integer = DevicePara(i).Value \ 256
-                        ParaSend(74) = TestByte Mod 256
-                        TestByte = TestByte \ 256
-                        ParaSend(75) = TestByte Mod 256
-                        ParaSend(76) = TestByte \ 256
+                        Dim HighBytes As Integer = DevicePara(i).Value \ 256
+                        ParaSend(74) = HighBytes Mod 256
+                        HighBytes = HighBytes \ 256
+                        ParaSend(75) = HighBytes Mod 256
+                        ParaSend(76) = HighBytes \ 256
 
                     End If
 
@@ -355,11 +355,11 @@ Public Class AutoTREND1305
                     If DevicePara(i).Changed = ParaChangedState.Changed Then
 
                         ParaSend(77) = DevicePara(i).Value Mod 256
-                        Dim TestByte As Integer = DevicePara(i).Value \ 256
-                        ParaSend(78) = TestByte Mod 256
-                        TestByte = TestByte \ 256
-                        ParaSend(79) = TestByte Mod 256
-                        ParaSend(80) = TestByte \ 256
+                        Dim HighBytes As Integer = DevicePara(i).Value \ 256
+                        ParaSend(78) = HighBytes Mod 256
+                        HighBytes = HighBytes \ 256
+                        ParaSend(79) = HighBytes Mod 256
+                        ParaSend(80) = HighBytes \ 256
 
                     End If
 
@@ -367,24 +367,24 @@ Public Class AutoTREND1305
 
                     If DevicePara(i).Changed = "1" Then
 
-                        Dim Buffer64 As Long = 113
+                        Dim ByteIndex As Long = 113
 
-                        TestStr = DevicePara(i).Value
+                        SerialNumberText = DevicePara(i).Value
 
-                        Do While Buffer64 < 145
+                        Do While ByteIndex < 145
 
-                            If Len(TestStr) > 0 Then
+                            If Len(SerialNumberText) > 0 Then
 
-                                ParaSend(Buffer64) = Asc(Left(TestStr, 1))
-                                TestStr = Mid(TestStr, 2)
+                                ParaSend(ByteIndex) = Asc(Left(SerialNumberText, 1))
+                                SerialNumberText = Mid(SerialNumberText, 2)
 
                             Else
 
-                                ParaSend(Buffer64) = 0
+                                ParaSend(ByteIndex) = 0
 
                             End If
 
-                            Buffer64 += 1
+                            ByteIndex += 1
 
                         Loop
 
@@ -413,10 +413,10 @@ Public Class AutoTREND1305
         ' werks == 99 -> Read PM (Device Parameters)
         ' werks == else -> Read FS (After factory settings for setting default parameters)
 
-        Dim TestStr As String
-        Dim TestByteValue As Long
-        Dim TestByte As Integer
-        Dim buffer As Integer
+        Dim IntroChar As String
+        Dim ByteValue As Long
+        Dim CounterByte As Integer
+        Dim ByteIndex As Integer
 
         Dim ParaData As Byte()
 
@@ -507,153 +507,153 @@ Public Class AutoTREND1305
 
                 DevicePara(ParaNames.StandByTime).Value = ParaData(45)
 
-                TestByte = ParaData(46)
+                CounterByte = ParaData(46)
 
-                DevicePara(ParaNames.StandByTime).Value = DevicePara(ParaNames.StandByTime).Value + TestByte * 256
+                DevicePara(ParaNames.StandByTime).Value = DevicePara(ParaNames.StandByTime).Value + CounterByte * 256
 
-                TestByte = ParaData(47)
+                CounterByte = ParaData(47)
 
                 ' Multiplying by a Double literal keeps the product out of Integer arithmetic.
                 ' A top byte of 255 alone adds 4278190080, past Int32.MaxValue.
-                DevicePara(ParaNames.StandByTime).Value = DevicePara(ParaNames.StandByTime).Value + TestByte * 65536.0
+                DevicePara(ParaNames.StandByTime).Value = DevicePara(ParaNames.StandByTime).Value + CounterByte * 65536.0
 
-                TestByte = ParaData(48)
+                CounterByte = ParaData(48)
 
-                DevicePara(ParaNames.StandByTime).Value = DevicePara(ParaNames.StandByTime).Value + TestByte * 16777216.0
+                DevicePara(ParaNames.StandByTime).Value = DevicePara(ParaNames.StandByTime).Value + CounterByte * 16777216.0
 
                 DevicePara(ParaNames.BlowerTime).Value = ParaData(49)
 
-                TestByte = ParaData(50)
+                CounterByte = ParaData(50)
 
-                DevicePara(ParaNames.BlowerTime).Value = DevicePara(ParaNames.BlowerTime).Value + TestByte * 256
+                DevicePara(ParaNames.BlowerTime).Value = DevicePara(ParaNames.BlowerTime).Value + CounterByte * 256
 
-                TestByte = ParaData(51)
+                CounterByte = ParaData(51)
 
-                DevicePara(ParaNames.BlowerTime).Value = DevicePara(ParaNames.BlowerTime).Value + TestByte * 65536.0
+                DevicePara(ParaNames.BlowerTime).Value = DevicePara(ParaNames.BlowerTime).Value + CounterByte * 65536.0
 
-                TestByte = ParaData(52)
+                CounterByte = ParaData(52)
 
-                DevicePara(ParaNames.BlowerTime).Value = DevicePara(ParaNames.BlowerTime).Value + TestByte * 16777216.0
+                DevicePara(ParaNames.BlowerTime).Value = DevicePara(ParaNames.BlowerTime).Value + CounterByte * 16777216.0
 
                 DevicePara(ParaNames.TherapyTime).Value = ParaData(53)
 
-                TestByte = ParaData(54)
+                CounterByte = ParaData(54)
 
-                DevicePara(ParaNames.TherapyTime).Value = DevicePara(ParaNames.TherapyTime).Value + TestByte * 256
+                DevicePara(ParaNames.TherapyTime).Value = DevicePara(ParaNames.TherapyTime).Value + CounterByte * 256
 
-                TestByte = ParaData(55)
+                CounterByte = ParaData(55)
 
-                DevicePara(ParaNames.TherapyTime).Value = DevicePara(ParaNames.TherapyTime).Value + TestByte * 65536.0
+                DevicePara(ParaNames.TherapyTime).Value = DevicePara(ParaNames.TherapyTime).Value + CounterByte * 65536.0
 
-                TestByte = ParaData(56)
+                CounterByte = ParaData(56)
 
-                DevicePara(ParaNames.TherapyTime).Value = DevicePara(ParaNames.TherapyTime).Value + TestByte * 16777216.0
+                DevicePara(ParaNames.TherapyTime).Value = DevicePara(ParaNames.TherapyTime).Value + CounterByte * 16777216.0
 
                 DevicePara(ParaNames.FilterTime).Value = ParaData(57)
 
-                TestByte = ParaData(58)
+                CounterByte = ParaData(58)
 
-                DevicePara(ParaNames.FilterTime).Value = DevicePara(ParaNames.FilterTime).Value + TestByte * 256
+                DevicePara(ParaNames.FilterTime).Value = DevicePara(ParaNames.FilterTime).Value + CounterByte * 256
 
-                TestByte = ParaData(59)
+                CounterByte = ParaData(59)
 
-                DevicePara(ParaNames.FilterTime).Value = DevicePara(ParaNames.FilterTime).Value + TestByte * 65536.0
+                DevicePara(ParaNames.FilterTime).Value = DevicePara(ParaNames.FilterTime).Value + CounterByte * 65536.0
 
-                TestByte = ParaData(60)
+                CounterByte = ParaData(60)
 
-                DevicePara(ParaNames.FilterTime).Value = DevicePara(ParaNames.FilterTime).Value + TestByte * 16777216.0
+                DevicePara(ParaNames.FilterTime).Value = DevicePara(ParaNames.FilterTime).Value + CounterByte * 16777216.0
 
                 DevicePara(ParaNames.StandByCycle).Value = ParaData(61)
 
-                TestByte = ParaData(62)
+                CounterByte = ParaData(62)
 
-                DevicePara(ParaNames.StandByCycle).Value = DevicePara(ParaNames.StandByCycle).Value + TestByte * 256
+                DevicePara(ParaNames.StandByCycle).Value = DevicePara(ParaNames.StandByCycle).Value + CounterByte * 256
 
-                TestByte = ParaData(63)
+                CounterByte = ParaData(63)
 
-                DevicePara(ParaNames.StandByCycle).Value = DevicePara(ParaNames.StandByCycle).Value + TestByte * 65536.0
+                DevicePara(ParaNames.StandByCycle).Value = DevicePara(ParaNames.StandByCycle).Value + CounterByte * 65536.0
 
-                TestByte = ParaData(64)
+                CounterByte = ParaData(64)
 
-                DevicePara(ParaNames.StandByCycle).Value = DevicePara(ParaNames.StandByCycle).Value + TestByte * 16777216.0
+                DevicePara(ParaNames.StandByCycle).Value = DevicePara(ParaNames.StandByCycle).Value + CounterByte * 16777216.0
 
             End If
 
             DevicePara(ParaNames.BlowerCycle).Value = ParaData(65)
 
-            TestByte = ParaData(66)
+            CounterByte = ParaData(66)
 
-            DevicePara(ParaNames.BlowerCycle).Value = DevicePara(ParaNames.BlowerCycle).Value + TestByte * 256
+            DevicePara(ParaNames.BlowerCycle).Value = DevicePara(ParaNames.BlowerCycle).Value + CounterByte * 256
 
-            TestByte = ParaData(67)
+            CounterByte = ParaData(67)
 
-            DevicePara(ParaNames.BlowerCycle).Value = DevicePara(ParaNames.BlowerCycle).Value + TestByte * 65536.0
+            DevicePara(ParaNames.BlowerCycle).Value = DevicePara(ParaNames.BlowerCycle).Value + CounterByte * 65536.0
 
-            TestByte = ParaData(68)
+            CounterByte = ParaData(68)
 
-            TestByteValue = TestByte * 16777216.0
+            ByteValue = CounterByte * 16777216.0
 
-            DevicePara(ParaNames.BlowerCycle).Value = DevicePara(ParaNames.BlowerCycle).Value + TestByteValue
+            DevicePara(ParaNames.BlowerCycle).Value = DevicePara(ParaNames.BlowerCycle).Value + ByteValue
 
             DevicePara(ParaNames.FilterCycle).Value = ParaData(69)
 
-            TestByte = ParaData(70)
+            CounterByte = ParaData(70)
 
-            DevicePara(ParaNames.FilterCycle).Value = DevicePara(ParaNames.FilterCycle).Value + TestByte * 256
+            DevicePara(ParaNames.FilterCycle).Value = DevicePara(ParaNames.FilterCycle).Value + CounterByte * 256
 
-            TestByte = ParaData(71)
+            CounterByte = ParaData(71)
 
-            DevicePara(ParaNames.FilterCycle).Value = DevicePara(ParaNames.FilterCycle).Value + TestByte * 65536.0
+            DevicePara(ParaNames.FilterCycle).Value = DevicePara(ParaNames.FilterCycle).Value + CounterByte * 65536.0
 
-            TestByte = ParaData(72)
+            CounterByte = ParaData(72)
 
-            DevicePara(ParaNames.FilterCycle).Value = DevicePara(ParaNames.FilterCycle).Value + TestByte * 16777216.0
+            DevicePara(ParaNames.FilterCycle).Value = DevicePara(ParaNames.FilterCycle).Value + CounterByte * 16777216.0
 
             If werks <> 99 Then
 
                 DevicePara(ParaNames.StandByServiceTime).Value = ParaData(145)
 
-                TestByte = ParaData(146)
+                CounterByte = ParaData(146)
 
-                DevicePara(ParaNames.StandByServiceTime).Value = DevicePara(ParaNames.StandByServiceTime).Value + TestByte * 256
+                DevicePara(ParaNames.StandByServiceTime).Value = DevicePara(ParaNames.StandByServiceTime).Value + CounterByte * 256
 
-                TestByte = ParaData(147)
+                CounterByte = ParaData(147)
 
-                DevicePara(ParaNames.StandByServiceTime).Value = DevicePara(ParaNames.StandByServiceTime).Value + TestByte * 65536.0
+                DevicePara(ParaNames.StandByServiceTime).Value = DevicePara(ParaNames.StandByServiceTime).Value + CounterByte * 65536.0
 
-                TestByte = ParaData(148)
+                CounterByte = ParaData(148)
 
-                DevicePara(ParaNames.StandByServiceTime).Value = DevicePara(ParaNames.StandByServiceTime).Value + TestByte * 16777216.0
+                DevicePara(ParaNames.StandByServiceTime).Value = DevicePara(ParaNames.StandByServiceTime).Value + CounterByte * 16777216.0
 
                 DevicePara(ParaNames.BlowerServiceTime).Value = ParaData(149)
 
-                TestByte = ParaData(150)
+                CounterByte = ParaData(150)
 
-                DevicePara(ParaNames.BlowerServiceTime).Value = DevicePara(ParaNames.BlowerServiceTime).Value + TestByte * 256
+                DevicePara(ParaNames.BlowerServiceTime).Value = DevicePara(ParaNames.BlowerServiceTime).Value + CounterByte * 256
 
-                TestByte = ParaData(151)
+                CounterByte = ParaData(151)
 
-                DevicePara(ParaNames.BlowerServiceTime).Value = DevicePara(ParaNames.BlowerServiceTime).Value + TestByte * 65536.0
+                DevicePara(ParaNames.BlowerServiceTime).Value = DevicePara(ParaNames.BlowerServiceTime).Value + CounterByte * 65536.0
 
-                TestByte = ParaData(152)
+                CounterByte = ParaData(152)
 
-                DevicePara(ParaNames.BlowerServiceTime).Value = DevicePara(ParaNames.BlowerServiceTime).Value + TestByte * 16777216.0
+                DevicePara(ParaNames.BlowerServiceTime).Value = DevicePara(ParaNames.BlowerServiceTime).Value + CounterByte * 16777216.0
 
             End If
 
             DevicePara(ParaNames.ExistingLanguage).Value = ParaData(153)
 
-            TestByte = ParaData(154)
+            CounterByte = ParaData(154)
 
-            DevicePara(ParaNames.ExistingLanguage).Value = DevicePara(ParaNames.ExistingLanguage).Value + TestByte * 256
+            DevicePara(ParaNames.ExistingLanguage).Value = DevicePara(ParaNames.ExistingLanguage).Value + CounterByte * 256
 
-            TestByte = ParaData(155)
+            CounterByte = ParaData(155)
 
-            DevicePara(ParaNames.ExistingLanguage).Value = DevicePara(ParaNames.ExistingLanguage).Value + TestByte * 65536.0
+            DevicePara(ParaNames.ExistingLanguage).Value = DevicePara(ParaNames.ExistingLanguage).Value + CounterByte * 65536.0
 
-            TestByte = ParaData(156)
+            CounterByte = ParaData(156)
 
-            DevicePara(ParaNames.ExistingLanguage).Value = DevicePara(ParaNames.ExistingLanguage).Value + TestByte * 16777216.0
+            DevicePara(ParaNames.ExistingLanguage).Value = DevicePara(ParaNames.ExistingLanguage).Value + CounterByte * 16777216.0
 
             initializeRCIParameter(ParaNames.MenuType, ParaData)
             initializeRCIParameter(ParaNames.MenuTypeChangeBlocked, ParaData)
@@ -662,78 +662,78 @@ Public Class AutoTREND1305
 
             DevicePara(ParaNames.StandByRealTime).Value = ParaData(73)
 
-            TestByte = ParaData(74)
+            CounterByte = ParaData(74)
 
-            DevicePara(ParaNames.StandByRealTime).Value = DevicePara(ParaNames.StandByRealTime).Value + TestByte * 256
+            DevicePara(ParaNames.StandByRealTime).Value = DevicePara(ParaNames.StandByRealTime).Value + CounterByte * 256
 
-            TestByte = ParaData(75)
+            CounterByte = ParaData(75)
 
-            DevicePara(ParaNames.StandByRealTime).Value = DevicePara(ParaNames.StandByRealTime).Value + TestByte * 65536.0
+            DevicePara(ParaNames.StandByRealTime).Value = DevicePara(ParaNames.StandByRealTime).Value + CounterByte * 65536.0
 
-            TestByte = ParaData(76)
+            CounterByte = ParaData(76)
 
-            DevicePara(ParaNames.StandByRealTime).Value = DevicePara(ParaNames.StandByRealTime).Value + TestByte * 16777216.0
+            DevicePara(ParaNames.StandByRealTime).Value = DevicePara(ParaNames.StandByRealTime).Value + CounterByte * 16777216.0
 
             DevicePara(ParaNames.BlowerRealTime).Value = ParaData(77)
 
-            TestByte = ParaData(78)
+            CounterByte = ParaData(78)
 
-            DevicePara(ParaNames.BlowerRealTime).Value = DevicePara(ParaNames.BlowerRealTime).Value + TestByte * 256
+            DevicePara(ParaNames.BlowerRealTime).Value = DevicePara(ParaNames.BlowerRealTime).Value + CounterByte * 256
 
-            TestByte = ParaData(79)
+            CounterByte = ParaData(79)
 
-            DevicePara(ParaNames.BlowerRealTime).Value = DevicePara(ParaNames.BlowerRealTime).Value + TestByte * 65536.0
+            DevicePara(ParaNames.BlowerRealTime).Value = DevicePara(ParaNames.BlowerRealTime).Value + CounterByte * 65536.0
 
-            TestByte = ParaData(80)
+            CounterByte = ParaData(80)
 
-            DevicePara(ParaNames.BlowerRealTime).Value = DevicePara(ParaNames.BlowerRealTime).Value + TestByte * 16777216.0
+            DevicePara(ParaNames.BlowerRealTime).Value = DevicePara(ParaNames.BlowerRealTime).Value + CounterByte * 16777216.0
 
             If werks <> 99 Then
 
-                buffer = 81
+                ByteIndex = 81
 
                 DevicePara(ParaNames.IntroText).Value = ""
 
                 ' Intro text fills at most bytes 81 to 112, 32 characters, and stops at the
                 ' first 0 or &HFF byte.
-                Do While buffer < 113 And (ParaData(buffer) <> 0) And (ParaData(buffer) <> &HFF)
+                Do While ByteIndex < 113 And (ParaData(ByteIndex) <> 0) And (ParaData(ByteIndex) <> &HFF)
 
-                    TestByteValue = ParaData(buffer)
+                    ByteValue = ParaData(ByteIndex)
 
                     ' The device stores umlauts and ß as single-byte codes. These seven are
                     ' mapped to the characters named, and WriteParaSend maps them back. Any
                     ' other byte is taken as its own character code.
-                    Select Case TestByteValue
+                    Select Case ByteValue
 
                         Case 132
-                            TestStr = Chr(&HE4) 'a-Umlaut
+                            IntroChar = Chr(&HE4) 'a-Umlaut
 
                         Case 142
-                            TestStr = Chr(&HC4) 'A-Umlaut
+                            IntroChar = Chr(&HC4) 'A-Umlaut
 
                         Case 129
-                            TestStr = Chr(&HFC) 'u-Umlaut
+                            IntroChar = Chr(&HFC) 'u-Umlaut
 
                         Case 154
-                            TestStr = Chr(&HDC) 'U-Umlaut
+                            IntroChar = Chr(&HDC) 'U-Umlaut
 
                         Case 148
-                            TestStr = Chr(&HF6) 'o-Umlaut
+                            IntroChar = Chr(&HF6) 'o-Umlaut
 
                         Case 153
-                            TestStr = Chr(&HD6) 'O-Umlaut
+                            IntroChar = Chr(&HD6) 'O-Umlaut
 
                         Case 224
-                            TestStr = Chr(&HDF) 'ss
+                            IntroChar = Chr(&HDF) 'ss
 
                         Case Else
-                            TestStr = Chr(ParaData(buffer))
+                            IntroChar = Chr(ParaData(ByteIndex))
 
                     End Select
 
-                    DevicePara(ParaNames.IntroText).Value = DevicePara(ParaNames.IntroText).Value & TestStr
+                    DevicePara(ParaNames.IntroText).Value = DevicePara(ParaNames.IntroText).Value & IntroChar
 
-                    buffer += 1
+                    ByteIndex += 1
 
                 Loop
 
@@ -743,15 +743,15 @@ Public Class AutoTREND1305
 
             DevicePara(ParaNames.SerialNumber).Value = ""
 
-            buffer = 113
+            ByteIndex = 113
 
             ' Unlike the intro text, the serial number does not stop at a 0 or &HFF byte; each
             ' such byte becomes a space. The result is therefore always 32 characters long.
-            Do While buffer < 145
+            Do While ByteIndex < 145
 
-                If (ParaData(buffer) <> 0) And (ParaData(buffer) <> &HFF) Then
+                If (ParaData(ByteIndex) <> 0) And (ParaData(ByteIndex) <> &HFF) Then
 
-                    DevicePara(ParaNames.SerialNumber).Value &= Chr(ParaData(buffer))
+                    DevicePara(ParaNames.SerialNumber).Value &= Chr(ParaData(ByteIndex))
 
                 Else
 
@@ -759,15 +759,15 @@ Public Class AutoTREND1305
 
                 End If
 
-                buffer += 1
+                ByteIndex += 1
 
             Loop
 
             ' Setting Saved from Value makes the freshly read state the baseline for change
             ' detection, so nothing shows as changed afterwards.
-            For buffer = 0 To UBound(DevicePara)
+            For ByteIndex = 0 To UBound(DevicePara)
 
-                DevicePara(buffer).Saved = DevicePara(buffer).Value
+                DevicePara(ByteIndex).Saved = DevicePara(ByteIndex).Value
 
             Next
 
@@ -887,16 +887,16 @@ Public Class AutoTREND1305
     ''' </summary>
     Public Overrides Sub WriteParaSend()
 
-        Dim density8 As Boolean
+        Dim PressureChanged As Boolean
         Dim i As Long
-        Dim Buffer64 As Long
+        Dim ByteIndex As Long
 
-        Dim TestStr As String
-        Dim TestByteValue As Byte
+        Dim IntroText As String
+        Dim CharCode As Byte
 
         Try
 
-            density8 = False
+            PressureChanged = False
 
             For i = 0 To UBound(DevicePara)
 
@@ -906,13 +906,13 @@ Public Class AutoTREND1305
                     ' changed, all seven fields are rewritten from their current values.
                     Case ParaNames.StartPress, ParaNames.MinPress, ParaNames.MaxPress, ParaNames.SoftPressAPAP, ParaNames.Mode, ParaNames.PressCPAP, ParaNames.SoftPressCPAP
 
-                        If DevicePara(i).Changed = ParaChangedState.Changed Then density8 = True
+                        If DevicePara(i).Changed = ParaChangedState.Changed Then PressureChanged = True
 
                 End Select
 
             Next
 
-            If density8 Then
+            If PressureChanged Then
 
                 ParaSend(9) = DevicePara(ParaNames.Mode).Value
                 ParaSend(25) = DevicePara(ParaNames.PressCPAP).Value Mod 256
@@ -1016,67 +1016,67 @@ Public Class AutoTREND1305
 
             If DevicePara(ParaNames.IntroText).Changed = ParaChangedState.Changed Then
 
-                Buffer64 = InStr(DevicePara(ParaNames.IntroText).Value, vbCrLf)
+                ByteIndex = InStr(DevicePara(ParaNames.IntroText).Value, vbCrLf)
 
 
-                If Buffer64 = 0 Then
+                If ByteIndex = 0 Then
 
-                    TestStr = DevicePara(ParaNames.IntroText).Value
+                    IntroText = DevicePara(ParaNames.IntroText).Value
 
                 Else
 
-                    TestStr = Left(DevicePara(ParaNames.IntroText).Value, Buffer64 - 1)
-                    TestStr = TestStr + Mid(DevicePara(ParaNames.IntroText).Value, Buffer64 + 2)
+                    IntroText = Left(DevicePara(ParaNames.IntroText).Value, ByteIndex - 1)
+                    IntroText = IntroText + Mid(DevicePara(ParaNames.IntroText).Value, ByteIndex + 2)
 
                 End If
 
                 ' Intro text goes into bytes 81 to 112: at most 32 characters, with the rest
                 ' padded with 0. ä, Ä, ü, Ü, ö, Ö and ß are converted to the device codes
                 ' decoded in WriteDeviceParameters.
-                Buffer64 = 81
+                ByteIndex = 81
 
-                Do While Buffer64 < 113
+                Do While ByteIndex < 113
 
-                    If Len(TestStr) > 0 Then
+                    If Len(IntroText) > 0 Then
 
-                        ParaSend(Buffer64) = Asc(Left(TestStr, 1))
+                        ParaSend(ByteIndex) = Asc(Left(IntroText, 1))
 
-                        TestByteValue = ParaSend(Buffer64)
+                        CharCode = ParaSend(ByteIndex)
 
-                        Select Case TestByteValue
+                        Select Case CharCode
 
                             Case 228
-                                ParaSend(Buffer64) = 132
+                                ParaSend(ByteIndex) = 132
 
                             Case 196
-                                ParaSend(Buffer64) = 142
+                                ParaSend(ByteIndex) = 142
 
                             Case 252
-                                ParaSend(Buffer64) = 129
+                                ParaSend(ByteIndex) = 129
 
                             Case 220
-                                ParaSend(Buffer64) = 154
+                                ParaSend(ByteIndex) = 154
 
                             Case 246
-                                ParaSend(Buffer64) = 148
+                                ParaSend(ByteIndex) = 148
 
                             Case 214
-                                ParaSend(Buffer64) = 153
+                                ParaSend(ByteIndex) = 153
 
                             Case 223
-                                ParaSend(Buffer64) = 224
+                                ParaSend(ByteIndex) = 224
 
                         End Select
 
-                        TestStr = Mid(TestStr, 2)
+                        IntroText = Mid(IntroText, 2)
 
                     Else
 
-                        ParaSend(Buffer64) = 0
+                        ParaSend(ByteIndex) = 0
 
                     End If
 
-                    Buffer64 += 1
+                    ByteIndex += 1
 
                 Loop
 
@@ -1115,24 +1115,24 @@ Public Class AutoTREND1305
 
         Dim result As Integer
 
-        Dim DayBuffer As Integer
-        Dim Buffer As Integer
+        Dim TimePart As Integer
+        Dim i As Integer
 
         Dim ErrorFlag As Boolean
 
-        Dim TestStr As String
+        Dim ProgressComment As String
 
         Try
 
             ' Every parameter marked Factory is set to its default and flagged, so the writers
             ' below pick it up. Parameters without the flag keep their Value and Changed
             ' state.
-            For Buffer = 0 To UBound(DevicePara)
+            For i = 0 To UBound(DevicePara)
 
-                If DevicePara(Buffer).Factory Then
+                If DevicePara(i).Factory Then
 
-                    DevicePara(Buffer).Changed = ParaChangedState.Changed
-                    DevicePara(Buffer).Value = DevicePara(Buffer).Def
+                    DevicePara(i).Changed = ParaChangedState.Changed
+                    DevicePara(i).Value = DevicePara(i).Def
 
                 End If
 
@@ -1151,20 +1151,20 @@ Public Class AutoTREND1305
             ' the clock parameters held. The year goes out as Year Mod 100.
             ParaSend(0) = 0
             Dim dtNow As Date = Now
-            DayBuffer = DateAndTime.Second(dtNow)
-            ParaSend(1) = DayBuffer
-            DayBuffer = DateAndTime.Minute(dtNow)
-            ParaSend(2) = DayBuffer
-            DayBuffer = DateAndTime.Hour(dtNow)
-            ParaSend(3) = DayBuffer
+            TimePart = DateAndTime.Second(dtNow)
+            ParaSend(1) = TimePart
+            TimePart = DateAndTime.Minute(dtNow)
+            ParaSend(2) = TimePart
+            TimePart = DateAndTime.Hour(dtNow)
+            ParaSend(3) = TimePart
             ParaSend(4) = &HFF
-            DayBuffer = DateAndTime.Day(dtNow)
-            ParaSend(5) = DayBuffer
-            DayBuffer = DateAndTime.Month(dtNow)
-            ParaSend(6) = DayBuffer
-            DayBuffer = DateAndTime.Year(dtNow)
-            DayBuffer = DayBuffer Mod 100
-            ParaSend(7) = DayBuffer
+            TimePart = DateAndTime.Day(dtNow)
+            ParaSend(5) = TimePart
+            TimePart = DateAndTime.Month(dtNow)
+            ParaSend(6) = TimePart
+            TimePart = DateAndTime.Year(dtNow)
+            TimePart = TimePart Mod 100
+            ParaSend(7) = TimePart
 
             result = DeviceModel.getInstance().PortCommunication.WriteData(&H10, ParaSend, prDeviceHandle.GetBlockNumber(16))
 
@@ -1180,9 +1180,9 @@ Public Class AutoTREND1305
 
             Threading.Thread.Sleep(50)
 
-            TestStr = getResourceString(PRFrmMain.IniLng, 38, "Checking Parameters")
+            ProgressComment = getResourceString(PRFrmMain.IniLng, 38, "Checking Parameters")
 
-            ChangeProgressComment(TestStr)
+            ChangeProgressComment(ProgressComment)
 
             ' If the read-back of command 0 fails, the method exits before the reply is parsed
             ' or any view is refreshed. The parameters keep the defaults and the Changed = 1
@@ -1216,21 +1216,21 @@ Public Class AutoTREND1305
             ' unchanged. Any other keeps Changed = 1 and raises error 1080, except index 18,
             ' which stays marked changed without raising it. ErrorFlag is always False on
             ' entry here, since a failed write or read has already left the method.
-            For Buffer = 0 To UBound(DevicePara)
+            For i = 0 To UBound(DevicePara)
 
-                If (DevicePara(Buffer).Changed = ParaChangedState.Changed) And (DevicePara(Buffer).Factory) Then
+                If (DevicePara(i).Changed = ParaChangedState.Changed) And (DevicePara(i).Factory) Then
 
-                    If DevicePara(Buffer).Def = DevicePara(Buffer).Value Then
+                    If DevicePara(i).Def = DevicePara(i).Value Then
 
-                        DevicePara(Buffer).Changed = ParaChangedState.NotChanged
+                        DevicePara(i).Changed = ParaChangedState.NotChanged
 
                     Else
 
-                        If Buffer <> 18 Then
+                        If i <> 18 Then
 
                             ErrorFlag = True
 
-                            DevicePara(Buffer).Changed = ParaChangedState.Changed
+                            DevicePara(i).Changed = ParaChangedState.Changed
 
                         End If
 
@@ -1242,14 +1242,14 @@ Public Class AutoTREND1305
 
             If ErrorFlag Then MsgBox(PRFrmMain.IniLng(4) & "1080" & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, ProgName)
 
-            Buffer = 0
+            i = 0
 
             ' Or does not short-circuit, so GetRealtimeDataRCI runs even when the counter test
-            ' is already true. With Buffer rising from 0 to 3 that gives at most four
+            ' is already true. With i rising from 0 to 3 that gives at most four
             ' attempts, and the loop ends early on the first True.
-            Do Until GetRealtimeDataRCI() Or Buffer > 2
+            Do Until GetRealtimeDataRCI() Or i > 2
 
-                Buffer += 1
+                i += 1
 
             Loop
 
@@ -1271,19 +1271,19 @@ Public Class AutoTREND1305
     ''' </summary>
     Public Overrides Function AcceptPatientDataClicked()
 
-        Dim Buffer As Integer
+        Dim i As Integer
 
         Try
 
             PatDataSave = True
 
-            For Buffer = 0 To UBound(PatientPara)
+            For i = 0 To UBound(PatientPara)
 
-                If PatientPara(Buffer).Changed = ParaChangedState.Changed Then
+                If PatientPara(i).Changed = ParaChangedState.Changed Then
 
-                    PatientPara(Buffer).Saved = PatientPara(Buffer).Value
+                    PatientPara(i).Saved = PatientPara(i).Value
                     PatDataSave = False
-                    PatientPara(Buffer).Changed = ParaChangedState.NotChanged
+                    PatientPara(i).Changed = ParaChangedState.NotChanged
 
                 End If
 
