@@ -28,22 +28,22 @@ Public Class AutoTREND1501
     ''' caught, the function returns -1, the same result as a failed read.
     ''' </summary>
     Public Function CheckDevicePower() As Integer
-        Dim RunMode(7) As Byte
-        Dim Run As Integer
+        Dim PowerBits(7) As Byte
+        Dim ReadResult As Integer
         Dim Data() As Byte
         Try
-            Run = devicelog.DeviceModel.getInstance.PortCommunication.ReadData(64, RCISubCommand.EMPTY_COMMAND)
+            ReadResult = devicelog.DeviceModel.getInstance.PortCommunication.ReadData(64, RCISubCommand.EMPTY_COMMAND)
             Data = devicelog.DeviceModel.getInstance.PortCommunication.Data
 
-            If Run = 0 Then
+            If ReadResult = 0 Then
                 Dim i As Integer
-                ' The byte is split lowest bit first, so RunMode(i) is bit i.
+                ' The byte is split lowest bit first, so PowerBits(i) is bit i.
                 For i = 0 To 7
-                    RunMode(i) = Data(2) Mod 2
+                    PowerBits(i) = Data(2) Mod 2
                     Data(2) = Data(2) \ 2
                 Next
 
-                If RunMode(2) = 1 Or RunMode(3) = 1 Or RunMode(4) = 1 Or RunMode(5) = 1 Then
+                If PowerBits(2) = 1 Or PowerBits(3) = 1 Or PowerBits(4) = 1 Or PowerBits(5) = 1 Then
                     Return 1
                 Else
                     Return 0
@@ -60,7 +60,7 @@ Public Class AutoTREND1501
     Public Overrides Sub WriteServiceParaSend()
         Dim adress As Long
         Dim i As Integer
-        Dim Text As String
+        Dim SerialNumberText As String
 
         Try
             'Filterzeit
@@ -189,11 +189,11 @@ Public Class AutoTREND1501
                     If Device.DevicePara(i).Changed = "1" Then
                         adress = 113
 
-                        Text = Device.DevicePara(i).Value
+                        SerialNumberText = Device.DevicePara(i).Value
                         Do While adress < 145
-                            If Len(Text) > 0 Then
-                                ParaSend(adress) = Asc(Left(Text, 1))
-                                Text = Mid(Text, 2)
+                            If Len(SerialNumberText) > 0 Then
+                                ParaSend(adress) = Asc(Left(SerialNumberText, 1))
+                                SerialNumberText = Mid(SerialNumberText, 2)
                             Else
                                 ParaSend(adress) = 0
                             End If
@@ -277,11 +277,11 @@ Public Class AutoTREND1501
                     If Device.DevicePara(i).Changed = "1" Then
                         adress = 113
 
-                        Text = Device.DevicePara(i).Value
+                        SerialNumberText = Device.DevicePara(i).Value
                         Do While adress < 145
-                            If Len(Text) > 0 Then
-                                ParaSend(adress) = Asc(Left(Text, 1))
-                                Text = Mid(Text, 2)
+                            If Len(SerialNumberText) > 0 Then
+                                ParaSend(adress) = Asc(Left(SerialNumberText, 1))
+                                SerialNumberText = Mid(SerialNumberText, 2)
                             Else
                                 ParaSend(adress) = 0
                             End If
@@ -305,7 +305,7 @@ Public Class AutoTREND1501
     Public Overrides Sub WriteDeviceParameters(ByVal werks As Integer, ByVal ParameterRawData As Byte())
         Dim i As Integer
         Dim Value As Integer
-        Dim Text As String
+        Dim IntroChar As String
         Dim adress As Long
         Dim Data() As Byte
 
@@ -515,24 +515,24 @@ Public Class AutoTREND1501
 
                         'separate Umcodierung für Umlaute und Sonderzeichen (wegen A6-Maske)
                         Case 132 'ä
-                            Text = Chr(228)
+                            IntroChar = Chr(228)
                         Case 142 'Ä
-                            Text = Chr(196)
+                            IntroChar = Chr(196)
                         Case 129 'ü
-                            Text = Chr(252)
+                            IntroChar = Chr(252)
                         Case 154 'Ü
-                            Text = Chr(220)
+                            IntroChar = Chr(220)
                         Case 148 'ö
-                            Text = Chr(246)
+                            IntroChar = Chr(246)
                         Case 153 'Ö
-                            Text = Chr(214)
+                            IntroChar = Chr(214)
                         Case 224 'ß
-                            Text = Chr(223)
+                            IntroChar = Chr(223)
                         Case Else
-                            Text = Chr(Data(adress))
+                            IntroChar = Chr(Data(adress))
                     End Select
 
-                    Device.DevicePara(ParaNames.IntroText).Value = Device.DevicePara(ParaNames.IntroText).Value & Text
+                    Device.DevicePara(ParaNames.IntroText).Value = Device.DevicePara(ParaNames.IntroText).Value & IntroChar
                     adress = adress + 1
                 Loop
                 Device.DevicePara(ParaNames.IntroText).Saved = Device.DevicePara(ParaNames.IntroText).Value
@@ -574,11 +574,11 @@ Public Class AutoTREND1501
     ''' </summary>
     Public Overrides Function GetBlockNumber(ByVal CMD As Integer) As Byte()
         Try
-            Dim ArtNum(2) As Byte
-            ArtNum(0) = 61
-            ArtNum(1) = 52
-            ArtNum(2) = 46
-            GetBlockNumber = ArtNum
+            Dim BlockNumber(2) As Byte
+            BlockNumber(0) = 61
+            BlockNumber(1) = 52
+            BlockNumber(2) = 46
+            GetBlockNumber = BlockNumber
 
         Catch ex As Exception
             If Deklarationen.Debugvar = True Then ErrorMessage("GetBlockNumber, " & ex.ToString, "AutoTREND.vb")
@@ -646,19 +646,19 @@ Public Class AutoTREND1501
     End Sub
 
     Public Overrides Sub WriteParaSend()
-        Dim Para As Boolean
+        Dim PressureChanged As Boolean
         Dim adress As Long
-        Dim Text As String
+        Dim IntroText As String
         Dim [Char] As Byte
 
         Try
-            Para = False
+            PressureChanged = False
 
             For adress = 0 To UBound(Device.DevicePara)
                 Select Case adress
                     Case ParaNames.StartPress, ParaNames.MinPress, ParaNames.MaxPress, ParaNames.SoftPressAPAP, ParaNames.Mode, ParaNames.PressCPAP, ParaNames.SoftPressCPAP
                         If Device.DevicePara(adress).Changed = ParaChangedState.Changed Then
-                            Para = True
+                            PressureChanged = True
                         End If
                     Case Else
                 End Select
@@ -666,7 +666,7 @@ Public Class AutoTREND1501
 
             ' Mode and all six pressures are sent together whenever any one of them changed, so
             ' the device always receives them as one set.
-            If Para = True Then
+            If PressureChanged = True Then
                 ParaSend(9) = Device.DevicePara(ParaNames.Mode).Value
 
                 ParaSend(25) = Device.DevicePara(ParaNames.PressCPAP).Value Mod 256
@@ -754,10 +754,10 @@ Public Class AutoTREND1501
                 adress = InStr(Device.DevicePara(ParaNames.IntroText).Value, vbCrLf)
 
                 If adress = 0 Then
-                    Text = Device.DevicePara(ParaNames.IntroText).Value
+                    IntroText = Device.DevicePara(ParaNames.IntroText).Value
                 Else
-                    Text = Left(Device.DevicePara(ParaNames.IntroText).Value, adress - 1)
-                    Text = Text & Mid(Device.DevicePara(ParaNames.IntroText).Value, adress + 2)
+                    IntroText = Left(Device.DevicePara(ParaNames.IntroText).Value, adress - 1)
+                    IntroText = IntroText & Mid(Device.DevicePara(ParaNames.IntroText).Value, adress + 2)
                 End If
 
                 adress = 81
@@ -765,8 +765,8 @@ Public Class AutoTREND1501
                 ' Exactly 32 bytes are written: characters while the text lasts, zeros after it.
                 ' Text beyond 32 characters is dropped.
                 Do While adress < 113
-                    If Len(Text) > 0 Then
-                        ParaSend(adress) = Asc(Left(Text, 1))
+                    If Len(IntroText) > 0 Then
+                        ParaSend(adress) = Asc(Left(IntroText, 1))
                         [Char] = ParaSend(adress)
 
                         ' These codes map back through the table in WriteDeviceParameters; any
@@ -794,7 +794,7 @@ Public Class AutoTREND1501
                                 ParaSend(adress) = 224
                         End Select
 
-                        Text = Mid(Text, 2)
+                        IntroText = Mid(IntroText, 2)
                     Else
                         ParaSend(adress) = 0
                     End If
@@ -860,7 +860,7 @@ Public Class AutoTREND1501
 
         Dim i As Integer
         Dim ErrCode As Integer
-        Dim Test As Boolean
+        Dim ErrorFlag As Boolean
 
         Dim Value As Integer
 
@@ -898,12 +898,12 @@ Public Class AutoTREND1501
             ParaSend(7) = Value
 
             ErrCode = devicelog.DeviceModel.getInstance.PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
-            Test = False
-            ' A failed write still falls through to the read-back. Test only stops a second
+            ErrorFlag = False
+            ' A failed write still falls through to the read-back. ErrorFlag only stops a second
             ' message and ends the method before any parsing.
             If ErrCode <> 0 Then
                 MsgBox(PRFrmMain.IniLng(4) & ErrCode & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
-                Test = True
+                ErrorFlag = True
             End If
 
             Threading.Thread.Sleep(50)
@@ -914,13 +914,13 @@ Public Class AutoTREND1501
             ' Block 0 is read back so that the comparison below runs on what the device actually
             ' stored, not on ParaSend.
             If devicelog.DeviceModel.getInstance.PortCommunication.ReadData(0, RCISubCommand.EMPTY_COMMAND) <> 0 Then
-                If Test = False Then
+                If ErrorFlag = False Then
                     MsgBox(PRFrmMain.IniLng(4) & "1070" & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
                 End If
-                Test = True
+                ErrorFlag = True
             End If
 
-            If Test = True Then
+            If ErrorFlag = True Then
                 Exit Sub
             End If
 
@@ -945,14 +945,14 @@ Public Class AutoTREND1501
                         Device.DevicePara(i).Changed = ParaChangedState.NotChanged
                     Else
                         If i <> 18 Then
-                            Test = True
+                            ErrorFlag = True
                             Device.DevicePara(i).Changed = ParaChangedState.Changed
                         End If
                     End If
                 End If
             Next
 
-            If Test = True Then
+            If ErrorFlag = True Then
                 MsgBox(PRFrmMain.IniLng(4) & "1080" & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
             End If
 
