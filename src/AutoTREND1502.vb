@@ -19,14 +19,14 @@ Public Class AutoTREND1502
 
         With Frm
 
-            Dim BtnAW As Integer = .BtnAccept.Width
+            Dim AcceptWidth As Integer = .BtnAccept.Width
             .LblTest.Text = PRFrmMain.PatLng(19)
-            If BtnAW < .LblTest.Width * 2.5 Then
+            If AcceptWidth < .LblTest.Width * 2.5 Then
                 .BtnAccept.Width = CInt(.LblTest.Width * 2.5)
                 .BtnAccept.Left = .TxtComment.Left + .TxtComment.Width - .BtnAccept.Width
                 .BtnReset.Left = .BtnAccept.Left - 2 * .BtnAccept.Width
             Else
-                .BtnAccept.Width = BtnAW
+                .BtnAccept.Width = AcceptWidth
             End If
             .BtnAccept.Text = PRFrmMain.PatLng(19)
         End With
@@ -75,9 +75,9 @@ Public Class AutoTREND1502
     ''' so those keep their current DevicePara values.
     ''' </summary>
     Public Overrides Sub WriteDeviceParameters(ByVal werks As Integer, ByVal ParameterRawData() As Byte)
-        Dim StrTmp As String
+        Dim IntroChar As String
         Dim ParaData() As Byte
-        Dim tmp, Tm, Def As Integer
+        Dim tmp, ByteIndex, Def As Integer
 
         Try
             ParaData = ParameterRawData
@@ -253,51 +253,51 @@ Public Class AutoTREND1502
             DevicePara(ParaNames.BlowerRealTime).Value = DevicePara(ParaNames.BlowerRealTime).Value + tmp * 16777216.0
 
             If werks <> 99 Then
-                Tm = 81
+                ByteIndex = 81
                 DevicePara(ParaNames.IntroText).Value = ""
                 ' The intro text occupies bytes 81-112. It ends at the first 0 or 255, or after 32
                 ' bytes, whichever comes first.
-                Do While Tm < 113 And ParaData(Tm) <> 0 And ParaData(Tm) <> 255
+                Do While ByteIndex < 113 And ParaData(ByteIndex) <> 0 And ParaData(ByteIndex) <> 255
 
                     ' Seven byte codes are swapped for other characters here. WriteParaSend holds
                     ' the exact reverse table, so any change must be made in both places.
-                    Select Case ParaData(Tm)
+                    Select Case ParaData(ByteIndex)
                         Case &H84S
-                            StrTmp = Chr(&HE4)
+                            IntroChar = Chr(&HE4)
                         Case &H8ES
-                            StrTmp = Chr(&HC4)
+                            IntroChar = Chr(&HC4)
                         Case &H81S
-                            StrTmp = Chr(&HFC)
+                            IntroChar = Chr(&HFC)
                         Case &H9AS
-                            StrTmp = Chr(&HDC)
+                            IntroChar = Chr(&HDC)
                         Case &H94S
-                            StrTmp = Chr(&HF6)
+                            IntroChar = Chr(&HF6)
                         Case &H99S
-                            StrTmp = Chr(&HD6)
+                            IntroChar = Chr(&HD6)
                         Case &HE0S
-                            StrTmp = Chr(&HDF)
+                            IntroChar = Chr(&HDF)
                         Case Else
-                            StrTmp = Chr(ParaData(Tm))
+                            IntroChar = Chr(ParaData(ByteIndex))
                     End Select
 
-                    DevicePara(ParaNames.IntroText).Value = DevicePara(ParaNames.IntroText).Value & StrTmp
+                    DevicePara(ParaNames.IntroText).Value = DevicePara(ParaNames.IntroText).Value & IntroChar
 
-                    Tm = Tm + 1
+                    ByteIndex = ByteIndex + 1
                 Loop
                 DevicePara(ParaNames.IntroText).Saved = DevicePara(ParaNames.IntroText).Value
             End If
 
             DevicePara(ParaNames.SerialNumber).Value = ""
-            Tm = 113
+            ByteIndex = 113
             ' The serial number is always 32 characters long, because bytes 0 and 255 become
             ' spaces instead of ending the text.
-            Do While Tm < 145
-                If ParaData(Tm) <> 0 And ParaData(Tm) <> 255 Then
-                    DevicePara(ParaNames.SerialNumber).Value = DevicePara(ParaNames.SerialNumber).Value & Chr(ParaData(Tm))
+            Do While ByteIndex < 145
+                If ParaData(ByteIndex) <> 0 And ParaData(ByteIndex) <> 255 Then
+                    DevicePara(ParaNames.SerialNumber).Value = DevicePara(ParaNames.SerialNumber).Value & Chr(ParaData(ByteIndex))
                 Else
                     DevicePara(ParaNames.SerialNumber).Value = DevicePara(ParaNames.SerialNumber).Value & " "
                 End If
-                Tm = Tm + 1
+                ByteIndex = ByteIndex + 1
             Loop
 
             ' After this loop every parameter's Saved equals its Value, so the block just read
@@ -682,26 +682,26 @@ Public Class AutoTREND1502
     ''' IniParaSend. Fields whose Changed flag is not 1 keep the prepared filler bytes.
     ''' </summary>
     Overrides Sub WriteParaSend()
-        Dim found As Boolean
+        Dim PressureChanged As Boolean
         Dim Pos As Long
-        Dim TmpString As String
+        Dim IntroText As String
         Dim Pos1 As Integer
-        Dim b As Byte
+        Dim CharCode As Byte
 
         Try
             'to prevent that case mda and case mdccpap send the data that exists in case mda, but not in case mdcpap
             'This procedure writes first the data to ParaSend and second this version would send that data to the device again
             'We don't want that!
-            found = False
+            PressureChanged = False
             For Pos = 0 To UBound(DevicePara)
                 Select Case Pos
                     Case ParaNames.StartPress, ParaNames.MinPress, ParaNames.MaxPress, ParaNames.SoftPressAPAP, ParaNames.Mode, ParaNames.PressCPAP, ParaNames.SoftPressCPAP
-                        If DevicePara(Pos).Changed = ParaChangedState.Changed Then found = True
+                        If DevicePara(Pos).Changed = ParaChangedState.Changed Then PressureChanged = True
                 End Select
             Next
             ' Only if the Pressure in case buildermode mdccpap is changed, change and safe the data that existed only in mdccpap
             ' This is exacterly what this version does with just a smal adaptation
-            If found Then
+            If PressureChanged Then
                 ParaSend(9) = CByte(DevicePara(ParaNames.Mode).Value)
                 ' Each 16-bit value goes out low byte first; 1234 is sent as 210 then 4.
                 ParaSend(&H19S) = CByte(DevicePara(ParaNames.PressCPAP).Value Mod 256)
@@ -778,35 +778,35 @@ Public Class AutoTREND1502
             If DevicePara(ParaNames.IntroText).Changed = ParaChangedState.Changed Then
                 Pos1 = InStr(DevicePara(ParaNames.IntroText).Value, vbCrLf)
                 If Pos1 = 0 Then
-                    TmpString = DevicePara(ParaNames.IntroText).Value
+                    IntroText = DevicePara(ParaNames.IntroText).Value
                 Else
-                    TmpString = Left(DevicePara(ParaNames.IntroText).Value, Pos1 - 1)
-                    TmpString = TmpString & Mid(DevicePara(ParaNames.IntroText).Value, Pos1 + 2)
+                    IntroText = Left(DevicePara(ParaNames.IntroText).Value, Pos1 - 1)
+                    IntroText = IntroText & Mid(DevicePara(ParaNames.IntroText).Value, Pos1 + 2)
                 End If
 
                 ' The intro text fills bytes 81-112. Text beyond 32 characters is dropped and
                 ' unused bytes are set to 0.
                 For Pos = &H51S To &H70S 'Start 81  -  La 112
-                    If Len(TmpString) > 0 Then
-                        ParaSend(Pos) = Asc(Left(TmpString, 1))
-                        b = ParaSend(Pos)
-                        If b = &HE4S Then
+                    If Len(IntroText) > 0 Then
+                        ParaSend(Pos) = Asc(Left(IntroText, 1))
+                        CharCode = ParaSend(Pos)
+                        If CharCode = &HE4S Then
                             ParaSend(Pos) = &H84S
-                        ElseIf b = &HC4S Then
+                        ElseIf CharCode = &HC4S Then
                             ParaSend(Pos) = &H8ES
-                        ElseIf b = &HFCS Then
+                        ElseIf CharCode = &HFCS Then
                             ParaSend(Pos) = &H81S
-                        ElseIf b = &HDCS Then
+                        ElseIf CharCode = &HDCS Then
                             ParaSend(Pos) = &H9AS
-                        ElseIf b = &HF6S Then
+                        ElseIf CharCode = &HF6S Then
                             ParaSend(Pos) = &H94S
-                        ElseIf b = &HD6S Then
+                        ElseIf CharCode = &HD6S Then
                             ParaSend(Pos) = &H99S
-                        ElseIf b = &HDFS Then
+                        ElseIf CharCode = &HDFS Then
                             ParaSend(Pos) = &HE0S
                         End If
 
-                        TmpString = Mid(TmpString, 2)
+                        IntroText = Mid(IntroText, 2)
                     Else
                         ParaSend(Pos) = 0
                     End If
@@ -841,8 +841,8 @@ Public Class AutoTREND1502
     ''' serial number.
     ''' </summary>
     Overrides Sub WriteServiceParaSend()
-        Dim StrVar As String
-        Dim ptr As Long
+        Dim SerialNumberText As String
+        Dim ByteIndex As Long
         Dim Value As Integer
         Dim Pos As Integer
 
@@ -961,17 +961,17 @@ Public Class AutoTREND1502
                 If prFrmTimesCounters.PnlSNSerivce.Visible = True Then
                     Pos = ParaNames.SerialNumber
                     If DevicePara(Pos).Changed = "1" Then
-                        ptr = &H71S
-                        StrVar = CStr(DevicePara(Pos).Value)
-                        Do While ptr < &H91S
-                            If Len(StrVar) > 0 Then
-                                ParaSend(ptr) = Asc(Left(StrVar, 1))
+                        ByteIndex = &H71S
+                        SerialNumberText = CStr(DevicePara(Pos).Value)
+                        Do While ByteIndex < &H91S
+                            If Len(SerialNumberText) > 0 Then
+                                ParaSend(ByteIndex) = Asc(Left(SerialNumberText, 1))
 
-                                StrVar = Mid(StrVar, 2)
+                                SerialNumberText = Mid(SerialNumberText, 2)
                             Else
-                                ParaSend(ptr) = 0
+                                ParaSend(ByteIndex) = 0
                             End If
-                            ptr = ptr + 1
+                            ByteIndex = ByteIndex + 1
                         Loop
                     End If
                 End If
@@ -1038,17 +1038,17 @@ Public Class AutoTREND1502
 
                     Pos = ParaNames.SerialNumber
                     If DevicePara(Pos).Changed = "1" Then
-                        ptr = &H71S
-                        StrVar = CStr(DevicePara(Pos).Value)
-                        Do While ptr < &H91S
-                            If Len(StrVar) > 0 Then
-                                ParaSend(ptr) = Asc(Left(StrVar, 1))
+                        ByteIndex = &H71S
+                        SerialNumberText = CStr(DevicePara(Pos).Value)
+                        Do While ByteIndex < &H91S
+                            If Len(SerialNumberText) > 0 Then
+                                ParaSend(ByteIndex) = Asc(Left(SerialNumberText, 1))
 
-                                StrVar = Mid(StrVar, 2)
+                                SerialNumberText = Mid(SerialNumberText, 2)
                             Else
-                                ParaSend(ptr) = 0
+                                ParaSend(ByteIndex) = 0
                             End If
-                            ptr = ptr + 1
+                            ByteIndex = ByteIndex + 1
                         Loop
                     End If
 
