@@ -436,7 +436,7 @@ Public Class AutoTREND1700
                     If Not PlausibilityPatientPara() Then
                         ' PlausibilityPatientPara corrects Value only, so Saved still holds the
                         ' raw device values after this message.
-                        MsgBox(PRFrmMain.IniLng(4) & "1060" & vbCrLf & PRFrmMain.IniLng(34) & vbCrLf & PRFrmMain.IniLng(35), 48, ProgName)
+                        MsgBox(PRFrmMain.IniLng(4) & "1060" & vbCrLf & PRFrmMain.IniLng(34) & vbCrLf & PRFrmMain.IniLng(35), MsgBoxStyle.Exclamation, ProgName)
                     End If
 
                     ' The patient view is redrawn only when it is the selected view (index 0).
@@ -445,13 +445,13 @@ Public Class AutoTREND1700
                 Else
                     PatientData = Nothing
                     answer = 1090
-                    MsgBox(PRFrmMain.IniLng(4) & answer & vbCrLf & PRFrmMain.IniLng(5), 48, ProgName)
+                    MsgBox(PRFrmMain.IniLng(4) & answer & vbCrLf & PRFrmMain.IniLng(5), MsgBoxStyle.Exclamation, ProgName)
                     Return 0
                 End If
             Else
                 ' Error &H457 ends the read without a message; PatientData is still cleared below.
                 If e <> &H457 Then
-                    MsgBox(PRFrmMain.IniLng(4) & e & vbCrLf & PRFrmMain.IniLng(5), 48, ProgName)
+                    MsgBox(PRFrmMain.IniLng(4) & e & vbCrLf & PRFrmMain.IniLng(5), MsgBoxStyle.Exclamation, ProgName)
                 Else
                     'kein Fehler
 
@@ -1506,7 +1506,7 @@ Public Class AutoTREND1700
             returnVal = devicelog.DeviceModel.getInstance().PortCommunication.WriteData(devicecom.RCIcommand.PATIENT_WRITE.CmdValue, ParaSend, prDeviceHandle.GetBlockNumber(&H80))
 
             If returnVal <> 0 And returnVal <> 99999 Then
-                MsgBox(PRFrmMain.IniLng(4) & returnVal & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), 48, ProgName)
+                MsgBox(PRFrmMain.IniLng(4) & returnVal & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
                 returnValState = True
             End If
 
@@ -1559,14 +1559,14 @@ Public Class AutoTREND1700
                     Loop Until j > 40
                 End If
                 If Not p Then
-                    MsgBox(PRFrmMain.IniLng(4) & "1070" & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), 48, ProgName)
+                    MsgBox(PRFrmMain.IniLng(4) & "1070" & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
                     Exit Sub
                 End If
 
                 PatientData = devicelog.DeviceModel.getInstance().PortCommunication.Data
                 WritePatientData(False, devicelog.DeviceModel.getInstance().PortCommunication.Data)
                 If Not PlausibilityPatientPara() Then
-                    MsgBox(PRFrmMain.IniLng(4) & "1060" & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), 48, ProgName)
+                    MsgBox(PRFrmMain.IniLng(4) & "1060" & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
                 End If
 
                 DesignView(prFrmPatient)
@@ -1584,7 +1584,7 @@ Public Class AutoTREND1700
                 ' Only one message is shown: a read failure is reported only when the write had
                 ' not already failed.
                 If Not returnValState Then
-                    MsgBox(PRFrmMain.IniLng(4) & "1070" & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), 48, ProgName)
+                    MsgBox(PRFrmMain.IniLng(4) & "1070" & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
                 End If
                 returnValState = True
             End If
@@ -1596,7 +1596,7 @@ Public Class AutoTREND1700
             WritePatientData(False, devicelog.DeviceModel.getInstance().PortCommunication.Data)
 
             If Not PlausibilityPatientPara() Then
-                MsgBox(PRFrmMain.IniLng(4) & "1060" & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), 48, ProgName)
+                MsgBox(PRFrmMain.IniLng(4) & "1060" & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
             End If
 
             ' A matching entry clears Changed. A mismatch keeps Changed at 1, so the entry is sent
@@ -1612,7 +1612,7 @@ Public Class AutoTREND1700
                 End If
             Next i
             If returnValState Then
-                MsgBox(PRFrmMain.IniLng(4) & "1080" & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), 48, ProgName)
+                MsgBox(PRFrmMain.IniLng(4) & "1080" & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
             End If
             prDeviceHandle.WriteValuesOfView(prFrmPatient)
 
