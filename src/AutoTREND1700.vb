@@ -56,28 +56,28 @@ Public Class AutoTREND1700
     ''' </summary>
     Function CheckDevicePower() As Integer
 
-        Dim data(7) As Byte
+        Dim PowerBits(7) As Byte
         Dim result As Integer
         Dim i As Integer
 
-        Dim temp() As Byte
+        Dim ReplyData() As Byte
 
         Try
 
             result = devicelog.DeviceModel.getInstance().PortCommunication.ReadData(devicecom.RCIcommand.REALTIME_READ.CmdValue, devicecom.RCISubCommand.EMPTY_COMMAND)
-            temp = devicelog.DeviceModel.getInstance().PortCommunication.Data
+            ReplyData = devicelog.DeviceModel.getInstance().PortCommunication.Data
 
 
             If result = 0 Then
 
-                ' Splits temp(2) into bits, with data(0) as the lowest. The loop shifts temp(2)
+                ' Splits ReplyData(2) into bits, with PowerBits(0) as the lowest. The loop shifts ReplyData(2)
                 ' down to 0.
                 For i = 0 To 7
-                    data(i) = temp(2) Mod 2
-                    temp(2) = temp(2) \ 2
+                    PowerBits(i) = ReplyData(2) Mod 2
+                    ReplyData(2) = ReplyData(2) \ 2
                 Next
 
-                If data(2) = 1 Or data(3) = 1 Or data(4) = 1 Or data(5) = 1 Then
+                If PowerBits(2) = 1 Or PowerBits(3) = 1 Or PowerBits(4) = 1 Or PowerBits(5) = 1 Then
 
                     CheckDevicePower = 1
                 Else
@@ -1499,7 +1499,7 @@ Public Class AutoTREND1700
 
 
             Dim filter() As Object
-            Dim p As Boolean
+            Dim ReadOk As Boolean
             IniPatientSend()
             WritePatientSend()
 
@@ -1517,8 +1517,8 @@ Public Class AutoTREND1700
                 Next i
                 ' A 50 ms pause comes before the read-back.
                 System.Threading.Thread.Sleep(50)
-                p = devicelog.DeviceModel.getInstance().PortCommunication.ReadData(devicecom.RCIcommand.PATIENT_READ.CmdValue, devicecom.RCISubCommand.EMPTY_COMMAND) = 0
-                If p Then
+                ReadOk = devicelog.DeviceModel.getInstance().PortCommunication.ReadData(devicecom.RCIcommand.PATIENT_READ.CmdValue, devicecom.RCISubCommand.EMPTY_COMMAND) = 0
+                If ReadOk Then
                     j = 0
                     Do
                         If j <= LastReadSequenz Then
@@ -1558,7 +1558,7 @@ Public Class AutoTREND1700
                         j = j + 1
                     Loop Until j > 40
                 End If
-                If Not p Then
+                If Not ReadOk Then
                     MsgBox(PRFrmMain.IniLng(4) & "1070" & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
                     Exit Sub
                 End If
@@ -1578,9 +1578,9 @@ Public Class AutoTREND1700
             s = ResourceTools.getResourceString(PRFrmMain.IniLng, 45, "Checking Patient Data")
             ChangeProgressComment(s)
 
-            Dim test As Integer
-            test = devicelog.DeviceModel.getInstance().PortCommunication.ReadData(devicecom.RCIcommand.PATIENT_READ.CmdValue, devicecom.RCISubCommand.EMPTY_COMMAND)
-            If test <> 0 Then
+            Dim ReadResult As Integer
+            ReadResult = devicelog.DeviceModel.getInstance().PortCommunication.ReadData(devicecom.RCIcommand.PATIENT_READ.CmdValue, devicecom.RCISubCommand.EMPTY_COMMAND)
+            If ReadResult <> 0 Then
                 ' Only one message is shown: a read failure is reported only when the write had
                 ' not already failed.
                 If Not returnValState Then
@@ -1819,7 +1819,7 @@ Public Class AutoTREND1700
 
             Dim returnValState As Boolean = False
             Dim serialChanged As Boolean = False
-            Dim mode As Boolean = False
+            Dim ModeChanged As Boolean = False
 
             ' Runs DeletePatientData first; that call writes and checks the patient block before
             ' any parameter is touched.
@@ -1894,11 +1894,11 @@ Public Class AutoTREND1700
                 ' &H12 stops the process with message 1080.
                 If Device.DevicePara(i).Changed = ParaChangedState.Changed And Device.DevicePara(i).Factory Then
                     If Device.DevicePara(i).Def = Device.DevicePara(i).Value Then
-                        ' serialChanged and mode are set when SerialNumber or Mode was part of the
+                        ' serialChanged and ModeChanged are set when SerialNumber or Mode was part of the
                         ' reset and read back as Def. Both flags go to updateCurrentDeviceData.
                         If i = ParaNames.SerialNumber Then serialChanged = True
 
-                        If i = ParaNames.Mode Then mode = True
+                        If i = ParaNames.Mode Then ModeChanged = True
 
                         Device.DevicePara(i).Changed = ParaChangedState.NotChanged
                     Else
@@ -1921,7 +1921,7 @@ Public Class AutoTREND1700
                 Loop
             End If
 
-            PRFrmMain.updateCurrentDeviceData(serialChanged, mode)
+            PRFrmMain.updateCurrentDeviceData(serialChanged, ModeChanged)
 
         Catch ex As Exception
             log.Error("error, while tried to send factory settings", ex)
