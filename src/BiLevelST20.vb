@@ -34,9 +34,9 @@ Public Class BiLevelST20
         Dim FrmW As Long
         Dim StepX As Long
         Dim StepY As Long
-        Dim ALL2 As Long
+        Dim PanelGap As Long
         Dim StepYBar As Long
-        Dim ALL2Bar As Long
+        Dim BarGap As Long
 
 
         Try
@@ -71,7 +71,7 @@ Public Class BiLevelST20
             PicW = 0.9174468085106382 * Frm.PnlPatient.Width / 2
             PicX = 0.01 * Frm.PnlPatient.Width
             StepY = 0.12 * Frm.PnlPatient.Height
-            ALL2 = 0.01 * Frm.PnlPatient.Height
+            PanelGap = 0.01 * Frm.PnlPatient.Height
 
             'Patient ID
             Frm.PnlPatID.Left = PicX
@@ -96,7 +96,7 @@ Public Class BiLevelST20
             Frm.TxtPatID.Text = Device.PatientPara(PatientNames.ID).Value
 
             'Family Name
-            StepY += PicY + ALL2
+            StepY += PicY + PanelGap
             Frm.PnlLName.Left = PicX
             Frm.PnlLName.Top = StepY
             Frm.PnlLName.Width = PicW
@@ -116,7 +116,7 @@ Public Class BiLevelST20
             Frm.TxtLName.ForeColor = Color.Black
             Frm.TxtLName.Text = Device.PatientPara(PatientNames.LastName).Value
 
-            StepY += PicY + ALL2
+            StepY += PicY + PanelGap
             'First Name
             Frm.PnlFName.Left = PicX
             Frm.PnlFName.Top = StepY
@@ -138,7 +138,7 @@ Public Class BiLevelST20
             Frm.TxtFName.Text = Device.PatientPara(PatientNames.FirstName).Value
 
             'Sex
-            StepY += PicY + ALL2
+            StepY += PicY + PanelGap
             Frm.PnlSex.Left = PicX
             Frm.PnlSex.Top = StepY
             Frm.PnlSex.Width = PicW
@@ -180,7 +180,7 @@ Public Class BiLevelST20
             End If
 
             'Birthday
-            StepY += PicY + ALL2
+            StepY += PicY + PanelGap
             Frm.PnlBirthday.Left = PicX
             Frm.PnlBirthday.Top = StepY
             Frm.PnlBirthday.Width = PicW
@@ -207,7 +207,7 @@ Public Class BiLevelST20
             End If
 
             'Street
-            StepY += PicY + ALL2
+            StepY += PicY + PanelGap
             Frm.PnlStreet.Left = PicX
             Frm.PnlStreet.Top = StepY
             Frm.PnlStreet.Width = PicW
@@ -228,7 +228,7 @@ Public Class BiLevelST20
             Frm.TxtStreet.Text = Device.PatientPara(PatientNames.Street).Value
 
             'City
-            StepY += PicY + ALL2
+            StepY += PicY + PanelGap
             Frm.PnlCity.Left = PicX
             Frm.PnlCity.Top = StepY
             Frm.PnlCity.Width = PicW
@@ -249,7 +249,7 @@ Public Class BiLevelST20
             Frm.TxtCity.Text = Device.PatientPara(PatientNames.City).Value
 
             'Zip Code
-            StepY += PicY + ALL2
+            StepY += PicY + PanelGap
             Frm.PnlZipCode.Left = PicX
             Frm.PnlZipCode.Top = StepY
             Frm.PnlZipCode.Width = PicW
@@ -270,7 +270,7 @@ Public Class BiLevelST20
             Frm.TxtZipCode.Text = Device.PatientPara(PatientNames.Zip).Value
 
             'Phone
-            StepY += PicY + ALL2
+            StepY += PicY + PanelGap
             Frm.PnlPhone.Left = PicX
             Frm.PnlPhone.Top = StepY
             Frm.PnlPhone.Width = PicW
@@ -335,7 +335,7 @@ Public Class BiLevelST20
 
 
             'Height
-            StepY += PicY + ALL2
+            StepY += PicY + PanelGap
             Frm.PnlHeight.Left = PicX
             Frm.PnlHeight.Top = StepY
             Frm.PnlHeight.Width = PicW
@@ -411,7 +411,7 @@ Public Class BiLevelST20
                     Frm.TxtHeight.Text = Device.PatientPara(PatientNames.Height).Value
                 End If
             End If
-            StepY += PicY + ALL2
+            StepY += PicY + PanelGap
             Frm.PnlBMI.Left = PicX
             Frm.PnlBMI.Top = StepY
             ' BMI (40%) and blood pressure (58%) share one row, with a 2% gap between them.
@@ -482,7 +482,7 @@ Public Class BiLevelST20
                     Frm.LblBMIValue.Text = Format(Weight / (Height ^ 2), "0.0")
                 End If
             End If
-            StepY += PicY + ALL2
+            StepY += PicY + PanelGap
             Frm.PnlInsurance.Left = PicX
             Frm.PnlInsurance.Top = StepY
             Frm.PnlInsurance.Width = PicW
@@ -502,7 +502,7 @@ Public Class BiLevelST20
             Frm.TxtInsurance.ForeColor = Color.Black
             Frm.TxtInsurance.Text = Device.PatientPara(PatientNames.Insurance).Value
 
-            StepY += PicY + ALL2
+            StepY += PicY + PanelGap
             Frm.PnlGP.Left = PicX
             Frm.PnlGP.Top = StepY
             Frm.PnlGP.Width = PicW
@@ -523,7 +523,7 @@ Public Class BiLevelST20
             Frm.TxtGP.Text = Device.PatientPara(PatientNames.Physician).Value
 
             'Comment
-            StepY += PicY + ALL2
+            StepY += PicY + PanelGap
             Frm.LblComment.ForeColor = ColorTranslator.FromOle(COLOR_FONT)
             Frm.LblComment.BackColor = PRFrmMain.BackColor
             Frm.LblComment.AutoSize = True
@@ -534,15 +534,15 @@ Public Class BiLevelST20
             Frm.TxtComment.Text = Device.PatientPara(PatientNames.Comment).Value
 
 
-            StepY += PicY + ALL2
+            StepY += PicY + PanelGap
             'Picture Height Text Box 
-            Frm.TxtComment.Height = 3 * PicY + 2 * ALL2
+            Frm.TxtComment.Height = 3 * PicY + 2 * PanelGap
             Frm.TxtComment.Width = PicW
             Frm.TxtComment.Left = PicX
             Frm.TxtComment.Top = StepY
             Frm.TxtComment.Multiline = True
 
-            StepY += Frm.TxtComment.Height + ALL2 * 2
+            StepY += Frm.TxtComment.Height + PanelGap * 2
 
             'Reset / Accept Button
             Dim size As Integer
@@ -612,9 +612,9 @@ Public Class BiLevelST20
             StepY = Frm.PnlPatID.Top
             ' The status panel splits the height below the heading into 6 rows, with 95% as row
             ' and 5% as gap. Example: a height of 300 with StepY 48 gives 252 / 6 = 42, so PicY is
-            ' 40 and ALL2 is 2 after rounding to Long.
+            ' 40 and PanelGap is 2 after rounding to Long.
             PicY = 0.95 * (Frm.PnlDisplay.Height - StepY) / 6
-            ALL2 = 0.05 * (Frm.PnlDisplay.Height - StepY) / 6
+            PanelGap = 0.05 * (Frm.PnlDisplay.Height - StepY) / 6
 
 
             'blower
@@ -623,7 +623,7 @@ Public Class BiLevelST20
             Frm.PnlBlower.Width = PicW
             ' The blower panel covers three rows plus their two gaps, and the pressure bar inside
             ' it starts 1.3 rows down.
-            Frm.PnlBlower.Height = 3 * PicY + 2 * ALL2
+            Frm.PnlBlower.Height = 3 * PicY + 2 * PanelGap
 
             Frm.PnlBlower.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
             Frm.PicBlower.Width = PicY / 2.5
@@ -661,7 +661,7 @@ Public Class BiLevelST20
             Frm.BtnOnoff.Text = PRFrmMain.BtnLng(5) + " / " + PRFrmMain.BtnLng(6)
 
             'Pressure Bar Label
-            StepY += ALL2 + PicY
+            StepY += PanelGap + PicY
             Frm.LblPressure.AutoSize = True
             Frm.LblPressure.Left = 0.1 * PicW
             Frm.LblPressure.Top = 3 * PicY - 1.1 * Frm.LblPressure.Height
@@ -677,7 +677,7 @@ Public Class BiLevelST20
             Dim BarW As Long
             ' Segment width is 70% of the column split into 43 slots and rounded. With PicW 400:
             ' 280 / 43 = 6.51, which rounds to 7. BarH is then 21 and BarH / 31 rounds to 1, so
-            ' StepYBar is raised to the minimum of 2 and ALL2Bar becomes 1.
+            ' StepYBar is raised to the minimum of 2 and BarGap becomes 1.
             StepX = CInt(CInt(0.7 * PicW) / 43)
             Dim BarH As Long
             BarH = CInt(3 * StepX)
@@ -685,7 +685,7 @@ Public Class BiLevelST20
             If (StepYBar < 2) Then
                 StepYBar = 2
             End If
-            ALL2Bar = StepYBar / 2
+            BarGap = StepYBar / 2
 
             BarW = 0
             ' The pressure bar, its separators and scale labels are built only while IsInitialized
@@ -701,13 +701,13 @@ Public Class BiLevelST20
                 ' The width holds 40 segments, 20 narrow gaps and 21 wide gaps, including the
                 ' trailing one. With the numbers above that is 280 + 42 + 20 = 342. PnlColor uses
                 ' the same formula and must stay equal to this.
-                Frm.PnlBack.Width = StepX * 40 + StepYBar * 21 + ALL2Bar * 20
+                Frm.PnlBack.Width = StepX * 40 + StepYBar * 21 + BarGap * 20
                 Frm.PnlBack.Left = 0.1 * PicW
 
                 Frm.PnlColor.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
                 Frm.PnlColor.Top = 0
                 Frm.PnlColor.Height = 0.1 * PicY
-                Frm.PnlColor.Width = StepX * 40 + StepYBar * 21 + ALL2Bar * 20
+                Frm.PnlColor.Width = StepX * 40 + StepYBar * 21 + BarGap * 20
                 Frm.PnlColor.Left = 0
                 Frm.PnlColor.Parent = Frm.PnlBack
 
@@ -728,12 +728,12 @@ Public Class BiLevelST20
                     PnlPressureBack(Cnt).Height = PicY
                     ' Separator Cnt sits right after bar segment Cnt. Left of it are one leading
                     ' wide gap, Cnt+1 segments and the widths of the earlier separators (BarW).
-                    ' With StepX 7, StepYBar 2 and ALL2Bar 1, separator 0 covers 9..10 and
+                    ' With StepX 7, StepYBar 2 and BarGap 1, separator 0 covers 9..10 and
                     ' separator 1 covers 17..19.
                     PnlPressureBack(Cnt).Left = StepYBar + StepX + Cnt * StepX + BarW
                     If (Cnt Mod 2) = 0 Then
-                        PnlPressureBack(Cnt).Width = ALL2Bar
-                        BarW += ALL2Bar
+                        PnlPressureBack(Cnt).Width = BarGap
+                        BarW += BarGap
                     Else
                         PnlPressureBack(Cnt).Width = StepYBar
                         BarW += StepYBar
@@ -770,7 +770,7 @@ Public Class BiLevelST20
                         BarW += StepYBar
                     Else
 
-                        BarW += ALL2Bar
+                        BarW += BarGap
                     End If
 
                     PnlPressureBar(Cnt).Left = Cnt * StepX + BarW
@@ -817,7 +817,7 @@ Public Class BiLevelST20
             Frm.LblTherapy.Text = PRFrmMain.PatLng(30)
             Frm.PnlTherapy.Visible = True
 
-            StepY += ALL2 + PicY
+            StepY += PanelGap + PicY
             'Softstart
             Frm.PnlSoftstart.Left = 2 * PicX + Frm.PnlBlower.Width
             Frm.PnlSoftstart.Top = StepY
@@ -839,7 +839,7 @@ Public Class BiLevelST20
             Frm.PnlMasktest.Visible = False
 
             'Leakage
-            StepY += ALL2 + PicY
+            StepY += PanelGap + PicY
             Frm.PnlLeakage.Left = 2 * PicX + Frm.PnlBlower.Width
             Frm.PnlLeakage.Top = StepY
             Frm.PnlLeakage.Width = Frm.PnlDisplay.Width - 3 * PicX - PicW
@@ -858,7 +858,7 @@ Public Class BiLevelST20
             Frm.LblLeakage.Text = PRFrmMain.DataLng(25)
             Frm.PnlLeakage.Visible = True
 
-            StepY += ALL2 + PicY
+            StepY += PanelGap + PicY
             Frm.PnlAutomatic.Left = 2 * PicX + Frm.PnlBlower.Width
             Frm.PnlAutomatic.Top = StepY
             Frm.PnlAutomatic.Width = Frm.PnlDisplay.Width - 3 * PicX - PicW
@@ -880,7 +880,7 @@ Public Class BiLevelST20
 
 
             ' The leak row sits one gap below the blower panel, in the first column.
-            StepY = Frm.PnlPatID.Top + ALL2 + Frm.PnlBlower.Height
+            StepY = Frm.PnlPatID.Top + PanelGap + Frm.PnlBlower.Height
 
             Frm.PnlDisplay1.Visible = False
 
@@ -932,7 +932,7 @@ Public Class BiLevelST20
             Frm.PnlMaxPressure.Visible = False
 
             'Start Pressure
-            StepY += ALL2 + PicY
+            StepY += PanelGap + PicY
             Frm.PnlStartPressure.Left = PicX
             Frm.PnlStartPressure.Top = StepY
             Frm.PnlStartPressure.Width = PicW * 0.65
@@ -952,7 +952,7 @@ Public Class BiLevelST20
             Frm.LblStartPressureValue.Text = Device.DevicePara(ParaNames.PressureInsp).Value / Device.DevicePara(ParaNames.PressureInsp).Convert & " " & Device.DevicePara(ParaNames.PressureInsp).Unit
 
             'End Pressure
-            StepY += ALL2 + PicY
+            StepY += PanelGap + PicY
             Frm.PnlMinPressure.Left = PicX
             Frm.PnlMinPressure.Top = StepY
             Frm.PnlMinPressure.Width = PicW * 0.65
@@ -974,7 +974,7 @@ Public Class BiLevelST20
 
 
             'SerialNumber
-            StepY += ALL2 + PicY
+            StepY += PanelGap + PicY
             Frm.PnlSN.Left = PicX
             Frm.PnlSN.Top = StepY
             Frm.PnlSN.Width = PicW * 0.65
@@ -995,7 +995,7 @@ Public Class BiLevelST20
             Frm.LblSNValue.Text = Microsoft.VisualBasic.Left(Device.DevicePara(ParaNames.SerialNumber).Value, 16)
 
             'SWVersion
-            StepY += ALL2 + PicY
+            StepY += PanelGap + PicY
             Frm.PnlSVersion.Left = PicX
             Frm.PnlSVersion.Top = StepY
             Frm.PnlSVersion.Width = PicW * 0.65

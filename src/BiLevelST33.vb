@@ -30,7 +30,7 @@ Public Class BiLevelST33
         ' This lays out the patient form in proportions of the form size: a two-column patient box
         ' on top, with a display panel and a character panel below it.
         Dim Pen As New Pen(Color.DarkGoldenrod)
-        Dim T As Long
+        Dim PanelGap As Long
         Dim SFormat As New StringFormat
         Dim I1 As Integer
         Dim PnlWidth As Long
@@ -76,7 +76,7 @@ Public Class BiLevelST33
             ' the upper point of the patient id panel
             Y = CLng(0.12 * Frm.PnlPatient.Height)
             ' the distance between the panels
-            T = CLng(0.01 * Frm.PnlPatient.Height)
+            PanelGap = CLng(0.01 * Frm.PnlPatient.Height)
 
             ' Patient ID
             Frm.PnlPatID.Left = CInt(X)
@@ -97,7 +97,7 @@ Public Class BiLevelST33
             Frm.TxtPatID.Text = PatientPara(PatientNames.ID).Value
 
             ' Last name
-            Y = Y + PnlHeight + T
+            Y = Y + PnlHeight + PanelGap
             Frm.PnlLName.Left = CInt(X)
             Frm.PnlLName.Top = CInt(Y)
             Frm.PnlLName.Width = CInt(PnlWidth)
@@ -116,7 +116,7 @@ Public Class BiLevelST33
             Frm.TxtLName.Text = PatientPara(PatientNames.LastName).Value
 
             ' First name
-            Y = Y + PnlHeight + T
+            Y = Y + PnlHeight + PanelGap
             Frm.PnlFName.Left = CInt(X)
             Frm.PnlFName.Top = CInt(Y)
             Frm.PnlFName.Width = CInt(PnlWidth)
@@ -135,7 +135,7 @@ Public Class BiLevelST33
             Frm.TxtFName.Text = PatientPara(PatientNames.FirstName).Value
 
             ' Sex
-            Y = Y + PnlHeight + T
+            Y = Y + PnlHeight + PanelGap
             Frm.PnlSex.Left = CInt(X)
             Frm.PnlSex.Top = CInt(Y)
             Frm.PnlSex.Width = CInt(PnlWidth)
@@ -171,7 +171,7 @@ Public Class BiLevelST33
             End If
 
             ' Birthday
-            Y = Y + PnlHeight + T
+            Y = Y + PnlHeight + PanelGap
             Frm.PnlBirthday.Left = CInt(X)
             Frm.PnlBirthday.Top = CInt(Y)
             Frm.PnlBirthday.Width = CInt(PnlWidth)
@@ -197,7 +197,7 @@ Public Class BiLevelST33
             End If
 
             ' Street
-            Y = Y + PnlHeight + T
+            Y = Y + PnlHeight + PanelGap
             Frm.PnlStreet.Left = CInt(X)
             Frm.PnlStreet.Top = CInt(Y)
             Frm.PnlStreet.Width = CInt(PnlWidth)
@@ -216,7 +216,7 @@ Public Class BiLevelST33
             Frm.TxtStreet.Text = PatientPara(PatientNames.Street).Value
 
             ' City
-            Y = Y + PnlHeight + T
+            Y = Y + PnlHeight + PanelGap
             Frm.PnlCity.Left = CInt(X)
             Frm.PnlCity.Top = CInt(Y)
             Frm.PnlCity.Width = CInt(PnlWidth)
@@ -235,7 +235,7 @@ Public Class BiLevelST33
             Frm.TxtCity.Text = PatientPara(PatientNames.City).Value
 
             ' Zip
-            Y = Y + PnlHeight + T
+            Y = Y + PnlHeight + PanelGap
             Frm.PnlZipCode.Left = CInt(X)
             Frm.PnlZipCode.Top = CInt(Y)
             Frm.PnlZipCode.Width = CInt(PnlWidth)
@@ -254,7 +254,7 @@ Public Class BiLevelST33
             Frm.TxtZipCode.Text = PatientPara(PatientNames.Zip).Value
 
             ' Phone
-            Y = Y + PnlHeight + T
+            Y = Y + PnlHeight + PanelGap
             Frm.PnlPhone.Left = CInt(X)
             Frm.PnlPhone.Top = CInt(Y)
             Frm.PnlPhone.Width = CInt(PnlWidth)
@@ -312,7 +312,7 @@ Public Class BiLevelST33
             Frm.RBtnLb.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
 
             ' Height
-            Y = Y + PnlHeight + T
+            Y = Y + PnlHeight + PanelGap
             Frm.PnlHeight.Left = CInt(X)
             Frm.PnlHeight.Top = CInt(Y)
             Frm.PnlHeight.Width = CInt(PnlWidth)
@@ -385,7 +385,7 @@ Public Class BiLevelST33
             End If
 
             ' BMI
-            Y = Y + PnlHeight + T
+            Y = Y + PnlHeight + PanelGap
             Frm.PnlBMI.Left = CInt(X)
             Frm.PnlBMI.Top = CInt(Y)
             Frm.PnlBMI.Width = CInt(PnlWidth * 0.4)
@@ -454,7 +454,7 @@ Public Class BiLevelST33
             End If
 
             ' gesundheitskasse
-            Y = Y + PnlHeight + T
+            Y = Y + PnlHeight + PanelGap
             Frm.PnlInsurance.Left = CInt(X)
             Frm.PnlInsurance.Top = CInt(Y)
             Frm.PnlInsurance.Width = CInt(PnlWidth)
@@ -473,7 +473,7 @@ Public Class BiLevelST33
             Frm.TxtInsurance.Text = PatientPara(PatientNames.Insurance).Value
 
             ' GP
-            Y = Y + PnlHeight + T
+            Y = Y + PnlHeight + PanelGap
             Frm.PnlGP.Left = CInt(X)
             Frm.PnlGP.Top = CInt(Y)
             Frm.PnlGP.Width = CInt(PnlWidth)
@@ -492,7 +492,7 @@ Public Class BiLevelST33
             Frm.TxtGP.Text = PatientPara(PatientNames.Physician).Value
 
             ' Comment
-            Y = Y + PnlHeight + T
+            Y = Y + PnlHeight + PanelGap
             Frm.LblComment.ForeColor = ColorTranslator.FromOle(COLOR_FONT)
             Frm.LblComment.BackColor = PRFrmMain.BackColor
             Frm.LblComment.AutoSize = True
@@ -501,17 +501,17 @@ Public Class BiLevelST33
             Frm.LblComment.Top = CInt(Y + 0.02 * Frm.PnlPatient.Height)
             Frm.TxtComment.ForeColor = Color.Black
             Frm.TxtComment.Text = PatientPara(PatientNames.Comment).Value
-            Y = Y + PnlHeight + T
+            Y = Y + PnlHeight + PanelGap
             ' The comment box spans three row heights plus the two gaps between them, so its
             ' bottom lines up with three stacked rows.
-            Frm.TxtComment.Height = CInt(PnlHeight * 3 + (T * 2))
+            Frm.TxtComment.Height = CInt(PnlHeight * 3 + (PanelGap * 2))
             Frm.TxtComment.Width = CInt(PnlWidth)
             Frm.TxtComment.Left = CInt(X)
             Frm.TxtComment.Top = CInt(Y)
             Frm.TxtComment.Multiline = True
 
             ' reset and accept buttons
-            Y = Y + Frm.TxtComment.Height + (T * 2)
+            Y = Y + Frm.TxtComment.Height + (PanelGap * 2)
             ' LblTest is used only to measure text. Both captions are measured in turn and the
             ' wider one sets the width of both buttons (2.5 times the caption).
             Frm.LblTest.Text = PRFrmMain.PatLng(18)
@@ -576,7 +576,7 @@ Public Class BiLevelST33
             ' The display area below the first row is split into six rows, each taking 95 % of a
             ' sixth for the panel and 5 % for the gap.
             PnlHeight = CLng(0.95 * (Frm.PnlDisplay.Height - Y) / 6)
-            T = CLng(0.05 * (Frm.PnlDisplay.Height - Y) / 6)
+            PanelGap = CLng(0.05 * (Frm.PnlDisplay.Height - Y) / 6)
 
             ' blower data panel
             Frm.PnlBlower.Left = CInt(X)
@@ -584,7 +584,7 @@ Public Class BiLevelST33
             Frm.PnlBlower.Width = CInt(PnlWidth)
             ' The blower panel is three rows tall plus the two gaps, so the right-hand column's
             ' three stacked panels line up with it.
-            Frm.PnlBlower.Height = CInt(PnlHeight * 3 + 2 * T)
+            Frm.PnlBlower.Height = CInt(PnlHeight * 3 + 2 * PanelGap)
             Frm.PnlBlower.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
             Frm.PicBlower.Width = CInt(PnlHeight / 2.5)
             Frm.PicBlower.Height = CInt(PnlHeight / 2.5)
@@ -612,7 +612,7 @@ Public Class BiLevelST33
             Frm.BtnOnoff.Left = CInt(0.98 * PnlWidth - Frm.BtnOnoff.Width)
             Frm.BtnOnoff.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
             Frm.BtnOnoff.Text = PRFrmMain.BtnLng(5) & " / " & PRFrmMain.BtnLng(6)
-            Y = Y + T + PnlHeight
+            Y = Y + PanelGap + PnlHeight
             Frm.LblPressure.AutoSize = True
             Frm.LblPressure.Left = CInt(0.05 * PnlWidth)
             ' The pressure label is anchored to the bottom of the three-row blower panel, not to
@@ -746,7 +746,7 @@ Public Class BiLevelST33
             Frm.LblTherapy.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
             Frm.LblTherapy.Text = PRFrmMain.PatLng(30)
             Frm.PnlTherapy.Visible = True
-            Y = Y + T + PnlHeight
+            Y = Y + PanelGap + PnlHeight
 
             ' softstart data panel
             Frm.PnlSoftstart.Left = CInt(2 * X + Frm.PnlBlower.Width)
@@ -768,7 +768,7 @@ Public Class BiLevelST33
             ' The mask test panel is not used on this model.
             Frm.PnlMasktest.Visible = False
 
-            Y = Y + T + PnlHeight
+            Y = Y + PanelGap + PnlHeight
 
             ' leakge data panel
             Frm.PnlLeakage.Left = CInt(2 * X + Frm.PnlBlower.Width)
@@ -787,7 +787,7 @@ Public Class BiLevelST33
             Frm.LblLeakage.Text = PRFrmMain.DataLng(25)
             Frm.PnlLeakage.Visible = True
 
-            Y = Y + T + PnlHeight
+            Y = Y + PanelGap + PnlHeight
 
             ' automatic data panel
             Frm.PnlAutomatic.Left = CInt(2 * X + Frm.PnlBlower.Width)
@@ -808,7 +808,7 @@ Public Class BiLevelST33
 
             ' The next row starts below the three-row blower panel, not after the right-hand
             ' column.
-            Y = Frm.PnlPatID.Top + T + Frm.PnlBlower.Height
+            Y = Frm.PnlPatID.Top + PanelGap + Frm.PnlBlower.Height
             ' Display data panel (rsp2)
             Frm.PnlDisplay1.Visible = False
             ' This model shows its second display row; the first is hidden.
@@ -851,7 +851,7 @@ Public Class BiLevelST33
             ' This model has no maximum pressure row.
             Frm.PnlMaxPressure.Visible = False
 
-            Y = Y + T + PnlHeight
+            Y = Y + PanelGap + PnlHeight
 
             ' PepStartValue panel
             Frm.PnlStartPressure.Left = CInt(X)
@@ -873,7 +873,7 @@ Public Class BiLevelST33
             Frm.LblStartPressureValue.Text = (DevicePara(ParaNames.PressureInsp).Value / DevicePara(ParaNames.PressureInsp).Convert) + DevicePara(ParaNames.PressureInsp).ConvertAdd & " " & DevicePara(ParaNames.PressureInsp).Unit
 
 
-            Y = Y + T + PnlHeight
+            Y = Y + PanelGap + PnlHeight
 
             ' MinPressure panel
             Frm.PnlMinPressure.Left = CInt(X)
@@ -893,7 +893,7 @@ Public Class BiLevelST33
             ' Expiration pressure uses the same conversion, so the default is 65 / 5 - 7 = 6 hPa.
             Frm.LblMinPressureValue.Text = (DevicePara(ParaNames.PressureExsp).Value / DevicePara(ParaNames.PressureExsp).Convert) + DevicePara(ParaNames.PressureExsp).ConvertAdd & " " & DevicePara(ParaNames.PressureExsp).Unit
 
-            Y = Y + T + PnlHeight
+            Y = Y + PanelGap + PnlHeight
 
             ' SN panel
             Frm.PnlSN.Left = CInt(X)
@@ -913,7 +913,7 @@ Public Class BiLevelST33
             ' Only the first 16 characters of the serial number are shown.
             Frm.LblSNValue.Text = Left(DevicePara(ParaNames.SerialNumber).Value, 16)
 
-            Y = Y + T + PnlHeight
+            Y = Y + PanelGap + PnlHeight
 
             ' VN panel
             Frm.PnlSVersion.Left = CInt(X)
