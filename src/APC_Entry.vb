@@ -534,14 +534,14 @@ Public Class APC_Entry
                     If aValue = 0 Then
                         strRet = common.ResourceTools.getResourceString(PRFrmMain.DeviceLng, 19, "Off")
                     Else
-                        Dim slopeFiveForSearchResult As Integer = 15 'in tenth
-                        Dim slopeFiveStep As Integer = 5 '0.5 Minuten
+                        Dim baseInTenths As Integer = 15 'in tenth
+                        Dim stepInTenths As Integer = 5 '0.5 Minuten
                         ' A zero aValue shows "Off". Any other logged aValue is shown with the
                         ' AlarmLowMinuteVolume scaling: (15 + 5 *
                         ' ((aValue * VStep + Min) / Convert)) / 10. Example: if the inner
                         ' quotient is 3, this gives (15 + 15) / 10 = 3.
-                        Dim SearchResult As String = Convert.ToString(((slopeFiveForSearchResult) + (slopeFiveStep * ((((aValue * prDeviceHandle.devicePara(ParaNames.AlarmLowMinuteVolume).VStep) + prDeviceHandle.devicePara(ParaNames.AlarmLowMinuteVolume).Min) / prDeviceHandle.devicePara(ParaNames.AlarmLowMinuteVolume).Convert())))) / 10) + " "
-                        strRet = SearchResult + prDeviceHandle.devicePara(ParaNames.AlarmLowMinuteVolume).Unit
+                        Dim strFactorMinuteVolume As String = Convert.ToString(((baseInTenths) + (stepInTenths * ((((aValue * prDeviceHandle.devicePara(ParaNames.AlarmLowMinuteVolume).VStep) + prDeviceHandle.devicePara(ParaNames.AlarmLowMinuteVolume).Min) / prDeviceHandle.devicePara(ParaNames.AlarmLowMinuteVolume).Convert())))) / 10) + " "
+                        strRet = strFactorMinuteVolume + prDeviceHandle.devicePara(ParaNames.AlarmLowMinuteVolume).Unit
 
                     End If
                 Case APC_Entry_ID.ApnoeAlarmTime
@@ -553,8 +553,8 @@ Public Class APC_Entry
                         ' As above, the logged aValue is scaled with the AlarmApnea parameter,
                         ' with a base of 4 added. Example: an inner quotient of 2
                         ' shows 6 followed by the unit.
-                        Dim SearchResult As String = Convert.ToString(MinMinutes + (((aValue * prDeviceHandle.devicePara(ParaNames.AlarmApnea).VStep) + prDeviceHandle.devicePara(ParaNames.AlarmApnea).Min) / prDeviceHandle.devicePara(ParaNames.AlarmApnea).Convert())) + " "
-                        strRet = SearchResult + prDeviceHandle.devicePara(ParaNames.AlarmApnea).Unit
+                        Dim strFactorApnoea As String = Convert.ToString(MinMinutes + (((aValue * prDeviceHandle.devicePara(ParaNames.AlarmApnea).VStep) + prDeviceHandle.devicePara(ParaNames.AlarmApnea).Min) / prDeviceHandle.devicePara(ParaNames.AlarmApnea).Convert())) + " "
+                        strRet = strFactorApnoea + prDeviceHandle.devicePara(ParaNames.AlarmApnea).Unit
 
                     End If
                 Case APC_Entry_ID.ApnoeAlarm
