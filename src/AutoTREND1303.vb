@@ -90,10 +90,10 @@ Public Class AutoTREND1303
                 ' 60.
                 ParaSend(57) = CInt(Device.DevicePara(i).Value Mod 256)
                 tmp = Device.DevicePara(i).Value \ 256
-                ParaSend(58) = CInt(tmp Mod 256)
+                ParaSend(58) = tmp Mod 256
                 tmp = tmp \ 256
-                ParaSend(59) = CInt(tmp Mod 256)
-                ParaSend(60) = CInt(tmp \ 256)
+                ParaSend(59) = tmp Mod 256
+                ParaSend(60) = tmp \ 256
             End If
 
             If Device.DevicePara(ParaNames.AlarmClockState).Changed = ParaChangedState.Changed Or Device.DevicePara(ParaNames.AlarmClockHour).Changed = ParaChangedState.Changed Or Device.DevicePara(ParaNames.AlarmClockMinute).Changed = ParaChangedState.Changed Then
@@ -121,7 +121,7 @@ Public Class AutoTREND1303
                 tmp = Device.DevicePara(ParaNames.DateYear).Value
                 ' Only the last two digits of the year are sent.
                 tmp = tmp Mod 100
-                ParaSend(7) = CInt(tmp)
+                ParaSend(7) = tmp
             End If
 
             ' Counters are sent only with ServiceMode 1 or higher. Mode 2 adds the display flags,
@@ -132,70 +132,70 @@ Public Class AutoTREND1303
                 If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                     ParaSend(45) = CInt(Device.DevicePara(i).Value Mod 256)
                     tmp = Device.DevicePara(i).Value \ 256
-                    ParaSend(46) = CInt(tmp Mod 256)
+                    ParaSend(46) = tmp Mod 256
                     tmp = tmp \ 256
-                    ParaSend(47) = CInt(tmp Mod 256)
-                    ParaSend(48) = CInt(tmp \ 256)
+                    ParaSend(47) = tmp Mod 256
+                    ParaSend(48) = tmp \ 256
                 End If
 
                 i = ParaNames.BlowerTime
                 If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                     ParaSend(49) = CInt(Device.DevicePara(i).Value Mod 256)
                     tmp = Device.DevicePara(i).Value \ 256
-                    ParaSend(50) = CInt(tmp Mod 256)
+                    ParaSend(50) = tmp Mod 256
                     tmp = tmp \ 256
-                    ParaSend(51) = CInt(tmp Mod 256)
-                    ParaSend(52) = CInt(tmp \ 256)
+                    ParaSend(51) = tmp Mod 256
+                    ParaSend(52) = tmp \ 256
                 End If
 
                 i = ParaNames.TherapyTime
                 If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                     ParaSend(53) = CInt(Device.DevicePara(i).Value Mod 256)
                     tmp = Device.DevicePara(i).Value \ 256
-                    ParaSend(54) = CInt(tmp Mod 256)
+                    ParaSend(54) = tmp Mod 256
                     tmp = tmp \ 256
-                    ParaSend(55) = CInt(tmp Mod 256)
-                    ParaSend(56) = CInt(tmp \ 256)
+                    ParaSend(55) = tmp Mod 256
+                    ParaSend(56) = tmp \ 256
                 End If
 
                 i = ParaNames.BlowerCycle
                 If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                     ParaSend(65) = CInt(Device.DevicePara(i).Value Mod 256)
                     tmp = Device.DevicePara(i).Value \ 256
-                    ParaSend(66) = CInt(tmp Mod 256)
+                    ParaSend(66) = tmp Mod 256
                     tmp = tmp \ 256
-                    ParaSend(67) = CInt(tmp Mod 256)
-                    ParaSend(68) = CInt(tmp \ 256)
+                    ParaSend(67) = tmp Mod 256
+                    ParaSend(68) = tmp \ 256
                 End If
 
                 i = ParaNames.FilterCycle
                 If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                     ParaSend(69) = CInt(Device.DevicePara(i).Value Mod 256)
                     tmp = Device.DevicePara(i).Value \ 256
-                    ParaSend(70) = CInt(tmp Mod 256)
+                    ParaSend(70) = tmp Mod 256
                     tmp = tmp \ 256
-                    ParaSend(71) = CInt(tmp Mod 256)
-                    ParaSend(72) = CInt(tmp \ 256)
+                    ParaSend(71) = tmp Mod 256
+                    ParaSend(72) = tmp \ 256
                 End If
 
                 i = ParaNames.StandByServiceTime
                 If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                     ParaSend(145) = CInt(Device.DevicePara(i).Value Mod 256)
                     tmp = Device.DevicePara(i).Value \ 256
-                    ParaSend(146) = CInt(tmp Mod 256)
+                    ParaSend(146) = tmp Mod 256
                     tmp = tmp \ 256
-                    ParaSend(147) = CInt(tmp Mod 256)
-                    ParaSend(148) = CInt(tmp \ 256)
+                    ParaSend(147) = tmp Mod 256
+                    ParaSend(148) = tmp \ 256
                 End If
 
                 i = ParaNames.BlowerServiceTime
                 If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                     ParaSend(149) = CInt(Device.DevicePara(i).Value Mod 256)
                     tmp = Device.DevicePara(i).Value \ 256
-                    ParaSend(150) = CInt(tmp Mod 256)
+                    ParaSend(150) = tmp Mod 256
                     tmp = tmp \ 256
-                    ParaSend(151) = CInt(tmp Mod 256)
-                    ParaSend(152) = CInt(tmp \ 256)
+                    ParaSend(151) = tmp Mod 256
+                    ParaSend(152) = tmp \ 256
                 End If
 
                 ' The serial number is written here only while the service panel is visible. With
@@ -243,30 +243,30 @@ Public Class AutoTREND1303
                     If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                         ParaSend(61) = CInt(Device.DevicePara(i).Value Mod 256)
                         tmp = Device.DevicePara(i).Value \ 256
-                        ParaSend(62) = CInt(tmp Mod 256)
+                        ParaSend(62) = tmp Mod 256
                         tmp = tmp \ 256
-                        ParaSend(63) = CInt(tmp Mod 256)
-                        ParaSend(64) = CInt(tmp \ 256)
+                        ParaSend(63) = tmp Mod 256
+                        ParaSend(64) = tmp \ 256
                     End If
 
                     i = ParaNames.StandByRealTime
                     If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                         ParaSend(73) = CInt(Device.DevicePara(i).Value Mod 256)
                         tmp = Device.DevicePara(i).Value \ 256
-                        ParaSend(74) = CInt(tmp Mod 256)
+                        ParaSend(74) = tmp Mod 256
                         tmp = tmp \ 256
-                        ParaSend(75) = CInt(tmp Mod 256)
-                        ParaSend(76) = CInt(tmp \ 256)
+                        ParaSend(75) = tmp Mod 256
+                        ParaSend(76) = tmp \ 256
                     End If
 
                     i = ParaNames.BlowerRealTime
                     If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                         ParaSend(77) = CInt(Device.DevicePara(i).Value Mod 256)
                         tmp = Device.DevicePara(i).Value \ 256
-                        ParaSend(78) = CInt(tmp Mod 256)
+                        ParaSend(78) = tmp Mod 256
                         tmp = tmp \ 256
-                        ParaSend(79) = CInt(tmp Mod 256)
-                        ParaSend(80) = CInt(tmp \ 256)
+                        ParaSend(79) = tmp Mod 256
+                        ParaSend(80) = tmp \ 256
                     End If
 
                     i = ParaNames.SerialNumber
@@ -761,19 +761,19 @@ Public Class AutoTREND1303
             ParaSend(0) = 0
             Dim dtNow As Date = Now
             TimePart = Second(dtNow)
-            ParaSend(1) = CInt(TimePart)
+            ParaSend(1) = TimePart
             TimePart = Minute(dtNow)
-            ParaSend(2) = CInt(TimePart)
+            ParaSend(2) = TimePart
             TimePart = Hour(dtNow)
-            ParaSend(3) = CInt(TimePart)
+            ParaSend(3) = TimePart
             ParaSend(4) = 255
             TimePart = DateAndTime.Day(dtNow)
-            ParaSend(5) = CInt(TimePart)
+            ParaSend(5) = TimePart
             TimePart = Month(dtNow)
-            ParaSend(6) = CInt(TimePart)
+            ParaSend(6) = TimePart
             TimePart = Year(dtNow)
             TimePart = TimePart Mod 100
-            ParaSend(7) = CInt(TimePart)
+            ParaSend(7) = TimePart
 
             rc = DeviceModel.getInstance().PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
 
