@@ -32,7 +32,6 @@ Public Class BiLevelST25
     Public Overrides Function DesignView(ByVal Frm As FrmPatient)
         Dim Pen As New Pen(Color.DarkGoldenrod)
         Dim StrFormat As New StringFormat
-        Dim Fehler As Integer
         Dim i As Integer
         Try
             StrFormat.FormatFlags = StringFormatFlags.DisplayFormatControl
@@ -1006,10 +1005,8 @@ Public Class BiLevelST25
     ''' lost when the panel repaints.
     ''' </summary>
     Public Overrides Sub UpdateSettingsGraphicDisplay()
-        Dim uPic As Bitmap 'Parameter for the drawing pic
         Dim Graph As Integer 'identify the graphic of the window
         Dim g As Graphics 'Variable for graphic creation
-        Dim Fehler As Integer
         Dim Font As New Font(FontFamily.GenericSansSerif, 8, FontStyle.Regular)
         Dim LineColor As New Pen(ColorTranslator.FromOle(COLOR_BACKGROUND))
         Try
