@@ -46,7 +46,6 @@ Public Class AutoTREND1300
     Public Function CheckDevicePower() As Integer
         Dim i As Integer
         Dim ByteArray(7) As Byte
-        Dim quoti As Byte
         Dim result As Integer
         Dim data() As Byte
 
@@ -290,7 +289,6 @@ Public Class AutoTREND1300
         Dim IntroChar As String
         Dim ByteCount As Integer
         Dim Parameternumber As Integer
-        Dim HexVal As Integer
 
         Try
             ParaData = ParameterRawData
@@ -687,7 +685,6 @@ Public Class AutoTREND1300
     Public Overrides Sub SendFactorySettings()
         Dim ParaIndex As Integer
         Dim TimePart As Integer
-        Dim text As String
         Dim result As Integer
 
         Try
@@ -806,7 +803,6 @@ Public Class AutoTREND1300
     Public Overrides Function AcceptPatientDataClicked() As Object
 
         Dim ParaIndex As Integer
-        Dim Errortext As String
 
         Try
             ' PatDataSave ends True only when no patient parameter was changed. Changed ones are

@@ -602,11 +602,9 @@ Public Class AutoTREND1303
         Dim c As Byte
         Dim changedModePress As Boolean
         Dim IntroText As String
-        Dim PressChanged As Boolean
 
         Try
 
-            PressChanged = False
             changedModePress = False
             ' A change to the mode or to any of the six pressures sends all seven together, using
             ' current values.
