@@ -14,7 +14,7 @@ Public Class BiLevelST20
     Public Sub New()
         MyBase.New()
         ShowAll = True
-        Bound = 95
+        Bound = Deklarationen.EnumBounds.Bound95
         WaitTime = 500
 
     End Sub

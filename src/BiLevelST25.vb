@@ -21,7 +21,7 @@ Public Class BiLevelST25
     ''' </summary>
     Public Sub New()
         Me.ShowAll = True
-        Me.Bound = 95
+        Me.Bound = Deklarationen.EnumBounds.Bound95
         WaitTime = 500
     End Sub
     ''' <summary>

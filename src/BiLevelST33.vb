@@ -12,7 +12,7 @@ Public Class BiLevelST33
         ShowAll = True
         ' The wait time below lives in Deklarationen rather than on this instance, so constructing
         ' this model changes it for every reader.
-        Bound = 95
+        Bound = Deklarationen.EnumBounds.Bound95
 
         ' wait time of 0,5 seconds
         Deklarationen.WaitTime = 500

@@ -21,7 +21,7 @@ Public Class TRENDlife
         Me.ShowAll = True
         ' SendParameters reads Bound + 1 bytes, so 95 gives 96 bytes, and WriteDeviceParameters
         ' reads up to index 95. A higher parsed index needs a higher Bound.
-        Me.Bound = 95
+        Me.Bound = Deklarationen.EnumBounds.Bound95
 
         ' RealTimeData gets two rows and one column (upper bounds 1 and 0), and ReDim drops any
         ' earlier contents.
