@@ -2412,7 +2412,7 @@ Public Class Calypso
             ' Only parameters still flagged as changed and belonging to this send's Form are
             ' checked. A match clears Changed. A mismatch leaves Changed = 1, so
             ' IsAllChangesSaved still reports it.
-            If Device.DevicePara(i).Changed = 1 And Device.DevicePara(i).Form = Form Then
+            If Device.DevicePara(i).Changed = ParaChangedState.Changed And Device.DevicePara(i).Form = Form Then
                ' FilterTime is excluded from the match test, so a changed FilterTime always
                ' goes to the mismatch branch.
                If Device.DevicePara(i).Value = para(i) And Not i = ParaNames.FilterTime Then
@@ -2424,7 +2424,7 @@ Public Class Calypso
                   If i = ParaNames.Mode Then
                      DevModeHighCommand = True
                   End If
-                  Device.DevicePara(i).Changed = 0
+                  Device.DevicePara(i).Changed = ParaChangedState.NotChanged
                Else
                   ' A differing intro text still counts as confirmed when it is empty, or when
                   ' it contains the literal tested here, compared without regard to case.
@@ -2432,16 +2432,16 @@ Public Class Calypso
                      If Not StrComp(Left(CStr(Device.DevicePara(i).Value), 1), "", CompareMethod.Text) = 0 Then
                         If InStr(Device.DevicePara(i).Value, "SydaRia", CompareMethod.Text) = 0 Then
                            ErrorSendPara = True
-                           Device.DevicePara(i).Changed = 1
+                           Device.DevicePara(i).Changed = ParaChangedState.Changed
                         Else
-                           Device.DevicePara(i).Changed = 0
+                           Device.DevicePara(i).Changed = ParaChangedState.NotChanged
                         End If
                      Else
-                        Device.DevicePara(i).Changed = 0
+                        Device.DevicePara(i).Changed = ParaChangedState.NotChanged
                      End If
                   Else
                      ErrorSendPara = True
-                     Device.DevicePara(i).Changed = 1
+                     Device.DevicePara(i).Changed = ParaChangedState.Changed
                   End If
                End If
             End If
@@ -2504,31 +2504,31 @@ Public Class Calypso
          For I = 0 To UBound(ParaSend)
             ParaSend(I) = DeviceParameterData(I + 16)                                  'Assuming Header  is still Byte 0-15
          Next
-         If Device.DevicePara(ParaNames.AutoState).Changed = 1 Then
+         If Device.DevicePara(ParaNames.AutoState).Changed = ParaChangedState.Changed Then
             ' The flag bit is cleared first and the new value is ORed in. The value must be 0
             ' or 1; anything larger would set other bits. Example: ParaSend(0) = 0x21 and
             ' AutoState 0 give j = 1 and (0x21 - 1) Or 0 = 0x20.
             j = ParaSend(0) And 1
             ParaSend(0) = (ParaSend(0) - j) Or (1 * Device.DevicePara(ParaNames.AutoState).Value)        'to activate r/w Flags only
          End If
-         If Device.DevicePara(ParaNames.SoftStartState).Changed = 1 Then
+         If Device.DevicePara(ParaNames.SoftStartState).Changed = ParaChangedState.Changed Then
             ' Same pattern for bit 5. The soft start value is multiplied by 32 so that 1 sets
             ' exactly that bit.
             j = ParaSend(0) And 32
             ParaSend(0) = (ParaSend(0) - j) Or (32 * Device.DevicePara(ParaNames.SoftStartState).Value)        'to activate r/w Flags only
          End If
-         If Device.DevicePara(ParaNames.PressureInsp).Changed = 1 Then
+         If Device.DevicePara(ParaNames.PressureInsp).Changed = ParaChangedState.Changed Then
             ParaSend(1) = Device.DevicePara(ParaNames.PressureInsp).Value
          End If
 
-         If Device.DevicePara(ParaNames.SoftStartTime).Changed = 1 Then
+         If Device.DevicePara(ParaNames.SoftStartTime).Changed = ParaChangedState.Changed Then
             ParaSend(2) = Device.DevicePara(ParaNames.SoftStartTime).Value
          End If
 
-         If Device.DevicePara(ParaNames.PressureExsp).Changed = 1 Then
+         If Device.DevicePara(ParaNames.PressureExsp).Changed = ParaChangedState.Changed Then
             ParaSend(6) = Device.DevicePara(ParaNames.PressureExsp).Value
          End If
-         If Device.DevicePara(ParaNames.Mode).Changed = 1 Then
+         If Device.DevicePara(ParaNames.Mode).Changed = ParaChangedState.Changed Then
             j = ParaSend(35) And &H60 'Bit 5,6 of Byte35; 3 Mode: 00,01,10
             ' The three modes map to bits 5-6 of byte 35: BIPAPS clears both, BIPAPST sets 0x20
             ' and BIPAPT sets 0x40. A mode value matching none of them leaves the byte as
@@ -2546,7 +2546,7 @@ Public Class Calypso
 
          ' PinCode must hold at least four characters. Mid past the end returns an empty string
          ' and Asc raises on it, which ends the method in the Catch before Saved is updated.
-         If Device.DevicePara(ParaNames.PinCode).Changed = 1 Then
+         If Device.DevicePara(ParaNames.PinCode).Changed = ParaChangedState.Changed Then
             para = Device.DevicePara(ParaNames.PinCode).Value
             ParaSend(36) = Asc(Mid(para, 1, 1))
             ParaSend(37) = Asc(Mid(para, 2, 1))
@@ -2555,7 +2555,7 @@ Public Class Calypso
 
          End If
 
-         If Device.DevicePara(ParaNames.IntroText).Changed = 1 Then
+         If Device.DevicePara(ParaNames.IntroText).Changed = ParaChangedState.Changed Then
             para = Device.DevicePara(ParaNames.IntroText).Value
             ' Break stays True only if the intro text is empty or all spaces. The loop strips
             ' one leading character per pass and stops at the first non-space.
@@ -2610,10 +2610,10 @@ Public Class Calypso
             ' values cannot be written here. A change to any of the four is signalled by bit 6
             ' (64) of ParaSend(12), which is raw byte 28. The bit is combined with Or, so the
             ' other bits of the copied byte stay as they are.
-            If Device.DevicePara(index).Changed = 1 Or
-               Device.DevicePara(ParaNames.BlowerTime).Changed = 1 Or
-               Device.DevicePara(ParaNames.StandByTime).Changed = 1 Or
-               Device.DevicePara(ParaNames.TherapyTime).Changed = 1 Then
+            If Device.DevicePara(index).Changed = ParaChangedState.Changed Or
+               Device.DevicePara(ParaNames.BlowerTime).Changed = ParaChangedState.Changed Or
+               Device.DevicePara(ParaNames.StandByTime).Changed = ParaChangedState.Changed Or
+               Device.DevicePara(ParaNames.TherapyTime).Changed = ParaChangedState.Changed Then
                ParaSend(12) = ParaSend(12) Or 64
             End If
 
@@ -2621,7 +2621,7 @@ Public Class Calypso
             ' it only in service mode 1, when the stored number fails isSerialNumberValid.
             If PRFrmTimesCounters.PnlSNSerivce.Visible Then
                index = ParaNames.SerialNumber
-               If Device.DevicePara(index).Changed = "1" Then
+               If Device.DevicePara(index).Changed = ParaChangedState.Changed Then
                   ' Exactly eight bytes are written, 40 to 47. Extra characters are dropped and
                   ' a shorter number is padded with spaces, so "AB12" becomes A, B, 1, 2 and
                   ' four spaces.
@@ -2645,11 +2645,11 @@ Public Class Calypso
             ' the panel is shown.
             If ServiceMode = 2 Then
                index = ParaNames.StandByRealTime
-               If Device.DevicePara(index).Changed = 1 Then
+               If Device.DevicePara(index).Changed = ParaChangedState.Changed Then
                   ParaSend(12) = ParaSend(12) Or 128
                End If
                index = ParaNames.SerialNumber
-               If Device.DevicePara(index).Changed = 1 Then
+               If Device.DevicePara(index).Changed = ParaChangedState.Changed Then
                   I = 40
                   para = Device.DevicePara(index).Value
                   Do While I < 48
@@ -2705,7 +2705,7 @@ Public Class Calypso
          IsAllChangesSaved = True
          'Changes yet saved?
          For i = 0 To UBound(PatientPara)
-            If PatientPara(i).Changed = 1 Then
+            If PatientPara(i).Changed = ParaChangedState.Changed Then
                PatDataChanged = True
             End If
          Next
@@ -2719,7 +2719,7 @@ Public Class Calypso
          For i = 0 To UBound(Device.DevicePara)
             ' BlowerState is never counted as an unsaved change.
             If Not i = ParaNames.BlowerState Then
-               If Device.DevicePara(i).Changed = 1 Then
+               If Device.DevicePara(i).Changed = ParaChangedState.Changed Then
                   ' And binds tighter than Or, so this means index 2, 4 to 7, or 9 to 10. Those
                   ' are offered for sending from the times-and-counters view; every other
                   ' changed index goes through the settings view.
