@@ -2389,7 +2389,7 @@ Public Class Calypso
 
          'CheckParameters using ReturnCode of Function ReadData
          'Read Parameter gets additional bytes out of reading, only length for Para needed
-         If Not DeviceModel.getInstance().PortCommunication.ReadData(&H61, Bound + 1) = 0 Then
+         If Not DeviceModel.getInstance().PortCommunication.ReadData(CommandTypes.READ_DEVICEPARAMETER, Bound + 1) = 0 Then
             If Not ErrorSendPara Then
                MsgBox(PRFrmMain.IniLng(4) & "1070" & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
             End If
