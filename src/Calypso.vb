@@ -724,13 +724,13 @@ Public Class Calypso
 #Region "PnlSerial Patient: Service"
          ' PnlSNSerivce is placed below PnlButtons, so the button panel must be laid out first.
          If ServiceMode = 1 Then
-            Dim SerialNBool As Boolean = False
+            Dim serialNumberValid As Boolean = False
             ' Only the first 16 characters, trimmed, are validated and shown.
             Dim SerialN As String = Trim(Left(CStr(DevicePara(ParaNames.SerialNumber).Value), 16))
-            SerialNBool = devicedef.RCIParameterDefinition.isSerialNumberValid(SerialN)
+            serialNumberValid = devicedef.RCIParameterDefinition.isSerialNumberValid(SerialN)
 
 
-            If Not SerialNBool Then
+            If Not serialNumberValid Then
                With Frm.PnlSNSerivce
                   .BorderStyle = BorderStyle.Fixed3D
                   .Width = W * 0.45
@@ -2326,8 +2326,8 @@ Public Class Calypso
    ''' instead of the settings buffer.
    ''' </summary>
    Public Overrides Sub SendParameters(ByVal Clock As Boolean, ByVal TimesCounters As Boolean)
-      Dim HiWord As Boolean = False
-      Dim DevModeHighCommand As Boolean = False
+      Dim serialNumberConfirmed As Boolean = False
+      Dim modeConfirmed As Boolean = False
       Dim ErrorSendPara As Boolean
       Dim i As Long
       Dim ReturnCode As Long
@@ -2416,13 +2416,13 @@ Public Class Calypso
                ' FilterTime is excluded from the match test, so a changed FilterTime always
                ' goes to the mismatch branch.
                If Device.DevicePara(i).Value = para(i) And Not i = ParaNames.FilterTime Then
-                  ' HiWord and DevModeHighCommand record that the serial number or the mode was
+                  ' serialNumberConfirmed and modeConfirmed record that the serial number or the mode was
                   ' confirmed. Both are passed to updateCurrentDeviceData.
                   If i = ParaNames.SerialNumber Then
-                     HiWord = True
+                     serialNumberConfirmed = True
                   End If
                   If i = ParaNames.Mode Then
-                     DevModeHighCommand = True
+                     modeConfirmed = True
                   End If
                   Device.DevicePara(i).Changed = ParaChangedState.NotChanged
                Else
@@ -2452,7 +2452,7 @@ Public Class Calypso
          End If
 
          ' This runs after mismatches too; only the early exits skip it.
-         PRFrmMain.updateCurrentDeviceData(HiWord, DevModeHighCommand)
+         PRFrmMain.updateCurrentDeviceData(serialNumberConfirmed, modeConfirmed)
       Catch ex As Exception
          log.Error("error in Method SendParameters", ex)
       End Try
@@ -3008,11 +3008,11 @@ Public Class Calypso
          ' service mode 1 and a serial number that fails isSerialNumberValid.
          If ServiceMode = 1 Then
 
-            Dim SerialNBool As Boolean = False
+            Dim serialNumberValid As Boolean = False
             Dim SerialN As String = Trim(Left(CStr(DevicePara(ParaNames.SerialNumber).Value), 16))
-            SerialNBool = devicedef.RCIParameterDefinition.isSerialNumberValid(SerialN)
+            serialNumberValid = devicedef.RCIParameterDefinition.isSerialNumberValid(SerialN)
 
-            If Not SerialNBool Then
+            If Not serialNumberValid Then
                With Frm.TxtSNPnl
                   .Text = Trim(Left(CStr(DevicePara(ParaNames.SerialNumber).Value), 16))
                End With
