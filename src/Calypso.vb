@@ -2384,8 +2384,7 @@ Public Class Calypso
          System.Threading.Thread.Sleep(5000)
 
 
-         Dim RchkTxt As String = ResourceTools.getResourceString(PRFrmMain.IniLng, 38, "Checking Parameters")
-         ChangeProgressComment(RchkTxt)
+         ChangeProgressComment(ResourceTools.getResourceString(PRFrmMain.IniLng, 38, "Checking Parameters"))
 
          'CheckParameters using ReturnCode of Function ReadData
          'Read Parameter gets additional bytes out of reading, only length for Para needed
