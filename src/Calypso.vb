@@ -1572,38 +1572,38 @@ Public Class Calypso
 
 #Region "RightColumn in PnlDisplay"
          '----------------------------------------------------------------------------------------
-         Dim H_DistanceConst As Long
-         Dim H_Distance As Long
+         Dim RowHeight As Long
+         Dim RowGap As Long
 
          Left = 0.01 * Frm.PnlPatient.Width
          Top = Frm.PnlPatID.Top
          ' One sixth of the height below the first row is split 95 to 5 between row height and
-         ' gap. For 240 pixels each slot is 40, giving H_DistanceConst 38 and H_Distance 2.
+         ' gap. For 240 pixels each slot is 40, giving RowHeight 38 and RowGap 2.
          ' PnlBlower spans three rows and two gaps, 118 pixels.
-         H_DistanceConst = 0.95 * ((Frm.PnlDisplay.Height - Top) / 6)
-         H_Distance = 0.05 * ((Frm.PnlDisplay.Height - Top) / 6)  ' Distance to mid line is DistanceConst/2
+         RowHeight = 0.95 * ((Frm.PnlDisplay.Height - Top) / 6)
+         RowGap = 0.05 * ((Frm.PnlDisplay.Height - Top) / 6)  ' Distance to mid line is DistanceConst/2
 
          'PnlBlower
          With Frm.PnlBlower
             .Left = Left
             .Top = Top
             .Width = LW
-            .Height = H_DistanceConst * 3 + H_Distance * 2
+            .Height = RowHeight * 3 + RowGap * 2
             .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
 
          End With
 
          With Frm.PicBlower
-            .Width = H_DistanceConst / 2.5
-            .Height = H_DistanceConst / 2.5
+            .Width = RowHeight / 2.5
+            .Height = RowHeight / 2.5
             .Left = 0.05 * LW
-            .Top = (H_DistanceConst - .Height) / 2
+            .Top = (RowHeight - .Height) / 2
          End With
 
          With Frm.LblBlower
             .AutoSize = True
             .Left = 0.1 * LW
-            .Top = (H_DistanceConst - .Height) / 2
+            .Top = (RowHeight - .Height) / 2
             .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
             .Text = PRFrmMain.PatLng(30)
          End With
@@ -1616,12 +1616,12 @@ Public Class Calypso
 
          ' When the caption is taller than 70% of the row, the button grows to 71% and moves up
          ' near the top instead of being centred.
-         If 0.7 * H_DistanceConst < LBtn.Height Then
-            Frm.BtnOnoff.Height = 0.71 * H_DistanceConst
-            Frm.BtnOnoff.Top = (0.15 * H_DistanceConst / 2)
+         If 0.7 * RowHeight < LBtn.Height Then
+            Frm.BtnOnoff.Height = 0.71 * RowHeight
+            Frm.BtnOnoff.Top = (0.15 * RowHeight / 2)
          Else
-            Frm.BtnOnoff.Height = 0.7 * H_DistanceConst
-            Frm.BtnOnoff.Top = ((H_DistanceConst - Frm.BtnOnoff.Height) / 2)
+            Frm.BtnOnoff.Height = 0.7 * RowHeight
+            Frm.BtnOnoff.Top = ((RowHeight - Frm.BtnOnoff.Height) / 2)
          End If
 
          Frm.BtnOnoff.Width = 0.3 * LW
@@ -1629,12 +1629,12 @@ Public Class Calypso
          Frm.BtnOnoff.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
          Frm.BtnOnoff.Text = PRFrmMain.BtnLng(5) & " / " & PRFrmMain.BtnLng(6)
 
-         Top = Top + H_Distance + H_DistanceConst
+         Top = Top + RowGap + RowHeight
          'Pressure
          With Frm.LblPressure
             .AutoSize = True
             .Left = 0.1 * LW
-            .Top = (H_DistanceConst * 3) - (1.1 * Frm.LblPressure.Height)
+            .Top = (RowHeight * 3) - (1.1 * Frm.LblPressure.Height)
             .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
             Frm.LblPressure.Text = PRFrmMain.PatLng(34)
 
@@ -1679,14 +1679,14 @@ Public Class Calypso
             ' PnlBack sits 1.3 rows below the panel top and is one row high. PnlColor is a
             ' strip of 10% of that height at its top, and the separators inside it are clipped
             ' to that strip.
-            Frm.PnlBack.Top = 1.3 * H_DistanceConst
-            Frm.PnlBack.Height = H_DistanceConst           'PressBarsHeight
+            Frm.PnlBack.Top = 1.3 * RowHeight
+            Frm.PnlBack.Height = RowHeight           'PressBarsHeight
             Frm.PnlBack.Width = CounterWidth * 36 + SmallBarWidth * 19 + StandardBarWidth * 18
             Frm.PnlBack.Left = 0.1 * LW
 
             Frm.PnlColor.BackColor = ColorTranslator.FromOle(COLOR_PANEL)
             Frm.PnlColor.Top = 0
-            Frm.PnlColor.Height = 0.1 * H_DistanceConst
+            Frm.PnlColor.Height = 0.1 * RowHeight
             Frm.PnlColor.Width = CounterWidth * 36 + SmallBarWidth * 19 + StandardBarWidth * 18
             Frm.PnlColor.Left = 0
             Frm.PnlColor.Parent = Frm.PnlBack
@@ -1707,7 +1707,7 @@ Public Class Calypso
                PnlPressureBack.AddNewPanel()
                Frm.PnlColor.Controls.Add(PnlPressureBack(i))
                PnlPressureBack(i).Top = 0
-               PnlPressureBack(i).Height = H_DistanceConst
+               PnlPressureBack(i).Height = RowHeight
                PnlPressureBack(i).Left = SmallBarWidth + CounterWidth + i * CounterWidth + NextBarPlace
                If (i Mod 2) = 0 Then
                   PnlPressureBack(i).Width = StandardBarWidth
@@ -1734,8 +1734,8 @@ Public Class Calypso
             For i = 0 To 35
                PnlPressureBar.AddNewPanel()
                Frm.PnlBack.Controls.Add(PnlPressureBar(i))
-               PnlPressureBar(i).Top = 0.15 * H_DistanceConst
-               PnlPressureBar(i).Height = 0.8 * H_DistanceConst
+               PnlPressureBar(i).Top = 0.15 * RowHeight
+               PnlPressureBar(i).Height = 0.8 * RowHeight
                PnlPressureBar(i).Width = CounterWidth
                If (i Mod 2) = 0 Then
                   NextBarPlace = NextBarPlace + SmallBarWidth
@@ -1753,9 +1753,9 @@ Public Class Calypso
             Frm.LblEndPress.Text = "18"
 
             ' All three labels use LblFirstPress's height, so they line up on one row.
-            Frm.LblFirstPress.Top = H_DistanceConst * 1.4 - Frm.LblFirstPress.Height
-            Frm.LblMiddlePress.Top = H_DistanceConst * 1.4 - Frm.LblFirstPress.Height
-            Frm.LblEndPress.Top = H_DistanceConst * 1.4 - Frm.LblFirstPress.Height
+            Frm.LblFirstPress.Top = RowHeight * 1.4 - Frm.LblFirstPress.Height
+            Frm.LblMiddlePress.Top = RowHeight * 1.4 - Frm.LblFirstPress.Height
+            Frm.LblEndPress.Top = RowHeight * 1.4 - Frm.LblFirstPress.Height
 
             Frm.LblFirstPress.Left = 0.1 * LW - (Frm.LblFirstPress.Width * 0.5)
             Frm.LblMiddlePress.Left = 0.1 * LW + (0.5 * Frm.PnlBack.Width) - (Frm.LblMiddlePress.Width * 0.5)
@@ -1773,21 +1773,21 @@ Public Class Calypso
             .Left = 2 * Left + Frm.PnlBlower.Width
             .Top = Frm.PnlPatID.Top
             .Width = Frm.PnlDisplay.Width - (3 * Left + LW)
-            .Height = H_DistanceConst * 1
+            .Height = RowHeight * 1
             .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
          End With
 
          With Frm.PicTherapy
-            .Width = H_DistanceConst / 2.5
-            .Height = H_DistanceConst / 2.5
+            .Width = RowHeight / 2.5
+            .Height = RowHeight / 2.5
             .Left = 0.05 * LW
-            .Top = (H_DistanceConst - .Height) / 2
+            .Top = (RowHeight - .Height) / 2
          End With
 
          With Frm.LblTherapy
             .AutoSize = True
             .Left = 0.1 * LW
-            .Top = (H_DistanceConst - .Height) / 2
+            .Top = (RowHeight - .Height) / 2
             .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
             .Text = PRFrmMain.PatLng(30)
 
@@ -1799,27 +1799,27 @@ Public Class Calypso
 
 #Region "Softstart in pnl"
          '------------------------Softstart-----------------------------------
-         Top = Top + H_Distance + H_DistanceConst
+         Top = Top + RowGap + RowHeight
 
          With Frm.PnlSoftstart
             .Left = 2 * Left + Frm.PnlBlower.Width
             .Top = Top
             .Width = Frm.PnlDisplay.Width - (3 * Left + LW)
-            .Height = H_DistanceConst * 1
+            .Height = RowHeight * 1
             .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
          End With
 
          With Frm.PicSoftstart
-            .Width = H_DistanceConst / 2.5
-            .Height = H_DistanceConst / 2.5
+            .Width = RowHeight / 2.5
+            .Height = RowHeight / 2.5
             .Left = 0.05 * LW
-            .Top = (H_DistanceConst - .Height) / 2
+            .Top = (RowHeight - .Height) / 2
          End With
 
          With Frm.LblSoftstart
             .AutoSize = True
             .Left = 0.1 * LW
-            .Top = (H_DistanceConst - .Height) / 2
+            .Top = (RowHeight - .Height) / 2
             .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
             .Text = PRFrmMain.PatLng(31)
 
@@ -1831,27 +1831,27 @@ Public Class Calypso
 
 #Region "Leakage in Pnl"
          '-----------------leakage-----------------------------------------
-         Top = Top + H_Distance + H_DistanceConst
+         Top = Top + RowGap + RowHeight
 
          With Frm.PnlLeakage
             .Left = 2 * Left + Frm.PnlBlower.Width
             .Top = Top
             .Width = Frm.PnlDisplay.Width - (3 * Left + LW)
-            .Height = H_DistanceConst * 1
+            .Height = RowHeight * 1
             .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
          End With
 
          With Frm.PicLeakage
-            .Width = H_DistanceConst / 2.5
-            .Height = H_DistanceConst / 2.5
+            .Width = RowHeight / 2.5
+            .Height = RowHeight / 2.5
             .Left = 0.05 * LW
-            .Top = (H_DistanceConst - .Height) / 2
+            .Top = (RowHeight - .Height) / 2
          End With
 
          With Frm.LblLeakage
             .AutoSize = True
             .Left = 0.1 * LW
-            .Top = (H_DistanceConst - .Height) / 2
+            .Top = (RowHeight - .Height) / 2
             .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
             .Text = PRFrmMain.DataLng(25)
 
@@ -1862,27 +1862,27 @@ Public Class Calypso
 
 #Region "Automatic in Pnl"
          '-----------------automatic-----------------------------------------
-         Top = Top + H_Distance + H_DistanceConst
+         Top = Top + RowGap + RowHeight
 
          With Frm.PnlAutomatic
             .Left = 2 * Left + Frm.PnlBlower.Width
             .Top = Top
             .Width = Frm.PnlDisplay.Width - (3 * Left + LW)
-            .Height = H_DistanceConst * 1
+            .Height = RowHeight * 1
             .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
          End With
 
          With Frm.PicAutomatic
-            .Width = H_DistanceConst / 2.5
-            .Height = H_DistanceConst / 2.5
+            .Width = RowHeight / 2.5
+            .Height = RowHeight / 2.5
             .Left = 0.05 * LW
-            .Top = (H_DistanceConst - .Height) / 2
+            .Top = (RowHeight - .Height) / 2
          End With
 
          With Frm.LblAutomatic
             .AutoSize = True
             .Left = 0.1 * LW
-            .Top = (H_DistanceConst - .Height) / 2
+            .Top = (RowHeight - .Height) / 2
             .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
             .Text = PRFrmMain.PatLng(39)
 
@@ -1903,14 +1903,14 @@ Public Class Calypso
             .Left = Left
             .Top = Top
             .Width = LW * 0.65
-            .Height = H_DistanceConst
+            .Height = RowHeight
             .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
          End With
 
          With Frm.LblMode
             .AutoSize = True
             .Left = 0.02 * LW
-            .Top = (H_DistanceConst - .Height) / 2
+            .Top = (RowHeight - .Height) / 2
             .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
             .Text = PRFrmMain.PatLng(22)
          End With
@@ -1918,7 +1918,7 @@ Public Class Calypso
          With Frm.LblModeValue
             .AutoSize = True
             .Left = 0.45 * LW
-            .Top = (H_DistanceConst - .Height) / 2
+            .Top = (RowHeight - .Height) / 2
             .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
             ' The shown mode text comes from DeviceMode for the stored value, which is always 0
             ' after WriteDeviceParameters.
@@ -1929,13 +1929,13 @@ Public Class Calypso
 #End Region
 
 #Region "StartPressure in pnl"
-         Top = Top + H_Distance + H_DistanceConst
+         Top = Top + RowGap + RowHeight
          'Start Pressure
          With Frm.PnlStartPressure
             .Left = Left
             .Top = Top
             .Width = LW * 0.65
-            .Height = H_DistanceConst
+            .Height = RowHeight
             .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
          End With
 
@@ -1943,7 +1943,7 @@ Public Class Calypso
             .AutoSize = True
             .Text = PRFrmMain.DeviceLng(7) ' Start Pressure 
             .Left = 0.02 * LW
-            .Top = (H_DistanceConst - .Height) / 2
+            .Top = (RowHeight - .Height) / 2
             .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
          End With
 
@@ -1951,7 +1951,7 @@ Public Class Calypso
          With Frm.LblStartPressureValue
             .AutoSize = True
             .Left = 0.45 * LW
-            .Top = (H_DistanceConst - .Height) / 2
+            .Top = (RowHeight - .Height) / 2
             .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
             .Text = DevicePara(ParaNames.PressureInsp).Value / DevicePara(ParaNames.PressureInsp).Convert & " " & DevicePara(ParaNames.PressureInsp).Unit
          End With
@@ -1961,19 +1961,19 @@ Public Class Calypso
 
 #Region "Serialnumber in pnl"
          'SerialNumber
-         Top = Top + H_Distance + H_DistanceConst
+         Top = Top + RowGap + RowHeight
          With Frm.PnlSN
             .Left = Left
             .Top = Top
             .Width = LW * 0.65
-            .Height = H_DistanceConst
+            .Height = RowHeight
             .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
          End With
 
          With Frm.LblSN
             .AutoSize = True
             .Left = 0.02 * LW
-            .Top = (H_DistanceConst - .Height) / 2
+            .Top = (RowHeight - .Height) / 2
             .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
             .Text = PRFrmMain.PatLng(26)
          End With
@@ -1981,7 +1981,7 @@ Public Class Calypso
          With Frm.LblSNValue
             .AutoSize = True
             .Left = 0.45 * LW
-            .Top = (H_DistanceConst - .Height) / 2
+            .Top = (RowHeight - .Height) / 2
             .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
             ' At most 16 characters of the serial number are shown.
             .Text = Microsoft.VisualBasic.Left(CStr(DevicePara(ParaNames.SerialNumber).Value), 16)
@@ -1991,13 +1991,13 @@ Public Class Calypso
 
 #Region "Software version in pnl"
 
-         Top = Top + H_Distance + H_DistanceConst
+         Top = Top + RowGap + RowHeight
          'SoftwareVersion
          With Frm.PnlSVersion
             .Left = Left
             .Top = Top
             .Width = LW * 0.65
-            .Height = H_DistanceConst
+            .Height = RowHeight
             .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
          End With
 
@@ -2005,14 +2005,14 @@ Public Class Calypso
             .AutoSize = True
             .Text = PRFrmMain.PatLng(27)
             .Left = 0.02 * LW
-            .Top = (H_DistanceConst - .Height) / 2
+            .Top = (RowHeight - .Height) / 2
             .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
          End With
 
          With Frm.LblSVersionValue
             .AutoSize = True
             .Left = 0.45 * LW
-            .Top = (H_DistanceConst - .Height) / 2
+            .Top = (RowHeight - .Height) / 2
             .BackColor = ColorTranslator.FromOle(COLOR_PANEL)
             ' The whole part, a dot, then the fraction as three digits: 1.05 shows as 1.050.
             .Text = Int(PrSWVersion) & "." & Format(1000 * (PrSWVersion - Int(PrSWVersion)), "000")
