@@ -2030,9 +2030,9 @@ Public Class Calypso
    End Function
 
    Public Overrides Function WriteDeviceParameters(ByVal werks As Integer, ByVal ParameterRawData() As Byte) As Object
-      Dim Value(7) As Byte
+      Dim bits(7) As Byte
       Dim charact As String
-      Dim tmp As Byte
+      Dim flagByte As Byte
       Try
          Dim PostDataCount As Integer
 
@@ -2049,19 +2049,19 @@ Public Class Calypso
          DevicePara(ParaNames.StandByRealTime).Value = ParameterRawData(13) + (ParameterRawData(12) * 256)
          DevicePara(ParaNames.BlowerRealTime).Value = ParameterRawData(15) + (ParameterRawData(14) * 256)
 
-         ' Byte 16 is a flag byte. The loop splits it into Value(0) = bit 0 up to Value(7) =
+         ' Byte 16 is a flag byte. The loop splits it into bits(0) = bit 0 up to bits(7) =
          ' bit 7. For 0x31 = 49, bits 0, 4 and 5 are set, so AutoState, BlowerState and
          ' SoftStartState all become 1.
-         tmp = ParameterRawData(16)
+         flagByte = ParameterRawData(16)
 
          For PostDataCount = 0 To 7
-            Value(PostDataCount) = tmp Mod 2
-            tmp = tmp \ 2
+            bits(PostDataCount) = flagByte Mod 2
+            flagByte = flagByte \ 2
          Next
 
-         DevicePara(ParaNames.AutoState).Value = Value(0)
-         DevicePara(ParaNames.BlowerState).Value = Value(4)
-         DevicePara(ParaNames.SoftStartState).Value = Value(5)
+         DevicePara(ParaNames.AutoState).Value = bits(0)
+         DevicePara(ParaNames.BlowerState).Value = bits(4)
+         DevicePara(ParaNames.SoftStartState).Value = bits(5)
 
          ' Pressures and soft start time are single raw bytes (0 to 255). Scaling to display
          ' units happens later through Convert.
@@ -2069,10 +2069,10 @@ Public Class Calypso
          DevicePara(ParaNames.SoftStartTime).Value = ParameterRawData(18)
          DevicePara(ParaNames.PressureExsp).Value = ParameterRawData(22)
 
-         tmp = ParameterRawData(51)
+         flagByte = ParameterRawData(51)
          For PostDataCount = 0 To 7
-            Value(PostDataCount) = tmp Mod 2
-            tmp = tmp \ 2
+            bits(PostDataCount) = flagByte Mod 2
+            flagByte = flagByte \ 2
          Next
 
          ' Mode is always 0 for this device, whatever byte 51 holds. CboMode gets exactly one
