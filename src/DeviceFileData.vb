@@ -986,7 +986,7 @@ Public Class DeviceFileData
                                 ReDim targetArray(blockVersion - 1)
 
                                 Dim APCfileInfo() As Byte
-                                readDataBlock(DataArray, 11, APCfileInfo, curPath)
+                                readDataBlock(DataArray, DataBlock.APCpointer, APCfileInfo, curPath)
                                 Dim APCStartPosition As Integer = ByteTools.decodeByte(APCfileInfo, 6, 4, True)
 
                                 Dim lengthBeforeAPCstartPos As Integer = blockVersion + curPosition - APCStartPosition
@@ -2473,7 +2473,7 @@ Public Class DeviceFileData
                 IO.File.SetAttributes(FilePath, IO.FileAttributes.Normal)
                 Dim fs As IO.FileStream = IO.File.Open(FilePath, IO.FileMode.Append)
                 Dim writer As IO.BinaryWriter = New IO.BinaryWriter(fs)
-                writer.Write(CType(700, Int16))
+                writer.Write(CONST_CHECKFILE)
 
                 writer.Write(checksumdata)
                 fs.Close()
