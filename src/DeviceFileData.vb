@@ -1740,9 +1740,9 @@ Public Class DeviceFileData
     Private Function repairPDBdatablock(ByVal corruptFileData() As Byte, ByVal PDBstartByteNumber As Integer, ByVal curFilePath As String) As Byte()
         Try
             Dim PDBstartPosition As Integer = PDBstartByteNumber + 6
-            Dim recMaxdataSize As Int32 = CType(corruptFileData.Length - PDBstartPosition, Int32)
+            Dim recMaxdataSize As Int32 = corruptFileData.Length - PDBstartPosition
             Dim RawDeviceMemoryblock() As Byte
-            RawDeviceMemoryblock = readoutPDBDataBlocks(corruptFileData, CLng(recMaxdataSize), PDBstartPosition, DataBlock.BlockCheckSum, curFilePath)
+            RawDeviceMemoryblock = readoutPDBDataBlocks(corruptFileData, recMaxdataSize, PDBstartPosition, DataBlock.BlockCheckSum, curFilePath)
 
             'Read out the DataLaenge of the new without waste (the PDBfilesize on Device)
             Dim maxFilesize As Integer = BitConverter.ToInt32(RawDeviceMemoryblock, 0)
