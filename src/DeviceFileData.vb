@@ -2516,7 +2516,6 @@ Public Class DeviceFileData
 
     Private Shared Function matchTemplateInFileName(ByVal template As String, ByVal FileName As String) As Boolean
         Try
-            FileName = FileName
             'cut the full path for the RegEx comparing
             FileName = FileName.Remove(0, FileName.Length - 12)
             Return Text.RegularExpressions.Regex.IsMatch(FileName, template)
