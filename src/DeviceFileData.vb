@@ -740,12 +740,12 @@ Public Class DeviceFileData
 
                     Dim newRawDeviceDatas As DeviceRawData = New DeviceRawData()
 
-                    Dim tesr1 As Object = readDataBlock(dataArray, DataBlock.TherapyData, RawDeviceMemoryblock, DatFileList(i))
+                    Dim therapyBlockRead As Object = readDataBlock(dataArray, DataBlock.TherapyData, RawDeviceMemoryblock, DatFileList(i))
                     If (isByteArrayEmpty(RawDeviceMemoryblock)) Then
-                        tesr1 = readDataBlock(dataArray, DataBlock.TherapyDataBackup, RawDeviceMemoryblock, DatFileList(i))
+                        therapyBlockRead = readDataBlock(dataArray, DataBlock.TherapyDataBackup, RawDeviceMemoryblock, DatFileList(i))
                     End If
 
-                    If tesr1 Then
+                    If therapyBlockRead Then
                         If DeviceModel.getInstance().CurrentDevice.DataSource.ID <> devicedef.DeviceGroupId.PDB Then
                             RawDeviceMemoryblock = reworkReceivedDeviceMemory(RawDeviceMemoryblock)
                         End If
@@ -760,9 +760,9 @@ Public Class DeviceFileData
                     End If
 
 
-                    Dim test3 As Object = readDataBlock(dataArray, DataBlock.EZMdata, RawRealTimeblock, DatFileList(i))
+                    Dim realTimeBlockRead As Object = readDataBlock(dataArray, DataBlock.EZMdata, RawRealTimeblock, DatFileList(i))
 
-                    If test3 Then
+                    If realTimeBlockRead Then
                         newRawDeviceDatas.RawRealTimeData = RawRealTimeblock
                         log.Info("EZM- data loaded from File: " + DatFileList(i))
                     Else
@@ -805,12 +805,12 @@ Public Class DeviceFileData
 
                     Dim newRawDeviceDatas As DeviceRawData = New DeviceRawData()
 
-                    Dim tesr1 As Object = readDataBlock(dataArray, DataBlock.TherapyData, RawDeviceMemoryblock, DATfileList(i))
+                    Dim therapyBlockRead As Object = readDataBlock(dataArray, DataBlock.TherapyData, RawDeviceMemoryblock, DATfileList(i))
                     If (isByteArrayEmpty(RawDeviceMemoryblock)) Then
-                        tesr1 = readDataBlock(dataArray, DataBlock.TherapyDataBackup, RawDeviceMemoryblock, DATfileList(i))
+                        therapyBlockRead = readDataBlock(dataArray, DataBlock.TherapyDataBackup, RawDeviceMemoryblock, DATfileList(i))
                     End If
 
-                    If tesr1 Then
+                    If therapyBlockRead Then
                         If DeviceModel.getInstance().CurrentDevice.DataSource.ID <> devicedef.DeviceGroupId.PDB Then
                             RawDeviceMemoryblock = reworkReceivedDeviceMemory(RawDeviceMemoryblock)
                         End If
@@ -822,18 +822,18 @@ Public Class DeviceFileData
                     End If
 
 
-                    Dim test3 As Object = readDataBlock(dataArray, DataBlock.EZMdata, RawRealTimeblock, DATfileList(i))
+                    Dim realTimeBlockRead As Object = readDataBlock(dataArray, DataBlock.EZMdata, RawRealTimeblock, DATfileList(i))
 
-                    If test3 Then
+                    If realTimeBlockRead Then
                         newRawDeviceDatas.RawRealTimeData = RawRealTimeblock
                         log.Info("EZM- data loaded from File: " + DATfileList(i))
                     Else
                         log.ErrorFormat("Error in block reading EZM " + DATfileList(i))
                     End If
 
-                    Dim test4 As Object = readDataBlock(dataArray, DataBlock.SpO2data, RawOxygenblock, DATfileList(i))
+                    Dim oxygenBlockRead As Object = readDataBlock(dataArray, DataBlock.SpO2data, RawOxygenblock, DATfileList(i))
 
-                    If test4 Then
+                    If oxygenBlockRead Then
                         newRawDeviceDatas.RawOxygenData = RawOxygenblock
                         log.Info("Oxigendata loaded from File: " + DATfileList(i))
                     Else
@@ -866,7 +866,7 @@ Public Class DeviceFileData
     End Function
 
     Private Function getFileDataWithoutAPCbackupBlock(ByRef curFileArray() As Byte, ByVal currentFilePath As String) As Byte()
-        Dim blockVersion As Int64
+        Dim blockLength As Int64
         Dim curPosition As Int32 = 0
         Try
 
@@ -877,14 +877,14 @@ Public Class DeviceFileData
                     Case CONST_FILEID, CONST_DEVICEID, CONST_DEVICEPARA, CONST_THERAPYDATA, CONST_THERAPYDATABACKUP, _
                     CONST_PATIENTDATA, CONST_PDBDATA, CONST_EZMDATA, CONST_SpO2DATA, CONST_APCDATA, CONST_CHECKFILE, _
                     CONST_CHECKBLOCK 'blocks with dynamic length
-                        blockVersion = BitConverter.ToInt32(curFileArray, curPosition)
+                        blockLength = BitConverter.ToInt32(curFileArray, curPosition)
                         curPosition += 4
-                        curPosition += blockVersion
+                        curPosition += blockLength
 
                     Case CONST_APC_IGNORE_DATA
                         Dim position As Integer = curPosition + 4 'start-end apcIgnoreData
-                        blockVersion = BitConverter.ToInt32(curFileArray, curPosition)
-                        Dim endApcignoreDataBlock As Integer = curPosition + 4 + blockVersion
+                        blockLength = BitConverter.ToInt32(curFileArray, curPosition)
+                        Dim endApcignoreDataBlock As Integer = curPosition + 4 + blockLength
                         Dim ByteLengthAfterApcIgnoreData As Integer = curFileArray.Length - 1 - endApcignoreDataBlock 'count of all Data smaller Position
                         Dim newByteArray(position + ByteLengthAfterApcIgnoreData) As Byte
                         Array.Copy(curFileArray, 0, newByteArray, 0, position)
@@ -906,7 +906,7 @@ Public Class DeviceFileData
         Dim curPosition As Int32 = 0 'Für spätere Non-Debug Varianten ruhig bei Deklaration 0 setzen
         Try
             'Deklaration
-            Dim blockVersion As Int64
+            Dim blockLength As Int64
             targetArray = BitConverter.GetBytes(0)
             readDataBlock = True
             While curPosition < DataArray.Length - 2
@@ -914,133 +914,133 @@ Public Class DeviceFileData
                 curPosition = curPosition + 2 'startposition
                 Select Case tag
                     Case CONST_FILEID  'blocks with dynamic length
-                        blockVersion = BitConverter.ToInt32(DataArray, curPosition)
+                        blockLength = BitConverter.ToInt32(DataArray, curPosition)
                         curPosition = curPosition + 4
-                        If blockVersion > 0 Then
+                        If blockLength > 0 Then
                             If selectedBlock = DataBlock.FileID Then
-                                ReDim targetArray(blockVersion - 1)
-                                Array.Copy(DataArray, curPosition, targetArray, 0, blockVersion)
+                                ReDim targetArray(blockLength - 1)
+                                Array.Copy(DataArray, curPosition, targetArray, 0, blockLength)
                                 Exit Function
                             End If
-                            curPosition = curPosition + blockVersion
+                            curPosition = curPosition + blockLength
                         End If
 
                     Case CONST_DEVICEID
-                        blockVersion = BitConverter.ToInt32(DataArray, curPosition)
+                        blockLength = BitConverter.ToInt32(DataArray, curPosition)
                         curPosition = curPosition + 4
-                        If blockVersion > 0 Then
+                        If blockLength > 0 Then
                             If selectedBlock = DataBlock.DeviceID Then
-                                ReDim targetArray(blockVersion - 1)
-                                Array.Copy(DataArray, curPosition, targetArray, 0, blockVersion)
+                                ReDim targetArray(blockLength - 1)
+                                Array.Copy(DataArray, curPosition, targetArray, 0, blockLength)
                                 Exit Function
                             End If
-                            curPosition = curPosition + blockVersion
+                            curPosition = curPosition + blockLength
                         End If
 
                     Case CONST_DEVICEPARA
-                        blockVersion = BitConverter.ToInt32(DataArray, curPosition)
+                        blockLength = BitConverter.ToInt32(DataArray, curPosition)
                         curPosition = curPosition + 4
-                        If blockVersion > 0 Then
+                        If blockLength > 0 Then
                             If selectedBlock = DataBlock.DevicePara Then
-                                ReDim targetArray(blockVersion - 1)
-                                Array.Copy(DataArray, curPosition, targetArray, 0, blockVersion)
+                                ReDim targetArray(blockLength - 1)
+                                Array.Copy(DataArray, curPosition, targetArray, 0, blockLength)
                                 Exit Function
                             End If
-                            curPosition = curPosition + blockVersion
+                            curPosition = curPosition + blockLength
                         End If
 
                     Case CONST_PATIENTDATA
-                        blockVersion = BitConverter.ToInt32(DataArray, curPosition)
+                        blockLength = BitConverter.ToInt32(DataArray, curPosition)
                         curPosition = curPosition + 4
-                        If blockVersion > 0 Then
+                        If blockLength > 0 Then
                             If selectedBlock = DataBlock.PatientData Then
-                                ReDim targetArray(blockVersion - 1)
-                                Array.Copy(DataArray, curPosition, targetArray, 0, blockVersion)
+                                ReDim targetArray(blockLength - 1)
+                                Array.Copy(DataArray, curPosition, targetArray, 0, blockLength)
                                 Exit Function
                             End If
-                            curPosition = curPosition + blockVersion
+                            curPosition = curPosition + blockLength
                         End If
 
                     Case CONST_APC_IGNORE_DATA
-                        blockVersion = BitConverter.ToInt32(DataArray, curPosition)
+                        blockLength = BitConverter.ToInt32(DataArray, curPosition)
                         curPosition = curPosition + 4
-                        If blockVersion > 0 Then
+                        If blockLength > 0 Then
                             If selectedBlock = DataBlock.APCignoreData Then
-                                ReDim targetArray(blockVersion - 1)
-                                Array.Copy(DataArray, curPosition, targetArray, 0, blockVersion)
+                                ReDim targetArray(blockLength - 1)
+                                Array.Copy(DataArray, curPosition, targetArray, 0, blockLength)
                                 Exit Function
                             End If
-                            curPosition = curPosition + blockVersion
+                            curPosition = curPosition + blockLength
                         End If
 
                     Case CONST_APCDATA 'blocks with dynamic length
-                        blockVersion = BitConverter.ToInt32(DataArray, curPosition)
+                        blockLength = BitConverter.ToInt32(DataArray, curPosition)
                         curPosition = curPosition + 4
-                        If blockVersion > 0 Then
+                        If blockLength > 0 Then
                             If selectedBlock = DataBlock.APCdata Then
                                 Dim tempDivResult As Int64
 
-                                Math.DivRem(blockVersion, 13, tempDivResult)
-                                blockVersion -= tempDivResult
+                                Math.DivRem(blockLength, 13, tempDivResult)
+                                blockLength -= tempDivResult
 
-                                ReDim targetArray(blockVersion - 1)
+                                ReDim targetArray(blockLength - 1)
 
                                 Dim APCfileInfo() As Byte
                                 readDataBlock(DataArray, DataBlock.APCpointer, APCfileInfo, curPath)
                                 Dim APCStartPosition As Integer = ByteTools.decodeByte(APCfileInfo, 6, 4, True)
 
-                                Dim lengthBeforeAPCstartPos As Integer = blockVersion + curPosition - APCStartPosition
+                                Dim lengthBeforeAPCstartPos As Integer = blockLength + curPosition - APCStartPosition
                                 Array.Copy(DataArray, APCStartPosition, targetArray, 0, lengthBeforeAPCstartPos)
                                 Array.Copy(DataArray, curPosition, targetArray, lengthBeforeAPCstartPos, APCStartPosition - curPosition)
                                 Exit Function
                             End If
-                            curPosition = curPosition + blockVersion
+                            curPosition = curPosition + blockLength
                         End If
 
                     Case CONST_APC_POINTER  'blocks with dynamic length
-                        blockVersion = BitConverter.ToInt32(DataArray, curPosition)
+                        blockLength = BitConverter.ToInt32(DataArray, curPosition)
                         curPosition = curPosition + 4
-                        If blockVersion > 0 Then
+                        If blockLength > 0 Then
                             If selectedBlock = DataBlock.APCpointer Then
-                                ReDim targetArray(blockVersion - 1)
-                                Array.Copy(DataArray, curPosition, targetArray, 0, blockVersion)
+                                ReDim targetArray(blockLength - 1)
+                                Array.Copy(DataArray, curPosition, targetArray, 0, blockLength)
                                 Exit Function
                             End If
-                            curPosition = curPosition + blockVersion
+                            curPosition = curPosition + blockLength
                         End If
 
                     Case CONST_THERAPYDATA  'blocks with dynamic length
-                        blockVersion = BitConverter.ToInt32(DataArray, curPosition)
+                        blockLength = BitConverter.ToInt32(DataArray, curPosition)
                         curPosition = curPosition + 4
-                        If blockVersion > 0 Then
+                        If blockLength > 0 Then
                             If selectedBlock = DataBlock.TherapyData Then
-                                ReDim targetArray(blockVersion - 1)
-                                Array.Copy(DataArray, curPosition, targetArray, 0, blockVersion)
+                                ReDim targetArray(blockLength - 1)
+                                Array.Copy(DataArray, curPosition, targetArray, 0, blockLength)
                                 Exit Function
                             End If
-                            curPosition = curPosition + blockVersion
+                            curPosition = curPosition + blockLength
                         End If
 
                     Case CONST_THERAPYDATABACKUP  'blocks with dynamic length
-                        blockVersion = BitConverter.ToInt32(DataArray, curPosition)
+                        blockLength = BitConverter.ToInt32(DataArray, curPosition)
                         curPosition = curPosition + 4
-                        If blockVersion > 0 Then
+                        If blockLength > 0 Then
                             If selectedBlock = DataBlock.TherapyDataBackup Then
-                                ReDim targetArray(blockVersion - 1)
-                                Array.Copy(DataArray, curPosition, targetArray, 0, blockVersion)
+                                ReDim targetArray(blockLength - 1)
+                                Array.Copy(DataArray, curPosition, targetArray, 0, blockLength)
                                 Exit Function
                             End If
-                            curPosition = curPosition + blockVersion
+                            curPosition = curPosition + blockLength
                         End If
 
                     Case CONST_PDBDATA 'blocks with dynamic length
-                        blockVersion = BitConverter.ToInt32(DataArray, curPosition)
+                        blockLength = BitConverter.ToInt32(DataArray, curPosition)
                         curPosition = curPosition + 4
                         If selectedBlock = DataBlock.SpO2data Or selectedBlock = DataBlock.EZMdata Then
-                            targetArray = readoutPDBDataBlocks(DataArray, blockVersion, curPosition, selectedBlock, curPath)
+                            targetArray = readoutPDBDataBlocks(DataArray, blockLength, curPosition, selectedBlock, curPath)
                             Exit Function
                         End If
-                        curPosition = curPosition + blockVersion
+                        curPosition = curPosition + blockLength
 
                     Case CONST_CHECKFILE  'blocks with fixed length
                         curPosition = curPosition + 4
@@ -1663,7 +1663,7 @@ Public Class DeviceFileData
 
     Private Function repairOrDeleteFiles(ByVal corruptFiles As ArrayList) As ArrayList
         Dim checkedFilesPath As ArrayList = New ArrayList
-        Dim checkSum As Single = 0
+        Dim nextTag As Single = 0
         Dim maxFilesize As Int32
         Dim curArray() As Byte
         Dim tempArray() As Byte
@@ -1689,10 +1689,10 @@ Public Class DeviceFileData
 
                     If maxFilesize > 0 Then
                         If (curArray.Length - maxFilesize) >= 2 Then
-                            checkSum = BitConverter.ToInt16(curArray, maxFilesize)
+                            nextTag = BitConverter.ToInt16(curArray, maxFilesize)
                         End If
 
-                        If checkSum = CONST_PDBDATA Then
+                        If nextTag = CONST_PDBDATA Then
 
                             tempArray = repairPDBdatablock(curArray, maxFilesize, curFilePath)
                         Else
@@ -2311,9 +2311,9 @@ Public Class DeviceFileData
                 If PARFileList.Count > 0 Then
                     PARFileList.Sort()
                     Dim PARpath As String = CType(PARFileList(PARFileList.Count - 1), String) 'DirectoryFullpath with highest number
-                    Dim myName As Integer = CInt(PARpath.Substring(PARpath.Length - 9, 5))
-                    myName = myName + 1
-                    Dim tempNumber As String = myName.ToString
+                    Dim parNumber As Integer = CInt(PARpath.Substring(PARpath.Length - 9, 5))
+                    parNumber = parNumber + 1
+                    Dim tempNumber As String = parNumber.ToString
                     tempNumber = tempNumber.PadLeft(5)
                     tempNumber = tempNumber.Replace(" ", "0")
                     PARpath = PARpath.Remove(PARpath.Length - 9, 9)
@@ -2362,25 +2362,25 @@ Public Class DeviceFileData
         End Try
     End Function
 
-    Private Function getUnusedPARfiles(ByVal Fiellist As ArrayList) As ArrayList
+    Private Function getUnusedPARfiles(ByVal parFileList As ArrayList) As ArrayList
         Dim dataArray() As Byte
         Dim fileArray() As Byte
         Dim resultList As New ArrayList
         Dim i As Integer
         Dim FileSource As DeviceFileData.FileSource
         Try
-            For i = 0 To Fiellist.Count - 1
-                dataArray = getDataFromFile(CStr(Fiellist(i)))
-                readDataBlock(dataArray, DataBlock.FileID, fileArray, CStr(Fiellist(i)))
+            For i = 0 To parFileList.Count - 1
+                dataArray = getDataFromFile(CStr(parFileList(i)))
+                readDataBlock(dataArray, DataBlock.FileID, fileArray, CStr(parFileList(i)))
                 If Not fileArray Is Nothing Then FileSource = getFileSource(fileArray)
                 If FileSource = DeviceFileData.FileSource.createdByPC Then
-                    resultList.Add(Fiellist(i))
+                    resultList.Add(parFileList(i))
                 End If
             Next
             Return resultList
         Catch ex As Exception
             log.ErrorFormat("error while checking Markings in  PARPath in method getUnusedPARfiles()  " + ex.ToString)
-            writeFrameTextContent("Error while checking File Version Number in function getUnusedPARfiles()" + Fiellist(i))
+            writeFrameTextContent("Error while checking File Version Number in function getUnusedPARfiles()" + parFileList(i))
         End Try
 
     End Function
