@@ -2048,9 +2048,7 @@ Public Class DeviceFileData
         Try
             If Not FileInfo Is Nothing Then
                 If Not FileInfo.Length - 1 < 2 Then
-                    Dim Version As Integer
-                    Version = CInt(FileInfo(0) + (FileInfo(1) * 256) + (FileInfo(2) * 256 ^ 2))
-                    Return Version
+                    Return CInt(FileInfo(0) + (FileInfo(1) * 256) + (FileInfo(2) * 256 ^ 2))
                 Else
                     Return 0
                 End If
@@ -2065,8 +2063,7 @@ Public Class DeviceFileData
         Try
             If Not FileInfo Is Nothing Then
                 If Not FileInfo.Length - 1 < 3 Then
-                    Dim theTypeOfDevice As Integer = FileInfo(3)
-                    Return theTypeOfDevice
+                    Return FileInfo(3)
                 Else
                     Return 0
                 End If
@@ -2082,8 +2079,7 @@ Public Class DeviceFileData
         Try
             If Not FileInfo Is Nothing Then
                 If Not FileInfo.Length - 1 < 4 Then
-                    Dim theTypeOfDevice As Integer = FileInfo(4)
-                    Return theTypeOfDevice
+                    Return FileInfo(4)
                 Else
                     Return 0
                 End If
@@ -2115,9 +2111,7 @@ Public Class DeviceFileData
         Try
             If Not PatientInfo Is Nothing Then
                 If Not PatientInfo.Length < 1023 Then
-                    Dim SoeNr As String
-                    SoeNr = ByteTools.getString(PatientInfo, 0, 64, True)
-                    Return SoeNr
+                    Return ByteTools.getString(PatientInfo, 0, 64, True)
                 Else
                     Return ""
                 End If
@@ -2133,8 +2127,7 @@ Public Class DeviceFileData
         Try
             If Not DeviceInfo Is Nothing Then
                 If Not DeviceInfo.Length - 1 < 48 Then
-                    Dim SerialNumber As String = ByteTools.getString(DeviceInfo, 32, 16, False)
-                    Return SerialNumber
+                    Return ByteTools.getString(DeviceInfo, 32, 16, False)
                 Else
                     Return ""
                 End If
@@ -2168,9 +2161,7 @@ Public Class DeviceFileData
         Try
             If Not DeviceInfo Is Nothing Then
                 If Not DeviceInfo.Length < 29 Then
-                    Dim selectedDevice As String
-                    selectedDevice = getString(DeviceInfo, 0, 28)
-                    Return selectedDevice
+                    Return getString(DeviceInfo, 0, 28)
                 Else
                     Return ""
                 End If
@@ -2209,9 +2200,7 @@ Public Class DeviceFileData
         Try
             If Not DevicePara Is Nothing Then
                 If Not UBound(DevicePara) < 10 Then
-                    Dim selectedMode As Byte
-                    selectedMode = DevicePara(9)
-                    Return selectedMode
+                    Return DevicePara(9)
                 Else
                     Return 0
                 End If
