@@ -586,27 +586,27 @@ Public Class FrmEndcheck
     End Sub
 
     Private Sub ChkFactory_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChkFactory.CheckedChanged
-        Me.EndcheckOptions(0) = Me.ChkFactory.Checked
+        Me.EndcheckOptions(Device.EndcheckSteps.Para) = Me.ChkFactory.Checked
     End Sub
 
     Private Sub ChkMemory_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChkMemory.CheckedChanged
-        Me.EndcheckOptions(1) = Me.ChkMemory.Checked
+        Me.EndcheckOptions(Device.EndcheckSteps.Memory) = Me.ChkMemory.Checked
     End Sub
 
     Private Sub ChkCounter_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChkCounter.CheckedChanged
-        Me.EndcheckOptions(2) = Me.ChkCounter.Checked
+        Me.EndcheckOptions(Device.EndcheckSteps.TimeCounters) = Me.ChkCounter.Checked
     End Sub
 
     Private Sub ChkLanguage_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChkLanguage.CheckedChanged
-        Me.EndcheckOptions(3) = Me.ChkLanguage.Checked
+        Me.EndcheckOptions(Device.EndcheckSteps.Language) = Me.ChkLanguage.Checked
     End Sub
 
     Private Sub ChkSerial_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChkSerial.CheckedChanged
-        Me.EndcheckOptions(4) = Me.ChkSerial.Checked
+        Me.EndcheckOptions(Device.EndcheckSteps.SerialNumber) = Me.ChkSerial.Checked
     End Sub
 
     Private Sub ChkIntro_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChkIntro.CheckedChanged
-        Me.EndcheckOptions(5) = Me.ChkIntro.Checked
+        Me.EndcheckOptions(Device.EndcheckSteps.IntroText) = Me.ChkIntro.Checked
     End Sub
 
     Private Sub ChkSalesVersion_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChkSalesVersion.CheckedChanged
