@@ -189,7 +189,7 @@ Public Class FrmEndcheck
     End Sub
 
     Private Sub TxtIntro1_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TxtIntro1.TextChanged
-        Dim OldText As String
+        Dim introText As String
         Try
             ' Changes made before IsInitialized is set are neither coloured nor staged.
             If Not IsInitialized Then Exit Sub
@@ -205,11 +205,11 @@ Public Class FrmEndcheck
             While Len(IntroInfo(1)) <> 16
                 IntroInfo(1) &= " "
             End While
-            OldText = IntroInfo(0) & IntroInfo(1)
+            introText = IntroInfo(0) & IntroInfo(1)
 
             ' The pair is staged on every change, even when it matches the saved value. In that
             ' case the colour goes back to black.
-            If OldText <> prDeviceHandle.DevicePara(ParaNames.IntroText).Saved Then
+            If introText <> prDeviceHandle.DevicePara(ParaNames.IntroText).Saved Then
                 Me.TxtIntro1.ForeColor = System.Drawing.ColorTranslator.FromOle(COLOR_RED)
                 Me.TxtIntro2.ForeColor = System.Drawing.ColorTranslator.FromOle(COLOR_RED)
             Else
@@ -217,7 +217,7 @@ Public Class FrmEndcheck
                 Me.TxtIntro2.ForeColor = Color.Black
             End If
 
-            prDeviceHandle.SaveParaChanges(ParaNames.IntroText, OldText)
+            prDeviceHandle.SaveParaChanges(ParaNames.IntroText, introText)
 
         Catch ex As Exception
             log.ErrorFormat("TxtIntro1_TextChanged, " & ex.ToString, "FrmEndcheck.vb")
@@ -225,7 +225,7 @@ Public Class FrmEndcheck
     End Sub
 
     Private Sub TxtIntro2_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TxtIntro2.TextChanged
-        Dim OldText As String
+        Dim introText As String
         Try
             If Not IsInitialized Then Exit Sub
 
@@ -239,9 +239,9 @@ Public Class FrmEndcheck
             While Len(IntroInfo(1)) <> 16
                 IntroInfo(1) &= " "
             End While
-            OldText = IntroInfo(0) & IntroInfo(1)
+            introText = IntroInfo(0) & IntroInfo(1)
 
-            If OldText <> prDeviceHandle.DevicePara(ParaNames.IntroText).Saved Then
+            If introText <> prDeviceHandle.DevicePara(ParaNames.IntroText).Saved Then
                 Me.TxtIntro1.ForeColor = System.Drawing.ColorTranslator.FromOle(COLOR_RED)
                 Me.TxtIntro2.ForeColor = System.Drawing.ColorTranslator.FromOle(COLOR_RED)
             Else
@@ -249,7 +249,7 @@ Public Class FrmEndcheck
                 Me.TxtIntro2.ForeColor = Color.Black
             End If
 
-            prDeviceHandle.SaveParaChanges(ParaNames.IntroText, OldText)
+            prDeviceHandle.SaveParaChanges(ParaNames.IntroText, introText)
 
         Catch ex As Exception
             log.ErrorFormat("TxtIntro2_TextChanged, " & ex.ToString, "FrmEndcheck.vb")
@@ -276,12 +276,12 @@ Public Class FrmEndcheck
 
 
     Private Sub CboLanguage_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CboLanguage.SelectedIndexChanged
-        Dim LngIndex As Integer, I As Integer, Offset As Long
+        Dim deviceType As Integer, I As Integer, Offset As Long
 
         Try
-            LngIndex = GetDeviceBigType()
-            If LngIndex = 0 Or LngIndex = 3 Or LngIndex = 9 Or LngIndex = 4 Or LngIndex = 5 _
-             Or LngIndex = 6 Or LngIndex = 7 Or LngIndex = 11 Or LngIndex = 12 Or LngIndex = 13 Or LngIndex = 14 Or LngIndex = 15 Then
+            deviceType = GetDeviceBigType()
+            If deviceType = 0 Or deviceType = 3 Or deviceType = 9 Or deviceType = 4 Or deviceType = 5 _
+             Or deviceType = 6 Or deviceType = 7 Or deviceType = 11 Or deviceType = 12 Or deviceType = 13 Or deviceType = 14 Or deviceType = 15 Then
                 For I = 0 To UBound(PRFrmMain.LngLng)
                     If StrComp(Me.CboLanguage.Text, PRFrmMain.LngLng(I), vbTextCompare) = 0 Then Exit For
                 Next
@@ -328,33 +328,33 @@ Public Class FrmEndcheck
 
 #Region "Item 3: Serial numbers"
     Private Sub TxtSerial1_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TxtSerial1.TextChanged
-        Dim LngIndex As Integer, Info As String, I As Long, Inhalt As String
+        Dim deviceType As Integer, savedPart As String, I As Long, entry As String
 
         Try
-            LngIndex = GetDeviceBigType()
-            If LngIndex = 0 Or LngIndex = 3 Or LngIndex = 4 Or LngIndex = 9 Or LngIndex = 5 _
-             Or LngIndex = 6 Or LngIndex = 7 Or LngIndex = 11 Or LngIndex = 12 Or LngIndex = 13 Or LngIndex = 14 Or LngIndex = 15 Then
+            deviceType = GetDeviceBigType()
+            If deviceType = 0 Or deviceType = 3 Or deviceType = 4 Or deviceType = 9 Or deviceType = 5 _
+             Or deviceType = 6 Or deviceType = 7 Or deviceType = 11 Or deviceType = 12 Or deviceType = 13 Or deviceType = 14 Or deviceType = 15 Then
                 I = 0
-                ' Builds Info as the first 16 characters of the saved serial, padded with spaces.
+                ' Builds savedPart as the first 16 characters of the saved serial, padded with spaces.
                 ' Saved "AB12" gives "AB12" plus 12 spaces, and a longer saved serial is cut to
                 ' 16.
                 Do
                     If Len(prDeviceHandle.DevicePara(ParaNames.SerialNumber).Saved) > I Then
-                        Info = Microsoft.VisualBasic.Left(prDeviceHandle.DevicePara(ParaNames.SerialNumber).Saved, I + 1)
+                        savedPart = Microsoft.VisualBasic.Left(prDeviceHandle.DevicePara(ParaNames.SerialNumber).Saved, I + 1)
                     Else
-                        Info &= " "
+                        savedPart &= " "
                     End If
                     I = I + 1
                 Loop Until I > 15
-                Inhalt = TxtSerial1.Text
+                entry = TxtSerial1.Text
                 ' Pads the entry to at least 16 characters. Longer text is kept whole.
                 I = 0
                 Do
-                    If Len(Inhalt) <= I Then Inhalt &= " "
+                    If Len(entry) <= I Then entry &= " "
                     I = I + 1
                 Loop Until I > 15
                 ' Trim makes padding and outer spaces count as no change.
-                If Trim(Inhalt) <> Trim(Info) Then
+                If Trim(entry) <> Trim(savedPart) Then
                     TxtSerial1.ForeColor = System.Drawing.ColorTranslator.FromOle(COLOR_RED)
                     ' Only the first field sets this flag. The second field leaves it alone.
                     SerialnumberWasChanged = True
@@ -365,13 +365,13 @@ Public Class FrmEndcheck
 
                 ' The parameter holds the first field in characters 1 to 16 and the second field
                 ' from character 17 on. This keeps the staged second half.
-                prDeviceHandle.SaveParaChanges(ParaNames.SerialNumber, Inhalt & Microsoft.VisualBasic.Right(prDeviceHandle.DevicePara(ParaNames.SerialNumber).Value, 16))
+                prDeviceHandle.SaveParaChanges(ParaNames.SerialNumber, entry & Microsoft.VisualBasic.Right(prDeviceHandle.DevicePara(ParaNames.SerialNumber).Value, 16))
             Else
-                Inhalt = TxtSerial1.Text
+                entry = TxtSerial1.Text
 
                 ' Other device types use a single field compared with the current value, not the
                 ' saved one.
-                If Inhalt <> prDeviceHandle.DevicePara(ParaNames.SerialNumber).Value Then
+                If entry <> prDeviceHandle.DevicePara(ParaNames.SerialNumber).Value Then
                     TxtSerial1.ForeColor = System.Drawing.ColorTranslator.FromOle(COLOR_RED)
                     SerialnumberWasChanged = True
                 Else
@@ -380,13 +380,13 @@ Public Class FrmEndcheck
                 End If
 
                 ' Padded to 8 characters. Longer text is staged unchanged.
-                If Len(Inhalt) < 8 Then
+                If Len(entry) < 8 Then
                     Do
-                        Inhalt &= " "
-                    Loop Until Len(Inhalt) = 8
+                        entry &= " "
+                    Loop Until Len(entry) = 8
                 End If
 
-                prDeviceHandle.SaveParaChanges(ParaNames.SerialNumber, Inhalt)
+                prDeviceHandle.SaveParaChanges(ParaNames.SerialNumber, entry)
             End If
         Catch ex As Exception
             log.ErrorFormat("TxtSerial1_TextChanged, " & ex.ToString, "FrmEndcheck")
@@ -409,31 +409,31 @@ Public Class FrmEndcheck
     End Sub
 
     Private Sub TxtSerial2_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TxtSerial2.TextChanged
-        Dim LngIndex As Integer, Info As String, I As Long, Inhalt As String
+        Dim deviceType As Integer, savedPart As String, I As Long, entry As String
 
         Try
-            LngIndex = GetDeviceBigType()
-            If LngIndex = 0 Or LngIndex = 3 Or LngIndex = 4 Or LngIndex = 9 Or LngIndex = 5 _
-             Or LngIndex = 6 Or LngIndex = 7 Or LngIndex = 11 Or LngIndex = 12 Or LngIndex = 13 Or LngIndex = 14 Or LngIndex = 15 Then
-                ' Builds Info from saved characters 17 to 32. Mid takes I - 15 characters, so the
+            deviceType = GetDeviceBigType()
+            If deviceType = 0 Or deviceType = 3 Or deviceType = 4 Or deviceType = 9 Or deviceType = 5 _
+             Or deviceType = 6 Or deviceType = 7 Or deviceType = 11 Or deviceType = 12 Or deviceType = 13 Or deviceType = 14 Or deviceType = 15 Then
+                ' Builds savedPart from saved characters 17 to 32. Mid takes I - 15 characters, so the
                 ' length grows from 1 to 16. A saved serial of 20 characters gives characters 17
                 ' to 20 plus 12 spaces.
                 I = 16
                 Do
                     If Len(prDeviceHandle.DevicePara(ParaNames.SerialNumber).Saved) > I Then
-                        Info = Mid(prDeviceHandle.DevicePara(ParaNames.SerialNumber).Saved, 17, I - 15)
+                        savedPart = Mid(prDeviceHandle.DevicePara(ParaNames.SerialNumber).Saved, 17, I - 15)
                     Else
-                        Info &= " "
+                        savedPart &= " "
                     End If
                     I = I + 1
                 Loop Until I > 31
-                Inhalt = TxtSerial2.Text
+                entry = TxtSerial2.Text
                 I = 0
                 Do
-                    If Len(Inhalt) <= I Then Inhalt &= " "
+                    If Len(entry) <= I Then entry &= " "
                     I = I + 1
                 Loop Until I > 15
-                If Trim(Inhalt) <> Trim(Info) Then
+                If Trim(entry) <> Trim(savedPart) Then
                     TxtSerial2.ForeColor = System.Drawing.ColorTranslator.FromOle(COLOR_RED)
                 Else
                     TxtSerial2.ForeColor = Color.Black
@@ -441,7 +441,7 @@ Public Class FrmEndcheck
 
                 ' Keeps the staged first 16 characters and replaces everything after them. For
                 ' device types outside the list, this field stages nothing.
-                prDeviceHandle.SaveParaChanges(ParaNames.SerialNumber, Microsoft.VisualBasic.Left(prDeviceHandle.DevicePara(ParaNames.SerialNumber).Value, 16) & Inhalt)
+                prDeviceHandle.SaveParaChanges(ParaNames.SerialNumber, Microsoft.VisualBasic.Left(prDeviceHandle.DevicePara(ParaNames.SerialNumber).Value, 16) & entry)
             End If
         Catch ex As Exception
             log.ErrorFormat("TxtSerial2_TextChanged, " & ex.ToString, "FrmEndcheck")
@@ -450,14 +450,14 @@ Public Class FrmEndcheck
     End Sub
 
     Private Sub TxtSerial2_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtSerial2.KeyPress
-        Dim LngIndex As Integer
+        Dim deviceType As Integer
 
         Try
-            LngIndex = GetDeviceBigType()
+            deviceType = GetDeviceBigType()
             ' This list has no 12 or 13, so for those types the second field accepts any
             ' character.
-            If LngIndex = 0 Or LngIndex = 3 Or LngIndex = 4 Or LngIndex = 9 Or LngIndex = 5 _
-             Or LngIndex = 6 Or LngIndex = 7 Or LngIndex = 11 Or LngIndex = 14 Or LngIndex = 15 Then
+            If deviceType = 0 Or deviceType = 3 Or deviceType = 4 Or deviceType = 9 Or deviceType = 5 _
+             Or deviceType = 6 Or deviceType = 7 Or deviceType = 11 Or deviceType = 14 Or deviceType = 15 Then
                 If (e.KeyChar < " " Or e.KeyChar > "~") And e.KeyChar <> Chr(8) Then
                     Beep()
                     e.Handled = True
@@ -491,15 +491,15 @@ Public Class FrmEndcheck
                 End If
                 If PRFrmMain.checkCalibrationAndShowMessage() Then Return
 
-                ' All stays True only when no option is checked. Then nothing is sent and no
+                ' noOptionChecked stays True only when no option is checked. Then nothing is sent and no
                 ' message is shown.
-                Dim All As Boolean = True
+                Dim noOptionChecked As Boolean = True
                 For Each curOption As Boolean In EndcheckOptions
                     If curOption = True Then
-                        All = False
+                        noOptionChecked = False
                     End If
                 Next
-                If All Then Return
+                If noOptionChecked Then Return
 
                 ' Every early return below re-enables both buttons.
                 BtnSend.Enabled = False
@@ -628,7 +628,7 @@ Public Class FrmEndcheck
         Application.CurrentCulture.NumberFormat = New CultureInfo("en-US", False).NumberFormat
     End Sub
     Private Sub NumSalesVersion_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles NumSalesVersion.Leave
-        Dim Value As Int32
+        Dim salesVersion As Int32
 
         Try
             ' Das aktuelle An- und Abzeigeformat bereinigen und wieder zurücksetzen
@@ -641,8 +641,8 @@ Public Class FrmEndcheck
                 ' The field has three decimals, so 1.234 becomes 1234. The VB conversion to Int32
                 ' rounds any remainder. Values above 2147483.647 overflow Int32. The exception is
                 ' caught and logged, and nothing is staged.
-                Value = NumSalesVersion.Value * 1000
-                prDeviceHandle.SaveParaChanges(ParaNames.SalesVersion, Value)
+                salesVersion = NumSalesVersion.Value * 1000
+                prDeviceHandle.SaveParaChanges(ParaNames.SalesVersion, salesVersion)
 
             End If
 
