@@ -542,8 +542,7 @@ Public Class FrmEndcheck
                 PRFrmMain.catchParameterChangedStatus()
                 DeviceModel.getInstance.PortCommunication.disengageCurPort()
                 PRFrmMain.TryToRaiseProgressbarToMax()
-                Dim SucInfo As String = ResourceTools.getResourceString(PRFrmMain.BootLng, 6, "Succeed")
-                PRFrmMain.TryToChangeProgressViewComment(SucInfo)
+                PRFrmMain.TryToChangeProgressViewComment(ResourceTools.getResourceString(PRFrmMain.BootLng, 6, "Succeed"))
 
                 System.Threading.Thread.Sleep(1000)
                 .TryToCloseProgressView()
