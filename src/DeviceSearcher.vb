@@ -84,11 +84,11 @@ Public Class DeviceSearcher
             m_SearchingCanceled = False
             Dim comInfo As CommDeviceInfo
 
-            Dim nextButton As String = ResourceTools.getResourceString(m_ParentFrm.BtnLng, 4, "OK")
-            Dim previousButton As String = ResourceTools.getResourceString(m_ParentFrm.BtnLng, 3, "Cancel")
+            Dim okText As String = ResourceTools.getResourceString(m_ParentFrm.BtnLng, 4, "OK")
+            Dim cancelText As String = ResourceTools.getResourceString(m_ParentFrm.BtnLng, 3, "Cancel")
             Dim PortName As String = ResourceTools.getResourceString(m_ParentFrm.MnuLng, 16, "COM Port")
             Dim frmCaption As String = ResourceTools.getResourceString(m_ParentFrm.MnuLng, 11, "Manual Device Search")
-            Dim dlgComport As New FrmComPorts(nextButton, previousButton, PortName, frmCaption)
+            Dim dlgComport As New FrmComPorts(okText, cancelText, PortName, frmCaption)
 
             If dlgComport.ShowDialog() = DialogResult.OK Then
                 'order the connecting names of devices here
@@ -193,7 +193,7 @@ Public Class DeviceSearcher
 	Public Sub SearchDeviceOnAPort(ByVal comInterface As CommDeviceInfo, ByVal curThreadspezificPortcommunicator As DeviceCommunicator)
 
 		Dim foundedDevice As DeviceIdentity
-		Dim newPor As DeviceIdentity
+		Dim lastFoundDevice As DeviceIdentity
 
 		Try
 
@@ -205,7 +205,7 @@ Public Class DeviceSearcher
 
 				foundedDevice = getDeviceOnAPort(comInterface, curThreadspezificPortcommunicator)
 				RaiseEvent NewDevicePortInformation(foundedDevice)
-				If foundedDevice IsNot Nothing Then newPor = foundedDevice
+				If foundedDevice IsNot Nothing Then lastFoundDevice = foundedDevice
 
 				Thread.Sleep(500)
 			End While
@@ -213,7 +213,7 @@ Public Class DeviceSearcher
 			' After cancelling, the communicator stays open only when this port holds the device
 			' the user selected, so that connection can still be used. Every other port is closed.
 			If Not SelectedDeviceIdentityByUser Is Nothing Then
-				If newPor Is Nothing OrElse Not (newPor.DeviceName = SelectedDeviceIdentityByUser.DeviceName And comInterface.Equals(SelectedDeviceIdentityByUser.ComInfo)) Then
+				If lastFoundDevice Is Nothing OrElse Not (lastFoundDevice.DeviceName = SelectedDeviceIdentityByUser.DeviceName And comInterface.Equals(SelectedDeviceIdentityByUser.ComInfo)) Then
 					curThreadspezificPortcommunicator.close()
 				End If
 			Else
@@ -234,7 +234,7 @@ Public Class DeviceSearcher
 
 		Dim baud As Integer
 		Dim DvcIdentity As DeviceIdentity
-		Dim bnpvDevice As BreathDevice
+		Dim identifiedDevice As BreathDevice
 
 		Try
 
@@ -262,14 +262,14 @@ Public Class DeviceSearcher
 				If Not aThreadspezificPortcommunicator.isPressureMeterConnected Then
 
 					'search a device on the com port
-					bnpvDevice = aThreadspezificPortcommunicator.getCiDevice
+					identifiedDevice = aThreadspezificPortcommunicator.getCiDevice
 
 					RaiseEvent RaiseProgress(PortToConnectTo.Index)
 
 					' The CI query comes first and the RCI query with baud rate negotiation is the
 					' fallback. Cancellation is checked again between the two, because each query
 					' takes time.
-					If bnpvDevice Is Nothing Then
+					If identifiedDevice Is Nothing Then
 
 						If m_ParentFrm.LoadingCanceledByUser = True Then
 							'abort search on com ports if the user cancelled the search
@@ -281,11 +281,11 @@ Public Class DeviceSearcher
 							Return Nothing
 						End If
 
-						bnpvDevice = aThreadspezificPortcommunicator.getRCIDeviceWithBaudrateNegotiation(PortToConnectTo)
+						identifiedDevice = aThreadspezificPortcommunicator.getRCIDeviceWithBaudrateNegotiation(PortToConnectTo)
 
-						If bnpvDevice IsNot Nothing Then
+						If identifiedDevice IsNot Nothing Then
 							'speed info in InfoDevice.RCIprotocol
-							aThreadspezificPortcommunicator.ReadAndSetRCIprotocolVersion(bnpvDevice)
+							aThreadspezificPortcommunicator.ReadAndSetRCIprotocolVersion(identifiedDevice)
 						End If
 
 						RaiseEvent RaiseProgress(PortToConnectTo.Index)
@@ -305,10 +305,10 @@ Public Class DeviceSearcher
 
 			' If no device is found, an empty CPAP identity is returned so callers can test
 			' IsEmpty. It still carries the port and the communicator.
-			If bnpvDevice Is Nothing Then
+			If identifiedDevice Is Nothing Then
                 DvcIdentity = New DeviceIdentity(String.Empty, String.Empty, False, DeviceGroup.CPAP)
 			Else
-				DvcIdentity = New DeviceIdentity(bnpvDevice)
+				DvcIdentity = New DeviceIdentity(identifiedDevice)
 			End If
 		
 			DvcIdentity.PortSpezificCommunicator = aThreadspezificPortcommunicator
