@@ -284,11 +284,11 @@ Partial Public Class FrmParameterPopup
                                             ' A target volume at index 0 disables the
                                             ' additional-pressure row, the same rule as in
                                             ' CboTargetVolume_SelectedIndexChanged.
-                                            Dim aControlCtrlPrev As ParameterControl = CType(m_parameterCtrlList.Item(ParameterCtrlNames.AdditionalPressure), ParameterControl)
+                                            Dim additionalPressureRow As ParameterControl = CType(m_parameterCtrlList.Item(ParameterCtrlNames.AdditionalPressure), ParameterControl)
                                             If CboTargetVolume.SelectedIndex = 0 Then
-                                                aControlCtrlPrev.PanelControl.Enabled = False
+                                                additionalPressureRow.PanelControl.Enabled = False
                                             Else
-                                                aControlCtrlPrev.PanelControl.Enabled = True
+                                                additionalPressureRow.PanelControl.Enabled = True
                                             End If
                                         End If
 
@@ -616,15 +616,15 @@ Partial Public Class FrmParameterPopup
         If prFrmSettings.CboTVolume.SelectedIndex <> CboTargetVolume.SelectedIndex Then
             CboTargetVolume.SelectedIndex = prFrmSettings.CboTVolume.SelectedIndex
         End If
-        Dim aControlCtrlPrev As ParameterControl = CType(m_parameterCtrlList.Item( _
+        Dim additionalPressureRow As ParameterControl = CType(m_parameterCtrlList.Item( _
                         ParameterCtrlNames.AdditionalPressure), _
                         ParameterControl)
 
         ' Index 0 disables the additional-pressure row. Any other index enables it.
         If CboTargetVolume.SelectedIndex = 0 Then
-            aControlCtrlPrev.PanelControl.Enabled = False
+            additionalPressureRow.PanelControl.Enabled = False
         Else
-            aControlCtrlPrev.PanelControl.Enabled = True
+            additionalPressureRow.PanelControl.Enabled = True
         End If
     End Sub
 
