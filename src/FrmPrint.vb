@@ -443,8 +443,7 @@ Public Class FrmPrint
             cboAPCprint.Items.Clear()
             cboAPCprint.Items.Add("25")
             cboAPCprint.Items.Add("51")
-            Dim s As String = ResourceTools.getResourceString(PRFrmMain.PrintLng, 27, "all")
-            cboAPCprint.Items.Add(s)
+            cboAPCprint.Items.Add(ResourceTools.getResourceString(PRFrmMain.PrintLng, 27, "all"))
             cboAPCprint.SelectedIndex = 0
 
             BtnOK.Text = ResourceTools.getResourceString(PRFrmMain.BtnLng, 4, "OK")
