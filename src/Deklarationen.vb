@@ -277,8 +277,7 @@ Module Deklarationen
             PRFrmMain.MnuInfo.MenuItems.Add(PRFrmMain.MnuHelp)
 
             ' Falls back to "Help" when the resource lookup gives no text for entry 35.
-            Dim helpStr As String = ResourceTools.getResourceString(PRFrmMain.MnuLng, 35, "Help")
-            PRFrmMain.MnuHelp.Text = helpStr & " TRENDset"
+            PRFrmMain.MnuHelp.Text = ResourceTools.getResourceString(PRFrmMain.MnuLng, 35, "Help") & " TRENDset"
             PRFrmMain.MnuHelp.Visible = True
         Catch ex As Exception
             If Debugvar = True Then
