@@ -365,7 +365,7 @@ Public Class FrmPrint
     ''' </summary>
     Sub tellPrintWithChecklist()
         Try
-            Dim documentClz As New ArrayList
+            Dim checkedDocuments As New ArrayList
             Dim cb As CheckBox
 
             If Not m_IniData Is Nothing Then
@@ -379,13 +379,13 @@ Public Class FrmPrint
                     ' an unchecked or unavailable evaluation block are left out, even if they are
                     ' checked.
                     If cb.Checked And cb.Enabled Then
-                        documentClz.Add(doc)
+                        checkedDocuments.Add(doc)
                     End If
                 Next
 
             Else
                 'Ohne Ini-Datei zum Testen:
-                documentClz.Add(Printer.Document.ADU_test)
+                checkedDocuments.Add(Printer.Document.ADU_test)
 
 
             End If
@@ -394,7 +394,7 @@ Public Class FrmPrint
             m_PrinterModel.m_PrintDialog.PrinterSettings.Copies = Convert.ToInt16(PageCount.Value)
             ' The hidden PanelImageCollection holds the picture boxes with the images. The APC
             ' choice is passed as an index: 0 for 25, 1 for 51, 2 for all.
-            m_PrinterModel.print(documentClz, PanelImageCollection, chkPrintAllDays.Checked, cboAPCprint.SelectedIndex)
+            m_PrinterModel.print(checkedDocuments, PanelImageCollection, chkPrintAllDays.Checked, cboAPCprint.SelectedIndex)
 
         Catch ex As Exception
             log.ErrorFormat("FrmPrint-Dialog,  Method: tellPrintWithChecklist , " & ex.ToString, "FrmPrint.vb")
