@@ -211,14 +211,14 @@ Public Class DeviceReaderTest
                 If (m_deviceReader.Data.Length > 0) And (m_deviceReader.Data.Length < 65) Then
                     Dim name As String = ByteTools.getString(m_deviceReader.Data, 0, 29, False)
                     ' The raw version value is divided by 1000, so 1250 gives 1.25.
-                    Dim sofwareVersion As Single = Convert.ToSingle(ByteTools.decodeByte(m_deviceReader.Data, 29, 3, True) / 1000.0)
-                    Dim seriell As String = ByteTools.getString(m_deviceReader.Data, 32, 32, False)
+                    Dim softwareVersion As Single = Convert.ToSingle(ByteTools.decodeByte(m_deviceReader.Data, 29, 3, True) / 1000.0)
+                    Dim serialText As String = ByteTools.getString(m_deviceReader.Data, 32, 32, False)
 
                     'look device is a known device
                     retVal = AcceptedDevices.getAcceptedDevice(name)
                     If retVal IsNot Nothing Then
-                        retVal.SerialNumber = New SerialNumber(seriell)
-                        retVal.SoftwareVersion = sofwareVersion
+                        retVal.SerialNumber = New SerialNumber(serialText)
+                        retVal.SoftwareVersion = softwareVersion
                         log.DebugFormat("found device: {0}", retVal.ToString)
                     End If
                 End If
