@@ -15,7 +15,7 @@ Public Class Calypso
       ShowAll = True
       ' Bound is the last index of the parameter block. ReadData is asked for Bound + 1 = 96
       ' bytes, and WriteDeviceParameters reads bytes 0 to 95.
-      Bound = 95 '32 + 3 + 60    ' 3 Kopfbytes PPS, 60 Nutzdaten
+      Bound = Deklarationen.EnumBounds.Bound95 '32 + 3 + 60    ' 3 Kopfbytes PPS, 60 Nutzdaten
       ' A 2 by 1 array: the first index runs 0 to 1, the second is 0 only.
       Device.RealTimeData = New Object(1, 0) {}
       Deklarationen.WaitTime = 2500
