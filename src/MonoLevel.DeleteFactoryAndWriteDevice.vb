@@ -73,7 +73,7 @@ Partial Public Class MonoLevel
 
             ChangeProgressComment(ProgressComment)
 
-            If DeviceModel.getInstance.PortCommunication.ReadData(&H61, Bound + 1) <> 0 Then
+            If DeviceModel.getInstance.PortCommunication.ReadData(CommandTypes.READ_DEVICEPARAMETER, Bound + 1) <> 0 Then
 
                 If Messagebox = False Then
 
@@ -198,7 +198,7 @@ Partial Public Class MonoLevel
         Dim ParameterData() As Byte
         Try
 
-            RequestState = DeviceModel.getInstance.PortCommunication.ReadData(&H61, Bound + 1)
+            RequestState = DeviceModel.getInstance.PortCommunication.ReadData(CommandTypes.READ_DEVICEPARAMETER, Bound + 1)
 
             ParameterData = DeviceModel.getInstance.PortCommunication.Data
 

@@ -173,7 +173,7 @@ Partial Public Class MonoLevel
 
             ' If the send already failed, the read error is not reported a second time; either
             ' failure stops before the read-back overwrites DevicePara.
-            If devicelog.DeviceModel.getInstance.PortCommunication.ReadData(97, Bound + 1) <> 0 Then
+            If devicelog.DeviceModel.getInstance.PortCommunication.ReadData(CommandTypes.READ_DEVICEPARAMETER, Bound + 1) <> 0 Then
                 If ok = False Then
                     MsgBox(PRFrmMain.IniLng(4) & "1070" & vbCrLf & PRFrmMain.IniLng(5) & vbCrLf & PRFrmMain.IniLng(39), MsgBoxStyle.Exclamation, ProgName)
                 End If

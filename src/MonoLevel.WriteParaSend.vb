@@ -238,7 +238,7 @@ Partial Public Class MonoLevel
             Thread.Sleep(50)
             ErrorText = resourceTools.getResourceString(PRFrmMain.IniLng, 38, "Checking Parameters")
             ChangeProgressComment(ErrorText)
-            If DeviceModel.getInstance().PortCommunication.ReadData(&H61, Bound + 1) <> 0 Then
+            If DeviceModel.getInstance().PortCommunication.ReadData(CommandTypes.READ_DEVICEPARAMETER, Bound + 1) <> 0 Then
                 If Werror = False Then
                     MsgBox(PRFrmMain.IniLng(4) & "1070" & vbCrLf & PRFrmMain.IniLng(5) & _
                    vbCrLf & PRFrmMain.IniLng(39), vbExclamation, ProgName) '27236

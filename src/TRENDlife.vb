@@ -2525,7 +2525,7 @@ Public Class TRENDlife
 
 
             'Lese aktuelle Device-Daten ein... im Patient View gibt es Daten
-            If DeviceModel.getInstance().PortCommunication.ReadData(97, Bound + 1) <> 0 Then
+            If DeviceModel.getInstance().PortCommunication.ReadData(CommandTypes.READ_DEVICEPARAMETER, Bound + 1) <> 0 Then
                 ' The read-back length is Bound + 1 bytes, 96 here, and WriteDeviceParameters
                 ' needs all of them.
                 If Not error_ Then
