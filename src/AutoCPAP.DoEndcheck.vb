@@ -50,7 +50,7 @@ Partial Public Class AutoCPAP
 
 			If ClearMemory Then
 				prDeviceHandle.DeleteMemory()
-			ElseIf prFrmEndcheck.EndcheckOptions(1) Then
+			ElseIf prFrmEndcheck.EndcheckOptions(EndcheckSteps.Memory) Then
 				prDeviceHandle.DeleteMemory()
 			End If
 
@@ -61,7 +61,7 @@ Partial Public Class AutoCPAP
 
 				' The larger progress range covers the patient-data reset, which runs under the
 				' same condition further down.
-				If prFrmEndcheck.EndcheckOptions(0) And PrSWVersion >= 1.502F Then
+				If prFrmEndcheck.EndcheckOptions(EndcheckSteps.Para) And PrSWVersion >= 1.502F Then
 					pages = 120
 				Else
 					pages = 12
@@ -74,7 +74,7 @@ Partial Public Class AutoCPAP
 
 				' These five are marked Factory only for this reset and set back to False
 				' afterwards, so they are only reset together with the others here.
-				If prFrmEndcheck.EndcheckOptions(0) Then
+				If prFrmEndcheck.EndcheckOptions(EndcheckSteps.Para) Then
 					DevicePara(ParaNames.DisplayIntro).Factory = True
 					DevicePara(ParaNames.DisplaySWVersion).Factory = True
 					DevicePara(ParaNames.DisplayTherapy).Factory = True
@@ -99,7 +99,7 @@ Partial Public Class AutoCPAP
 
 				' Counters are zeroed and flagged when option 2 is ticked. Otherwise they are
 				' restored to Saved with Changed = 0, so they are not rewritten.
-				If prFrmEndcheck.EndcheckOptions(2) Then
+				If prFrmEndcheck.EndcheckOptions(EndcheckSteps.TimeCounters) Then
 					DevicePara(ParaNames.FilterTime).Value = 0
 					DevicePara(ParaNames.FilterTime).Changed = ParaChangedState.Changed
 					DevicePara(ParaNames.StandByTime).Value = 0
@@ -127,19 +127,19 @@ Partial Public Class AutoCPAP
 					DevicePara(ParaNames.StandByServiceTime).Changed = ParaChangedState.NotChanged
 				End If
 
-				If prFrmEndcheck.EndcheckOptions(3) Then
+				If prFrmEndcheck.EndcheckOptions(EndcheckSteps.Language) Then
 					DevicePara(ParaNames.Language).Changed = ParaChangedState.Changed
 					DevicePara(ParaNames.Language).Value = prFrmEndcheck.SavedLanguageIndex
 				End If
 
 				' The serial number and intro text keep their saved values unless options 4 and 5
 				' are ticked.
-				If Not prFrmEndcheck.EndcheckOptions(4) Then
+				If Not prFrmEndcheck.EndcheckOptions(EndcheckSteps.SerialNumber) Then
 					DevicePara(ParaNames.SerialNumber).Changed = ParaChangedState.NotChanged
 					DevicePara(ParaNames.SerialNumber).Value = DevicePara(ParaNames.SerialNumber).Saved
 				End If
 
-				If Not prFrmEndcheck.EndcheckOptions(5) Then
+				If Not prFrmEndcheck.EndcheckOptions(EndcheckSteps.IntroText) Then
 					DevicePara(ParaNames.IntroText).Changed = ParaChangedState.NotChanged
 					DevicePara(ParaNames.IntroText).Value = DevicePara(ParaNames.IntroText).Saved
 				End If
@@ -234,7 +234,7 @@ Partial Public Class AutoCPAP
 				' Cleared so that a parameter mismatch does not block the patient-data step.
 				retcode = False
 
-				If prFrmEndcheck.EndcheckOptions(0) And PrSWVersion >= 1.502F Then
+				If prFrmEndcheck.EndcheckOptions(EndcheckSteps.Para) And PrSWVersion >= 1.502F Then
 					EPcaption = ResourceTools.getResourceString(PRFrmMain.IniLng, 36, "Data Export")
 					ChangeProgressCaption(EPcaption)
 					EPcomment = ResourceTools.getResourceString(PRFrmMain.IniLng, 47, "Deleting Patient Data")

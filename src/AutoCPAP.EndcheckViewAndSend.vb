@@ -277,34 +277,34 @@ Partial Public Class AutoCPAP
 
             'Set chosen view options in array
             If parentform.ChkFactory.Checked = True Then
-                parentform.EndcheckOptions(0) = True
+                parentform.EndcheckOptions(EndcheckSteps.Para) = True
             Else
-                parentform.EndcheckOptions(0) = False
+                parentform.EndcheckOptions(EndcheckSteps.Para) = False
             End If
             If parentform.ChkMemory.Checked = True Then
-                parentform.EndcheckOptions(1) = True
+                parentform.EndcheckOptions(EndcheckSteps.Memory) = True
             Else
-                parentform.EndcheckOptions(1) = False
+                parentform.EndcheckOptions(EndcheckSteps.Memory) = False
             End If
             If parentform.ChkCounter.Checked = True Then
-                parentform.EndcheckOptions(2) = True
+                parentform.EndcheckOptions(EndcheckSteps.TimeCounters) = True
             Else
-                parentform.EndcheckOptions(2) = False
+                parentform.EndcheckOptions(EndcheckSteps.TimeCounters) = False
             End If
             If parentform.ChkLanguage.Checked = True Then
-                parentform.EndcheckOptions(3) = True
+                parentform.EndcheckOptions(EndcheckSteps.Language) = True
             Else
-                parentform.EndcheckOptions(3) = False
+                parentform.EndcheckOptions(EndcheckSteps.Language) = False
             End If
             If parentform.ChkSerial.Checked = True Then
-                parentform.EndcheckOptions(4) = True
+                parentform.EndcheckOptions(EndcheckSteps.SerialNumber) = True
             Else
-                parentform.EndcheckOptions(4) = False
+                parentform.EndcheckOptions(EndcheckSteps.SerialNumber) = False
             End If
             If parentform.ChkIntro.Checked = True Then
-                parentform.EndcheckOptions(5) = True
+                parentform.EndcheckOptions(EndcheckSteps.IntroText) = True
             Else
-                parentform.EndcheckOptions(5) = False
+                parentform.EndcheckOptions(EndcheckSteps.IntroText) = False
             End If
 
             parentform.PnlBase.Visible = True

@@ -42,7 +42,7 @@ Partial Public Class BiLevel
             If deleteData Then
                 prDeviceHandle.DeleteMemory()
             Else
-                If prFrmEndcheck.EndcheckOptions(1) Then prDeviceHandle.DeleteMemory()
+                If prFrmEndcheck.EndcheckOptions(EndcheckSteps.Memory) Then prDeviceHandle.DeleteMemory()
             End If
             If saveOnly Then
                 Dim frmTitle As String = _
@@ -60,7 +60,7 @@ Partial Public Class BiLevel
                 Dim n As Integer
                 IniParaSend(79)
                 'delete modified data
-                If prFrmEndcheck.EndcheckOptions(0) Then
+                If prFrmEndcheck.EndcheckOptions(EndcheckSteps.Para) Then
                     For n = 0 To UBound(DevicePara)
                         If DevicePara(n).Factory Then
                             DevicePara(n).Changed = 1
@@ -69,7 +69,7 @@ Partial Public Class BiLevel
                     Next
                 End If
                 'reset time counter info
-                If prFrmEndcheck.EndcheckOptions(2) Then
+                If prFrmEndcheck.EndcheckOptions(EndcheckSteps.TimeCounters) Then
                     DevicePara(ParaNames.FilterTime).Value = 0
                     DevicePara(ParaNames.FilterTime).Changed = 1
                     DevicePara(ParaNames.StandByTime).Value = 0
@@ -89,7 +89,7 @@ Partial Public Class BiLevel
                     DevicePara(ParaNames.TherapyTime).Changed = 0
                 End If
                 'reset language
-                If prFrmEndcheck.EndcheckOptions(3) Then
+                If prFrmEndcheck.EndcheckOptions(EndcheckSteps.Language) Then
                     DevicePara(ParaNames.Language).Changed = 1
                     DevicePara(ParaNames.Language).Value = prFrmEndcheck.SavedLanguageIndex
                     If DevicePara(ParaNames.Language).Value = 1 Then
@@ -99,12 +99,12 @@ Partial Public Class BiLevel
                     End If
                 End If
                 'reset serialnumber
-                If prFrmEndcheck.EndcheckOptions(4) = False Then
+                If prFrmEndcheck.EndcheckOptions(EndcheckSteps.SerialNumber) = False Then
                     DevicePara(ParaNames.SerialNumber).Changed = 0
                     DevicePara(ParaNames.SerialNumber).Value = DevicePara(ParaNames.SerialNumber).Saved
                 End If
                 'reset Intro
-                If prFrmEndcheck.EndcheckOptions(5) = False Then
+                If prFrmEndcheck.EndcheckOptions(EndcheckSteps.IntroText) = False Then
                     DevicePara(ParaNames.IntroText).Changed = 0
                     DevicePara(ParaNames.IntroText).Value = DevicePara(ParaNames.IntroText).Saved
                 End If
@@ -137,7 +137,7 @@ Partial Public Class BiLevel
                 ' Flags are added to byte 12 as WriteParaSend left it: 16 always, plus 32 when
                 ' memory deletion is chosen.
                 ParaSend(12) += 16
-                If prFrmEndcheck.EndcheckOptions(1) Then
+                If prFrmEndcheck.EndcheckOptions(EndcheckSteps.Memory) Then
                     ParaSend(12) += 32
                 End If
 

@@ -502,39 +502,39 @@ Partial Public Class MonoLevel
 
                 'Store Check/Uncheck values in public variable
                 If .ChkFactory.Checked Then
-                    .EndcheckOptions(0) = True
+                    .EndcheckOptions(EndcheckSteps.Para) = True
                 Else
-                    .EndcheckOptions(0) = False
+                    .EndcheckOptions(EndcheckSteps.Para) = False
                 End If
 
                 If .ChkMemory.Checked Then
-                    .EndcheckOptions(1) = True
+                    .EndcheckOptions(EndcheckSteps.Memory) = True
                 Else
-                    .EndcheckOptions(1) = False
+                    .EndcheckOptions(EndcheckSteps.Memory) = False
                 End If
 
                 If .ChkCounter.Checked Then
-                    .EndcheckOptions(2) = True
+                    .EndcheckOptions(EndcheckSteps.TimeCounters) = True
                 Else
-                    .EndcheckOptions(2) = False
+                    .EndcheckOptions(EndcheckSteps.TimeCounters) = False
                 End If
 
                 If .ChkLanguage.Checked Then
-                    .EndcheckOptions(3) = True
+                    .EndcheckOptions(EndcheckSteps.Language) = True
                 Else
-                    .EndcheckOptions(3) = False
+                    .EndcheckOptions(EndcheckSteps.Language) = False
                 End If
 
                 If .ChkSerial.Checked Then
-                    .EndcheckOptions(4) = True
+                    .EndcheckOptions(EndcheckSteps.SerialNumber) = True
                 Else
-                    .EndcheckOptions(4) = False
+                    .EndcheckOptions(EndcheckSteps.SerialNumber) = False
                 End If
 
                 If .ChkIntro.Checked Then
-                    .EndcheckOptions(5) = True
+                    .EndcheckOptions(EndcheckSteps.IntroText) = True
                 Else
-                    .EndcheckOptions(5) = False
+                    .EndcheckOptions(EndcheckSteps.IntroText) = False
                 End If
 
                 .PnlBase.Visible = True

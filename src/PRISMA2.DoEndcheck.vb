@@ -51,7 +51,7 @@ Partial Public Class PRISMA2
             If ResetCounters = True Then
                 prDeviceHandle.DeleteMemory()
 
-            ElseIf prFrmEndcheck.EndcheckOptions(1) = True Then
+            ElseIf prFrmEndcheck.EndcheckOptions(EndcheckSteps.Memory) = True Then
                 prDeviceHandle.DeleteMemory()
                 Thread.Sleep(4000)
             End If
@@ -68,7 +68,7 @@ Partial Public Class PRISMA2
 
                 ' The larger progress range covers the patient data step, which runs under the
                 ' same condition further down.
-                If prFrmEndcheck.EndcheckOptions(0) = True And PrSWVersion >= 1.502F Then
+                If prFrmEndcheck.EndcheckOptions(EndcheckSteps.Para) = True And PrSWVersion >= 1.502F Then
                     maxProzess = 120
                 Else
                     maxProzess = 12
@@ -79,7 +79,7 @@ Partial Public Class PRISMA2
 
                 ' These five parameters are marked Factory only for the reset loop below.
                 ' Afterwards they are forced back to False, whatever their earlier state was.
-                If prFrmEndcheck.EndcheckOptions(0) = True Then
+                If prFrmEndcheck.EndcheckOptions(EndcheckSteps.Para) = True Then
                     DevicePara(ParaNames.displayIntro).Factory = True
                     DevicePara(ParaNames.DisplaySWVersion).Factory = True
                     DevicePara(ParaNames.DisplayTherapy).Factory = True
@@ -102,7 +102,7 @@ Partial Public Class PRISMA2
 
                 ' Without option 2, the six timers go back to their Saved values and are unmarked.
                 ' This also undoes any factory default applied to them above.
-                If prFrmEndcheck.EndcheckOptions(2) = True Then
+                If prFrmEndcheck.EndcheckOptions(EndcheckSteps.TimeCounters) = True Then
                     DevicePara(ParaNames.FilterTime).Value = 0
                     DevicePara(ParaNames.FilterTime).Changed = 1
                     DevicePara(ParaNames.StandByTime).Value = 0
@@ -130,19 +130,19 @@ Partial Public Class PRISMA2
                     DevicePara(ParaNames.StandByServiceTime).Changed = 0
                 End If
 
-                If prFrmEndcheck.EndcheckOptions(3) = True Then
+                If prFrmEndcheck.EndcheckOptions(EndcheckSteps.Language) = True Then
                     DevicePara(ParaNames.Language).Changed = 1
                     DevicePara(ParaNames.Language).Value = prFrmEndcheck.SavedLanguageIndex
                 End If
 
                 ' Without option 4, the serial number keeps its saved value even if the factory
                 ' loop reset it. The intro text below follows the same rule with option 5.
-                If prFrmEndcheck.EndcheckOptions(4) = False Then
+                If prFrmEndcheck.EndcheckOptions(EndcheckSteps.SerialNumber) = False Then
                     DevicePara(ParaNames.SerialNumber).Changed = 0
                     DevicePara(ParaNames.SerialNumber).Value = DevicePara(ParaNames.SerialNumber).Saved
                 End If
 
-                If prFrmEndcheck.EndcheckOptions(5) = False Then
+                If prFrmEndcheck.EndcheckOptions(EndcheckSteps.IntroText) = False Then
                     DevicePara(ParaNames.IntroText).Changed = 0
                     DevicePara(ParaNames.IntroText).Value = DevicePara(ParaNames.IntroText).Saved
                 End If
@@ -253,7 +253,7 @@ Partial Public Class PRISMA2
                 error_procedure = False
 
 
-                If prFrmEndcheck.EndcheckOptions(0) = True And PrSWVersion >= 1.502F Then
+                If prFrmEndcheck.EndcheckOptions(EndcheckSteps.Para) = True And PrSWVersion >= 1.502F Then
                     ChangeProgressCaption(getResourceString(PRFrmMain.IniLng, 36, "Data Export"))
 
                     ProzComment = getResourceString(PRFrmMain.IniLng, 47, "Deleting Patient Data")

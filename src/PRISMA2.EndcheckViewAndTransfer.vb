@@ -270,28 +270,28 @@ Partial Public Class PRISMA2
                 'Populate the endcheck data and checkboxes with the saved options
                 EndcheckUpdateDisplayData()
                 If .ChkFactory.Checked Then
-                    .EndcheckOptions(0) = True
-                Else : .EndcheckOptions(0) = False
+                    .EndcheckOptions(EndcheckSteps.Para) = True
+                Else : .EndcheckOptions(EndcheckSteps.Para) = False
                 End If
                 If .ChkMemory.Checked Then
-                    .EndcheckOptions(1) = True
-                Else : .EndcheckOptions(1) = False
+                    .EndcheckOptions(EndcheckSteps.Memory) = True
+                Else : .EndcheckOptions(EndcheckSteps.Memory) = False
                 End If
                 If .ChkCounter.Checked Then
-                    .EndcheckOptions(2) = True
-                Else : .EndcheckOptions(2) = False
+                    .EndcheckOptions(EndcheckSteps.TimeCounters) = True
+                Else : .EndcheckOptions(EndcheckSteps.TimeCounters) = False
                 End If
                 If .ChkLanguage.Checked Then
-                    .EndcheckOptions(3) = True
-                Else : .EndcheckOptions(3) = False
+                    .EndcheckOptions(EndcheckSteps.Language) = True
+                Else : .EndcheckOptions(EndcheckSteps.Language) = False
                 End If
                 If .ChkSerial.Checked Then
-                    .EndcheckOptions(4) = True
-                Else : .EndcheckOptions(4) = False
+                    .EndcheckOptions(EndcheckSteps.SerialNumber) = True
+                Else : .EndcheckOptions(EndcheckSteps.SerialNumber) = False
                 End If
                 If .ChkIntro.Checked Then
-                    .EndcheckOptions(5) = True
-                Else : .EndcheckOptions(5) = False
+                    .EndcheckOptions(EndcheckSteps.IntroText) = True
+                Else : .EndcheckOptions(EndcheckSteps.IntroText) = False
                 End If
                 .PnlBase.Visible = True
                 ' Reached only when the whole layout succeeds. After an exception the flag is not

@@ -58,7 +58,7 @@ Partial Public Class PointCPAP
                 prDeviceHandle.DeleteMemory()
             Else
                 'Delete Timer
-                If prFrmEndcheck.EndcheckOptions(1) = True Then
+                If prFrmEndcheck.EndcheckOptions(EndcheckSteps.Memory) = True Then
                     prDeviceHandle.DeleteMemory()
                 End If
                 If blnDeleteParameter = True Then
@@ -68,7 +68,7 @@ Partial Public Class PointCPAP
                     Dim intProgressSteps As Integer
                     ' The same condition decides whether patient data is reset below, so the
                     ' progress view gets 120 steps for the longer run and 12 otherwise.
-                    If prFrmEndcheck.EndcheckOptions(0) And PrSWVersion >= 1.502F Then
+                    If prFrmEndcheck.EndcheckOptions(EndcheckSteps.Para) And PrSWVersion >= 1.502F Then
                         intProgressSteps = 120
                     Else
                         intProgressSteps = 12
@@ -83,7 +83,7 @@ Partial Public Class PointCPAP
                     '############################################################################################
                     '  Factory Parameters
                     '############################################################################################
-                    If prFrmEndcheck.EndcheckOptions(0) = True Then
+                    If prFrmEndcheck.EndcheckOptions(EndcheckSteps.Para) = True Then
                         ' These five are flagged Factory only for the loop below, so they are
                         ' reset to their defaults together with the real factory set.
                         DevicePara(ParaNames.DisplayIntro).Factory = True
@@ -110,7 +110,7 @@ Partial Public Class PointCPAP
                     '############################################################################################
                     '    Service Parameters
                     '############################################################################################
-                    If prFrmEndcheck.EndcheckOptions(2) = True Then
+                    If prFrmEndcheck.EndcheckOptions(EndcheckSteps.TimeCounters) = True Then
                         ' Option 2 zeroes all six service counters and marks them for sending.
                         DevicePara(ParaNames.FilterTime).Value = 0
                         DevicePara(ParaNames.FilterTime).Changed = 1
@@ -142,7 +142,7 @@ Partial Public Class PointCPAP
                     End If
                     '############################################################################################
                     'Language
-                    If prFrmEndcheck.EndcheckOptions(3) = True Then
+                    If prFrmEndcheck.EndcheckOptions(EndcheckSteps.Language) = True Then
                         ' The language is taken from the index remembered by the final-check form,
                         ' not from the combo box.
                         DevicePara(ParaNames.Language).Changed = 1
@@ -150,7 +150,7 @@ Partial Public Class PointCPAP
                     End If
                     '############################################################################################
                     'SerialNumber
-                    If prFrmEndcheck.EndcheckOptions(4) = False Then
+                    If prFrmEndcheck.EndcheckOptions(EndcheckSteps.SerialNumber) = False Then
                         ' The serial number is sent only with option 4. Otherwise the stored value
                         ' is restored and left unmarked.
                         DevicePara(ParaNames.SerialNumber).Changed = 0
@@ -158,7 +158,7 @@ Partial Public Class PointCPAP
                     End If
                     '############################################################################################
                     'IntroText
-                    If prFrmEndcheck.EndcheckOptions(5) = False Then
+                    If prFrmEndcheck.EndcheckOptions(EndcheckSteps.IntroText) = False Then
                         ' The intro text is sent only with option 5, in the same way as the serial
                         ' number.
                         DevicePara(ParaNames.IntroText).Changed = 0
@@ -248,7 +248,7 @@ Partial Public Class PointCPAP
                     '************************************************************************************
                     'Send Patient Data
                     '************************************************************************************
-                    If prFrmEndcheck.EndcheckOptions(0) And PrSWVersion >= 1.502F Then
+                    If prFrmEndcheck.EndcheckOptions(EndcheckSteps.Para) And PrSWVersion >= 1.502F Then
                         Dim importTitle As String = getResourceString(PRFrmMain.IniLng, 36, "Data import")
                         ChangeProgressCaption(importTitle)
                         progressComment = getResourceString(PRFrmMain.IniLng, 47, "Deleting Patient Data")

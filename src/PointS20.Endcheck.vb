@@ -73,7 +73,7 @@ Partial Public Class PointS20
 
                 prDeviceHandle.DeleteMemory()
             Else
-                If Deklarationen.prFrmEndcheck.EndcheckOptions(1) = True Then
+                If Deklarationen.prFrmEndcheck.EndcheckOptions(EndcheckSteps.Memory) = True Then
                     ''sn sollte wegen../ ../ immer reingelesen werden...
                     prDeviceHandle.DeleteMemory()
                 End If
@@ -90,7 +90,7 @@ Partial Public Class PointS20
 
                 ' Use 120 progress steps when patient data is reset as well (the same test as
                 ' further down), otherwise 12. Keep both conditions in step.
-                If Deklarationen.prFrmEndcheck.EndcheckOptions(0) = True And PrSWVersion >= 1.502F Then
+                If Deklarationen.prFrmEndcheck.EndcheckOptions(EndcheckSteps.Para) = True And PrSWVersion >= 1.502F Then
                     ProgressSteps = 120
                 Else
                     ProgressSteps = 12
@@ -104,7 +104,7 @@ Partial Public Class PointS20
 
                 ' These five are flagged Factory only for this loop, so they are reset to default
                 ' with the others. Afterwards they are set to False whatever they were before.
-                If Deklarationen.prFrmEndcheck.EndcheckOptions(0) = True Then
+                If Deklarationen.prFrmEndcheck.EndcheckOptions(EndcheckSteps.Para) = True Then
                     Device.DevicePara(ParaNames.DisplayIntro).Factory = True
                     Device.DevicePara(ParaNames.DisplaySWVersion).Factory = True
                     Device.DevicePara(ParaNames.DisplayTherapy).Factory = True
@@ -129,7 +129,7 @@ Partial Public Class PointS20
                 ' Option 2 zeroes the six run-time counters and marks them for writing. Otherwise
                 ' they get their saved values with Changed = 0, so they are neither sent as
                 ' changes nor verified.
-                If Deklarationen.prFrmEndcheck.EndcheckOptions(2) = True Then
+                If Deklarationen.prFrmEndcheck.EndcheckOptions(EndcheckSteps.TimeCounters) = True Then
                     Device.DevicePara(ParaNames.FilterTime).Value = 0 : Device.DevicePara(ParaNames.FilterTime).Changed = 1
                     Device.DevicePara(ParaNames.StandByTime).Value = 0 : Device.DevicePara(ParaNames.StandByTime).Changed = 1
                     Device.DevicePara(ParaNames.BlowerTime).Value = 0 : Device.DevicePara(ParaNames.BlowerTime).Changed = 1
@@ -144,20 +144,20 @@ Partial Public Class PointS20
                     Device.DevicePara(ParaNames.BlowerServiceTime).Value = Device.DevicePara(ParaNames.BlowerServiceTime).Saved : Device.DevicePara(ParaNames.BlowerServiceTime).Changed = 0
                     Device.DevicePara(ParaNames.StandByServiceTime).Value = Device.DevicePara(ParaNames.StandByServiceTime).Saved : Device.DevicePara(ParaNames.StandByServiceTime).Changed = 0
                 End If
-                If Deklarationen.prFrmEndcheck.EndcheckOptions(3) = True Then
+                If Deklarationen.prFrmEndcheck.EndcheckOptions(EndcheckSteps.Language) = True Then
                     Device.DevicePara(ParaNames.Language).Changed = 1
                     Device.DevicePara(ParaNames.Language).Value = Deklarationen.prFrmEndcheck.SavedLanguageIndex
                 End If
                 ' With option 4 unchecked, the serial number keeps its saved value and is left out
                 ' of verification.
-                If Not Deklarationen.prFrmEndcheck.EndcheckOptions(4) Then
+                If Not Deklarationen.prFrmEndcheck.EndcheckOptions(EndcheckSteps.SerialNumber) Then
                     'gespeicherten Wert zurückschreiben
                     Device.DevicePara(ParaNames.SerialNumber).Changed = 0
                     Device.DevicePara(ParaNames.SerialNumber).Value = Device.DevicePara(ParaNames.SerialNumber).Saved
                 End If
 
                 ' With option 5 unchecked, the intro text is handled the same way.
-                If Not Deklarationen.prFrmEndcheck.EndcheckOptions(5) Then
+                If Not Deklarationen.prFrmEndcheck.EndcheckOptions(EndcheckSteps.IntroText) Then
                     'gespeicherten Wert zurückschreiben
                     Device.DevicePara(ParaNames.IntroText).Changed = 0
                     Device.DevicePara(ParaNames.IntroText).Value = Device.DevicePara(ParaNames.IntroText).Saved
@@ -286,7 +286,7 @@ Partial Public Class PointS20
                 ErrCounterParameter = False
 
                 ' Must match the condition that chose 120 progress steps.
-                If Deklarationen.prFrmEndcheck.EndcheckOptions(0) And PrSWVersion >= 1.502F Then
+                If Deklarationen.prFrmEndcheck.EndcheckOptions(EndcheckSteps.Para) And PrSWVersion >= 1.502F Then
 
                     Dim testString As String
 

@@ -287,39 +287,39 @@ Partial Public Class PointS20
             EndcheckUpdateDisplayData()
 
             If Deklarationen.prFrmEndcheck.ChkFactory.Checked Then
-                Deklarationen.prFrmEndcheck.EndcheckOptions(0) = True
+                Deklarationen.prFrmEndcheck.EndcheckOptions(EndcheckSteps.Para) = True
             Else
-                Deklarationen.prFrmEndcheck.EndcheckOptions(0) = False
+                Deklarationen.prFrmEndcheck.EndcheckOptions(EndcheckSteps.Para) = False
             End If
 
             If Deklarationen.prFrmEndcheck.ChkMemory.Checked Then
-                Deklarationen.prFrmEndcheck.EndcheckOptions(1) = True
+                Deklarationen.prFrmEndcheck.EndcheckOptions(EndcheckSteps.Memory) = True
             Else
-                Deklarationen.prFrmEndcheck.EndcheckOptions(1) = False
+                Deklarationen.prFrmEndcheck.EndcheckOptions(EndcheckSteps.Memory) = False
             End If
 
             If Deklarationen.prFrmEndcheck.ChkCounter.Checked Then
-                Deklarationen.prFrmEndcheck.EndcheckOptions(2) = True
+                Deklarationen.prFrmEndcheck.EndcheckOptions(EndcheckSteps.TimeCounters) = True
             Else
-                Deklarationen.prFrmEndcheck.EndcheckOptions(2) = False
+                Deklarationen.prFrmEndcheck.EndcheckOptions(EndcheckSteps.TimeCounters) = False
             End If
 
             If Deklarationen.prFrmEndcheck.ChkLanguage.Checked Then
-                Deklarationen.prFrmEndcheck.EndcheckOptions(3) = True
+                Deklarationen.prFrmEndcheck.EndcheckOptions(EndcheckSteps.Language) = True
             Else
-                Deklarationen.prFrmEndcheck.EndcheckOptions(3) = False
+                Deklarationen.prFrmEndcheck.EndcheckOptions(EndcheckSteps.Language) = False
             End If
 
             If Deklarationen.prFrmEndcheck.ChkSerial.Checked Then
-                Deklarationen.prFrmEndcheck.EndcheckOptions(4) = True
+                Deklarationen.prFrmEndcheck.EndcheckOptions(EndcheckSteps.SerialNumber) = True
             Else
-                Deklarationen.prFrmEndcheck.EndcheckOptions(4) = False
+                Deklarationen.prFrmEndcheck.EndcheckOptions(EndcheckSteps.SerialNumber) = False
             End If
 
             If Deklarationen.prFrmEndcheck.ChkIntro.Checked Then
-                Deklarationen.prFrmEndcheck.EndcheckOptions(5) = True
+                Deklarationen.prFrmEndcheck.EndcheckOptions(EndcheckSteps.IntroText) = True
             Else
-                Deklarationen.prFrmEndcheck.EndcheckOptions(5) = False
+                Deklarationen.prFrmEndcheck.EndcheckOptions(EndcheckSteps.IntroText) = False
             End If
 
             ' The panel is shown and the form is marked initialised only if no exception occurred

@@ -45,7 +45,7 @@ Partial Public Class VetT2
                 ChangeProgressComment(ResourceTools.getResourceString(PRFrmMain.IniLng, 37, "Sending Parameters"))
                 IniParaSend()
 
-                If prFrmEndcheck.EndcheckOptions(0) Then
+                If prFrmEndcheck.EndcheckOptions(EndcheckSteps.Para) Then
                     For Index = 0 To UBound(DevicePara)
                         If DevicePara(Index).Factory Then
                             DevicePara(Index).Changed = 1
@@ -57,7 +57,7 @@ Partial Public Class VetT2
                 ' Without option 2 the counters keep their saved values and are not checked.
                 For Each counter As Integer In New Integer() {ParaNames.FilterTime, ParaNames.StandByTime, ParaNames.BlowerTime, _
                                                               ParaNames.TherapyTime, ParaNames.BlowerServiceTime, ParaNames.StandByServiceTime}
-                    If prFrmEndcheck.EndcheckOptions(2) Then
+                    If prFrmEndcheck.EndcheckOptions(EndcheckSteps.TimeCounters) Then
                         DevicePara(counter).Value = 0
                         DevicePara(counter).Changed = 1
                     Else
@@ -66,15 +66,15 @@ Partial Public Class VetT2
                     End If
                 Next
 
-                If prFrmEndcheck.EndcheckOptions(3) Then
+                If prFrmEndcheck.EndcheckOptions(EndcheckSteps.Language) Then
                     DevicePara(ParaNames.Language).Changed = 1
                     DevicePara(ParaNames.Language).Value = prFrmEndcheck.SavedLanguageIndex
                 End If
-                If Not prFrmEndcheck.EndcheckOptions(4) Then
+                If Not prFrmEndcheck.EndcheckOptions(EndcheckSteps.SerialNumber) Then
                     DevicePara(ParaNames.SerialNumber).Changed = 0
                     DevicePara(ParaNames.SerialNumber).Value = DevicePara(ParaNames.SerialNumber).Saved
                 End If
-                If Not prFrmEndcheck.EndcheckOptions(5) Then
+                If Not prFrmEndcheck.EndcheckOptions(EndcheckSteps.IntroText) Then
                     DevicePara(ParaNames.IntroText).Changed = 0
                     DevicePara(ParaNames.IntroText).Value = DevicePara(ParaNames.IntroText).Saved
                 End If
@@ -141,7 +141,7 @@ Partial Public Class VetT2
                 End If
 
                 ' Factory settings also reset the patient data to its defaults.
-                If prFrmEndcheck.EndcheckOptions(0) Then
+                If prFrmEndcheck.EndcheckOptions(EndcheckSteps.Para) Then
                     ChangeProgressComment(ResourceTools.getResourceString(PRFrmMain.IniLng, 47, "Deleting Patient Data"))
                     For Index = 0 To UBound(PatientPara)
                         PatientPara(Index).Value = PatientPara(Index).Def

@@ -397,12 +397,12 @@ Partial Public Class VetT2
 
             ' Taken after EndcheckUpdateDisplayData, so the options hold the checkbox states the
             ' dialog opens with.
-            prForm.EndcheckOptions(0) = prForm.ChkFactory.Checked
-            prForm.EndcheckOptions(1) = prForm.ChkMemory.Checked
-            prForm.EndcheckOptions(2) = prForm.ChkCounter.Checked
-            prForm.EndcheckOptions(3) = prForm.ChkLanguage.Checked
-            prForm.EndcheckOptions(4) = prForm.ChkSerial.Checked
-            prForm.EndcheckOptions(5) = prForm.ChkIntro.Checked
+            prForm.EndcheckOptions(EndcheckSteps.Para) = prForm.ChkFactory.Checked
+            prForm.EndcheckOptions(EndcheckSteps.Memory) = prForm.ChkMemory.Checked
+            prForm.EndcheckOptions(EndcheckSteps.TimeCounters) = prForm.ChkCounter.Checked
+            prForm.EndcheckOptions(EndcheckSteps.Language) = prForm.ChkLanguage.Checked
+            prForm.EndcheckOptions(EndcheckSteps.SerialNumber) = prForm.ChkSerial.Checked
+            prForm.EndcheckOptions(EndcheckSteps.IntroText) = prForm.ChkIntro.Checked
             prForm.EndcheckOptions(6) = prForm.ChkSalesVersion.Checked
             prForm.PnlBase.Visible = True
             ' Set last, so it is not set when an exception occurs anywhere above.

@@ -61,7 +61,7 @@ Partial Public Class Viva2
                 ' from option 1.
                 prDeviceHandle.DeleteMemory()
             Else
-                If prFrmEndcheck.EndcheckOptions(1) = True Then
+                If prFrmEndcheck.EndcheckOptions(EndcheckSteps.Memory) = True Then
                     prDeviceHandle.DeleteMemory()
                 End If
             End If
@@ -74,7 +74,7 @@ Partial Public Class Viva2
                 cancelarText = common.ResourceTools.getResourceString(PRFrmMain.BtnLng, 3, "Cancel")
                 ' This is the same condition as the patient-data step further down, so the
                 ' progress range is 120 instead of 12 when that step will follow.
-                If (prFrmEndcheck.EndcheckOptions(0) And PrSWVersion >= 1.502F) Then
+                If (prFrmEndcheck.EndcheckOptions(EndcheckSteps.Para) And PrSWVersion >= 1.502F) Then
                     secondRange = 120
                 Else
                     secondRange = 12
@@ -92,7 +92,7 @@ Partial Public Class Viva2
             If ClassCorrection = True Then
 
                 'EndcheckOptions: 0=Fab. Checkliste, 1=Fab. Daten, 2=Service Daten, 3=Language, 4=SerialNumber, 5=StartText
-                If prFrmEndcheck.EndcheckOptions(0) = True Then
+                If prFrmEndcheck.EndcheckOptions(EndcheckSteps.Para) = True Then
                     ' Factory is used as a temporary mark. Only the five parameters flagged below
                     ' are reset to their defaults. Afterwards every Factory flag is left False.
                     For i = 0 To UBound(DevicePara)
@@ -120,7 +120,7 @@ Partial Public Class Viva2
 
                 ' Option 2 zeroes the six run-time counters. Otherwise the counters are put back
                 ' to their saved values and marked unchanged, so edited counters are not sent.
-                If prFrmEndcheck.EndcheckOptions(2) = True Then
+                If prFrmEndcheck.EndcheckOptions(EndcheckSteps.TimeCounters) = True Then
                     DevicePara(ParaNames.FilterTime).Value = 0
                     DevicePara(ParaNames.FilterTime).Changed = 1
                     DevicePara(ParaNames.StandByTime).Value = 0
@@ -149,15 +149,15 @@ Partial Public Class Viva2
                 End If
                 ' Language always comes from the form's saved index. Serial number and intro text
                 ' fall back to their saved values when their options are off.
-                If prFrmEndcheck.EndcheckOptions(3) = True Then
+                If prFrmEndcheck.EndcheckOptions(EndcheckSteps.Language) = True Then
                     DevicePara(ParaNames.Language).Changed = 1
                     DevicePara(ParaNames.Language).Value = prFrmEndcheck.SavedLanguageIndex
                 End If
-                If prFrmEndcheck.EndcheckOptions(4) = False Then
+                If prFrmEndcheck.EndcheckOptions(EndcheckSteps.SerialNumber) = False Then
                     DevicePara(ParaNames.SerialNumber).Changed = 0
                     DevicePara(ParaNames.SerialNumber).Value = DevicePara(ParaNames.SerialNumber).Saved
                 End If
-                If prFrmEndcheck.EndcheckOptions(5) = False Then
+                If prFrmEndcheck.EndcheckOptions(EndcheckSteps.IntroText) = False Then
                     DevicePara(ParaNames.IntroText).Changed = 0
                     DevicePara(ParaNames.IntroText).Value = DevicePara(ParaNames.IntroText).Saved
                 End If
@@ -281,7 +281,7 @@ Partial Public Class Viva2
             DataSendOk = False
             ' Option 0 always sets ClassCorrection, so this block only runs after the parameter
             ' send, with the progress view already open.
-            If (prFrmEndcheck.EndcheckOptions(0) And PrSWVersion >= 1.502F) Then
+            If (prFrmEndcheck.EndcheckOptions(EndcheckSteps.Para) And PrSWVersion >= 1.502F) Then
                 'Daten exportieren
 
 
