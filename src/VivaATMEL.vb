@@ -313,7 +313,7 @@ Public Class VivaATMEL
 
             If DevicePara(ParaNames.SlopeExsp).Changed = ParaChangedState.Changed Then
                 iTempValue = ParaSend(7) And &HF
-                ParaSend(7) = CByte((ParaSend(7) - iTempValue) Or (&HF * DevicePara(ParaNames.SlopeExsp).Value))
+                ParaSend(7) = CByte((ParaSend(7) - iTempValue) Or (&HF And DevicePara(ParaNames.SlopeExsp).Value))
             End If
             If DevicePara(ParaNames.BlockTMode).Changed = ParaChangedState.Changed Then
                 iTempValue = ParaSend(7) And &H10
