@@ -371,7 +371,7 @@ Public Class VivaATMEL
 
             If DevicePara(ParaNames.SlopeInsp).Changed = ParaChangedState.Changed Then
                 iTempValue = ParaSend(35) And &HF
-                ParaSend(35) = CByte((ParaSend(35) - iTempValue) Or (&HF * DevicePara(ParaNames.SlopeInsp).Value))
+                ParaSend(35) = CByte((ParaSend(35) - iTempValue) Or (&HF And DevicePara(ParaNames.SlopeInsp).Value))
             End If
 
             If DevicePara(ParaNames.Mode).Changed = ParaChangedState.Changed Then
