@@ -339,9 +339,9 @@ Public Class VivaATMEL
                 Else
 
                     If DevicePara(ParaNames.Language).Value = 1 Then
-                        ParaSend(8) = &HF2
-                    Else
                         ParaSend(8) = &HF8
+                    Else
+                        ParaSend(8) = &HF2
                     End If
                 End If
 
