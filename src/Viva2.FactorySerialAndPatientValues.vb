@@ -335,6 +335,13 @@ Partial Public Class Viva2
                 Frm.LblStartPressure.Text = PRFrmMain.DeviceLng(7)
                 Frm.PnlMinPressure.Visible = False
                 Frm.PnlMaxPressure.Visible = False
+            ElseIf DevicePara(ParaNames.Mode).Value = 1 Then
+                Frm.LblModeValue.Text = "APAP"
+                Frm.LblStartPressure.Text = PRFrmMain.PatLng(23)
+                Frm.LblMinPressure.Text = PRFrmMain.PatLng(24)
+                Frm.LblMaxPressure.Text = PRFrmMain.PatLng(25)
+                Frm.PnlMinPressure.Visible = True
+                Frm.PnlMaxPressure.Visible = True
             ElseIf DevicePara(ParaNames.Mode).Value = 2 Then
                 Frm.LblModeValue.Text = "VARIO"
                 Frm.LblStartPressure.Text = PRFrmMain.DeviceLng(7)
