@@ -409,6 +409,8 @@ Public Class VivaATMEL
 
                 End If
                 strTempValue = DevicePara(ParaNames.IntroText).Value
+                ' A text shorter than the 32 bytes of the field is padded with zeros.
+                strTempValue = strTempValue.PadRight(32, Chr(0))
                 For lngIndexCnt = 48 To 79
                     ParaSend(lngIndexCnt) = Asc(Mid(strTempValue, lngIndexCnt - 47, 1))
                 Next lngIndexCnt
