@@ -243,6 +243,8 @@ Partial Public Class BiLevel
                                 Chr(32) & Chr(32) & Chr(32) & Chr(32) & Chr(32) & Chr(32) & Chr(32) & Chr(32) & Chr(32) & _
                                 Chr(32) & Chr(32) & Chr(32) & Chr(32)
                     End If
+                    ' A text shorter than the 32 bytes of the field is padded with zeros.
+                    subpara = subpara.PadRight(32, Chr(0))
                     For i = 48 To 79
                         ParaSend(i) = DeviceTextCode(Mid(subpara, i - 47, 1))
                     Next
