@@ -55,7 +55,7 @@ Partial Public Class FrmMain
 
                 'ATTENTION: Definition does not match the description
 
-                CurDeviceParametersFromSD(199) = Device.DevicePara(ParaNames.EEPROMSaveType).Def = 0
+                CurDeviceParametersFromSD(199) = Device.DevicePara(ParaNames.EEPROMSaveType).Def
 
                 ' The counters occupy consecutive 4-byte slots from 45 to 80. Keep the offsets
                 ' from overlapping.

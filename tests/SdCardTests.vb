@@ -255,6 +255,29 @@ Public Class SdCardTests
     End Sub
 
     ''' <summary>
+    ''' A patient of whom the card holds only the PAR file the PC wrote (its DAT file gone) is read
+    ''' as init data: the parameters that cannot be initialised get their defaults, byte 199 the
+    ''' EEPROM save type's default.
+    ''' </summary>
+    <Test>
+    Public Sub ParFileAlone_IsReadAsInitData_WithTheSaveTypesDefault()
+        MakeCard(ANNA)
+        Dim rows As New List(Of String)
+        RunAction(Sub() m_main.TSButtonSDreading.PerformClick(), ChoosePatient("Anna", rows))
+        Assert.That(WaitForCalendar(), Iz.True)
+        RunAction(Sub() m_main.MnuTimes.PerformClick(), Nothing)
+        RunAction(Sub() prFrmTimesCounters.BtnSend.PerformClick(), Nothing)
+        Assert.That(IO.File.Exists(DEVDATA & "/PAR00001.csw"), Iz.True, "PAR00001.csw written")
+        IO.File.Delete(DEVDATA & "/DAT00001.csw")
+
+        rows.Clear()
+        RunAction(Sub() m_main.TSButtonSDreading.PerformClick(), ChoosePatient("VAT0000815", rows, SERIAL_COLUMN))
+        Assert.That(rows, Iz.EquivalentTo(New String() {"VAT0000815"}))
+        Assert.That(CurrentPatient.IsInitParaData, Iz.True, "only the PAR file is left")
+        Assert.That(CInt(CurrentPatient.memoryDevicePara(199)), Iz.EqualTo(CInt(Device.DevicePara(ParaNames.EEPROMSaveType).Def)))
+    End Sub
+
+    ''' <summary>
     ''' Initialising starts with formatting a removable drive. Mono reports no drive as
     ''' removable (DriveType comes from the file system type), so on this machine the dialog
     ''' finds none, the initialisation ends there and the empty card stays empty.
