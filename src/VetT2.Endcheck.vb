@@ -18,9 +18,10 @@ Partial Public Class VetT2
             ParaSend(15) = 0
             Return DeviceModel.getInstance.PortCommunication.WriteData(16, ParaSend, prDeviceHandle.GetBlockNumber(16))
         Catch exp As Exception
-            ' The exception is only logged; the function then returns 0, the default value of
-            ' Integer.
+            ' The exception is logged and reported as a transfer error, so the caller does not
+            ' write the time and date.
             log.Error("error, while sending command blower stop to device")
+            Return RCI.ErrorCodes.APP_TRANSFER_ERROR
         End Try
     End Function
 
