@@ -28,8 +28,8 @@ Partial Public Class Rubberband
 
         Dim ctrl As Control = CType(sender, Control)
         ' The start point is kept in screen coordinates, so it can be mapped into whichever
-        ' control ends the drag, even on a button that does not start one.
-        m_firstPoint = ctrl.PointToScreen(New Point(e.X, e.Y))
+        ' control ends the drag; only the left button, which starts a drag, sets it.
+        If e.Button = MouseButtons.Left Then m_firstPoint = ctrl.PointToScreen(New Point(e.X, e.Y))
     End Sub
 
     Public Sub MouseMoveHandler(ByVal sender As Object, ByVal e As MouseEventArgs)
@@ -40,6 +40,7 @@ Partial Public Class Rubberband
     End Sub
 
     Public Sub MouseUpHandler(ByVal sender As Object, ByVal e As MouseEventArgs)
+        If e.Button <> MouseButtons.Left Then Return
         Dim ctrl As Control = CType(sender, Control)
         If m_isDrag Then
             m_control = ctrl
