@@ -54,14 +54,6 @@ Public Class DebugDataWorker : Inherits ThreadWorker
         'engage port
         DeviceModel.getInstance().PortCommunication.engageCurPort()
         log.InfoFormat("starting debug session to pressure: {0}", m_pressure)
-        ' These exits happen before the Try, so the Finally block does not run. That means no
-        ' parameter restore, no port disengage, and the reset event is not set.
-        If (DeviceModel.getInstance().CurrentDevice Is Nothing) Then
-            Exit Sub
-        End If
-        If (DeviceModel.getInstance().CurrentDevice.IsCIProtocoll) Then
-            Exit Sub
-        End If
         Dim originalBytesOfParameter As Byte() = Nothing
         Dim canceledParameter As Byte() = Nothing
         Dim writtenBytesOfParameter As Byte() = Nothing
@@ -69,6 +61,14 @@ Public Class DebugDataWorker : Inherits ThreadWorker
         Dim writeMask As Byte() = Nothing
         Dim ommitCounter As Int32 = 0
         Try
+            ' These exits are inside the Try, so Finally runs: with nothing written it skips the
+            ' restore, and it disengages the port and sets the reset event.
+            If (DeviceModel.getInstance().CurrentDevice Is Nothing) Then
+                Exit Sub
+            End If
+            If (DeviceModel.getInstance().CurrentDevice.IsCIProtocoll) Then
+                Exit Sub
+            End If
             originalBytesOfParameter = m_deviceReader.getAllParameterRCI()
             If (originalBytesOfParameter Is Nothing) Then
                 ' This exit is inside the Try, so Finally runs. With writtenBytesOfParameter still
