@@ -202,7 +202,7 @@ Partial Public Class BiLevel
                 End If
                 'Senden des PinCodes
                 If DevicePara(ParaNames.PinCode).Changed = 1 Then
-                    subpara = DevicePara(ParaNames.PinCode).Value
+                    subpara = CStr(DevicePara(ParaNames.PinCode).Value).PadRight(4, Chr(0))
                     ParaSend(36) = Asc(Mid(subpara, 1, 1))
                     ParaSend(37) = Asc(Mid(subpara, 2, 1))
                     ParaSend(38) = Asc(Mid(subpara, 3, 1))

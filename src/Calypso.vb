@@ -2543,10 +2543,9 @@ Public Class Calypso
             End If
          End If
 
-         ' PinCode must hold at least four characters. Mid past the end returns an empty string
-         ' and Asc raises on it, which ends the method in the Catch before Saved is updated.
+         ' A PIN shorter than four characters (or none) is padded with zero bytes.
          If Device.DevicePara(ParaNames.PinCode).Changed = ParaChangedState.Changed Then
-            para = Device.DevicePara(ParaNames.PinCode).Value
+            para = CStr(Device.DevicePara(ParaNames.PinCode).Value).PadRight(4, Chr(0))
             ParaSend(36) = Asc(Mid(para, 1, 1))
             ParaSend(37) = Asc(Mid(para, 2, 1))
             ParaSend(38) = Asc(Mid(para, 3, 1))
@@ -2573,8 +2572,8 @@ Public Class Calypso
             ' spaces.
             If Break Then para = vbNullChar & "               " & vbNullChar & "               "
 
-            ' Bytes 48 to 79 take characters 1 to 32 of para, so the text must be at least 32
-            ' characters long. A shorter one raises in Asc and is caught.
+            ' Bytes 48 to 79 take characters 1 to 32 of para; a shorter text is padded with zeros.
+            para = para.PadRight(32, Chr(0))
             For I = 48 To 79
                ParaSend(I) = DeviceTextCode(Mid(para, I - 47, 1))
             Next

@@ -2731,9 +2731,8 @@ Public Class TRENDlife
             End If
 
             If Device.DevicePara(ParaNames.PinCode).Changed = 1 Then
-                ' The PIN must have at least four characters, since Mid past the end gives an
-                ' empty string and Asc then throws.
-                VarString = Device.DevicePara(ParaNames.PinCode).Value
+                ' A PIN shorter than four characters (or none) is padded with zero bytes.
+                VarString = CStr(Device.DevicePara(ParaNames.PinCode).Value).PadRight(4, Chr(0))
                 ParaSend(36) = Asc(Mid(VarString, 1, 1))
                 ParaSend(37) = Asc(Mid(VarString, 2, 1))
                 ParaSend(38) = Asc(Mid(VarString, 3, 1))
@@ -2760,9 +2759,8 @@ Public Class TRENDlife
                     VarString = vbNullChar & "               " & vbNullChar & "               "
                 End If
 
-                ' Characters 1 to 32 go to bytes 48 to 79, so the text must be at least 32
-                ' characters long. A shorter text throws at the first missing character, after the
-                ' earlier bytes were already written.
+                ' Characters 1 to 32 go to bytes 48 to 79; a shorter text is padded with zeros.
+                VarString = VarString.PadRight(32, Chr(0))
                 For i = 48 To 79
                     ParaSend(i) = DeviceTextCode(Mid(VarString, i - 47, 1))
                 Next

@@ -391,7 +391,7 @@ Public Class VivaATMEL
 
             End If
             If DevicePara(ParaNames.PinCode).Changed = ParaChangedState.Changed Then
-                strTempValue = DevicePara(ParaNames.PinCode).Value
+                strTempValue = CStr(DevicePara(ParaNames.PinCode).Value).PadRight(4, Chr(0))
                 ParaSend(36) = Asc(Mid(strTempValue, 1, 1))
                 ParaSend(37) = Asc(Mid(strTempValue, 2, 1))
                 ParaSend(38) = Asc(Mid(strTempValue, 3, 1))
