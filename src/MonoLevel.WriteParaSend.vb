@@ -75,7 +75,7 @@ Partial Public Class MonoLevel
             End If
             If DevicePara(ParaNames.SlopeExsp).Changed = ParaChangedState.Changed Then
                 PBOld = ParaSend(7) And 15
-                ParaSend(7) = ParaSend(7) - PBOld Or 15 * DevicePara(ParaNames.SlopeExsp).Value
+                ParaSend(7) = ParaSend(7) - PBOld Or (15 And DevicePara(ParaNames.SlopeExsp).Value)
             End If
             If DevicePara(ParaNames.BlockTMode).Changed = ParaChangedState.Changed Then
                 PBOld = ParaSend(7) And 16
