@@ -118,7 +118,7 @@ Partial Public Class MonoLevel
             End If
             If DevicePara(ParaNames.SlopeInsp).Changed = ParaChangedState.Changed Then
                 PBOld = ParaSend(35) And 15
-                ParaSend(35) = ParaSend(35) - PBOld Or 15 * DevicePara(ParaNames.SlopeInsp).Value
+                ParaSend(35) = ParaSend(35) - PBOld Or (15 And DevicePara(ParaNames.SlopeInsp).Value)
             End If
 
             If DevicePara(ParaNames.Mode).Changed = ParaChangedState.Changed Then

@@ -501,4 +501,19 @@ Public Class WriteDeviceTests
         End Sub)
     End Sub
 
+    ''' <summary>
+    ''' On a MONOLEVEL: Restore Factory sends the expiration and inspiration slopes (factory value 3)
+    ''' in the low four bits of their bytes (7 and 35 of the written block, 23 and 51 of the device's).
+    ''' </summary>
+    <Test, Order(14)>
+    Public Sub RestoreFactory_OnAMonoLevel_TheSlopesFillTheirFourBits()
+        OnAnotherDevice("monolevel", MONOLEVEL_PORT, Sub(monolevel As String)
+            Assert.That(TypeOf prDeviceHandle Is MonoLevel, [Is].True)
+            ClearMessages("Yes")
+            frm.MnuRestoreFactory.PerformClick()
+            Dim block As Byte() = File.ReadAllBytes(Path.Combine(monolevel, "parameters.bin"))
+            Assert.That(New Integer() {block(23) And 15, block(51) And 15}, [Is].EqualTo(New Integer() {CInt(Device.DevicePara(ParaNames.SlopeExsp).Def), CInt(Device.DevicePara(ParaNames.SlopeInsp).Def)}), "the device's expiration and inspiration slopes")
+        End Sub)
+    End Sub
+
 End Class
