@@ -164,7 +164,7 @@ Partial Public Class MonoLevel
                     End If
                 Next
 
-                SValue = CStr(DevicePara(ParaNames.IntroText).Value)
+                SValue = CStr(DevicePara(ParaNames.IntroText).Value).PadRight(32, Chr(0))
                 If Erg = True Then
                     SValue = vbNullChar & "               " & _
                              vbNullChar & "               "

@@ -516,4 +516,26 @@ Public Class WriteDeviceTests
         End Sub)
     End Sub
 
+    ''' <summary>
+    ''' On a MONOLEVEL: an intro text shorter than the device's 32 bytes, sent after a full one, is
+    ''' sent whole, the rest of the field emptied (zeros), not left holding the end of the old text.
+    ''' </summary>
+    <Test, Order(15)>
+    Public Sub Settings_OnAMonoLevel_AShortIntroTextReplacesTheWholeOldOne()
+        OnAnotherDevice("monolevel", MONOLEVEL_PORT, Sub(monolevel As String)
+            ClearMessages()
+            frm.MnuDeviceSettings.PerformClick()
+            Dim view As FrmSettings = prFrmSettings
+            For Each text As String In New String() {"Schlafen Sie gut  SOMNOTEC Ltd. ", "Gute Nacht"}
+                Device.DevicePara(ParaNames.IntroText).Value = text
+                Device.DevicePara(ParaNames.IntroText).Changed = 1
+                view.BtnSend.PerformClick()
+            Next
+            Dim block As Byte() = File.ReadAllBytes(Path.Combine(monolevel, "parameters.bin"))
+            ' (Read back, the padded text differs from the short one sent: it stays marked changed.)
+            view.BtnReset.PerformClick()
+            Assert.That(System.Text.Encoding.ASCII.GetString(block, 64, 32), [Is].EqualTo("Gute Nacht".PadRight(32, Chr(0))), "the device's intro text")
+        End Sub)
+    End Sub
+
 End Class
