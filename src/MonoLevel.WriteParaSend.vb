@@ -134,7 +134,7 @@ Partial Public Class MonoLevel
                 End If
             End If
             If DevicePara(ParaNames.PinCode).Changed = ParaChangedState.Changed Then
-                Dim Pin As String = CStr(DevicePara(ParaNames.PinCode).Value)
+                Dim Pin As String = CStr(DevicePara(ParaNames.PinCode).Value).PadRight(4, Chr(0))
                 ParaSend(36) = Asc(Mid(Pin, 1, 1))
                 ParaSend(37) = Asc(Mid(Pin, 2, 1))
                 ParaSend(38) = Asc(Mid(Pin, 3, 1))

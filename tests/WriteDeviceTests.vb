@@ -538,4 +538,27 @@ Public Class WriteDeviceTests
         End Sub)
     End Sub
 
+    ''' <summary>
+    ''' On a MONOLEVEL: a PIN set in the Device Settings view and then emptied (no PIN) leaves the
+    ''' device's four PIN bytes zero, which reading shows as no PIN.
+    ''' </summary>
+    <Test, Order(16)>
+    Public Sub Settings_OnAMonoLevel_AnEmptiedPinReachesTheDevice()
+        OnAnotherDevice("monolevel", MONOLEVEL_PORT, Sub(monolevel As String)
+            ClearMessages()
+            frm.MnuDeviceSettings.PerformClick()
+            Dim view As FrmSettings = prFrmSettings
+            Assert.That(view.TxtPINCode.Visible, [Is].True)
+            view.TxtPINCode.Text = "1234"
+            view.BtnSend.PerformClick()
+            Assert.That(System.Text.Encoding.ASCII.GetString(File.ReadAllBytes(Path.Combine(monolevel, "parameters.bin")), 52, 4), [Is].EqualTo("1234"), "the device's PIN")
+            view.TxtPINCode.Text = ""
+            view.BtnSend.PerformClick()
+            Dim block As Byte() = File.ReadAllBytes(Path.Combine(monolevel, "parameters.bin"))
+            Assert.That(New Integer() {block(52), block(53), block(54), block(55)}, [Is].EqualTo(New Integer() {0, 0, 0, 0}), "the device's PIN")
+            Assert.That(AllMessages(), [Is].Empty)
+            Assert.That(view.TxtPINCode.Text, [Is].Empty, "the PIN read back")
+        End Sub)
+    End Sub
+
 End Class
