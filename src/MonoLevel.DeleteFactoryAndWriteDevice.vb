@@ -186,6 +186,7 @@ Partial Public Class MonoLevel
 
             End If
         Catch ex As Exception
+            PlausibilityDeviceUsage = 0
             If Debugvar = True Then Call ErrorMessage("PlausibilityDeviceUsage, " & ex.ToString, "AutoTREND")
         End Try
     End Function
