@@ -95,6 +95,7 @@ Partial Public Class VetT2
 
             PlausibilityDeviceUsage = True
         Catch ex As Exception
+            PlausibilityDeviceUsage = False
             If Debugvar Then ErrorMessage("PlausibilityDeviceUsage, " & ex.ToString, "TREND210FDA")
         End Try
 

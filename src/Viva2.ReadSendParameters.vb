@@ -59,6 +59,7 @@ Partial Public Class Viva2 : Inherits MonoLevel
             Return True
 
         Catch ex As Exception
+            PlausibilityDeviceUsage = False
             If ObdeRa.Deklarationen.Debugvar Then
                 ErrorMessage("PlausibilityDeviceUsage, " & ex.ToString, "TREND210FDA")
             End If
