@@ -134,8 +134,9 @@ Namespace DeviceStandIn
         ''' <summary>
         ''' The 64-byte identity answered to DEVICE_IDENTITY: bytes 0..28 the ID text (NUL padded),
         ''' 29..31 the software version × 1000 (little-endian), 32..63 the serial text (space
-        ''' padded). For RCI it is the parameter block's serial number, so that a serial number the
-        ''' program writes is the one the device identifies with, as the program expects.
+        ''' padded). For RCI they are the parameter block's serial number field, as the program
+        ''' wrote it, so that a serial number the program writes is the one the device identifies
+        ''' with, as the program expects.
         ''' </summary>
         Public Function Identity() As Byte()
             Dim result(63) As Byte
@@ -149,9 +150,12 @@ Namespace DeviceStandIn
                 result(i) = 32
             Next
             Dim serialBytes As Byte() = Encoding.ASCII.GetBytes(Serial)
-            If Not IsCI AndAlso Parameters IsNot Nothing AndAlso Parameters.Length >= 145 Then
-                serialBytes = New Byte(31) {}
-                Array.Copy(Parameters, 113, serialBytes, 0, 32)
+            Dim field As Object() = FindField("serialNumber")
+            Dim index As Integer = CInt(field(1))
+            Dim length As Integer = -CInt(field(2))
+            If Not IsCI AndAlso Parameters IsNot Nothing AndAlso index + length <= Parameters.Length Then
+                serialBytes = New Byte(length - 1) {}
+                Array.Copy(Parameters, index, serialBytes, 0, length)
             End If
             Array.Copy(serialBytes, 0, result, 32, Math.Min(32, serialBytes.Length))
             Return result
